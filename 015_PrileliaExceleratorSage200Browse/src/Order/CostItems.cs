@@ -1,0 +1,18 @@
+using Prilelia.Excelerator.Sage200.Additions;
+using Prilelia.Excelerator.Sage200.Types.Browse;
+using Prilelia.Excelerator.Sage200.Types.Interfaces;
+using Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Detail;
+using Prilelia.Excelerator.Types.Settings;
+using Prilelia.Excelerator.Sage200.Browses.ProjectAccounting;
+
+
+namespace Prilelia.Excelerator.Sage200.Browses.Order
+{
+    public class CostItems<TDetail> : ProjectItems<TDetail> where TDetail : OrderStandardItemDTO
+    {
+        /// <summary>
+        /// Settings file name for the cost project items browse.
+        /// </summary>
+        const string UseSettingsFileName = "SOPCostProjectItems";
+    }
+}

@@ -1,0 +1,22 @@
+Imports Prilelia.DTO.Base
+Imports Prilelia.Excelerator.Sage200.Browses
+Imports Prilelia.Sage200.Finance.Types
+
+Namespace Prilelia.Excelerator.Sage200.Finance.Browses
+	Public Class Salutations
+		Inherits CodeAndNameItemsBrowse
+
+		Public Sub New()
+			' The empty argument slot takes that parameter's default value.
+			MyBase.New(New CodeAndNameBrowseDTO(True, False, "Code", , "Salutations"))
+		End Sub
+
+		Public Property TraderAPI As ITraderAPI
+
+		Protected Overrides Function GetData() As IList(Of Prilelia.DTO.Base.CodeAndNameDTO)
+			' TraderAPI must be assigned before the browse loads, as it is used here without a
+			' check.
+			Return TraderAPI.GetSalutations()
+		End Function
+	End Class
+End Namespace

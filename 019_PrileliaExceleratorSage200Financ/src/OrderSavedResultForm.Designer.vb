@@ -1,0 +1,75 @@
+Namespace Prilelia.Excelerator.Sage200.Finance
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class OrderSavedResultForm
+    Inherits Global.Prilelia.Excelerator.Forms.ExceleratorBaseForm
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.ElementHost1 = New System.Windows.Forms.Integration.ElementHost()
+        Me.OrderSavedResultControl1 = New Prilelia.Excelerator.Sage200.Finance.Controls.OrderSavedResultControl()
+        Me.pnlContents.SuspendLayout()
+        Me.pnlHeading.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'lblTitle
+        '
+        Me.lblTitle.Size = New System.Drawing.Size(125, 14)
+        Me.lblTitle.Text = "Order Saved Result"
+        '
+        'pnlContents
+        '
+        Me.pnlContents.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.pnlContents.Controls.Add(Me.ElementHost1)
+        Me.pnlContents.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.pnlContents.Location = New System.Drawing.Point(0, 30)
+        Me.pnlContents.Size = New System.Drawing.Size(429, 345)
+        '
+        'pnlHeading
+        '
+        Me.pnlHeading.Size = New System.Drawing.Size(429, 30)
+        '
+        'ElementHost1
+        '
+        Me.ElementHost1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.ElementHost1.Location = New System.Drawing.Point(0, 0)
+        Me.ElementHost1.Name = "ElementHost1"
+        Me.ElementHost1.Size = New System.Drawing.Size(429, 345)
+        Me.ElementHost1.TabIndex = 0
+        Me.ElementHost1.Text = "ElementHost1"
+        Me.ElementHost1.Child = Me.OrderSavedResultControl1
+        '
+        'OrderSavedResultForm
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(429, 375)
+        Me.Name = "OrderSavedResultForm"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.pnlContents.ResumeLayout(False)
+        Me.pnlHeading.ResumeLayout(False)
+        Me.pnlHeading.PerformLayout()
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents ElementHost1 As System.Windows.Forms.Integration.ElementHost
+    Friend OrderSavedResultControl1 As Excelerator.Sage200.Finance.Controls.OrderSavedResultControl
+End Class
+End Namespace

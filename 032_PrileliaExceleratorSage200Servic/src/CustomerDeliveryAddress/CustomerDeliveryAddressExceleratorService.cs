@@ -1,0 +1,53 @@
+using System;
+using Prilelia.Excelerator.Core;
+using Prilelia.Sage200.Finance.Server.Types.CustomerDeliveryAddress;
+
+namespace Prilelia.Excelerator.Sage200.Services.CustomerDeliveryAddress
+{
+    /// <summary>
+    /// Customer Delivery Address excelerator service class
+    /// </summary>
+    public class CustomerDeliveryAddressExceleratorService : ExceleratorServicesBase
+    {
+        /// <summary>
+        /// CustomerDeliveryAddressExceleratorService's constructor.
+        /// </summary>
+        /// <param name="servicesBaseParams"> Services base params implementation.</param>
+        public CustomerDeliveryAddressExceleratorService(IExceleratorServicesBaseParams servicesBaseParams)
+            : base(servicesBaseParams)
+        {
+        }
+
+        /// <summary>
+        /// Load Sheet to Back office.
+        /// </summary>
+        /// <returns>Main Business DTO.</returns>
+        protected override DTO.Base.MainBusinessDTO InternalLoadSheet()
+        {
+            try
+            {
+                // Progress is hidden in the finally block, so it runs even if loading or the flag
+                // loop throws.
+                var cbra = SpreadsheetIOAPI.LoadSheet<CustomerDeliveryAddressBaseDTO>();
+
+                //set the setting to not to overwrite all
+                if (cbra.CustomerDeliveryAddressList == null || cbra.CustomerDeliveryAddressList.Count <= 0)
+                    return cbra;
+
+                // Every loaded address has overwrite turned off and warnings kept, whatever the
+                // sheet held. A null or empty list is returned unchanged.
+                foreach (var item in cbra.CustomerDeliveryAddressList)
+                {
+                    item.IgnoreAllWarnings = false;
+                    item.CanOverWrite = false;
+                }
+
+                return cbra;
+            }
+            finally
+            {
+                HideProgress();
+            }
+        }
+    }
+}

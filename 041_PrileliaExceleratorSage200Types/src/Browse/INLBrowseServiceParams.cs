@@ -1,0 +1,14 @@
+using Prilelia.Excelerator.Types.Browse;
+using Prilelia.Sage200.Finance.Types.Browse;
+
+namespace Prilelia.Excelerator.Sage200.Types.Browse
+{
+    /// <summary>
+    /// Repeats IBrowseExceleratorBaseParams, which is already inherited through
+    /// IBrowseServiceBaseParams.
+    /// </summary>
+    public interface INLBrowseServiceParams : IBrowseServiceBaseParams, IBrowseExceleratorBaseParams
+    {
+        INLBrowseServices NLBrowseServices { get; set; }
+    }
+}

@@ -1,0 +1,104 @@
+using System.CodeDom;
+using System.Windows.Controls;
+using System.Windows;
+using Prilelia.Excelerator.Types.Interfaces;
+using Prilelia.Excelerator.UI.Properties;
+using Prilelia.Excelerator.UI.ViewModels;
+using Prilelia.DTO.Base.Models;
+using Prilelia.Wpf;
+using Orientation = System.Windows.Controls.Orientation;
+
+namespace Prilelia.Excelerator.UI.BrowseCore
+{
+    /// <summary>
+    /// Browse dialog with radio buttons for how download treats existing sheet data; the choice is
+    /// saved in user settings.
+    /// </summary>
+    public class DownloadForm : BrowseForm
+    {
+        private const string ClearCaption = "Clear before download";
+        private const string AppendCaption = "Append";
+        private const string AppendFromCurrentCaption = "Append from current cell";
+
+        private DownloadClearOptionEnum _downloadClearOption;
+
+        public DownloadClearOptionEnum DownloadClearOption => this._downloadClearOption;
+
+
+        protected override void OnOKSelected()
+        {
+            Properties.Settings.Default.Save();
+            base.OnOKSelected();
+        }
+
+        private RadioButton CreateOpt(string caption, string savedSetting)
+        {
+            var r = new RadioButton();
+            r.GroupName = "DownloadOptions";
+            r.Content = caption;
+            // Saved setting is matched by caption text, with null treated as empty.
+            r.IsChecked = (savedSetting ?? "") == (caption ?? "");
+            r.Margin = new Thickness(10);
+
+            r.HorizontalAlignment = System.Windows.HorizontalAlignment.Right;
+            r.VerticalAlignment = System.Windows.VerticalAlignment.Center;
+
+            r.Checked += this.OnRadioSelectionChanged;
+
+            return r;
+        }
+        protected override void OnButtonClick(System.Windows.Controls.Button sender)
+        {
+
+            // Save / Exit
+
+            Prilelia.Excelerator.UI.Properties.Settings.Default.DefaultDownloadOption = ((int)DownloadClearOption).ToString();
+            Prilelia.Excelerator.UI.Properties.Settings.Default.Save();
+            base.OnButtonClick(sender);
+        }
+
+        private void OnRadioSelectionChanged(object sender, RoutedEventArgs e)
+        {
+            // Options are told apart by caption, so captions must stay unique and match the
+            // constants above.
+            switch ((((RadioButton)sender).Content.ToString() ?? ""))
+            {
+                case var @case when @case == ClearCaption:
+                    this._downloadClearOption = DownloadClearOptionEnum.ClearData;
+                    break;
+
+                case var case1 when case1 == AppendCaption:
+                    this._downloadClearOption = DownloadClearOptionEnum.Append;
+                    break;
+
+                case var case2 when case2 == AppendFromCurrentCaption:
+                    this._downloadClearOption = DownloadClearOptionEnum.AppendFromCurrent;
+                    break;
+            }
+        }
+
+        protected override StackPanel CreateButtonLeftSide()
+        {
+            base.CreateButtonLeftSide();
+
+            StackPanel firstPanel = new StackPanel();
+
+            firstPanel.Orientation = Orientation.Horizontal;
+            var cntrl = BrowseControl;
+
+            var setting = Properties.Settings.Default.DefaultDownloadOption;
+            // With no saved setting, clear-before-download is preselected.
+            if (string.IsNullOrWhiteSpace(setting))
+            {
+                setting = ClearCaption;
+            }
+
+            var ch = firstPanel.Children;
+            ch.Add(CreateOpt(ClearCaption, setting));
+            ch.Add(CreateOpt(AppendCaption, setting));
+            ch.Add(CreateOpt(AppendFromCurrentCaption, setting));
+
+            return firstPanel;
+        }
+    }
+}

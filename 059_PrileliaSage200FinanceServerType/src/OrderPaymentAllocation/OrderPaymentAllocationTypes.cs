@@ -1,0 +1,33 @@
+using System.Runtime.Serialization;
+using Prilelia.DTO.Base;
+
+namespace Prilelia.Sage200.Finance.Server.Types.OrderPaymentAllocation
+{
+    /// <summary>
+    /// Declaration order sets the values from 0 to 4, so inserting a member shifts every later one.
+    /// </summary>
+    [DataContract]
+    public enum OrderStatus
+    {
+        [EnumMember]
+        NotDespatched,
+        [EnumMember]
+        DespatchedAndInvoiceNotPrinted,
+        [EnumMember]
+        DespatchedAndInvoicePrinted,
+        [EnumMember]
+        InvoicePrintedAndNotPosted,
+        [EnumMember]
+        Posted,
+    }
+
+    /// <summary>
+    /// Not a data contract, so it is not marked for serialization.
+    /// </summary>
+    public enum EnumAllocationMethodToUse
+    {
+        PaymentNotAllocated,
+        Order,
+        Allocation
+    }
+}

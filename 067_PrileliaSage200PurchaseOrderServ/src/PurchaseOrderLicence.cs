@@ -1,0 +1,40 @@
+using Prilelia.API.Common;
+using Prilelia.API.Common.Licence;
+
+namespace Prilelia.Sage200.PurchaseOrder.Server
+{
+    /// <summary>
+    /// Licence service for purchase order
+    /// </summary>
+    /// <remarks>
+    /// The Prilelia Registration Key needs to be changed every time the product is updated.
+    /// This is achieved by running the Voucher Tool and inserting the module names into the database
+    /// </remarks>
+    public class PurchaseOrderLicence : LicenceService
+    {
+        /// <summary>
+        /// Licence Service in 200 Only with this Registration key
+        /// </summary>
+        public override string ProductCode
+        {
+            get
+            {
+                // Standard-edition code. It is the same value that PurchaseOrderExLicence returns.
+                return "ES200PORSTPR";
+            }
+        }
+
+        /// <summary>
+        /// Licence Service in 200 Enterprise with this Registration key
+        /// </summary>
+        public override string EnterpriseProductCode
+        {
+            get
+            {
+                // Enterprise code for this licence. This is the only value that differs from
+                // PurchaseOrderExLicence.
+                return "WS200PORMDPR";//2019R1
+            }
+        }
+    }  
+}

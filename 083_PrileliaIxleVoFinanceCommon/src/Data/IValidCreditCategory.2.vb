@@ -1,0 +1,8 @@
+Namespace Data
+    Public Interface IValidCreditCategory
+        ''' <summary>
+        ''' Only answers whether the given category exists and returns no data.
+        ''' </summary>
+        Function Exists(ByVal category As String) As Boolean
+    End Interface
+End Namespace

@@ -1,0 +1,16 @@
+Imports Prilelia.API.Types
+Imports Prilelia.IxleVo.Common.Types
+Imports Prilelia.IxleVo.Finance.Common.Data.Account
+Imports Prilelia.IxleVo.Finance.Types.Data
+
+Namespace Data.SL
+    Public Interface ICustomerDAO
+        Inherits Account.IAccountMasterDAO(Of CustomerDTO)
+
+        ''' <summary>
+        ''' Returns the customer's currency as a String code.
+        ''' </summary>
+        Function GetCurrencyForCustomer(ByVal customer As String) As String
+
+    End Interface
+End Namespace

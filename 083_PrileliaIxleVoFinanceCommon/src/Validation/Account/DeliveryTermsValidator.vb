@@ -1,0 +1,35 @@
+Imports Prilelia.IxleVo.Common.Validation
+Imports Prilelia.IxleVo.Finance.Types
+Imports Prilelia.IxleVo.Finance.Types.Account
+Imports Prilelia.IxleVo.Finance.Types.CE
+
+Namespace Validation.Account
+    Public Class DeliveryTermsValidator(Of T As {AccountBaseDTO}) : Inherits MasterDTOValidatorBase(Of T)
+
+        ''' <summary>
+        ''' This must be set before validation runs, since this class only reads it.
+        ''' </summary>
+        Public Property CECenacodeDAO As ICECenacodeDAO
+        Protected Overrides Function InternalValidate(objectToValidate As T) As Boolean
+            ' Blank or whitespace terms pass unchecked. Any other value must be found under code
+            ' table "094".
+            If Not String.IsNullOrWhiteSpace(objectToValidate.DelTerms) Then
+                If CECenacodeDAO.GetData("094",
+                                         objectToValidate.DelTerms) Is Nothing Then
+                    Me.AddMessage("DeliveryTermsValidatorException.InvalidDeliveryTerms")
+                    Return False
+                End If
+            End If
+
+            Return True
+        End Function
+
+        Protected Overrides Sub SetMessageParameters(objectToValidate As T)
+            ' The rejected value is passed as the message parameter.
+            Me.MessageParameters = {objectToValidate.DelTerms}.ToList
+        End Sub
+
+        Protected Overrides ReadOnly Property PropertiesValidated() As List(Of String) =
+        {"DelTerms"}.ToList
+    End Class
+End Namespace

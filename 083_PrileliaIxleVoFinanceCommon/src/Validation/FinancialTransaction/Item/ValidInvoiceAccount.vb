@@ -1,0 +1,9 @@
+Namespace Validation.FinancialTransaction.Item
+    ''' <summary>
+    ''' Valid Invoice Account Validator
+    ''' </summary>
+    ''' <remarks></remarks>
+    Public MustInherit Class ValidInvoiceAccount
+
+    End Class
+End Namespace

@@ -1,0 +1,38 @@
+Imports Prilelia.IxleVo.PLInvoice2.Validate.Item
+Imports Prilelia.IxleVo.Finance.Types
+
+Namespace Validation.Item
+
+    'DW-813: Validating Header B
+    Public Class AnalysisCodeBValidatorHeader
+        Inherits AnalysisCodeBaseValidatorHeader
+
+        ''' <summary>
+        ''' Header check for analysis code B. The shared base check uses CodeType, GetCode and
+        ''' MessageId together, so all three must agree.
+        ''' </summary>
+        Protected Overrides ReadOnly Property CodeType As Finance.Types.analysisCodeType
+            Get
+                Return analysisCodeType.B
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Code2 holds code B. Pairing it with the wrong field would check one code against another
+        ''' code's type.
+        ''' </summary>
+        Protected Overrides Function GetCode(analysisCodes As Finance.Types.Financial.AnalysisCodesDTO) As Object
+            Return analysisCodes.Code2
+        End Function
+
+        ''' <summary>
+        ''' Message key raised when code B fails the base header check.
+        ''' </summary>
+        Protected Overrides ReadOnly Property MessageId As String
+            Get
+                Return "HeaderAnalysisBInvalid"
+            End Get
+        End Property
+    End Class
+
+End Namespace

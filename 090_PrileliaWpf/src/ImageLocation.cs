@@ -1,0 +1,14 @@
+namespace Prilelia.Wpf
+{
+    /// <summary>
+    /// Where an image sits relative to its content.
+    /// </summary>
+    public enum ImageLocation
+    {
+        Left,
+        Top,
+        Right,
+        Bottom,
+        Center
+    }
+}

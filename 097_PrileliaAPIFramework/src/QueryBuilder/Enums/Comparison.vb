@@ -1,0 +1,21 @@
+Namespace QueryBuilder.Enums
+
+    ''' <summary>
+    ''' Comparison Enumerations
+    ''' </summary>
+    ''' <remarks></remarks>
+    Public Enum Comparison
+        ''' <summary>
+        ''' Brackets escape names that clash with Visual Basic keywords, such as Like and In.
+        ''' </summary>
+        [Equals]
+        NotEquals
+        [Like]
+        NotLike
+        GreaterThan
+        GreaterOrEquals
+        LessThan
+        LessOrEquals
+        [In]
+    End Enum
+End Namespace

@@ -1,0 +1,34 @@
+Imports Prilelia.IxleVo.Common.Data
+Imports Prilelia.IxleVo.Finance.Common.Data.GL
+Imports Prilelia.IxleVo.Finance.Types.GL
+Imports Prilelia.IxleVo.Finance.Types.BudgetActuals
+Imports Spring.Data.Generic
+
+Namespace DAO
+Public Class PostingCodeActualsDBHelper(Of TResult As {New, PostingCodeActualsDTO})
+    Inherits NominalCodeDBHelper(Of TResult)
+
+    Protected Overrides Function CreateBaseTableMappings() As DTOToDBBindings
+        Dim bindings As DTOToDBBindings = MyBase.CreateBaseTableMappings()
+        'add mappings for period postings amounts
+        For i As Integer = 0 To 17
+            bindings.Add($"CurrentYearActuals.Period{i.ToString("D2")}", $"period_actual{i.ToString("D2")}")
+            bindings.Add($"PreviousYearActuals.Period{i.ToString("D2")}", $"prev_year_moveme{i.ToString("D2")}")
+            bindings.Add($"FutureYearActuals.Period{i.ToString("D2")}", $"futr_year_moveme{i.ToString("D2")}")
+        Next
+        bindings.Add($"CurrentYearActuals.CurrentPeriodBalance", $"open_per_bal")
+        bindings.Add($"CurrentYearActuals.OpeningYearBalance", $"opening_year_bal")
+        bindings.Add($"CurrentYearActuals.CurrentBalance", $"current_balance")
+
+        bindings.Add($"PreviousYearActuals.OpeningYearBalance", $"prev_year_open_bal")
+        bindings.Add($"PreviousYearActuals.Adjustments", $"prev_year_adj")
+        Return bindings
+    End Function
+
+    Protected Overrides ReadOnly Property CodeColumnName As String
+        Get
+            Return "nominal_code"
+        End Get
+    End Property
+End Class
+End Namespace

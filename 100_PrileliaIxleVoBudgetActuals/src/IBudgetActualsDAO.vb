@@ -1,0 +1,22 @@
+Imports Prilelia.IxleVo.Finance.Types.BudgetActuals
+
+''' <summary>
+''' Being generic lets callers receive a subclass of PostingCodeActualsDTO.
+''' </summary>
+Public Interface IPostingCodeActualsDAO(Of TResult As PostingCodeActualsDTO)
+
+    Function Download(params As PostingCodeActualsParams) As List(Of TResult)
+
+
+End Interface
+
+Public Interface IBudgetsDAO
+
+    ''' <summary>
+    ''' Returns the budgets for a single posting code, taken from the listed budget codes.
+    ''' </summary>
+    Function GetBudgetForPostingCodes(code As String, budgets As List(Of String)) As List(Of ActualsBudgetDTO)
+
+    Function GetBudgetCodes() As List(Of String)
+
+End Interface

@@ -1,0 +1,8 @@
+Namespace Attributes
+''' <summary>
+''' Marker attribute with no members; any meaning comes from code that reflects on it.
+''' </summary>
+Public Class CacheResultByCompanyAttribute : Inherits Attribute
+
+End Class
+End Namespace

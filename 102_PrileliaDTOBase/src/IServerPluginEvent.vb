@@ -1,0 +1,3 @@
+Public Interface IServerPluginEvent
+    ReadOnly Property ModuleType As ModuleTypeEnum
+End Interface

@@ -1,0 +1,57 @@
+Imports System.Runtime.Serialization
+Namespace MetaData
+''' <summary>
+''' Holds meta data for column on datagrid
+''' </summary>
+<DataContract>
+Public Class BrowseMetadata
+    ''' <summary>
+    ''' Needed for creating an empty instance before the properties are set.
+    ''' </summary>
+    Public Sub New()
+    End Sub
+
+    Public Sub New(ByVal name As String, ByVal datatype As String,
+                   ByVal scale As Integer, ByVal isMandatory As Boolean)
+        MyBase.New()
+        Me.Name = name
+        Me.Scale = scale
+        Me.IsMandatory = isMandatory
+        Me.DataType = datatype
+    End Sub
+
+    ''' <summary>
+    ''' Makes an optional String column with scale 0 and a display name.
+    ''' </summary>
+    Public Sub New(ByVal name As String, ByVal friendlyName As String)
+        MyBase.New()
+        Me.Name = name
+        Me.Scale = 0
+        Me.IsMandatory = False
+        Me.DataType = "String"
+        Me.FriendlyName = friendlyName
+    End Sub
+
+    Public Property Name() As String
+    Public Property DataType() As String
+    Public Property Scale() As Integer
+    Public Property IsMandatory() As Boolean
+    ''' <summary>
+    ''' This defaults to 200 unless a column sets its own order.
+    ''' </summary>
+    Public Property DisplayOrder As Integer = 200
+    Public Property Category() As String
+    Public Property AllowFilter() As Boolean
+    Public Property IsDatabaseColumn() As Boolean
+    Public Property FriendlyName() As String
+    ''' <summary>
+    ''' The column defaults to star sizing and left alignment and is visible.
+    ''' </summary>
+    Public Property ColumnWidthType() As DataGridUnitType = DataGridUnitType.Star
+    Public Property ColumnWidth() As Integer = 0
+    Public Property BoundProperty() As String
+    Public Property Alignment() As HorizontalAlignment = HorizontalAlignment.Left
+    Public Property Hidden() As Boolean = False
+
+End Class
+End Namespace

@@ -1,0 +1,36 @@
+''' <summary>
+''' Values are explicit and consecutive. A new tag goes at the end with the next number (27) so
+''' existing numbers keep their meaning.
+''' </summary>
+Public Enum RangeTags
+    ''' <summary>
+    ''' 0 is the value of an unset field.
+    ''' </summary>
+    SpareData = 0
+    AnalysisCodes = 1 'Format: [Range], [NumberOfDetailsForRange]
+    StockNominalCode = 2 'Format: [Range],[SpecificNominalAccount],[SpecificStockGroup]
+    StockSupplier = 3 'Format: [Range],[Preference],[LeadTime],[LeadTimeUnit],[SupplierGroup],[LastPrice]
+    StockAlternative = 4
+    StockMemo = 5
+    StockBatchAndSerialNumber = 6
+    StockManufacturing = 7
+    StockBalance = 8
+    StockSearchCategories = 9
+    StockUnits = 10
+    TraderContact = 11
+    TraderMemo = 12
+    TraderAddress = 13
+    TraderCreditInfo = 14
+    TraderTradingAccount = 15
+    TraderContactTelephone = 16
+    TraderContactMobile = 17
+    TraderContactFax = 18
+    TraderContactIsDefault = 19
+    TraderContactRoleInfo = 20
+    TraderContactEmail = 21
+    TraderContactWebsite = 22
+    TraderCountryCode = 23
+    TraderDefaultTaxCode = 24
+    CustomerExtraFields = 25
+    SupplierExtraFields = 26
+End Enum

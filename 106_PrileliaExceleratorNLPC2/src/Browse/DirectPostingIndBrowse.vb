@@ -1,0 +1,32 @@
+Namespace Browse
+
+    ''' <summary>
+    ''' Fixed-choice picker that sets its own caption and first column heading.
+    ''' </summary>
+    Public Class DirectPostingIndBrowse
+        Inherits [Shared].BrowseCore.AdvBrowseKeyValue
+
+        Protected Overrides ReadOnly Property BrowseCaption() As String
+            Get
+                Return "Select a direct posting indicator"
+            End Get
+        End Property
+
+        Protected Overrides ReadOnly Property FirstColumnHeading() As String
+            Get
+                Return "Value"
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The three choices are fixed, so no finance lookup is made when the list opens.
+        ''' </summary>
+        Protected Overrides Sub AddValues()
+            ValueList.Add(New [Shared].BrowseCore.BrowseKeyValueDTO("Y", "Yes"))
+            ValueList.Add(New [Shared].BrowseCore.BrowseKeyValueDTO("N", "No"))
+            ValueList.Add(New [Shared].BrowseCore.BrowseKeyValueDTO("G", "Group"))
+        End Sub
+
+    End Class
+
+End Namespace

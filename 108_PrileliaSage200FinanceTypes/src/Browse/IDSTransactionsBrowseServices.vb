@@ -1,0 +1,27 @@
+Imports Prilelia.DTO.Base
+Imports Prilelia.Sage200.Finance.Server.Types
+Imports Prilelia.DTO.Base.MetaData
+Imports Prilelia.DTO.Base.Models
+Imports Prilelia.DTO.Base.Attributes
+
+Namespace Browse
+
+    ''' <summary>
+    ''' No member has the value 0, so an unset value of this type matches neither Credits nor
+    ''' Debits.
+    ''' </summary>
+    Public Enum CreditsOrDebitsEnum
+        Credits = 1
+        Debits = 2
+    End Enum
+
+    ''' <summary>
+    ''' None is 0, which is the value an unset variable of this type holds.
+    ''' </summary>
+    Public Enum GetTransactionNominalAnalysisEnum
+        None = 0
+        All = 1
+        ExcludeControl = 2
+    End Enum
+
+End Namespace

@@ -1,0 +1,28 @@
+Imports Prilelia.DTO.Base
+
+Namespace Interfaces
+Public MustInherit Class DeleteArgument
+    Inherits ServerPluginEventBase
+
+    ''' <summary>
+    ''' SageObject is set only here and is read-only, so handlers cannot replace the reference.
+    ''' </summary>
+    Sub New(moduleType As ModuleTypeEnum, ByVal sageObject As Object)
+        MyBase.New(moduleType)
+        pSageObject = sageObject
+    End Sub
+
+    Private pSageObject As Object
+
+    ''' <summary>
+    ''' Specifies the Sage business Object
+    ''' </summary>
+    ReadOnly Property SageObject As Object
+        Get
+            Return pSageObject
+        End Get
+
+    End Property
+
+End Class
+End Namespace

@@ -1,0 +1,17 @@
+Imports Prilelia.DTO.Base
+
+Namespace Interfaces
+Public MustInherit Class SaveArgument
+    Inherits ServerPluginEventBase
+
+
+    ''' <summary>
+    ''' Has no initial value and stays Nothing until assigned.
+    ''' </summary>
+    Property batchDto As MainBusinessDTO
+
+    Protected Sub New(moduleTypeEnum As ModuleTypeEnum)
+        MyBase.New(moduleTypeEnum)
+    End Sub
+End Class
+End Namespace

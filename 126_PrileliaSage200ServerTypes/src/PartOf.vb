@@ -1,0 +1,12 @@
+Imports System.Runtime.Serialization
+
+''' <summary>
+''' Members carry EnumMember, so the serialized value is the member name and renaming one
+''' changes the contract.
+''' </summary>
+<DataContractAttribute()> _
+Public Enum PartOf
+    <EnumMember()> Header
+    <EnumMember()> Detail
+    <EnumMember()> Both
+End Enum

@@ -1,0 +1,5 @@
+Public Enum LicenceStoreType
+    Standard
+    Enterprise
+    API
+End Enum

@@ -1,0 +1,57 @@
+Imports Castle.Windsor
+Imports Castle.MicroKernel.Registration
+Imports Prilelia.Excelerator
+Imports Prilelia.Excelerator.Interfaces
+Imports Prilelia.Excelerator.Configuration
+Imports Prilelia.Excelerator.Shared
+Imports Prilelia.Excelerator.ExcelInterface
+Imports Prilelia.Excelerator.IxleVo.Standard.Configuration
+Imports Prilelia.Excelerator.Standard.Configuration
+Imports Prilelia.Excelerator.Standard.Interfaces
+Imports Prilelia.Excelerator.IxleVo.Standard.Data
+Imports Prilelia.Excelerator.IxleVo.Standard.Forms
+Imports Prilelia.Excelerator.Standard
+
+''' <summary>
+''' Provides a shared object to locate the windsor container. Use as follows:
+''' Dim simObj As ISimpleObj = ContainerProvider.GetContainer.Resolve(Of ISimpleObj)()
+''' use this class with all services, views and presenters both from interface components and core assemblies
+''' </summary>
+Public Class ContainerProvider
+    Private Shared _container As IWindsorContainer
+
+    Public Shared Function GetContainer() As IWindsorContainer
+        If _container Is Nothing Then
+            _container = New WindsorContainer
+            'Register core shared assembly here:
+            With _container
+                .Register(Component.For(Of ISpreadsheetAPI)().ImplementedBy(Of ExcelSpreadsheetAPI).LifestyleSingleton)
+                .Register(Component.For(Of IModuleOrderProvider)().ImplementedBy(Of ModuleOrderListProvider).LifestyleSingleton.DependsOn(Dependency.OnValue("FileName", "StandardModuleList")))
+                .Register(Component.For(Of IAssemblyDefinitionsDAO)().ImplementedBy(Of AssemblyDefinitionsDAO).LifestyleSingleton)
+                .Register(Component.For(Of IAssemblyLoader)().ImplementedBy(Of AssemblyLoader).LifestyleSingleton)
+                'Resolve the Loader object with the standard loader
+                .Register(Component.For(Of ExceleratorLoader)().ImplementedBy(Of StandardExceleratorLoader).LifestyleSingleton)
+                'Here we specify the abstract Config as being specifically of type StandardExConfig, this instance will have additional Standard specific props and functions:
+                .Register(Component.For(Of IExConfiguration)().ImplementedBy(Of StandardExConfiguration).LifestyleSingleton)
+                'register the module specific items:
+                .Register(Component.For(Of IConnectionConfig)().ImplementedBy(Of ConnectionConfig).LifestyleSingleton)
+                .Register(Component.For(Of IConnectionServices)().ImplementedBy(Of ConnectionServices).LifestyleSingleton)
+                'Note: regardless of whether this connection has been initiated by the user or by an autoload, we will generally not allow multiple
+                '     instances of the same user control to be opened for the same file - so we use the singleton lifestyle to enforce this.
+                .Register(Component.For(Of ConnectionEntry)().ImplementedBy(Of ConnectionEntry).LifestyleSingleton)
+                .Register(Component.For(Of MasterConnection)().ImplementedBy(Of MasterConnection).LifestyleSingleton)
+                'Here we register the database provider
+                .Register(Component.For(Of IMasterDbProvider)().ImplementedBy(Of MasterDbProvider).LifestyleSingleton)
+                .Register(Component.For(Of IExcelCompaniesDAO)().ImplementedBy(Of ExcelCompaniesDAO).LifestyleSingleton)
+                .Register(Component.For(Of ModuleRibbonLoader)().ImplementedBy(Of StandardModuleRibbonLoader).LifestyleSingleton)
+                .Register(Component.For(Of IStandardExceleratorServicesProvider)().ImplementedBy(Of StandardExceleratorServices).LifestyleSingleton)
+            End With
+
+            'Register the instance of the client project's configuration as an IStandardExConfiguration named as ConfigInst
+            Dim exConfig As StandardExConfiguration = _container.Resolve(Of IExConfiguration)()
+            _container.Register(Component.For(Of IStandardExConfiguration)().Instance(exConfig).Named("ConfigInst"))
+        End If
+        'start with this instance
+        Return _container
+    End Function
+End Class

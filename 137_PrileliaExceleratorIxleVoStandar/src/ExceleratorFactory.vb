@@ -1,0 +1,46 @@
+Imports Spring.Objects.Factory.Xml
+Imports Spring.Objects.Factory
+Imports Spring.Objects.Events
+Imports Prilelia.Excelerator.Interfaces
+Imports Prilelia.Excelerator.Core
+Imports Prilelia.API.Framework.Validation
+Imports Prilelia.IxleVo.Common.Types.Interfaces
+Imports Prilelia.DTO.Base.Interfaces
+
+''' <summary>
+''' An Excelerator factory can be thought of as similar to the factory design pattern and is
+''' needed to support the behaviour within the Application Installer to avoid dependencies
+''' linking to the underlying project. See ExceleratorBase for further details.
+''' </summary>
+''' <remarks></remarks>
+Public MustInherit Class ExceleratorFactory : Inherits ExceleratorFactoryBase
+
+    Protected Sub New()
+    End Sub
+
+    Public Overrides Function CreateExcelerator() As ExceleratorBase
+        Dim excelerator As ExceleratorBase = ApplicationContext.GetObject("Excelerator")
+        Dim configProvider As IConfigurationProvider = ApplicationContext.GetObject("ConfigurationProvider")
+        Dim companyNameProvider As ICompanyNameProvider = ApplicationContext.GetObject("CompanyNameProvider")
+        AddHandler configProvider.GetCompany, AddressOf excelerator.GetEnteredCompany
+        AddHandler companyNameProvider.GetCompany, AddressOf excelerator.GetEnteredCompany
+
+        'load all ignorable events raisers, so that any events they raise can be ignored.
+        Dim ignorables = DirectCast(ApplicationContext.GetObjectsOfType(GetType(IIgnorableEventRaiser)), IDictionary)
+        For Each ie In ignorables
+            Dim ok As DictionaryEntry = CType(ie, DictionaryEntry)
+            Dim objInstance As Object = ok.Value
+            CType(ApplicationContext, IEventRegistry).PublishEvents(objInstance)
+        Next
+        CType(ApplicationContext, IEventRegistry).Subscribe(excelerator, GetType(IIgnorableEventRaiser))
+
+        Return excelerator
+
+    End Function
+
+    Protected Overrides Sub BeforeCreateContext()
+        'Register Prilelia validation parser
+        NamespaceParserRegistry.RegisterParser(GetType(PrileliaValidationParser))
+    End Sub
+
+End Class
