@@ -72,7 +72,7 @@ Namespace Core
         ''' collection so both passes see the same objects.
         ''' </summary>
         Public Shadows Sub AddRange(items As IEnumerable(Of TChild))
-            For Each item In items
+            For Each item As TChild In items
                 item.SetParent(Me)
             Next
             MyBase.AddRange(items)

@@ -1,0 +1,24 @@
+#!/usr/bin/env bash
+# Installs what the machine lacks, builds everything and runs all tests.
+# The last line it prints is "N passed, N failed"; it exits non-zero on a failure or when no test ran.
+set -uo pipefail
+cd "$(dirname "$0")/.."
+scripts/install.sh || exit 1
+export MONO_IOMAP=all
+dotnet build Prilelia.slnx -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
+passed=0; failed=0; status=0
+for project in tests/*/*.??proj; do
+  log=$(mktemp)
+  xvfb-run -a -s "-screen 0 1280x1024x24" dotnet test "$project" --no-build -nologo 2>&1 | tee "$log"
+  [ "${PIPESTATUS[0]}" -eq 0 ] || status=1
+  line=$(grep -E "^(Passed|Failed)! +- Failed: +[0-9]+, Passed: +[0-9]+" "$log" | tail -1)
+  if [ -n "$line" ]; then
+    failed=$((failed + $(sed -E 's/.*Failed: +([0-9]+),.*/\1/' <<<"$line")))
+    passed=$((passed + $(sed -E 's/.*Passed: +([0-9]+),.*/\1/' <<<"$line")))
+  elif ! grep -q "No test is available" "$log"; then
+    status=1
+  fi
+  rm -f "$log"
+done
+echo "$passed passed, $failed failed"
+[ "$passed" -gt 0 ] && [ "$failed" -eq 0 ] && [ "$status" -eq 0 ]

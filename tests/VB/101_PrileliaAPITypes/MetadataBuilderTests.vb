@@ -1,0 +1,61 @@
+Imports Prilelia.API.Types.MetaData
+Imports Prilelia.DTO.Base.Attributes
+Imports Xunit
+
+Namespace APITypes
+
+    Public Class AccountDTO
+        <DTOField("Account", 8, SpecialProperties.Mandatory)>
+        Public Overridable Property Account As String
+        <DTOField("Name", 30)>
+        Public Overridable Property Name As String
+        <DTOField("Balance", 0, SpecialProperties.ReadOnly)>
+        Public Property Balance As Decimal
+    End Class
+
+    Public Class SupplierAccountDTO
+        Inherits AccountDTO
+        <DTOFieldOverride(OverrideType.IsMandatory, False)>
+        Public Overrides Property Account As String
+        <DTOFieldOverride(OverrideType.IsHidden, True)>
+        Public Overrides Property Name As String
+    End Class
+
+    Public Class BadSubListDTO
+        <DTOField("Lines", SpecialProperties.SubList)>
+        Public Property Lines As Integer
+    End Class
+
+    Public Class MetadataBuilderTests
+
+        Private Shared Function Field(definition As MetaDataDefinition, name As String) As MetaDataField
+            Return definition.Cast(Of MetaDataField).SingleOrDefault(Function(f) f.Name = name)
+        End Function
+
+        <Fact>
+        Public Sub FieldFlagsBecomeMetadata()
+            Dim definition = New AttributeBasedMetadataBuilder().GetDTOInformation(GetType(AccountDTO))
+            Assert.True(Field(definition, "Account").IsMandatory)
+            Assert.Equal(8, Field(definition, "Account").DataLength)
+            Assert.False(Field(definition, "Name").IsMandatory)
+            Assert.True(Field(definition, "Balance").IsReadonly)
+        End Sub
+
+        <Fact>
+        Public Sub OverridesOnADerivedTypeChangeOnlyThatType()
+            Dim builder As New AttributeBasedMetadataBuilder()
+            Dim supplier = builder.GetDTOInformation(GetType(SupplierAccountDTO))
+            Assert.False(Field(supplier, "Account").IsMandatory)
+            Assert.Null(Field(supplier, "Name"))
+            Dim account = builder.GetDTOInformation(GetType(AccountDTO))
+            Assert.True(Field(account, "Account").IsMandatory)
+        End Sub
+
+        <Fact>
+        Public Sub SubListOnANonCollectionIsRefused()
+            Dim builder As New AttributeBasedMetadataBuilder()
+            Assert.Throws(Of SubListTypeException)(Sub() builder.GetDTOInformation(GetType(BadSubListDTO)))
+        End Sub
+
+    End Class
+End Namespace
