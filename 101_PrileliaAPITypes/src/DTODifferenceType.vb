@@ -7,4 +7,12 @@ Public Enum DTODifferenceType
     ExpectedMissing
     Count
     MissingElement
+    ' The names the comparers of 001 (C#) and 097 (VB) use for the same kinds.
+    NewValueNotEqualExistingValue = Different
+    MissingNewValue = ActualMissing
+    Missing = ActualMissing
+    CountMismatch = Count
+    DifferentCount = Count
+    ExtraNewArrayElement = MissingElement
+    ArrayElement = MissingElement
 End Enum

@@ -514,8 +514,8 @@ namespace Prilelia.API.Common.MetaData
                         {
                             // Both values are rounded with 8 passed as the digit count only after
                             // an exact mismatch. So 0.1+0.2 and 0.3 count as equal.
-                            dblEV = Utils.NewRound(dblEV, 8);
-                            dblNV = Utils.NewRound(dblNV, 8);
+                            dblEV = Prilelia.API.Types.Utils.NewRound(dblEV, 8);
+                            dblNV = Prilelia.API.Types.Utils.NewRound(dblNV, 8);
                         }
                         if (dblEV != dblNV)
                         {

@@ -189,14 +189,14 @@ namespace Prilelia.API.Common.MetaData
                                 ExtractDTOInformation(metaDataList, childType, transactionLevel + 1);
                             }
 
-                            // The list property itself is recorded with PropertyType.DTO, and its
+                            // The list property itself is recorded with PropertyType.ChildList, and its
                             // element fields were added by the recursion above.
                             var lp = new MetaDataField(transactionLevel,
                                 0, "",
                                 false, false,
                                 currentBaseType,
                                 propInf.Name,
-                                PropertyType.DTO,
+                                PropertyType.ChildList,
                                 false, false, 0);
 
                             metaDataList.ListProperties.Add(lp);
@@ -217,7 +217,7 @@ namespace Prilelia.API.Common.MetaData
                                 false, false,
                                 currentBaseType,
                                 propInf.Name,
-                                PropertyType.List,
+                                PropertyType.Array,
                                 false, false, 0);
                             arrayMdf.ArrayLength = aL;
                             // The array field goes into the main definition. Its element layout is
@@ -283,7 +283,7 @@ namespace Prilelia.API.Common.MetaData
                         {
                             // NotPersisted fields never reach this branch, so they are not added
                             // to the definition at all.
-                            var isReadOnly = dtoAttr.SpecialProperties.HasFlag(SpecialProperties.IsReadonly);
+                            var isReadOnly = dtoAttr.SpecialProperties.HasFlag(SpecialProperties.IsReadOnly);
                             // keyRoot is passed on as the BaseDTOType, so nested complex fields
                             // still name the top-level type.
                             var mdf = CreateMDF(propInf, dtoAttr, currentBaseType, transactionLevel, isReadOnly, keyRoot);
@@ -427,7 +427,7 @@ namespace Prilelia.API.Common.MetaData
 
             // Unlike the two-argument overload, this one maps the type through
             // Utils.PropertyToDataType instead of parsing the type name.
-            var rvPropType = Utils.PropertyToDataType(propInf.PropertyType);
+            var rvPropType = Prilelia.API.Types.Utils.PropertyToDataType(propInf.PropertyType);
 
             // create the MetaData field for this element and add it to the definition collection
             var mdf = new MetaDataField()
@@ -531,7 +531,7 @@ namespace Prilelia.API.Common.MetaData
                         if (!dtoAttr.SpecialProperties.HasFlag(SpecialProperties.NotPersisted)
                             && !dtoAttr.SpecialProperties.HasFlag(SpecialProperties.IsList)
                             && !dtoAttr.SpecialProperties.HasFlag(SpecialProperties.ComplexType)
-                            && !dtoAttr.SpecialProperties.HasFlag(SpecialProperties.IsReadonly)
+                            && !dtoAttr.SpecialProperties.HasFlag(SpecialProperties.IsReadOnly)
                             && !isArray)
                         {   // standard property    
                             var existingValue = propInf.GetValue(dtoExisting, null);

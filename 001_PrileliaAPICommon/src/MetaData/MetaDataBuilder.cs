@@ -90,17 +90,17 @@ namespace Prilelia.API.Common.MetaData
             {
                 // Complex, list and array entries keep only the level, owner type name and member
                 // path, and ignore the description and length passed in.
-                item = new MetaDataField(GetLevel<T>(), 0, "", false, false, typeof(T).Name, Utils.GetKey(expression.Body), PropertyType.ComplexType, false, false, 0);
+                item = new MetaDataField(GetLevel<T>(), 0, "", false, false, typeof(T).Name, Utils.GetKey(expression.Body), PropertyType.Complex, false, false, 0);
                 _metaDataDefinition.ComplexProperties.Add(item);
             }
             else if (specialProperty.HasFlag(SpecialProperties.ListProperty))
             {
-                item = new MetaDataField(GetLevel<T>(), 0, "", false, false, typeof(T).Name, Utils.GetKey(expression.Body), PropertyType.ListProperty, false, false, 0);
+                item = new MetaDataField(GetLevel<T>(), 0, "", false, false, typeof(T).Name, Utils.GetKey(expression.Body), PropertyType.ChildList, false, false, 0);
                 _metaDataDefinition.ListProperties.Add(item);
             }
             else if (specialProperty.HasFlag(SpecialProperties.ArrayProperty))
             {
-                item = new MetaDataField(GetLevel<T>(), 0, "", false, false, typeof(T).Name, Utils.GetKey(expression.Body), PropertyType.ArrayProperty, false, false, 0);
+                item = new MetaDataField(GetLevel<T>(), 0, "", false, false, typeof(T).Name, Utils.GetKey(expression.Body), PropertyType.Array, false, false, 0);
                 _metaDataDefinition.Add(item);
             }else if (!specialProperty.HasFlag(SpecialProperties.MultipleProperty))
             {
@@ -171,7 +171,7 @@ namespace Prilelia.API.Common.MetaData
                 _metaDataDefinition.ArrayMetaDataList = new ArrayMetaDataList();
             }
 
-            var item = new MetaDataField(GetLevel<T>(), 0, "", false, false, typeof(T).Name, Utils.GetKey(expression.Body), PropertyType.ArrayProperty, false, false, 0);
+            var item = new MetaDataField(GetLevel<T>(), 0, "", false, false, typeof(T).Name, Utils.GetKey(expression.Body), PropertyType.Array, false, false, 0);
             item.TransactionLevel = GetLevel<T>();
             item.ArrayLength = size;
             _metaDataDefinition.Add(item);

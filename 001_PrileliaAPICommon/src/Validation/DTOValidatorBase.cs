@@ -160,8 +160,8 @@ namespace Prilelia.API.Common.Validation
                 GroupBaseParameters = GroupBaseParameters,
                 GroupMessageID = GroupMessageID,
                 MessageId = messageId,
-                SourceId = objectToValidate.SourceID,
-                SourceId2 = objectToValidate.SourceID2,
+                SourceId = objectToValidate.SourceId,
+                SourceId2 = objectToValidate.SourceId2,
                 SourceValidator = WhoAmI,
                 ErrorneousProperty = source == null ? null :DTOUtils.GetFullPropertyName(source)
             };

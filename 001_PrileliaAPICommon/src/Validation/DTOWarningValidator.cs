@@ -180,8 +180,8 @@ namespace Prilelia.API.Common.Validation
                 warningMessageDTO.Parameters = MessageParameters.ToArray();
             }
             warningMessageDTO.OptionList = warningOptions;
-            warningMessageDTO.SourceId = objectToValidate.SourceID;
-            warningMessageDTO.SourceId2 = objectToValidate.SourceID2;
+            warningMessageDTO.SourceId = objectToValidate.SourceId;
+            warningMessageDTO.SourceId2 = objectToValidate.SourceId2;
             warningMessageDTO.GroupBaseParameters = GroupBaseParameters;
             warningMessageDTO.GroupMessageID = GroupMessageID;
             warningMessageDTO.MessageId = id;

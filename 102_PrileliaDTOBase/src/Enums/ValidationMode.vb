@@ -7,5 +7,9 @@ Namespace Enums
         Validation = 1
         Save = 2
         Calculate = 3
+        ' 001's full validation, its fail-fast save and its warnings-as-non-critical modes.
+        Full = 4
+        SaveOnCriticalFail = 5
+        ReportWarningsNonCritical = 6
     End Enum
 End Namespace

@@ -1,0 +1,37 @@
+using Prilelia.API.Common.MetaData;
+using Prilelia.API.Types;
+using Xunit;
+
+namespace Prilelia.Tests.APICommon
+{
+    public class DTOComparerTests
+    {
+        [Fact]
+        public void ChangedFieldIsFoundWithItsPath()
+        {
+            var existing = new TestLineDTO { Code = "A1", Price = 2.5 };
+            var changed = new TestLineDTO { Code = "B2", Price = 2.5 };
+
+            var results = new DTOComparer<TestLineDTO>().CompareDTO(existing, changed);
+
+            var difference = Assert.Single(results.Differences);
+            Assert.Equal(DTODifferenceType.NewValueNotEqualExistingValue, difference.DifferenceType);
+            Assert.Equal("A1", difference.ExistingValue);
+            Assert.Equal("B2", difference.NewValue);
+            Assert.Equal(new[] { "Code" }, DTOComparer.CreateObjectList(results.Differences));
+        }
+
+        [Fact]
+        public void RoundingNoiseAndIgnoredPropertiesAreNoDifference()
+        {
+            var existing = new TestLineDTO { Code = "A1", Price = 0.1 + 0.2 };
+            var same = new TestLineDTO { Code = "A1", Price = 0.3 };
+            Assert.Empty(new DTOComparer<TestLineDTO>().CompareDTO(existing, same).Differences);
+
+            var changed = new TestLineDTO { Code = "B2", Price = 0.4 };
+            var comparer = new DTOComparer<TestLineDTO> { IgnoreProperties = new System.Collections.Generic.List<string> { "Code" } };
+            var difference = Assert.Single(comparer.CompareDTO(existing, changed).Differences);
+            Assert.Equal("Price", difference.PropAttrInf.PropInfo.Name);
+        }
+    }
+}

@@ -1,0 +1,7 @@
+namespace Prilelia.Tests.APICommon
+{
+    // Names the messages in MessageMap.resx, as a module's message map class does.
+    public class MessageMap
+    {
+    }
+}
