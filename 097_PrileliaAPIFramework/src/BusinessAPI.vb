@@ -30,7 +30,7 @@ Partial Public MustInherit Class BusinessAPI : Implements IBusinessAPI, ILicenci
     ''' <summary>
     ''' Gets or sets LicenceCheck
     ''' </summary>
-    Public Property LicenceCheck() As ILicenceCheck Implements ILicencingAPI.LicenceCheck
+    Public Property LicenceCheck() As ILicenceCheck
         Get
             Return Me._LicenceCheck
         End Get
@@ -61,7 +61,7 @@ Partial Public MustInherit Class BusinessAPI : Implements IBusinessAPI, ILicenci
     ''' Gets or sets Logger
     ''' </summary>
     ''' <remarks>Property injected from the Spring.net configuration</remarks>
-    Public Property Logger() As ILog Implements ILicencingAPI.Logger
+    Public Property Logger() As ILog
         Get
             Return Me._Logger
         End Get
@@ -94,7 +94,7 @@ Partial Public MustInherit Class BusinessAPI : Implements IBusinessAPI, ILicenci
     ''' Gets LicenceService
     ''' </summary>
     ''' <remarks>Read-Only</remarks>
-    ReadOnly Property LicenceService() As ILicenceService Implements ILicencingAPI.LicenceService
+    ReadOnly Property LicenceService() As ILicenceService Implements IBusinessAPI.LicenceService
         Get
             If _licenceService Is Nothing Then
                 _licenceService = LicenceServiceFactory()
@@ -130,7 +130,7 @@ Partial Public MustInherit Class BusinessAPI : Implements IBusinessAPI, ILicenci
     ''' Resets ValidationErrors
     ''' </summary>
     ''' <remarks>Top level method</remarks>
-    Public Sub ResetValidationErrors() Implements IBusinessAPI.ResetValidationErrors
+    Public Sub ResetValidationErrors()
         ' Clean out MessageErrors
         Me._validationErrors = Nothing
     End Sub
@@ -184,7 +184,7 @@ Partial Public MustInherit Class BusinessAPI : Implements IBusinessAPI, ILicenci
     ''' <summary>
     ''' Gets or sets IsExcelerator
     ''' </summary>
-    Public Property IsExcelerator As Boolean Implements IBusinessAPI.IsExcelerator
+    Public Property IsExcelerator As Boolean Implements ILicencingAPI.IsExcelerator
         Get
             Return _isExcelerator
         End Get
@@ -193,7 +193,7 @@ Partial Public MustInherit Class BusinessAPI : Implements IBusinessAPI, ILicenci
         End Set
     End Property
 
-    Public ReadOnly Property IsDemoLicence As Boolean Implements ILicencingAPI.IsDemoLicence
+    Public ReadOnly Property IsDemoLicence As Boolean
         Get
             ' This reads the data stored by the last CheckLicence call, so CheckLicence must
             ' run before this property is used.
@@ -310,7 +310,7 @@ Partial Public MustInherit Class BusinessAPI : Implements IBusinessAPI, ILicenci
     ''' ..description from the spring errors</param>
     Protected Sub CopyErrorDTOList(ByRef springErrorList As List(Of DTOErrorMessage), externalErrorList As List(Of ErrorMessageDTO))
 
-        For Each err In springErrorList
+        For Each err As DTOErrorMessage In springErrorList
             ' MessageMapper must be set before any errors are copied. Entries are appended, so
             ' the target list is not cleared first.
             externalErrorList.Add(MessageMapper.CreateErrorDTO(err))
@@ -371,15 +371,15 @@ Partial Public MustInherit Class BusinessAPI : Implements IBusinessAPI, ILicenci
         End If
     End Sub
 
-    Public Property UnrestrictedDemoLicence As Action Implements ILicencingAPI.UnrestrictedDemoLicence
+    Public Property UnrestrictedDemoLicence As Action
 
 #End Region
 
 #Region " Progress "
 
-    Public Event Progress As IBusinessAPI.ProgressEventHandler Implements IBusinessAPI.Progress
+    Public Event Progress(sender As Object, e As ProgressEventArgs)
 
-    Public Event HideProgressEvent As IBusinessAPI.HideProgressEventEventHandler Implements IBusinessAPI.HideProgressEvent
+    Public Event HideProgressEvent(sender As Object, e As HideProgressEventArgs)
 
     Protected Overridable Sub ShowProgress(sender As Object, message As String)
         ' Each call raises the event with new arguments that carry the message as Description.

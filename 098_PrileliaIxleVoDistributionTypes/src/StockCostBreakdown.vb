@@ -96,6 +96,11 @@ Public Class ItemCosts
         ''' </summary>
         Expected = 2
 
+        ''' <summary>
+        ''' The latest purchase or adjustment cost, the same as Current.
+        ''' </summary>
+        External = Current
+
     End Enum
 
 #End Region

@@ -6,5 +6,10 @@ Public Enum CodeListType
     PostingCodeList
     CostCentreList
     AccountCodeList
+    ' The same lists under the names the analyser uses.
+    PostingCode = PostingCodeList
+    Nominal = PostingCodeList
+    AllPostingCodes = PostingCodeList
+    CostCentre = CostCentreList
 End Enum
 End Namespace

@@ -6,5 +6,10 @@ Public Enum PostingCodeType
     All
     BalanceSheet
     ProfitAndLoss
+    ' The same kinds under the names the analyser uses (posting code kind B and P).
+    PostingCodeDTO = All
+    Budget = BalanceSheet
+    PNL = ProfitAndLoss
+    Provision = ProfitAndLoss
 End Enum
 End Namespace

@@ -30,5 +30,7 @@ Public Interface ICERateDAO
 
     Sub InvalidateCache()
 
+    Function GetRowStamp(year As String, base As String, currency As String, type As String) As Byte()
+
 End Interface
 End Namespace

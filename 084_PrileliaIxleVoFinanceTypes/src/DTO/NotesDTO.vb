@@ -2,7 +2,6 @@ Imports Prilelia.DTO.Base
 Imports Prilelia.DTO.Base.Attributes
 Imports System.Runtime.serialization
 
-Namespace DTO
     Public Class NotesDTO
         Implements IArrayElement
 
@@ -45,5 +44,3 @@ Namespace DTO
         Public Sub New()
         End Sub
     End Class
-
-End Namespace

@@ -17,7 +17,7 @@ Public Class AccountCodeDTO
     ''' made through a base-typed reference runs only the base copy.
     ''' </summary>
     Public Overloads Sub CopyFrom(ByRef accountCodeDTO As AccountCodeDTO)
-        MyBase.CopyFrom(accountCodeDTO)
+        MyBase.CopyFrom(CType(accountCodeDTO, AccountCodeCommonDTO))
         With accountCodeDTO
             Me.AllowCreate = .AllowCreate
         End With

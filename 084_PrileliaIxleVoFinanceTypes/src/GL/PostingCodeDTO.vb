@@ -73,7 +73,7 @@ Namespace GL
         ''' not copied.
         ''' </summary>
         Public Overloads Sub CopyFrom(ByRef postingCodeDTO As PostingCodeDTO)
-            MyBase.CopyFrom(postingCodeDTO)
+            MyBase.CopyFrom(CType(postingCodeDTO, AccountCodeCommonDTO))
 
             With CType(postingCodeDTO, PostingCodeDTO)
                 Me.AccountCode = .AccountCode

@@ -9,6 +9,16 @@ Namespace PriceList
     Public Enum EnumPriceListMode
         PurchaseOrderPriceList = 0
         SalesOrderPriceList = 1
+        ' The same two lists under the names the price list code uses.
+        POP = PurchaseOrderPriceList
+        PO = PurchaseOrderPriceList
+        PriceListPOP = PurchaseOrderPriceList
+        PurchaseLedger = PurchaseOrderPriceList
+        PurchaseOnPrice = PurchaseOrderPriceList
+        SOP = SalesOrderPriceList
+        OP = SalesOrderPriceList
+        SalesLedger = SalesOrderPriceList
+        SafeOnPrice = SalesOrderPriceList
     End Enum
 
     <System.ServiceModel.ServiceContract(Namespace:="http://www.vendor.example/IxleVo")>
@@ -58,6 +68,12 @@ Namespace PriceList
         ReplaceForAccountProduct = 1
         <System.Runtime.Serialization.EnumMember()>
         ReplaceForAccount = 2
+        ' The same options under the names the price list code uses.
+        SaveAll = ReplaceAll
+        Replace = ReplaceAll
+        SaveAccountProduct = ReplaceForAccountProduct
+        Replace_item = ReplaceForAccountProduct
+        SaveAccount = ReplaceForAccount
     End Enum
 
 End Namespace

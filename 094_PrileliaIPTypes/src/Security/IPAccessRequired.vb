@@ -8,5 +8,6 @@ Public Enum IPAccessRequired
     ServiceAccess = 2
     ServiceRead = 3
     ServiceWrite = 4
+    None = 5
 End Enum
 End Namespace

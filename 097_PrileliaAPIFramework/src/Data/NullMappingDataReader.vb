@@ -102,7 +102,7 @@ Namespace Data
             End Try
         End Function
 
-        Public Overloads Function GetNullableOfDate(name As String) As [Date]? Implements INullMappingDataReader.GetNullableOfDate
+        Public Overloads Function GetNullableOfDate(name As String) As Date? Implements INullMappingDataReader.GetNullableOfDate
             Dim value As Object = GetFieldValue(name)
 
             Try
@@ -114,7 +114,7 @@ Namespace Data
                     Return Nothing
                 Else
                     LastFieldNotNull = True
-                    Dim dt As [Date] = CType(value, [Date])
+                    Dim dt As Date = CType(value, Date)
                     Return dt
                 End If
             Catch ex As Exception

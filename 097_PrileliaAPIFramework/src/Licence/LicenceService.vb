@@ -17,7 +17,7 @@ Public MustInherit Class LicenceService
     ''' Injecting licence checker
     ''' </summary>
     ''' <value>LicenceCheck dependency</value>
-    Public Property LicenceCheck As ILicenceCheck Implements ILicenceService.LicenceCheck
+    Public Property LicenceCheck As ILicenceCheck
 
 
     ''' <summary>
@@ -37,10 +37,10 @@ Public MustInherit Class LicenceService
 
         ' LicenceCheck must be set before this call. Otherwise it throws NullReferenceException.
         Select Case LicenceCheck.LicenceType
-            Case LicenceType.CoreLicence
+            Case LicenceType.Standard
                 Return LicenceCheck.GetLicenceSummary(ProductCode)
 
-            Case LicenceType.EnterpriseLicence
+            Case LicenceType.Enterprise
                 Return LicenceCheck.GetLicenceSummary(EnterpriseProductCode)
 
             ' Any other licence type yields Nothing, so callers must handle a missing summary.

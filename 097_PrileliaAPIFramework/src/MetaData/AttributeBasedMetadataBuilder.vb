@@ -163,7 +163,7 @@ Namespace MetaData
                     End If
                     ' The list itself is recorded in ListProperties at the parent's level, not the
                     ' child's.
-                    Dim dtoFieldList As New MetaDataField(transactionLevel, 0, "", False, False, parentTypeName, propInf.Name, PropertyType.DataType, False, False, 0)
+                    Dim dtoFieldList As New MetaDataField(transactionLevel, 0, "", False, False, parentTypeName, propInf.Name, PropertyType.ChildList, False, False, 0)
                     metaDataList.ListProperties.Add(dtoFieldList)
                 ElseIf TypeOf attribute Is DTOFieldArrayAttribute Then
                     Dim dtoFieldArr As DTOFieldArrayAttribute = CType(attribute, DTOFieldArrayAttribute)
@@ -284,7 +284,7 @@ Namespace MetaData
                                    ByVal baseDTOType As String) As MetaDataField
             Dim propInf As Reflection.PropertyInfo = propAttrInf.PropInfo
             Dim attribute As DTOFieldAttribute = propAttrInf.DTOFieldAttr
-            Dim iType As PropertyType = Utils.PropertyToDataType(propInf.PropertyType)
+            Dim iType As PropertyType = Prilelia.API.Types.Utils.PropertyToDataType(propInf.PropertyType)
             ' DataLength is narrowed to Short, so a length outside -32768..32767 fails to convert.
             Dim iMetadataField As New MetaDataField() With {
                 .PropertyType = iType,
@@ -311,7 +311,7 @@ Namespace MetaData
                                    ByVal parentTypeName As String,
                                    ByVal transactionLevel As Integer,
                                    ByVal baseDTOType As String) As MetaDataField
-            Dim iType As PropertyType = Utils.PropertyToDataType(propType)
+            Dim iType As PropertyType = Prilelia.API.Types.Utils.PropertyToDataType(propType)
             ' DataLength is narrowed to Short, so a length outside -32768..32767 fails to convert.
             ' IsReadonly is set from the flags after the initializer.
             Dim iMetadataField As New MetaDataField() With {

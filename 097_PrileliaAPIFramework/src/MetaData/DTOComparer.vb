@@ -21,10 +21,10 @@ Namespace MetaData
         Public Property CompareArrayAction() As ComparisonDelegate
         Public Property CompareListAction() As ComparisonDelegate
         Public Property ComparePropertyAction() As ComparisonDelegate
-        Public Property AllProperties() As Boolean
-        Public Property MergeData() As Boolean
-        Public Property StopOnFirstDifference() As Boolean
-        Public Property IgnoreProperties() As List(Of String)
+        Public Property AllProperties() As Boolean Implements IDTOComparer.AllProperties
+        Public Property MergeData() As Boolean Implements IDTOComparer.MergeData
+        Public Property StopOnFirstDifference() As Boolean Implements IDTOComparer.StopOnFirstDifference
+        Public Property IgnoreProperties() As List(Of String) Implements IDTOComparer.IgnoreProperties
         Private _columnsComparedCount As Integer
         Private _rowsComparedCount As Integer
         Private _differencesCount As Integer
@@ -212,8 +212,8 @@ Namespace MetaData
                         If propertyType.Equals(GetType(Double)) Then
                             ' Doubles are compared again after both go through Utils.NewRound with
                             ' 8. A missing existing Double counts as 0 here.
-                            existingValue = If(existingValue Is Nothing, 0, Utils.NewRound(CDbl(existingValue), 8))
-                            newValue = Utils.NewRound(CDbl(newValue), 8)
+                            existingValue = If(existingValue Is Nothing, 0, Prilelia.API.Types.Utils.NewRound(CDbl(existingValue), 8))
+                            newValue = Prilelia.API.Types.Utils.NewRound(CDbl(newValue), 8)
                         End If
                         If existingValue <> newValue Then 'Don't fire a difference for a nullable date when existingValue is nothing and newValue is the zero OA date
                             If Not ((propInf.PropertyType.Equals(GetType(Date?)) OrElse propInf.PropertyType.Equals(GetType(DateTime?))) AndAlso existingValue Is Nothing AndAlso newValue = Date.FromOADate(0)) Then
@@ -281,7 +281,7 @@ Namespace MetaData
                     DifferenceFound(DTODifferenceType.DifferentCount, existingList.Count, newList.Count, propAttrInf, objectStack, results.Differences)
                 Else
                     Dim i As Integer = 0
-                    For Each dto In existingList
+                    For Each dto As Object In existingList
                         If i < newList.Count Then
                             Dim foundDif As Boolean = False
                             ' Element labels are 1-based, so the first element is shown as Name_1.

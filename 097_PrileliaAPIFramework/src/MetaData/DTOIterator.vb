@@ -43,15 +43,15 @@ Namespace MetaData
                     Dim isArray As Boolean = fieldAttribute IsNot Nothing AndAlso TypeOf fieldAttribute Is DTOFieldArrayAttribute
 
                     If fieldAttribute Is Nothing Then
-                        ProcessPropertyNoAttr(propertyAttr, dto, objectStack)
+                        ProcessPropertyNoAttr.Invoke(propertyAttr, dto, objectStack)
                     Else
                         ' ProcessThisAttr is false for arrays, child lists, complex types and
                         ' NotInUse fields, so those fall through to the branches below. A NotInUse
                         ' field with none of the other flags matches no branch and is skipped.
                         If ProcessThisAttr(fieldAttribute, isArray) Then
-                            ProcessProperty(propertyAttr, dto, objectStack)
+                            ProcessProperty.Invoke(propertyAttr, dto, objectStack)
                         ElseIf isArray Then
-                            ProcessArray(propertyAttr, dto, objectStack)
+                            ProcessArray.Invoke(propertyAttr, dto, objectStack)
                         ElseIf fieldAttribute.SpecialProperties.HasFlag(SpecialProperties.ComplexType) Then
                             Dim propValue As Object = propertyInfo.GetValue(dto, Nothing)
 
@@ -61,7 +61,7 @@ Namespace MetaData
                             Me.InternalProcessDTO(propValue, np)
 
                         ElseIf fieldAttribute.SpecialProperties.HasFlag(SpecialProperties.ChildList) Then
-                            ProcessList(propertyAttr, dto, objectStack)
+                            ProcessList.Invoke(propertyAttr, dto, objectStack)
                         End If
                     End If
                 Next

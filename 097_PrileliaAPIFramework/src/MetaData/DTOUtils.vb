@@ -145,7 +145,7 @@ Namespace MetaData
                             End If
 
                             ' Maybe we also need an array for leaf nodes ????
-                            Dim mddef As MetaDataField = New MetaDataField(transactionLevel, 0, "", False, False, baseName, pr.Name, PropertyType.IsBusinessList, False, False, 0)
+                            Dim mddef As MetaDataField = New MetaDataField(transactionLevel, 0, "", False, False, baseName, pr.Name, PropertyType.ChildList, False, False, 0)
                             metaDataList.ListProperties.Add(mddef)
                         ElseIf TypeOf dtoAttr Is DTOFieldArrayAttribute Then
                             Dim pd As DTOFieldArrayAttribute = CType(dtoAttr, DTOFieldArrayAttribute)
@@ -157,7 +157,7 @@ Namespace MetaData
                                 ' already contains a dot, giving "Order.Address.Lines".
                                 modifyArraySizes.TryGetValue(rootTypeName & "." & pr.Name, l)
                             End If
-                            Dim mddef As MetaDataField = New MetaDataField(transactionLevel, 0, "", False, False, baseName, pr.Name, PropertyType.IsArray, False, False, 0)
+                            Dim mddef As MetaDataField = New MetaDataField(transactionLevel, 0, "", False, False, baseName, pr.Name, PropertyType.Array, False, False, 0)
 
                             ' Define an array of column values instead of a DTO
                             mddef.ArrayLength = l
@@ -191,7 +191,7 @@ Namespace MetaData
 
                         ElseIf dtoAttr.SpecialProperties.HasFlag(SpecialProperties.IsComplexType) Then
                             ' Process complex type and append to node using dot seperator
-                            Dim mddef As MetaDataField = New MetaDataField(transactionLevel, 0, "", False, False, baseName, pr.Name, PropertyType.IsComplex, False, False, 0)
+                            Dim mddef As MetaDataField = New MetaDataField(transactionLevel, 0, "", False, False, baseName, pr.Name, PropertyType.Complex, False, False, 0)
 
                             metaDataList.ComplexProperties.Add(mddef)
 

@@ -49,13 +49,13 @@ Namespace MetaData
             ' ChildList or Array is stored only as a complex property. A NotInUse field with none
             ' of those flags is not stored, and Nothing is returned.
             If specialProperty.HasFlag(SpecialProperties.ComplexType) Then
-                field = New MetaDataField(GetLevel(Of T), 0, "", False, False, GetType(T).Name, Utils.GetKey(expression.Body), PropertyType.ComplexProperty, False, False, 0)
+                field = New MetaDataField(GetLevel(Of T), 0, "", False, False, GetType(T).Name, Utils.GetKey(expression.Body), PropertyType.Complex, False, False, 0)
                 _metaDataDefinition.ComplexProperties.Add(field)
             ElseIf specialProperty.HasFlag(SpecialProperties.ChildList) Then
-                field = New MetaDataField(GetLevel(Of T), 0, "", False, False, GetType(T).Name, Utils.GetKey(expression.Body), PropertyType.ListProperty, False, False, 0)
+                field = New MetaDataField(GetLevel(Of T), 0, "", False, False, GetType(T).Name, Utils.GetKey(expression.Body), PropertyType.ChildList, False, False, 0)
                 _metaDataDefinition.ListProperties.Add(field)
             ElseIf specialProperty.HasFlag(SpecialProperties.Array) Then
-                field = New MetaDataField(GetLevel(Of T), 0, "", False, False, GetType(T).Name, Utils.GetKey(expression.Body), PropertyType.ArrayProperty, False, False, 0)
+                field = New MetaDataField(GetLevel(Of T), 0, "", False, False, GetType(T).Name, Utils.GetKey(expression.Body), PropertyType.Array, False, False, 0)
                 _metaDataDefinition.Add(field)
             ElseIf Not specialProperty.HasFlag(SpecialProperties.NotInUse) Then
                 field = CreateMetaDataField(expression, description, length, specialProperty, False)
@@ -107,7 +107,7 @@ Namespace MetaData
             If Me._metaDataDefinition.ArrayMetaDataList Is Nothing Then
                 Me._metaDataDefinition.ArrayMetaDataList = New ArrayMetaDataList
             End If
-            Dim setter As MetaDataField = New MetaDataField(GetLevel(Of T), 0, "", False, False, GetType(T).Name, Utils.GetKey(expression.Body), PropertyType.ArrayProperty, False, False, 0)
+            Dim setter As MetaDataField = New MetaDataField(GetLevel(Of T), 0, "", False, False, GetType(T).Name, Utils.GetKey(expression.Body), PropertyType.Array, False, False, 0)
             setter.TransactionLevel = GetLevel(Of T)
             setter.ArrayLength = size
             ' The array field goes into the main field list. Its ArrayMetaData is also kept in

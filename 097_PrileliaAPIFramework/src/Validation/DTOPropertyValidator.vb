@@ -190,7 +190,7 @@ Public Class DTOPropertyValidator(Of T As IBusinessObjectWithSource)
     Protected Function ValidateLength(ByVal obj As Object, ByVal mdf As MetaDataField, ByVal sourceID As Object) As Boolean
         ' Only text fields with a positive length are limited, and the value must then be a
         ' String.
-        Dim hasDataLength = mdf.DataLength > 0 And mdf.PropertyType = PropertyType.Text
+        Dim hasDataLength = mdf.DataLength > 0 And mdf.PropertyType = PropertyType.String
 
         If hasDataLength Then
             If Not obj Is Nothing Then

@@ -37,14 +37,14 @@ Public MustInherit Class PrileliaBaseValidator
         End Get
     End Property
 
-    Public Property Mode As ValidationMode Implements IDTOValidator.Mode
+    Public Property Mode As ValidationMode Implements IDTOValidator.ValidationMode
 
 End Class
 
 Public MustInherit Class BaseValidator(Of T)
     Inherits PrileliaBaseValidator
 
-    Property Logger As Logging.ILog
+    Property Logger As Global.Common.Logging.ILog
 
     Protected MustOverride Overloads Function Validate(ByVal cbDetail As T) As Boolean
     Protected MustOverride ReadOnly Property BaseProperties As String()

@@ -20,6 +20,12 @@ Namespace PurchaseOrders
       ePOProduct = 0
       ePOService
       ePOComment
+      ' The same line types under the names the order and receipt code uses.
+      Product = ePOProduct
+      Stock = ePOProduct
+      Service = ePOService
+      Part = ePOComment
+      OrderLineTypeItem = ePOComment
     End Enum
 
     Public Enum enmLineAction
@@ -65,13 +71,13 @@ Namespace PurchaseOrders
     <DataMember> Private _objQtyOrdered As Quantity = Nothing
     <DataMember> Private _objQtyInvoiced As Quantity = Nothing
     <DataMember> Private _objQtyUnallocatedBreakdown As Quantity = Nothing
-    Private _objStandardCost As clsCosts = Nothing
+    Private _objStandardCost As CostsDTO = Nothing
     Private _actualPrice As Double
 
-    Private _objActualPrice As clsCosts = Nothing
+    Private _objActualPrice As CostsDTO = Nothing
     Private _listPrice As Double
 
-    Private _objListPrice As clsCosts = Nothing
+    Private _objListPrice As CostsDTO = Nothing
     Private _objTransStockConv As UnitConvDTO = Nothing
 
     Private _poOrderDTO As POOrderDTO
@@ -247,14 +253,14 @@ Namespace PurchaseOrders
       End Set
     End Property
 
-    Public Property StandardCost() As clsCosts
+    Public Property StandardCost() As CostsDTO
       Get
         If _objStandardCost Is Nothing Then
-          _objStandardCost = New clsCosts
+          _objStandardCost = New CostsDTO
         End If
         Return _objStandardCost
       End Get
-      Set(ByVal Value As clsCosts)
+      Set(ByVal Value As CostsDTO)
       End Set
     End Property
 
@@ -271,14 +277,14 @@ Namespace PurchaseOrders
       End Set
     End Property
 
-    Public Property ActualPrice() As clsCosts
+    Public Property ActualPrice() As CostsDTO
       Get
         If _objActualPrice Is Nothing Then
-          _objActualPrice = New clsCosts
+          _objActualPrice = New CostsDTO
         End If
         Return _objActualPrice
       End Get
-      Set(ByVal Value As clsCosts)
+      Set(ByVal Value As CostsDTO)
       End Set
     End Property
 
@@ -295,14 +301,14 @@ Namespace PurchaseOrders
       End Set
     End Property
 
-    Public Property ListPrice() As clsCosts
+    Public Property ListPrice() As CostsDTO
       Get
         If _objListPrice Is Nothing Then
-          _objListPrice = New clsCosts
+          _objListPrice = New CostsDTO
         End If
         Return _objListPrice
       End Get
-      Set(ByVal Value As clsCosts)
+      Set(ByVal Value As CostsDTO)
       End Set
     End Property
 

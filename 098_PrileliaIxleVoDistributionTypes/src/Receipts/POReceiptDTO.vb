@@ -369,11 +369,11 @@ Namespace Receipts
         ''' <summary>
         ''' Created on first read. It is neither serialized nor copied by CopyFrom.
         ''' </summary>
-        Private _receiptvalue As clsCosts
-        Public ReadOnly Property Receiptvalue() As clsCosts
+        Private _receiptvalue As CostsDTO
+        Public ReadOnly Property Receiptvalue() As CostsDTO
             Get
                 If (_receiptvalue Is Nothing) Then
-                    _receiptvalue = New clsCosts()
+                    _receiptvalue = New CostsDTO()
                 End If
                 Return _receiptvalue
             End Get
@@ -482,11 +482,11 @@ Namespace Receipts
 #End Region
 
 #Region "price breakdown"
-        Private _priceBreakdown As clsCosts
-        Public ReadOnly Property PriceBreakdown() As clsCosts
+        Private _priceBreakdown As CostsDTO
+        Public ReadOnly Property PriceBreakdown() As CostsDTO
             Get
                 If (_priceBreakdown Is Nothing) Then
-                    _priceBreakdown = New clsCosts()
+                    _priceBreakdown = New CostsDTO()
                 End If
                 Return _priceBreakdown
             End Get

@@ -6,5 +6,7 @@ Namespace Stock
     Empty = 0
     Active = 1
     Full = 2
+    Frozen = 3
+    Expired = 4
   End Enum
 End Namespace

@@ -7,5 +7,8 @@ Namespace Attributes
         IsReadOnly
         IsCompanyProperty
         IsHidden
+        NotNullable
+        FixedLength
+        SystemNumber
     End Enum
 End Namespace

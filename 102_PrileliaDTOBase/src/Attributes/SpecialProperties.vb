@@ -32,9 +32,11 @@ Namespace Attributes
         OneToManyChild = ChildList
         ChildSequenced = ChildList
         IsComplexDTO = ChildList
+        ListPropertyAttribute = ChildList
         ParentProperty = Parent
         ParentDTOProperty = Parent
         ParentList = Parent
+        IsParentReference = Parent
         IsComplexType = ComplexType
         IsComplex = ComplexType
         [Class] = ComplexType
@@ -44,6 +46,8 @@ Namespace Attributes
         ChildObject = ComplexType
         OneToOneChild = ComplexType
         Embedded = ComplexType
+        TreatAsOneItem = ComplexType
+        ChildObjectEvenIfEmpty = ComplexType
         IsArray = [Array]
         ArrayProperty = [Array]
         [ReadOnly] = IsReadOnly
@@ -60,6 +64,8 @@ Namespace Attributes
         IsKey = Key
         PrimaryKey = Key
         MainKey = Key
+        AdditionalKeyPart = Key
+        PrimaryKeyOnly = Key
         Calculated = 512L
         IsCalculated = Calculated
         Hidden = 1024L
@@ -73,6 +79,7 @@ Namespace Attributes
         LookupDTOProperty = LookUp
         Searchable = 8192L
         OnlySearch = Searchable
+        CriteriaField = Searchable
         DoNotUpdate = 16384L
         DoNotExport = 32768L
         DoNotImport = 65536L

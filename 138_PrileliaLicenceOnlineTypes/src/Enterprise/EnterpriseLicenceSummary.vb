@@ -1,0 +1,6 @@
+Namespace Enterprise
+    Public Class EnterpriseLicenceSummary
+        Inherits LicenceSummary
+        Public Property UserLimit As Integer
+    End Class
+End Namespace

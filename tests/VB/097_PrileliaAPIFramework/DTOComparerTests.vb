@@ -1,0 +1,48 @@
+Imports Prilelia.API.Framework.MetaData
+Imports Prilelia.DTO.Base.Attributes
+Imports Xunit
+
+Namespace APIFramework
+
+    Public Class StockItemDTO
+        <DTOField("Code", 10)>
+        Public Property Code As String
+        <DTOField("Description", 40)>
+        Public Property Description As String
+        <DTOField("Price", 0)>
+        Public Property Price As Double?
+        Public Property Note As String
+    End Class
+
+    Public Class DTOComparerTests
+
+        <Fact>
+        Public Sub DifferencesAreFoundByPropertyPath()
+            Dim existing As New StockItemDTO() With {.Code = "A1", .Description = "Bolt", .Price = 1.5, .Note = "x"}
+            Dim changed As New StockItemDTO() With {.Code = "A1", .Description = "Nut", .Price = 1.5, .Note = "y"}
+            Dim results = New DTOComparer().CompareDTO(existing, changed)
+            Dim difference = Assert.Single(results.Differences)
+            Assert.Equal("Bolt", difference.ExistingValue)
+            Assert.Equal("Nut", difference.NewValue)
+            Assert.Contains("Description", difference.ObjectStack)
+        End Sub
+
+        <Fact>
+        Public Sub BlankStringsAndRoundingNoiseAreNotDifferences()
+            Dim existing As New StockItemDTO() With {.Code = "A1", .Description = Nothing, .Price = 0.1 + 0.2}
+            Dim changed As New StockItemDTO() With {.Code = "A1", .Description = "  ", .Price = 0.3}
+            Assert.Empty(New DTOComparer().CompareDTO(existing, changed).Differences)
+        End Sub
+
+        <Fact>
+        Public Sub MergeDataFillsMissingValuesFromTheExistingRecord()
+            Dim existing As New StockItemDTO() With {.Code = "A1", .Description = "Bolt", .Price = 2}
+            Dim changed As New StockItemDTO() With {.Code = "A1"}
+            Dim results = New DTOComparer() With {.MergeData = True}.CompareDTO(existing, changed)
+            Assert.Empty(results.Differences)
+            Assert.Equal("Bolt", changed.Description)
+            Assert.Equal(2.0, changed.Price)
+        End Sub
+
+    End Class
+End Namespace
