@@ -46,10 +46,10 @@ Namespace APIFramework
 
         Private Const Configuration As String =
             "<objects xmlns='http://www.springframework.net' xmlns:p='http://www.prilelia.co.uk/schema/validation' xmlns:v='http://www.springframework.net/validation'>" &
-            "  <object id='AccountRequired' type='Prilelia.Tests.APIFramework.AccountRequiredValidator, Prilelia.Tests.VB'/>" &
+            "  <object id='AccountRequired' type='Tests.APIFramework.AccountRequiredValidator, Prilelia.Tests.VB'/>" &
             "  <p:prileliaGroup id='LineValidator' group-message-id='PostingLine' group-base-parameters='2'>" &
             "    <v:ref name='AccountRequired'/>" &
-            "    <object type='Prilelia.Tests.APIFramework.PositiveAmountValidator, Prilelia.Tests.VB'/>" &
+            "    <object type='Tests.APIFramework.PositiveAmountValidator, Prilelia.Tests.VB'/>" &
             "  </p:prileliaGroup>" &
             "  <object id='messageSource' type='Spring.Context.Support.StaticMessageSource, Spring.Core'/>" &
             "</objects>"
