@@ -13,7 +13,7 @@ namespace Prilelia.Server.Plugins.Validation
             var errMsg = new ErrorMessageDTO {
                 MessageId = messageId,
                 IdMappedOK = true,
-                SourceId = dto.SourceID,
+                SourceId = dto.SourceId,
                 Parameters = new string[] { message }
             };
 
