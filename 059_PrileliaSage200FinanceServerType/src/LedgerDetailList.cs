@@ -3,7 +3,6 @@ using System.Runtime.Serialization;
 using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Core;
 using Prilelia.Sage200.Server.Types;
-using Prilelia.Sage200.Server.Types.Common;
 
 
 namespace Prilelia.Sage200.Finance.Server.Types

@@ -2,7 +2,6 @@ using System.Runtime.Serialization;
 using Prilelia.Sage200.Server.Types;
 using Prilelia.DTO.Base.Attributes;
 using Prilelia.DTO.Base.Core;
-using Prilelia.Sage200.Finance.Server.Types.Prilelia.Sage200.Finance.Server.Types;
 
 // ReSharper disable once CheckNamespace
 namespace Prilelia.Sage200.Finance.Server.Types

@@ -1,6 +1,5 @@
 using Prilelia.DTO.Base.Attributes;
 using Prilelia.DTO.Base.Core;
-using Prilelia.Sage200.Server.Types.Sage_200_Extra_Global;
 using System;
 using System.Runtime.Serialization;
 
@@ -16,7 +15,7 @@ namespace Prilelia.Sage200.Finance.Server.Types
         public PLInvoiceBaseDTO() { }
 
         [DataMember]
-        [DTOField("PLInvoices", flags: SpecialProperties.AllowSubFormExtraColumns)]
+        [DTOField("PLInvoices", SpecialProperties.AllowSubFormExtraColumns)]
         public PLInvoiceList PLInvoiceList
         {
             // Never null on read. The list is created on first access with this DTO as its parent.

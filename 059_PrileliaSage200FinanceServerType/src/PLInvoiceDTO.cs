@@ -4,7 +4,6 @@ using System.Collections.Generic;
 using System.Runtime.Serialization;
 
 using Prilelia.DTO.Base.Attributes;
-using Prilelia.DTO.Base.Common;
 using Prilelia.DTO.Base.Core;
 using Prilelia.Sage200.Finance.Server.Types;
 
@@ -52,7 +51,7 @@ namespace Prilelia.Sage200.Finance.Server.Types
         }
 
         [DataMember]
-        [DTOField("PL Invoice List", flags: SpecialProperties.AllowSubFormExtraColumns)]
+        [DTOField("PL Invoice List", SpecialProperties.AllowSubFormExtraColumns)]
         public PLInvoiceDetailList PLInvoiceDetailList
         {
             // Never null on read. An empty list with this invoice as parent is created on first

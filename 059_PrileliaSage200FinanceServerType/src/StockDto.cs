@@ -4,7 +4,6 @@ using System.Linq;
 using System.Runtime.Serialization;
 using Prilelia.Sage200.Server.Types;
 using Prilelia.DTO.Base.Attributes;
-using Prilelia.Sage200.Finance.Server.Types.Prilelia.Sage200.Finance.Server.Types;
 
 namespace Prilelia.Sage200.Finance.Server.Types
 {
@@ -887,7 +886,7 @@ namespace Prilelia.Sage200.Finance.Server.Types
         /// instance received over the wire.
         /// </summary>
         private object _UOMSageObject;
-        public object SageObject
+        public object UOMSageObject
         {
             get { return _UOMSageObject; }
             set { _UOMSageObject = value; }

@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using System.Runtime.Serialization;
 using Prilelia.DTO.Base.Core;
-using Prilelia.Sage200.Finance.Server.Types.Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.DTO.Base.Attributes;
 
 namespace Prilelia.Sage200.Finance.Server.Types

@@ -8,6 +8,17 @@ namespace Prilelia.Sage200.Finance.Server.Types
         Sales,
         Purchase,
         Both,
-        Empty
+        Empty,
+
+        // The same filters under the names that the callers use.
+        SaleLedgerOnly = Sales,
+        SalesInvoice = Sales,
+        SalesTaxRate = Sales,
+        SalesCreditTaxCode = Sales,
+        PurchaseLedgerOnly = Purchase,
+        Purchases = Purchase,
+        UseDefinedSage200Rate = Empty,
+        All = Empty,
+        AllInUse = Empty
     }
 }

@@ -14,5 +14,8 @@ namespace Prilelia.Sage200.Finance.Server.Types
         Serial,
         [DataMember]
         None,
+
+        // Serial under the name the stock code uses.
+        SerialNo = Serial,
     }
 }

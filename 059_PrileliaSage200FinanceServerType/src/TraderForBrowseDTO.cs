@@ -27,6 +27,14 @@ namespace Prilelia.Sage200.Finance.Server.Types {
             }
         }
 
+        /// <summary>
+        /// The account reference under its own name; it is Code.
+        /// </summary>
+        public string AccountReference {
+            get { return Code; }
+            set { Code = value; }
+        }
+
         private string _ShortName;
         [DataMember]
         public string ShortName {

@@ -46,4 +46,15 @@ Public Enum DocumentTypeEnum
     ''' it.
     ''' </summary>
     <DataMember()> CustomerDeliverAddress = 27
+
+    ' The same document types under the names that the layout browses use.
+    CustomerDeliveryAddress = CustomerDeliverAddress
+    SLInvoice = SalesInvoice
+    dtSLInvoice = SalesInvoice
+    dtSLCreditNote = SalesCreditNotes
+    SalesCreditNote = SalesCreditNotes
+    SOrder = SalesOrder
+    eSalesLedger = SalesLedger
+    SupplierReport = Supplier
+    OE4 = NominalJournal
 End Enum

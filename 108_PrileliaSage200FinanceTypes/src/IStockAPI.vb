@@ -28,7 +28,7 @@ Public Interface IStockAPI
 
     <OperationContract>
     <CompanyPermissionRequired>
-    Function GetStockItems(ignoreInActiveProducts As Boolean) As List(Of Stock.StockBrowseDTO)
+    Function GetStockItems(ignoreInActiveProducts As Boolean) As List(Of Server.Types.Stock.StockBrowseDTO)
 
     <CompanyPermissionRequired>
     Function GetSuppliers() As List(Of SupplierBrowseDTO)
@@ -37,7 +37,7 @@ Public Interface IStockAPI
     Function GetLabelPrintingOptions() As List(Of CodeAndNameDTO)
 
     <CompanyPermissionRequired>
-    Function GetStockSearchCategories(ByVal productCode As String, ByVal productGroup As String) As Stock.CategoriesDTO
+    Function GetStockSearchCategories(ByVal productCode As String, ByVal productGroup As String) As Server.Types.Stock.CategoriesDTO
 
     <CompanyPermissionRequired>
     Function GetLeadTimeUnits() As List(Of CodeAndNameDTO)
@@ -69,15 +69,15 @@ Public Interface IStockAPI
     Function GetStockItemInWarehouse(ByVal codes As List(Of String), warehouse As String) As List(Of StockDto)
 
     <CompanyPermissionRequired>
-    Function GetStockItemsByProductGroup(productGroup As String, ignoreInActiveProducts As Boolean) As List(Of Stock.StockBrowseDTO)
+    Function GetStockItemsByProductGroup(productGroup As String, ignoreInActiveProducts As Boolean) As List(Of Server.Types.Stock.StockBrowseDTO)
 
     <CompanyPermissionRequired>
-    Function GetStockItemsByWarehouse(warehouseName As String, ByVal ignoreInActiveProducts As Boolean) As List(Of Stock.StockBrowseDTO)
+    Function GetStockItemsByWarehouse(warehouseName As String, ByVal ignoreInActiveProducts As Boolean) As List(Of Server.Types.Stock.StockBrowseDTO)
     <CompanyPermissionRequired>
-    Function GetStockItemsByProductGroupAndWarehouse(productGroup As String, warehouseName As String, ByVal ignoreInActiveProducts As Boolean) As List(Of Stock.StockBrowseDTO)
+    Function GetStockItemsByProductGroupAndWarehouse(productGroup As String, warehouseName As String, ByVal ignoreInActiveProducts As Boolean) As List(Of Server.Types.Stock.StockBrowseDTO)
 
     <CompanyPermissionRequired>
-    Function GetSearchCategoriesFromStockItem(code As String) As List(Of Stock.CategoryDTO)
+    Function GetSearchCategoriesFromStockItem(code As String) As List(Of Server.Types.Stock.CategoryDTO)
     ''' <summary>
     ''' Returns a list rather than one StockDto, so callers must handle zero or several matches.
     ''' The argument is a MasterDataServiceArgs despite its name.

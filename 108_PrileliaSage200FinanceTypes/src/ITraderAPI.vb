@@ -85,3 +85,11 @@ Public Interface ITraderAPI
     <CompanyPermissionRequired>
     Function GetGenerateAccountsSetting() As Boolean
 End Interface
+
+''' <summary>
+''' The trader lookups together with the master record calls (download, delete, print) for one
+''' kind of trader.
+''' </summary>
+Public Interface ITraderAPI(Of TDTO)
+    Inherits ITraderAPI, Prilelia.Sage200.Types.Interfaces.IMasterAPI(Of TDTO), Prilelia.Sage200.Types.Interfaces.IS200BusinessAPI
+End Interface

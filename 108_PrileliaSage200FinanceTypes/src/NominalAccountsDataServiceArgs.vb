@@ -3,7 +3,7 @@
 ''' active-browse arguments.
 ''' </summary>
 Public Class NominalAccountsDataServiceArgs
-    Inherits Sage200.Types.Browse.ActiveBrowseGetDataArgs
+    Inherits Browse.ActiveBrowseGetDataArgs
 
     ''' <summary>
     ''' The third argument is stored as GetNotAllowedJournalAccounts, whatever its parameter is

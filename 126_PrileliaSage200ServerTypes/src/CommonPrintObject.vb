@@ -1,5 +1,5 @@
 ''' <summary>
-''' Both properties start as Nothing, so DocumentNos must be assigned before it is read.
+''' The properties start as Nothing, so DocumentNos must be assigned before it is read.
 ''' </summary>
 <Serializable()> Public Class CommonPrintObject
 
@@ -7,6 +7,10 @@
 
     Public Property DocumentNos As List(Of String)
     Public Property Layout As String
+    ''' <summary>
+    ''' The printing program's job, when it is not the one of the module type.
+    ''' </summary>
+    Public Property Type As String
 
 #End Region
 

@@ -9,4 +9,10 @@ Public Enum PartOf
     <EnumMember()> Header
     <EnumMember()> Detail
     <EnumMember()> Both
+
+    ' The same parts under the names that the metadata sources use.
+    HeaderOnly = Header
+    ePartHeaderOnly = Header
+    ePartDetailOnly = Detail
+    ePartOfBoth = Both
 End Enum

@@ -100,6 +100,15 @@ namespace Prilelia.Sage200.Finance.Server.Types.NominalLedger
             }
         }
 
+        /// <summary>
+        /// The journal date under its own name; it is TransactionDate.
+        /// </summary>
+        public DateTime? JournalDate
+        {
+            get { return TransactionDate; }
+            set { TransactionDate = value; }
+        }
+
         [DataMember]
         [DTOField("Reversing date")]
         public DateTime? ReversingDate

@@ -4,7 +4,6 @@ using System.Runtime.Serialization;
 using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Attributes;
 using Prilelia.DTO.Base.Core;
-using Prilelia.DTO.Base.Settings;
 using Prilelia.Sage200.Server.Types;
 
 namespace Prilelia.Sage200.Finance.Server.Types.NominalLedger
@@ -92,6 +91,15 @@ namespace Prilelia.Sage200.Finance.Server.Types.NominalLedger
         {
             get { return _TaxCodeDescription; }
             set { _TaxCodeDescription = value; }
+        }
+
+        /// <summary>
+        /// The tax code description under its own name; it is TaxCode.
+        /// </summary>
+        public string TaxCodeDescription
+        {
+            get { return TaxCode; }
+            set { TaxCode = value; }
         }
 
         decimal? _debitAmount;

@@ -13,6 +13,11 @@ namespace Prilelia.Sage200.Finance.Server.Types.OrderProcessing
         [EnumMember]
         ValidateAndWarn,
         [EnumMember]
-        ValidateAndStop
+        ValidateAndStop,
+
+        // The same settings under the names that the order code uses.
+        No = DontValidate,
+        ValidateCustomerOrderNoWarn = ValidateAndWarn,
+        ValidateCustomerOrderNoError = ValidateAndStop
     }
 }

@@ -12,7 +12,11 @@ namespace Prilelia.Sage200.Finance.Server.Types.PriceBook
 
         SideBySide,
 
-        AsList
+        AsList,
+
+        // The same layouts under the names that the price band code uses.
+        SingleSideBySide = SideBySide,
+        List = AsList
     }
 
     [DataContract]

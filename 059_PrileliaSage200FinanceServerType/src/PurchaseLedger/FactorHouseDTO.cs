@@ -1,6 +1,5 @@
 using System.Runtime.Serialization;
 using Prilelia.DTO.Base.Attributes;
-using Prilelia.DTO.Base.Common;
 using Prilelia.DTO.Base.Core;
 
 namespace Prilelia.Sage200.Finance.Server.Types.PurchaseLedger

@@ -1,4 +1,3 @@
-using Prilelia.DTO.Base.Common;
 
 namespace Prilelia.Sage200.Finance.Server.Types.PurchaseLedger
 {

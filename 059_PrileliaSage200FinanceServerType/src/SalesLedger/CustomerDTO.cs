@@ -2,11 +2,9 @@ using System.Runtime.Serialization;
 using Prilelia.DTO.Base.Attributes;
 using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Core;
-using Prilelia.DTO.Base.Psi;
 using Prilelia.Sage200.Server.Types;
 using System.ServiceModel;
 using Prilelia.Sage200.Finance.Server.Types.SalesLedger;
-using Prilelia.Sage200.Finance.Server.Types.Finance.Ledger.Customer;
 
 namespace Prilelia.Sage200.Finance.Server.Types.SalesLedger
 {

@@ -8,12 +8,12 @@ namespace Prilelia.Sage200.Finance.Server.Types.SalesLedger
     public  class CustomerDownloadOptions : TraderDownloadOptions
     {
         /// <summary>
-        /// Adding this more than once adds TraderGroup.Extra again unless Groups itself rejects
+        /// Adding this more than once adds Extra again unless Groups itself rejects
         /// duplicates.
         /// </summary>
         public void IncludeExtra()
         {
-            this.Groups.Add(TraderGroup.Extra);
+            this.Groups.Add(Extra);
             
         }
     }

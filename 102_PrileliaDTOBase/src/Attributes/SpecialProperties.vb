@@ -126,5 +126,6 @@ Namespace Attributes
         LocalCollection = 144115188075855872L
         All = 288230376151711744L
         SecretField = 576460752303423488L
+        NoCreate = 1152921504606846976L
     End Enum
 End Namespace

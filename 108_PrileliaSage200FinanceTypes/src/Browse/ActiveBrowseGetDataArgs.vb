@@ -6,7 +6,7 @@ Namespace Browse
     ''' Browse arguments plus one flag asking for inactive records as well.
     ''' </summary>
     Public Class ActiveBrowseGetDataArgs
-        Inherits BrowseGetDataArgs
+        Inherits Global.Prilelia.Sage200.Types.Browse.MasterDataServiceArgs
 
         Dim _GetInactive As Boolean
 

@@ -798,7 +798,7 @@ End Class
 ''' or a traceable type. The other filters are left Nothing.
 ''' </summary>
 Public Class StockDataServiceArgs
-    Inherits Global.Prilelia.Sage200.Types.Browse.ActiveBrowseGetDataArgs
+    Inherits ActiveBrowseGetDataArgs
 
     Public Sub New(getTheseFields As IEnumerable(Of String))
         MyBase.New(getTheseFields)

@@ -51,6 +51,13 @@ Namespace Browse
         EnumSOPDocumentTypeInvoice
         <Description("Credit Note")>
         EnumSOPDocumentTypeCreditNote
+
+        ' The same types under the names that the browses and the server use.
+        SalesOrder = EnumSopDocumentTypeSalesOrder
+        SalesOrders = EnumSopDocumentTypeSalesOrder
+        Quotation = EnumSOPDocumentTypeQuote
+        [Return] = EnumSOPDocumentTypeReturn
+        Returns = EnumSOPDocumentTypeReturn
     End Enum
 
     ''' <summary>
@@ -61,6 +68,10 @@ Namespace Browse
         EnumPOPDocumentTypeOrder = 0
         <Description("Return")>
         EnumPOPDocumentTypeReturn
+
+        ' The same types under the names that the browses use.
+        PurchaseOrder = EnumPOPDocumentTypeOrder
+        PurchaseReturn = EnumPOPDocumentTypeReturn
     End Enum
 
 

@@ -149,7 +149,7 @@ Namespace Browse
         ''' </summary>
         <OperationContract>
         <CompanyPermissionRequired>
-        Function GetAdditionalCharges(orderType As String) As List(Of Stock.StockBrowseDTO)
+        Function GetAdditionalCharges(orderType As String) As List(Of Server.Types.Stock.StockBrowseDTO)
 
 
     End Interface

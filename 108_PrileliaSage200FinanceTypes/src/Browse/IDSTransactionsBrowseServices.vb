@@ -13,6 +13,12 @@ Namespace Browse
     Public Enum CreditsOrDebitsEnum
         Credits = 1
         Debits = 2
+        ' Both kinds are asked for by setting both flags.
+        Both = Credits Or Debits
+        DebitsAndCredits = Both
+        DebitsOnly = Debits
+        ' The net transactions that tax settlement downloads: a flag of its own.
+        NetTransQC = 4
     End Enum
 
     ''' <summary>
@@ -22,6 +28,12 @@ Namespace Browse
         None = 0
         All = 1
         ExcludeControl = 2
+
+        ' The same choices under the names that the download code uses.
+        DoNotGetNominalAnalysis = None
+        ForceGetNominalAnalysis = All
+        ForceGetNotControlAccountPostings = ExcludeControl
+        WithoutControlAccount = ExcludeControl
     End Enum
 
 End Namespace

@@ -25,4 +25,10 @@ Public MustInherit Class DeleteArgument
     End Property
 
 End Class
+
+    ''' <summary>
+    ''' Every delete handler must be a Sub taking one DeleteArgument.
+    ''' </summary>
+    Public Delegate Sub DeleteHandler(args As DeleteArgument)
+
 End Namespace

@@ -19,4 +19,10 @@ Public Class DisposeArgument
     Public Property DTO As Object
 
 End Class
+
+    ''' <summary>
+    ''' Every dispose handler must be a Sub taking one DisposeArgument.
+    ''' </summary>
+    Public Delegate Sub DisposeHandler(args As DisposeArgument)
+
 End Namespace

@@ -1,12 +1,15 @@
 Namespace Interfaces
 
     ''' <summary>
-    ''' Tells cleanup code whether it runs after a save, a validation or an exception.
+    ''' Tells cleanup code whether it runs after a save, a validation or an exception, or once a
+    ''' saved record is marked clean again.
     ''' </summary>
     Public Enum CleanupType
         Save
         Validate
         [Exception]
+        ' After a saved record has been marked clean again.
+        AfterSetDirtytFalse
     End Enum
 
     ''' <summary>
@@ -16,6 +19,11 @@ Namespace Interfaces
         ThrowError
         IgnoreIt
         SaveIt
+
+        ' The same actions under the names that the order code uses.
+        Cancel = ThrowError
+        Ignore = IgnoreIt
+        Skip = IgnoreIt
     End Enum
 
 End Namespace

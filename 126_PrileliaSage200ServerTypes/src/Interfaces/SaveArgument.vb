@@ -14,4 +14,10 @@ Public MustInherit Class SaveArgument
         MyBase.New(moduleTypeEnum)
     End Sub
 End Class
+
+    ''' <summary>
+    ''' Every save handler must be a Sub taking one SaveArgument.
+    ''' </summary>
+    Public Delegate Sub SaveHandler(args As SaveArgument)
+
 End Namespace

@@ -34,4 +34,10 @@ Public MustInherit Class ValidationArgument
         MyBase.New(moduleTypeEnum)
     End Sub
 End Class
+
+    ''' <summary>
+    ''' Every validation handler must be a Sub taking one ValidationArgument.
+    ''' </summary>
+    Public Delegate Sub ValidationHandler(args As ValidationArgument)
+
 End Namespace

@@ -3,7 +3,6 @@ using Prilelia.Sage200.Server.Types;
 using System.Runtime.Serialization;
 using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Core;
-using Prilelia.DTO.Base.Types;
 using Prilelia.Sage200.Finance.Server.Types.CashBook.CBReceipts;
 
 namespace Prilelia.Sage200.Finance.Server.Types.CashBook.CBPayments

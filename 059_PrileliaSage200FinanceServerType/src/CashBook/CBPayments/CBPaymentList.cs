@@ -1,6 +1,5 @@
 using System.Runtime.Serialization;
 using Prilelia.DTO.Base.Core;
-using Prilelia.DTO.Base.Types;
 
 namespace Prilelia.Sage200.Finance.Server.Types.CashBook.CBPayments
 {

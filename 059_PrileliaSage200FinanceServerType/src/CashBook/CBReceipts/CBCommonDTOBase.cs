@@ -1,7 +1,6 @@
 using Prilelia.Sage200.Server.Types;
 using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Core;
-using Prilelia.DTO.Base.Types;
 
 namespace Prilelia.Sage200.Finance.Server.Types.CashBook.CBReceipts 
 {

@@ -1,5 +1,4 @@
 using Prilelia.DTO.Base.Attributes;
-using Prilelia.DTO.Base.Types;
 using System.Runtime.Serialization;
 
 namespace Prilelia.Sage200.Finance.Server.Types.CashBook.CBReceipts

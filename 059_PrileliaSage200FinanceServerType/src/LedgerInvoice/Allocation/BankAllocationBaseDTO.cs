@@ -4,7 +4,6 @@ using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Attributes;
 using Prilelia.DTO.Base.Core;
 using Prilelia.Sage200.Server.Types;
-using Prilelia.Sage200.Server.Types.Common;
 using System.Runtime.Serialization;
 using Prilelia.Sage200.Finance.Server.Types;
 

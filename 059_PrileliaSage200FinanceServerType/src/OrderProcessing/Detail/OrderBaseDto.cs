@@ -1,6 +1,5 @@
 using System.Runtime.Serialization;
 using Prilelia.DTO.Base.Core;
-using Prilelia.Sage200.Server.Base.General.Types;
 using Prilelia.Sage200.Server.Types;
 
 namespace Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Detail

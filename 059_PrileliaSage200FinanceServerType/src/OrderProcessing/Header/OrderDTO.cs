@@ -1,7 +1,6 @@
 using System;
 using System.Runtime.Serialization;
 using Prilelia.DTO.Base.Attributes;
-using Prilelia.Sage200.Finance.Server.Types.MiscellaneousDocuments.Detail;
 using Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Detail;
 using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header;
 

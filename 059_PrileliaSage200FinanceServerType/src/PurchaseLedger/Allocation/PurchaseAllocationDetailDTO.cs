@@ -1,6 +1,5 @@
 using System.Runtime.Serialization;
 using Prilelia.DTO.Base.Attributes;
-using Prilelia.DTO.Base.Common;
 using Prilelia.Sage200.Finance.Server.Types.LedgerInvoice.Allocation;
 
 namespace Prilelia.Sage200.Finance.Server.Types.PurchaseLedger.Allocation

@@ -1,7 +1,6 @@
 using System;
 using System.Runtime.Serialization;
 using Prilelia.DTO.Base.Attributes;
-using Prilelia.DTO.Base.Common;
 using Prilelia.DTO.Base.Core;
 using Prilelia.Sage200.Finance.Server.Types.LedgerInvoice.Allocation;
 

@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using Prilelia.DTO.Base.Enumerations;
 using Prilelia.Sage200.Server.Types;
 using Prilelia.DTO.Base.Attributes;
 using System.Runtime.Serialization;

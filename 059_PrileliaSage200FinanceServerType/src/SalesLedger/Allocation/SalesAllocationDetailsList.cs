@@ -1,5 +1,4 @@
 using Prilelia.Sage200.Server.Types;
-using Prilelia.DTO.Base.Enumerations;
 using Prilelia.DTO.Base.Core;
 
 using System.Runtime.Serialization;   

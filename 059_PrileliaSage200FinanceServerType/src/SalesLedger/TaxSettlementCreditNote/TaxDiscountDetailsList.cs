@@ -1,5 +1,4 @@
 using Prilelia.DTO.Base.Core;
-using Prilelia.Sage200.Finance.Server.Types.SaleInvoice.Header;
 using Prilelia.Sage200.Finance.Server.Types.SalesLedger.TaxSettlementCreditNote;
 using System.Runtime.Serialization;
 using System.Security.AccessControl;

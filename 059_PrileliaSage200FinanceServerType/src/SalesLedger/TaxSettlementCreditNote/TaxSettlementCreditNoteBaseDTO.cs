@@ -1,7 +1,6 @@
 using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Attributes;
 using Prilelia.DTO.Base.Core;
-using Prilelia.DTO.Base.Psi;
 using Prilelia.Sage200.Server.Types;
 using System;
 using System.Runtime.Serialization;

@@ -1,6 +1,5 @@
 using Prilelia.DTO.Base.Attributes;
 using Prilelia.Sage200.Finance.Server.Types.LedgerInvoice.Allocation;
-using Prilelia.Sage200.Server.Types.Exchequer.Core.Document;
 using System;
 using System.Runtime.Serialization;
 

@@ -1,7 +1,5 @@
 using Prilelia.DTO.Base.Core;
 using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header;
-using Prilelia.Sage200.Server.Types.Exchequer.Core.Document;
-using Prilelia.Sage200.Server.Types.Exchequer.Core.DocumentLine;
 using System.Runtime.Serialization;
 
 namespace Prilelia.Sage200.Finance.Server.Types.SalesOrder.Detail

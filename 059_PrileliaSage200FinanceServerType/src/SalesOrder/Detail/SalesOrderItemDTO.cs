@@ -1,11 +1,8 @@
 using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Core;
-using Prilelia.DTO.Base.Psi;
-using Prilelia.Sage200.Finance.Server.Interfaces;
 using Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Detail;
 using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header;
 using Prilelia.Sage200.Server.Types;
-using Prilelia.Sage200.Server.Types.Exchequer.Core.DocumentLine;
 using System.Runtime.Serialization;
 using Prilelia.DTO.Base.Attributes;
 

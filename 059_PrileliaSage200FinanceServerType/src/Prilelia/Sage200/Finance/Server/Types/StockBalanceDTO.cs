@@ -1,7 +1,7 @@
 using Prilelia.DTO.Base.Attributes;
 using System.Runtime.Serialization;
 
-namespace Prilelia.Sage200.Finance.Server.Types.Prilelia.Sage200.Finance.Server.Types
+namespace Prilelia.Sage200.Finance.Server.Types
 {
     /// <summary>
     /// Stock figures for one item, carried over a DataContract boundary; every value is marked
