@@ -65,7 +65,7 @@ Public Class EnterpriseLicenceManagerBuilder
         EnterpriseServiceManager = New EnterpriseServiceManager(
             New SingletonTask(New CheckInExecutor(Of EnterpriseCheckInDto)(checkInStore, LicenceStore, New EnterpriseCheckIn(licenceService)), singletons),
             New SingletonTask(Of List(Of EnterpriseProductDto))(New CheckInExecutor(Of EnterpriseCheckInDto, List(Of EnterpriseProductDto))(checkInStore, LicenceStore, New EnterpriseUserListCheckIn(licenceService)), singletons),
-            New RegistrationEngine(Of EnterpriseRegistrationDto)(licenceService, LicenceStore, New IdentityCompanyIdRefresher, New EnterpriseRegisterExtractor(regStore)))
+            New RegistrationExecutor(Of EnterpriseRegistrationDto)(licenceService, LicenceStore, New IdentityCompanyIdRefresher, New EnterpriseRegisterExtractor(regStore)))
 
         '-- Set certificate acceptance --
         CertificateBypass.Initialise(config)

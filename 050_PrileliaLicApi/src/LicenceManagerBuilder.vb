@@ -85,14 +85,14 @@ Public Class LicenceManagerBuilder
         'Standard
         Dim stdCheckInTask As New SingletonTask(New CheckInExecutor(Of StandardCheckInDto)(New StandardCheckInStore(UserStore, Config.ComputerIdManager), LicenceStore, New StandardCheckInExtractor(licenceServiceClient)), New SingletonTaskContainer)
         ServiceManagers.Add( New ServiceManager(stdCheckInTask,
-                                               New ServiceUpdater(Of StandardRegistrationDto)(licenceServiceClient, LicenceStore, New CompanyIdRefresher(Validator, LicenceStore, UserStore), New StandardRegisterExtractor(New StandardRegDtoStore(UserStore, Config.ComputerIdManager, oldComputerIdManager))),
+                                               New RegistrationExecutor(Of StandardRegistrationDto)(licenceServiceClient, LicenceStore, New CompanyIdRefresher(Validator, LicenceStore, UserStore), New StandardRegisterExtractor(New StandardRegDtoStore(UserStore, Config.ComputerIdManager, oldComputerIdManager))),
                                                New StandardUnregister(licenceServiceClient, Config.ComputerIdManager, UserStore),
                                                LicenceType.Standard))
 
         'Term Cit
         Dim tCitCheckInTask As New SingletonTask(New CheckInExecutor(Of TCCheckInDto)(New TcCheckInStore(UserStore, Config.ComputerIdManager), LicenceStore, New TcCheckInExtractor(licenceServiceClient)), New SingletonTaskContainer)
         ServiceManagers.Add(New ServiceManager(tCitCheckInTask,
-                                               New ServiceUpdater(Of TCRegistrationDto)(licenceServiceClient, LicenceStore, New CompanyIdRefresher(Validator, LicenceStore, UserStore), New TcRegisterExtractor(New TcRegDtoStore(Config.ComputerIdManager, oldComputerIdManager))),
+                                               New RegistrationExecutor(Of TCRegistrationDto)(licenceServiceClient, LicenceStore, New CompanyIdRefresher(Validator, LicenceStore, UserStore), New TcRegisterExtractor(New TcRegDtoStore(Config.ComputerIdManager, oldComputerIdManager))),
                                                New IdentityUnregister,
                                                LicenceType.TerminalCitrix))
 

@@ -65,10 +65,10 @@ Class Support
             .ProductCode = licenceSummary.ProductCode
         }
     ' Only Invalid counts as unlicensed; every other status reports IsLicenced True.
-    If licenceSummary.Status = LicenceStatus.Invalid Then
+    If licenceSummary.Status = Types.LicenceStatus.Invalid Then
       retVal.LastError = New LicenceError(0, licenceSummary.Message)
     End If
-    retVal.IsLicenced = licenceSummary.Status <> LicenceStatus.Invalid
+    retVal.IsLicenced = licenceSummary.Status <> Types.LicenceStatus.Invalid
     Return retVal
   End Function
 End Class

@@ -3,7 +3,6 @@ Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Text
-Imports Prilelia.Lic.UI.Common.Logic.ILoginForm
 Imports Newtonsoft.Json
 
 Public Class LoginForm

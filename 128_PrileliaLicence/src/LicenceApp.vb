@@ -54,7 +54,7 @@ Partial Public MustInherit Class LicenceApp
     ''' actually compiled into the code so never need to look it up
     ''' these applications should set DontLoadSettings=true</remarks>
 
-    Public Property DontLoadSettings() As Boolean Implements ILicenceApp.DontLoadSettings
+    Public Property DontLoadSettings() As Boolean
         Get
             Return _dontLoadSettings
         End Get
@@ -66,7 +66,7 @@ Partial Public MustInherit Class LicenceApp
     ''' <summary>
     ''' Additional information message loaded each time the checkstatus method is called
     ''' </summary>
-    Public Property ExtraInfoMessage1() As String Implements ILicenceApp.ExtraInfoMessage1
+    Public Property ExtraInfoMessage1() As String
         Get
             Return _extraInfoMessage1
         End Get
@@ -78,7 +78,7 @@ Partial Public MustInherit Class LicenceApp
     ''' <summary>
     ''' Returns True if the application licence has already been activated for Terminal Services
     ''' </summary>
-    Public ReadOnly Property TerminalServicesLicensed() As Boolean Implements ILicenceApp.TerminalServicesLicensed, IAPILicence.TerminalServicesLicensed
+    Public ReadOnly Property TerminalServicesLicensed() As Boolean
         Get
             Return _terminalServicesLicensed
         End Get
@@ -110,7 +110,7 @@ Partial Public MustInherit Class LicenceApp
     ''' <summary>
     ''' The Terminal services status for the current application for the current licence
     ''' </summary>
-    Public ReadOnly Property TerminalServicesRequired() As Boolean
+    Public ReadOnly Property TerminalServicesRequired() As Boolean Implements ILicenceApp.TerminalServicesRequired
         Get
             Return _terminalServicesRequired
         End Get
@@ -293,7 +293,7 @@ Partial Public MustInherit Class LicenceApp
     ''' <summary>
     ''' Boolean result to indicate if the current active licence is a DEMO one
     ''' </summary>
-    Public ReadOnly Property IsDemoLicence() As Boolean
+    Public ReadOnly Property IsDemoLicence() As Boolean Implements ILicenceApp.IsDemoLicence, IAPILicence.IsDemoLicence
         Get
             Return _isDemoLicence
         End Get
@@ -303,7 +303,7 @@ Partial Public MustInherit Class LicenceApp
     ''' Boolean result to check if the date stored in the licence 
     ''' is before the date it was first registered
     ''' </summary>
-    Public ReadOnly Property IsClockTurnedBack() As Boolean
+    Public ReadOnly Property IsClockTurnedBack() As Boolean Implements ILicenceApp.IsClockTurnedBack
         Get
             Return _isClockTurnedBack
         End Get
@@ -316,7 +316,7 @@ Partial Public MustInherit Class LicenceApp
     ''' if not set returns January 1st 2000
     ''' </summary>
     ''' <remarks>Only updated as part of the <see cref="CheckStatus">CheckStatus</see> command</remarks>
-    Public ReadOnly Property ExpiryDate() As DateTime
+    Public ReadOnly Property ExpiryDate() As DateTime Implements ILicenceApp.ExpiryDate
         Get
             Return _expiryDate
         End Get
@@ -338,7 +338,7 @@ Partial Public MustInherit Class LicenceApp
     ''' Override the current computerID in the licence with this
     ''' </summary>
     ''' <remarks>just disables all the licence code and sets RegisteredOnThisComputer to true</remarks>
-    Public Property OverrideComputerID() As Integer
+    Public Property OverrideComputerID() As Integer Implements ILicenceApp.OverrideComputerID
         Get
             Return _overrideComputerID
         End Get
@@ -591,7 +591,7 @@ no_file:
     ''' security handshaking in or after this code.  Implementing applications should call 
     ''' this method ( to retrieve the latest information from the licence file.  
     ''' </remarks>
-    Public Sub CheckStatus()
+    Public Sub CheckStatus() Implements ILicenceApp.CheckStatus
         Dim type As String = "  "
         Dim tempServices As Boolean
 
@@ -926,7 +926,7 @@ no_file:
     ''' </summary>
     ''' <param name="activationCode1">Lock string</param>
     ''' <param name="activationCode2">key string</param>
-    Public Sub ApplyTrigger(ByRef activationCode1 As Integer, ByRef activationCode2 As Integer)
+    Public Sub ApplyTrigger(ByRef activationCode1 As Integer, ByRef activationCode2 As Integer) Implements ILicenceApp.ApplyTrigger
         Dim LComputerID As Integer
         ' Zero means no override; a negative override reaches the overload and is rejected there
         ' as an invalid computer id.
@@ -940,7 +940,7 @@ no_file:
         ' before decoding.
         ApplyTrigger(activationCode1, activationCode2, LComputerID, SessionCode)
     End Sub
-    Public Sub ApplyTrigger(ByRef activationCode1 As Integer, ByRef activationCode2 As Integer, thisComputerID As Integer, thisSessionCode As Integer)
+    Public Sub ApplyTrigger(ByRef activationCode1 As Integer, ByRef activationCode2 As Integer, thisComputerID As Integer, thisSessionCode As Integer) Implements ILicenceApp.ApplyTrigger
         Dim daysCount As Integer
         Dim code As Integer
         'First step is to check that we havn't already applied this trigger
@@ -1075,7 +1075,7 @@ no_file:
     ''' </summary>
     ''' <returns>The integer value of the users</returns>
     ''' <remarks>Product users limits used to limit the number of concurrent users</remarks>
-    Public Function GetAllowedUsersCount() As Integer
+    Public Function GetAllowedUsersCount() As Integer Implements ILicenceApp.GetAllowedUsersCount
         Dim result As Integer
         ' The function's own return value is passed by reference, so the library writes the user
         ' count straight into it.

@@ -325,7 +325,7 @@ Public NotInheritable Class ObjectXMLWCFSerializer(Of T As Class)
         Return isVerified
     End Function
 
-    Public Shared Function CloseEnvelope(serializableObject As T, encryptionKey As String, signatureKey As String) As String
+    Public Shared Function CloseEnvelope(serializableObject As T, encryptionKey As String, Optional signatureKey As String = Nothing) As String
         Dim xmlString As String = SaveToString(serializableObject)
         Dim xmlDoc As New XmlDocument()
         xmlDoc.LoadXml(xmlString)

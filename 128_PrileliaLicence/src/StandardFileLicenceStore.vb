@@ -1,6 +1,6 @@
 Imports com.softwarekey.Client.Licensing
 
-Class StandardFileLicenceStore
+Public Class StandardFileLicenceStore
     Implements ILicenceStore
     Private Const FileName = "Licence"
 

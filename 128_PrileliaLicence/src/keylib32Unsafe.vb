@@ -8,7 +8,7 @@ Imports System.Security
 ''' EntryPointNotFoundException, not when the module loads.
 ''' </summary>
 <SuppressUnmanagedCodeSecurity()>
-Module keylib32Unsafe
+Friend NotInheritable Class keylib32Unsafe
 
     ''' <summary>
     ''' Declare statements use the Winapi calling convention, which is stdcall on x86. Each
@@ -210,4 +210,4 @@ Module keylib32Unsafe
 
     Public Declare Ansi Function pp_valdate Lib "Keylib32.dll" (ByVal handle As Integer) As Integer
 
-End Module
+End Class

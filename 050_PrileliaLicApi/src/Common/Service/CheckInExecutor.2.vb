@@ -40,7 +40,7 @@ Namespace Common.Service
 		End Sub
 
 		''' <summary>Executes the task asynchronously</summary>
-		Public Async Function ExecuteAsync() As Task
+		Public Async Function ExecuteAsync() As Task Implements ISingletonTaskExecutor.ExecuteAsync
 			' Same steps and error rule as Execute; the exception surfaces on the returned task
 			' rather than at the call.
 			Dim dto = Await _dtoStore.GetItemAsync()

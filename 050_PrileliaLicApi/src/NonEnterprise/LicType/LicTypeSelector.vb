@@ -8,7 +8,7 @@ Namespace NonEnterprise.LicType
         Implements ILicTypeSelector
 
 
-        Public Sub New(determinant As IGetStore(Of Prilelia.Licence.Online.Types.LicenceType))
+        Public Sub New(determinant As IGetStore(Of LicenceType))
             _determinant = determinant
         End Sub
 

@@ -27,10 +27,10 @@ Namespace NonEnterprise.Standard
             summary.ProductCode = prodCode
             Try
                 ' Single throws if no installed product or more than one matches. The catch then
-                ' leaves ProductName unset, and the licence checks below still run.
+                ' names it "Product not installed", and the licence checks below still run.
                 summary.ProductName = _uInfoStore.GetItem.InstalledProducts.Single(Function(p) p.ProductCode = prodCode).ProductName
             Catch ex As Exception
-                summary.ProductCode = "Product not installed"
+                summary.ProductName = "Product not installed"
             End Try
 
             Try
@@ -91,7 +91,7 @@ Namespace NonEnterprise.Standard
                 Dim uInfo As UserInfo = Await _uInfoStore.GetItemAsync
                 summary.ProductName = uInfo.InstalledProducts.Single(Function(p) p.ProductCode = prodCode).ProductName
             Catch ex As Exception
-                summary.ProductCode = "Product not installed"
+                summary.ProductName = "Product not installed"
             End Try
 
             Try

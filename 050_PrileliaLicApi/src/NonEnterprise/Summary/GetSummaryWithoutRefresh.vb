@@ -32,6 +32,9 @@ Public Class GetSummaryWithOutRefresh(Of TSummary As {New, LicenceSummary})
         'Get general information
         _general.GetSummary(GenInfo)
 
+        ' As in GetAllSummaries, a licence that fails the general checks answers for every product.
+        If GenInfo.Status = LicenceStatus.NoLicence Then Return GenInfo
+
         'Get product information pertaining to a specified product code
         _specific.GetSummary(prodCode, GenInfo)
 
@@ -104,6 +107,8 @@ Public Class GetSummaryWithOutRefresh(Of TSummary As {New, LicenceSummary})
 
         'Get general information
         Await _general.GetSummaryAsync(GenInfo)
+
+        If GenInfo.Status = LicenceStatus.NoLicence Then Return GenInfo
 
         'Get product information pertaining to a specified product code
         Await _specific.GetSummaryAsync(prodCode, GenInfo)

@@ -14,6 +14,8 @@ Namespace Licence.Standard
             <DataMember()>
             Public Property ActivationExpiryDate As Date
             <DataMember()>
+            Public Property CompanyName As String
+            <DataMember()>
             Public Overrides Property LicenceVersion As Integer
             <DataMember()>
             Public Overrides Property LicenceType As LicenceType
