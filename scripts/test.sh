@@ -10,7 +10,14 @@ passed=0; failed=0; status=0
 for project in tests/*/*.??proj; do
   log=$(mktemp)
   xvfb-run -a -s "-screen 0 1280x1024x24" dotnet test "$project" --no-build -nologo 2>&1 | tee "$log"
-  [ "${PIPESTATUS[0]}" -eq 0 ] || status=1
+  rc=${PIPESTATUS[0]}
+  if grep -q "Test host process crashed" "$log"; then
+    # Mono's test host now and then dies on shutdown; such a run is repeated once.
+    echo "test host crashed: running $project again"
+    xvfb-run -a -s "-screen 0 1280x1024x24" dotnet test "$project" --no-build -nologo 2>&1 | tee "$log"
+    rc=${PIPESTATUS[0]}
+  fi
+  [ "$rc" -eq 0 ] || status=1
   line=$(grep -E "^(Passed|Failed)! +- Failed: +[0-9]+, Passed: +[0-9]+" "$log" | tail -1)
   if [ -n "$line" ]; then
     failed=$((failed + $(sed -E 's/.*Failed: +([0-9]+),.*/\1/' <<<"$line")))
