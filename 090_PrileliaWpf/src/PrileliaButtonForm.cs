@@ -237,7 +237,7 @@ namespace Prilelia.Wpf
             thisButton = new PrileliaButton();
             var bindingCaption = new Binding(captionPath);
             var toolTip = new ToolTip();
-            toolTip.SetBinding(ToolTip.ContentProperty, new Binding(tooltipPath));
+            toolTip.SetBinding(ContentControl.ContentProperty, new Binding(tooltipPath));
             // The button is new at this point and has no command binding yet, so the command is
             // always bound here.
             if (!BindingOperations.IsDataBound(thisButton, ButtonBase.CommandProperty))

@@ -1,6 +1,4 @@
 using C1.WPF;
-using Prilelia.Wpf.Constants;
-using Prilelia.Wpf.Controls;
 using Prilelia.Wpf.Converters;
 using Prilelia.Wpf.CustomWindow;
 using Prilelia.Wpf.Enums;

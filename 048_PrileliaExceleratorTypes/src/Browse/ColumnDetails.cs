@@ -2,12 +2,16 @@ namespace Prilelia.Excelerator.Types.Browse
 {
     public class ColumnDetails
     {
+        /// <summary>
+        /// Percentage50 names Star: columns that each take a share of the width left over.
+        /// </summary>
         public enum DataGridUnitType
         {
             DefaultType,
             Auto,
             Star,
-            Pixel
+            Pixel,
+            Percentage50 = Star
         }
 
 

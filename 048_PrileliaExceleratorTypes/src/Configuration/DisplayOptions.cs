@@ -8,5 +8,6 @@ namespace Prilelia.Excelerator.Types.Configuration
         RightPanel,
         LeftPanel,
         FloatingForm,
+        DoNotDisplay
     }
 }

@@ -4,14 +4,23 @@ namespace Prilelia.Excelerator.Types.Configuration
 {
     /// <summary>
     /// This is the Configuration enum, and it includes Enum. The same-named enum in
-    /// Prilelia.Excelerator.Types.Enums does not.
+    /// Prilelia.Excelerator.Types.Enums does not. The option services name the kinds in several
+    /// ways; the aliases share the value of the kind they name.
     /// </summary>
     public enum OptionValueType
     {
         Boolean,
         String,
         Numeric,
-        Enum
+        Enum,
+        ExcelColourLookup,
+        Bool = Boolean,
+        BooleanType = Boolean,
+        BooleanTrueFalse = Boolean,
+        YESNO = Boolean,
+        UserText = String,
+        Int = Numeric,
+        Integer = Numeric
     }
 
     [Serializable]

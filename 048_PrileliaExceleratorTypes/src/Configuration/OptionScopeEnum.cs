@@ -24,6 +24,9 @@ namespace Prilelia.Excelerator.Types.Configuration
         /// <summary>
         /// The option value is set at a systems level only.
         /// </summary>
-        System
+        System,
+        Application,
+        Session,
+        Sheet
     }
 }

@@ -5,9 +5,17 @@ using Prilelia.Excelerator.Types.Browse;
 namespace Prilelia.Excelerator.Types.Interfaces
 {
     /// <summary>
-    /// FromTo moves records from SourceData to SelectedData; ToFrom moves them back.
+    /// FromTo moves records from SourceData to SelectedData; ToFrom moves them back. The browse
+    /// controls name the same moves AddOne, CopyAllVisibleFromOtherToSelected and RemoveOne.
     /// </summary>
-    public enum EnumCopies {FromTo, ToFrom}
+    public enum EnumCopies
+    {
+        FromTo,
+        ToFrom,
+        AddOne = FromTo,
+        CopyAllVisibleFromOtherToSelected = FromTo,
+        RemoveOne = ToFrom
+    }
 
     /// <summary>
     /// Non-generic view of ItemSource&lt;T&gt;, so a form can take sources with different item

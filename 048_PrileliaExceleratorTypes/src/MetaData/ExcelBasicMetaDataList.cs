@@ -2,6 +2,7 @@ using Prilelia.API.Types.MetaData;
 using System;
 using System.Collections.ObjectModel;
 using Prilelia.Excelerator.Types.Exceptions;
+using Prilelia.Excelerator.Types.Interfaces;
 
 
 namespace Prilelia.Excelerator.Types.MetaData

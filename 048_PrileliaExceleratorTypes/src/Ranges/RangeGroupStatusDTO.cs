@@ -181,7 +181,7 @@ namespace Prilelia.Excelerator.Types.Ranges
             string childex = ExUtils.GetMemberName(childmemExp);
             // Builds the parent-to-child path so that the full name matches how child ranges are
             // keyed.
-            var x = ExUtils.CreateExpression(childExp, childex);
+            var x = ExUtils.CreateExpression<Parent, Child>(childExp, childex);
             return StatusList.Contains(ExUtils.GetFullPropertyName(x));
         }
         

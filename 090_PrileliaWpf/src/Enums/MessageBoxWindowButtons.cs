@@ -11,6 +11,16 @@ namespace Prilelia.Wpf.Enums
         OK = 1,
         Cancel = 2,
         Yes = 4,
-        No = 8
+        No = 8,
+        Next = 16,
+        Previous = 32,
+        OKCancel = OK | Cancel,
+        YesNo = Yes | No,
+        YesNoOK = Yes | No | OK,
+        YesNoCancelOK = Yes | No | Cancel | OK,
+        /// <summary>
+        /// The Yes button is captioned Auto Allocate by the form that uses it.
+        /// </summary>
+        AutoAllocateOKCancel = Yes | OK | Cancel
     }
 }

@@ -11,6 +11,7 @@ namespace Prilelia.Wpf.Enums
         Shield,
         Stop,
         Warning,
-        Prilelia
+        Prilelia,
+        Confirmation
     }
 }

@@ -216,19 +216,21 @@ namespace Prilelia.Wpf.ViewModels
 				this.SetPropertyValue(value, ref _cancelCommand, "CancelCommand");
 			}
 		}
-		/// <summary>
-		/// Cancel, Yes and No captions and tooltips have no setters, so only their defaults show.
-		/// </summary>
 		public string CancelButtonCaption
 		{
 			get
 			{
 				return _CancelButtonCaption;
 			}
+			set
+			{
+				this.SetPropertyValue(value, ref _CancelButtonCaption, "CancelButtonCaption");
+			}
 		}
 		public string CancelButtonTooltip
 		{
 			get { return _CancelButtonTooltip; }
+			set { this.SetPropertyValue(value, ref _CancelButtonTooltip, "CancelButtonTooltip"); }
 		}
 		#endregion
 		#region  Yes
@@ -251,10 +253,15 @@ namespace Prilelia.Wpf.ViewModels
 			{
 				return _YesButtonCaption;
 			}
+			set
+			{
+				this.SetPropertyValue(value, ref _YesButtonCaption, "YesButtonCaption");
+			}
 		}
 		public string YesButtonTooltip
 		{
 			get { return _YesButtonTooltip; }
+			set { this.SetPropertyValue(value, ref _YesButtonTooltip, "YesButtonTooltip"); }
 		} 
 		#endregion
 		#region  No
@@ -277,10 +284,15 @@ namespace Prilelia.Wpf.ViewModels
 			{
 				return _NoButtonCaption;
 			}
+			set
+			{
+				this.SetPropertyValue(value, ref _NoButtonCaption, "NoButtonCaption");
+			}
 		}
 		public string NoButtonTooltip
 		{
 			get { return _NoButtonTooltip; }
+			set { this.SetPropertyValue(value, ref _NoButtonTooltip, "NoButtonTooltip"); }
 		}
 
 		#endregion

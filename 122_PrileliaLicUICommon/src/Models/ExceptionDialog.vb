@@ -150,7 +150,7 @@ Namespace Models
             Get
                 ' Each read returns a new command instance. The text is the heading followed by
                 ' the entries in list order.
-                Return New Common.RelayCommand(Sub()
+                Return New Prilelia.Wpf.RelayCommand(Sub()
                                                    Dim clipText As String = ErrorHeading + vbLf + vbCr + vbLf + vbCr
                                                    For Each item In ExceptionInformationList
                                                        clipText += item
@@ -177,7 +177,7 @@ Namespace Models
         Public ReadOnly Property ShowDetailCommand As System.Windows.Input.ICommand
 
             Get
-                Return New Common.RelayCommand(Sub()
+                Return New Prilelia.Wpf.RelayCommand(Sub()
 
                                                    ShowDetail = Not ShowDetail
 

@@ -22,7 +22,7 @@ Namespace Registration.Wizard
         ''' <summary>
         ''' Must be set before any handler or OnNavigate runs; every one of them dereferences it.
         ''' </summary>
-        Public Property RegWizard As RegistrationWizard
+        Public Property RegWizard As RegistrationWizard Implements IWizardScreen.RegWizard
 
         Private Sub Button_Click_2(sender As Object, e As RoutedEventArgs)
             RegWizard.Close()
@@ -32,7 +32,7 @@ Namespace Registration.Wizard
         ''' Fills the view model from the stored user info. Each setter raises its own
         ''' notifications, so the bound fields refresh.
         ''' </summary>
-        Public Overloads Sub OnNavigate()
+        Public Overloads Sub OnNavigate() Implements IWizardScreen.OnNavigate
             Dim userInfo = RegWizard.Model.GetUserInfo()
             _viewModel.FirstName = userInfo.FirstName
             _viewModel.LastName = userInfo.LastName
