@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using Prilelia.Excelerator.Types.Constants;
 using Prilelia.Excelerator.Types.Exceptions;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.Types.MetaData;

@@ -83,7 +83,7 @@ namespace Prilelia.Excelerator
         {
         }
 
-        protected abstract Module ObjectConfiguration { get; }
+        protected abstract Autofac.Module ObjectConfiguration { get; }
 
         /// <summary>
         /// Relays each global event to every child publisher in the order they were added.

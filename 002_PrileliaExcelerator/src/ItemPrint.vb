@@ -56,8 +56,8 @@ Public Class ItemPrint
                                                                        .HeaderIcon = MessageBoxWindowIcons.Confirmation,
                                                                        .Description = "Please save any changes before printing. ",
                                                                        .Buttons = MessageBoxWindowButtons.YesNo}
-                Dim f As New Prilelia.Wpf.MessageDialog
-                f.ShowDialog(m)
+                Dim f As New Prilelia.Wpf.PrileliaDialog(m)
+                f.ShowDialog()
                 If m.Result <> MessageBoxWindowResult.Yes Then
                     Exit Sub
                 Else

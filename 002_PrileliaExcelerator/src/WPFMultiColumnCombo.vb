@@ -64,8 +64,8 @@ Namespace Prilelia.Excelerator
             ' selection is made, or the selection handler throws.
             ColumnGrid = New C1DataGrid() With {.Name = "ColumnGrid",
                 .AutoGenerateColumns = False,
-                .SelectionMode = DataGridSelectionMode.SingleRow,
-                .RowHeight = DataGridLength.Auto,
+                .SelectionMode = C1.WPF.DataGrid.DataGridSelectionMode.SingleRow,
+                .RowHeight = C1.WPF.DataGrid.DataGridLength.Auto,
                 .CanUserAddRows = False,
                 .CanUserEditRows = False,
                 .CanUserFilter = True,
@@ -133,7 +133,7 @@ Namespace Prilelia.Excelerator
             Dim DisplayProp As String = DisplayMember
             If String.IsNullOrWhiteSpace(DisplayProp) Then
                 If Columns.Count > 0 Then
-                    Dim c1Column As DataGridTextColumn = TryCast(Columns(0), DataGridTextColumn)
+                    Dim c1Column As C1.WPF.DataGrid.DataGridTextColumn = TryCast(Columns(0), C1.WPF.DataGrid.DataGridTextColumn)
                     If c1Column IsNot Nothing Then
                         DisplayProp = c1Column.Binding.Path.Path
                     End If

@@ -104,9 +104,9 @@ namespace Prilelia.Excelerator.Core
                             if (isFirstHeaderRow)
                                 DebugLog("Range " + rangeName + " is elevated to header");
                         }
-                        var rangeStatus = new RangeStatus(excelKey:metaData.ExcelData.PropertyName, 
-                                                          headerRow: owningFormRow, 
-                                                          isFirstRowHeader: isFirstHeaderRow);
+                        var rangeStatus = new RangeStatus(propertyName:metaData.ExcelData.PropertyName, 
+                                                          rangeSize: owningFormRow, 
+                                                          usedAsHeader: isFirstHeaderRow);
                         rangeStatus.RefersTo = refersTo;
                         rangeGroupStatusDTO.StatusList.Add(rangeStatus);
                     }

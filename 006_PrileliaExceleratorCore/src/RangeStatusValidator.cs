@@ -218,7 +218,7 @@ namespace Prilelia.Excelerator.Core
                             Description = msg,
                             Context = left + (excelMetaDataDTO1.IsReadonly ||
                                               excelMetaDataDTO1.ExcelData.SpecialProperties ==
-                                              ExcelSpecialProperties.DownloadOnly
+                                              ExcelSpecialProperties.IsDownloadOnly
                                                   ? "(Download Only)"
                                                   : string.Empty)
                         });
@@ -228,7 +228,7 @@ namespace Prilelia.Excelerator.Core
                             Description = msg2,
                             Context = right + (excelMetaDataDTO2.IsReadonly ||
                                                excelMetaDataDTO2.ExcelData.SpecialProperties ==
-                                               ExcelSpecialProperties.DownloadOnly
+                                               ExcelSpecialProperties.IsDownloadOnly
                                                    ? "(Download Only)"
                                                    : string.Empty)
                         });
@@ -273,7 +273,7 @@ namespace Prilelia.Excelerator.Core
                 Parameters = new[] { excelMetaDataField.RangeName },
                 SourceId = excelMetaDataField.RangeName,
                 Context = descrpt + (excelMetaDataField.ExcelData.SpecialProperties ==
-                                     ExcelSpecialProperties.DownloadOnly
+                                     ExcelSpecialProperties.IsDownloadOnly
                                          ? "(Download Only)"
                                          : string.Empty)
             };

@@ -39,9 +39,10 @@ namespace Prilelia.Excelerator.Core
         public abstract void RenameSheet(string newName);
         protected abstract string SheetName { get; }
         public abstract bool SaveToRangeDefinition(string fileName);
-        public abstract (bool success, string errorMessages) LoadRangeDefinition(string fileName, ExtendedRangeAttributesDTO extendedAttributes, Func<(bool inBrowse, bool Confirm)> confirmIfRangeExists);
+        public abstract (bool success, string msg) LoadRangeDefinition(string fileName, ExtendedRangeAttributesDTO extendedAttributes, Func<(bool isCancel, bool doDeleteIfRangeExists)> confirmIfRangeExists);
         public abstract RangeDetailsDTO AddSelectedRangeToSpreadsheet(Prilelia.Excelerator.Types.MetaData.ExcelMetaDataField excelRangeMetaData, int rowsToAdd, ExtendedRangeAttributesDTO defaultExtendedAttributes);
         public abstract bool CheckFastEntry { get; }
+        public abstract bool IsEditing();
         protected abstract void UpdateRangeName(string sheetNameToUse, string currentRangeName, string rangeNameToUse);
 
         public abstract bool CreateWorksheet(string afterWorkseeht, string worksheetName, Func<string, bool> funcIfWorksheetExists);
@@ -235,7 +236,7 @@ namespace Prilelia.Excelerator.Core
                     // Only ranges already in the status cache and marked Detail or HeaderAndDetail
                     // are resized. Header-only ranges keep their size.
                     if (rangeStatus.PropertyExists(excelMeta.PropertyName) &&
-                        (excelMeta.ExcelData.HeaderDetailIndicator == HeadDetailInd.HeaderAndDetail ||
+                        (excelMeta.ExcelData.HeaderDetailIndicator == HeadDetailInd.HeaderDetail ||
                          excelMeta.ExcelData.HeaderDetailIndicator == HeadDetailInd.Detail))
                     {
                         ResizeDetailRange(excelMeta, newSize, extendedAttributes);
@@ -271,7 +272,7 @@ namespace Prilelia.Excelerator.Core
             // only for Detail or HeaderAndDetail ranges. Header labels are only for one-row ranges
             // that are not plain Detail. A one-row HeaderAndDetail range gets labels, not column
             // headings.
-            if (excelRangeMetaData.ExcelData.HeaderDetailIndicator != HeadDetailInd.Detail && excelRangeMetaData.ExcelData.HeaderDetailIndicator != HeadDetailInd.HeaderAndDetail)
+            if (excelRangeMetaData.ExcelData.HeaderDetailIndicator != HeadDetailInd.Detail && excelRangeMetaData.ExcelData.HeaderDetailIndicator != HeadDetailInd.HeaderDetail)
             {
                 addColumnHeadings = false;
             }
@@ -281,7 +282,7 @@ namespace Prilelia.Excelerator.Core
                 addHeaderLabels = false;
             }
 
-            if (excelRangeMetaData.ExcelData.HeaderDetailIndicator == HeadDetailInd.HeaderAndDetail && rowCount == 1)
+            if (excelRangeMetaData.ExcelData.HeaderDetailIndicator == HeadDetailInd.HeaderDetail && rowCount == 1)
             {
                 addColumnHeadings = false;
             }

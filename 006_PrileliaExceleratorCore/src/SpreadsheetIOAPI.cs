@@ -253,7 +253,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
                 var previous = LastValues[excelMeta.PropertyName.FullName()];
                 //If this is a start of list indicator, allow the first value through...
                 if (!string.IsNullOrEmpty(lastValue) && previous.ToString() != lastValue &&
-                    specialProperties.SpecialProperties.HasFlag(ExcelSpecialProperties.StartOfList))
+                    specialProperties.SpecialProperties.HasFlag(ExcelSpecialProperties.IsControlRange))
                     newList = true;
 
                 // A blank cell takes the previous row's raw string. The property is then set from
@@ -281,7 +281,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
         // For a start-of-list range, a blank never overwrites the stored value, so the list key
         // survives blank rows. Other ranges always store the latest raw string, even when it is
         // blank.
-        if (excelMeta.ExcelData.SpecialProperties.HasFlag(ExcelSpecialProperties.StartOfList))
+        if (excelMeta.ExcelData.SpecialProperties.HasFlag(ExcelSpecialProperties.IsControlRange))
         {
             if (!LastValues.ContainsKey(excelMeta.PropertyName.FullName()))
                 LastValues[excelMeta.PropertyName.FullName()] = lastValue;
@@ -514,16 +514,14 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
         {
             switch (excelMeta.PropertyType)
             {
-                case PropertyType.NullableBoolean:
-                    return SetStringToBoolean(stringValue);
                 case PropertyType.Boolean:
                     return SetStringToBoolean(stringValue);
                 case PropertyType.String:
                     return stringValue;
-                case PropertyType.NonNullDouble:
-                case PropertyType.NullableDouble:
+                case PropertyType.Decimal:
+                case PropertyType.Double:
                     return SetStringToDouble(stringValue, excelMeta.ExcelData.DecimalPlaces);
-                case PropertyType.DateTime:
+                case PropertyType.Date:
                     return SetStringToDate(stringValue);
                 case PropertyType.Integer:
                     return SetStringToInt(stringValue);
@@ -587,7 +585,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
                     var d = SetStringToDouble(stringValue, excelMeta.ExcelData.DecimalPlaces);
                     // Only NonNullDouble values are rounded to DecimalPlaces using banker's
                     // rounding. For example, with 2 places, 2.345 gives 2.34 and 2.355 gives 2.36.
-                    result = excelMeta.PropertyType == PropertyType.NonNullDouble
+                    result = excelMeta.PropertyType == PropertyType.Decimal
                         ? Math.Round(d,
                             excelMeta.ExcelData.DecimalPlaces,
                             MidpointRounding.ToEven)
@@ -612,7 +610,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
                 case var _ when useT == typeof(decimal):
                     var m = Convert.ToDecimal(SetStringToDouble(stringValue,
                         excelMeta.ExcelData.DecimalPlaces));
-                    result = excelMeta.PropertyType == PropertyType.NonNullDouble
+                    result = excelMeta.PropertyType == PropertyType.Decimal
                         ? Math.Round(m,
                             excelMeta.ExcelData.DecimalPlaces,
                             MidpointRounding.ToEven)
@@ -668,7 +666,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
                     break;
                 case var _ when useT == typeof(double):
                     var d = SpreadsheetIO.GetValue<double>(lineIndex, fullRangeName);
-                    result = excelMeta.PropertyType == PropertyType.NonNullDouble
+                    result = excelMeta.PropertyType == PropertyType.Decimal
                         ? Math.Round(d,
                             excelMeta.ExcelData.DecimalPlaces,
                             MidpointRounding.ToEven)
@@ -691,7 +689,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
                     break;
                 case var _ when useT == typeof(decimal):
                     var m = SpreadsheetIO.GetValue<decimal>(lineIndex, fullRangeName);
-                    result = excelMeta.PropertyType == PropertyType.NonNullDouble
+                    result = excelMeta.PropertyType == PropertyType.Decimal
                         ? Math.Round(m,
                             excelMeta.ExcelData.DecimalPlaces,
                             MidpointRounding.ToEven)
@@ -731,19 +729,19 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
             case PropertyType.String:
                 result = stringValue;
                 break;
-            case PropertyType.NullableDouble:
+            case PropertyType.Double:
                 result = SetStringToDouble(stringValue, excelMeta.ExcelData.DecimalPlaces);
                 break;
-            case PropertyType.DateTime:
+            case PropertyType.Date:
                 result = SetStringToDate(stringValue);
                 break;
             case PropertyType.Integer:
                 result = SetStringToInt(stringValue);
                 break;
-            case PropertyType.XeroGUID:
+            case PropertyType.Long:
                 result = SetStringToLong(stringValue);
                 break;
-            case PropertyType.NonNullDouble:
+            case PropertyType.Decimal:
                 result = SetStringToDecimal(stringValue, excelMeta.ExcelData.DecimalPlaces);
                 break;
             case PropertyType.Boolean:
@@ -1302,7 +1300,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
         var newObj = Activator.CreateInstance(type);
         if (newObj is BusinessDTO newBusObj)
         {
-            newBusObj.SourceID2 = Guid.NewGuid();
+            newBusObj.SourceId2 = Guid.NewGuid();
         }
 
         return newObj;
@@ -1821,7 +1819,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
         return emdf;
     }
 
-    public (ExcelMetaDataField emdf, RangeStatus rstat, List<(int, int)> soff) InAnyRangeWithStatus()
+    public (ExcelMetaDataField rangeStatusInfoItemMeta, RangeStatus rangeStatus, List<(int row, int col)>) InAnyRangeWithStatus()
     {
         (ExcelMetaDataField emdf, RangeStatus rstat, List<(int, int)> soff) result = (null, null, null);
 
@@ -1870,7 +1868,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
         // levels. In that case the header cell itself is read.
         if (!_keyStatus.UsedAsHeader || RangeGroupStatus().GroupSizes.Count == 2)
         {
-            if (IgnoreZeroValues & _keyRangeMeta.PropertyType == PropertyType.NullableDouble)
+            if (IgnoreZeroValues & _keyRangeMeta.PropertyType == PropertyType.Double)
             {
                 result = !IsZero(GetValue<double>(rowIndex, _keyRangeMeta));
             }
@@ -1895,7 +1893,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
                 // check without consulting the extra key ranges.
                 if (_keyStatus != null && _keyStatus.UsedAsHeader && rowIndex == 1)
                 {
-                    if (IgnoreZeroValues && _keyRangeMeta.PropertyType == PropertyType.NullableDouble)
+                    if (IgnoreZeroValues && _keyRangeMeta.PropertyType == PropertyType.Double)
                     {
                         result = !IsZero(GetValue<double>(rowIndex, _keyRangeMeta));
                     }
@@ -1912,7 +1910,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
                 foreach (var thisMeta in _multiRangeList)
                     if (!_multiKeyStatus[thisMeta.PropertyName.FullName()].UsedAsHeader)
                     {
-                        if (IgnoreZeroValues && thisMeta.PropertyType == PropertyType.NullableDouble)
+                        if (IgnoreZeroValues && thisMeta.PropertyType == PropertyType.Double)
                         {
                             result = !IsZero(GetValue<double>(rowIndex, thisMeta));
                         }
@@ -2201,7 +2199,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
         return result;
     }
 
-    public (int row, string name) SelectRange(PropertyName propertyName)
+    public (int offset, string errMsg) SelectRange(PropertyName propertyName)
     {
         if (RangeGroupStatus().PropertyExists(propertyName))
             return SpreadsheetIO.SelectRange(RangeNames.FullRangeName(propertyName.FullName()));

@@ -5,17 +5,15 @@ using Microsoft.Office.Interop.Excel;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 
-using Office;
+using Microsoft.Office.Core;
 
 using Prilelia.API.Types.MetaData;
 using Prilelia.DTO.Base;
 using Prilelia.Excelerator.Core;
 using Prilelia.Excelerator.Exceptions;
 using Prilelia.Excelerator.Types.Configuration;
-using Prilelia.Excelerator.Types.Datasource;
 using Prilelia.Excelerator.Types.MetaData;
 using Prilelia.Excelerator.Types.Metadata;
-using Prilelia.Excelerator.Types.MetadataCache;
 using Prilelia.Excelerator.Types.Ranges;
 
 using System;
@@ -36,6 +34,9 @@ namespace Prilelia.Excelerator.Excel
     public ExcelSpreadsheetAPI(Application application, SpreadsheetIOAPI spreadsheetIoapi, IEventPublisher eventPublisher) : base(spreadsheetIoapi, eventPublisher)
     {
       _currentApplication = application ?? throw new ArgumentNullException(nameof(application));
+      _currentApplication.SheetActivate += _currentApplication_SheetActivate;
+      _currentApplication.SheetChange += CurrentApplicationSheetChange;
+      _currentApplication.WorkbookActivate += _currentApplication_WorkbookActivate;
     }
 
     private Application __currentApplication;
@@ -222,6 +223,31 @@ namespace Prilelia.Excelerator.Excel
     }
 
     public override bool CheckFastEntry { get { return _checkFastEntry; } }
+
+    /// <summary>
+    /// Fast entry raises each value typed into a cell as a value-entered event until it is
+    /// stopped. Suspending keeps the setting for ResumeFastEntry to restore.
+    /// </summary>
+    public override void StartFastEntry()
+    {
+      _checkFastEntry = true;
+    }
+
+    public override void StopFastEntry()
+    {
+      _checkFastEntry = false;
+    }
+
+    public override void SuspendFastEntry()
+    {
+      _resumeFastEntry = _checkFastEntry;
+      _checkFastEntry = false;
+    }
+
+    public override void ResumeFastEntry()
+    {
+      _checkFastEntry = _resumeFastEntry;
+    }
 
     public bool IsFastEntry { get; set; }
 
@@ -550,7 +576,7 @@ namespace Prilelia.Excelerator.Excel
     /// "Replace all" clears the formatting and names for the current sheet and returns success
     /// without reading the file. Otherwise the file is loaded on top of the existing ranges.
     /// </summary>
-    public override (bool success, string errorMessage) LoadRangeDefinition(string fileName, ExtendedRangeAttributesDTO extendedAttributes, Func<(bool confirm, bool replaceAll)> confirmIfRangeExists)
+    public override (bool success, string msg) LoadRangeDefinition(string fileName, ExtendedRangeAttributesDTO extendedAttributes, Func<(bool isCancel, bool doDeleteIfRangeExists)> confirmIfRangeExists)
     {
       // Stale names are repaired first so the sheet-prefix matching below sees current names.
       CorrectRangeNames();
@@ -834,7 +860,7 @@ namespace Prilelia.Excelerator.Excel
               rngSelected.HorizontalAlignment = (dynamic)Constants.xlLeft;
               break;
             }
-          case PropertyType.Money:
+          case PropertyType.Decimal:
           case PropertyType.Double:
             {
 
@@ -859,7 +885,7 @@ namespace Prilelia.Excelerator.Excel
               rngSelected.HorizontalAlignment = (dynamic)Constants.xlLeft;
               break;
             }
-          case PropertyType.Int:
+          case PropertyType.Integer:
           case PropertyType.Boolean:
             {
               rngSelected.NumberFormat = "0";
@@ -879,7 +905,7 @@ namespace Prilelia.Excelerator.Excel
       {
         AddValidation(rngSelected.Validation, XlDVType.xlValidateDecimal, XlFormatConditionOperator.xlGreater, "-9999999999", $"{description2} can only have numbers entered", "Input data error");
       }
-      else if (extendedAttributes.AddValidation & excelRangeMetaData.PropertyType == PropertyType.Int)
+      else if (extendedAttributes.AddValidation & excelRangeMetaData.PropertyType == PropertyType.Integer)
       {
         AddValidation(rngSelected.Validation, XlDVType.xlValidateWholeNumber, XlFormatConditionOperator.xlGreater, "-9999999999", $"{description2} can only have integers entered", "Input data error");
       }
@@ -912,7 +938,7 @@ namespace Prilelia.Excelerator.Excel
                 xlValidation.InputMessage = toolTipMessage + "Enter a date in dd/mm/yyyy format";
                 break;
               }
-            case PropertyType.Money:
+            case PropertyType.Decimal:
             case PropertyType.Double:
               {
                 if (metaData.IsPercentageProperty)
@@ -930,7 +956,7 @@ namespace Prilelia.Excelerator.Excel
                 xlValidation.InputMessage = toolTipMessage + ((excelRangeMetaData.Length == 0) ? string.Empty : ("Enter up to " + excelRangeMetaData.Length + " characters"));
                 break;
               }
-            case PropertyType.Int:
+            case PropertyType.Integer:
               {
 
                 xlValidation.InputMessage = toolTipMessage + "Enter an integer";
@@ -1402,6 +1428,7 @@ namespace Prilelia.Excelerator.Excel
     }
 
     bool _checkFastEntry;
+    bool _resumeFastEntry;
     private Range _sheetChangeRange;
 
     protected override bool MoveCellDirection(int rows, int columns)

@@ -304,7 +304,7 @@ namespace Prilelia.Excelerator.Excel
             return -1;
         }
 
-        public List<(int rowNum, int numOfRows)> SelectedCellsInRange(string rangeName)
+        public List<(int row, int col)> SelectedCellsInRange(string rangeName)
         {
             try
             {
@@ -429,7 +429,7 @@ namespace Prilelia.Excelerator.Excel
             return retVal != null;
         }
 
-        public List<(int row, object value)> GetSelectionRangeValues(string rangeName, int minSelection)
+        public List<(int selectedIdx, object value)> GetSelectionRangeValues(string rangeName, int minSelection)
         {
             try
             {
@@ -488,7 +488,7 @@ namespace Prilelia.Excelerator.Excel
             return null;
         }
 
-        public (ErrorMessageDTO errorMessage, int rowCount, string fullAddress) ValidateRange(string fullRangeName)
+        public (ErrorMessageDTO error, int idx, string rangeName) ValidateRange(string fullRangeName)
         {
             Microsoft.Office.Interop.Excel.Range rng = null;
             try
@@ -512,7 +512,7 @@ namespace Prilelia.Excelerator.Excel
             return (null, rng.Rows.Count, rng.get_Address(Type.Missing, Type.Missing, XlReferenceStyle.xlA1));
         }
 
-        public (int rowCount, string fullAddress) SelectRange(string rangeName)
+        public (int rowIdx, string rangeName) SelectRange(string rangeName)
         {
             Microsoft.Office.Interop.Excel.Range rng = GetExcelRange(rangeName);
             rng.Select();

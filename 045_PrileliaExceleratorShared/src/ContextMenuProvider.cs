@@ -4,18 +4,20 @@ using System.Collections.Generic;
 using System.Linq;
 using WinControl = System.Windows.Forms.Control;
 using WinForm = System.Windows.Forms.Form;
+using Excel = Microsoft.Office.Interop.Excel;
+using Office = Microsoft.Office.Core;
 
 namespace Prilelia.Excelerator.Shared
 {
     public partial class ContextMenuProvider
     {
-        private global::Excel.Application _excelApp;
+        private Excel.Application _excelApp;
         private string _componentName;
         private List<SubMenuItem> _currentSubMenuItems;
         private List<Office.CommandBarButton> _existingButtons = new List<Office.CommandBarButton>();
         private ExceleratorLoader _container;
 
-        public ContextMenuProvider(global::Excel.Application excelApp)
+        public ContextMenuProvider(Excel.Application excelApp)
         {
             this._excelApp = excelApp;
         }
@@ -125,7 +127,7 @@ namespace Prilelia.Excelerator.Shared
 
         private bool IsPartOfAnyRange()
         {
-            return _excelApp.Names.Cast<global::Excel.Name>().Any(r => _excelApp.Intersect(r.RefersToRange, _excelApp.ActiveCell) != null);
+            return _excelApp.Names.Cast<Excel.Name>().Any(r => _excelApp.Intersect(r.RefersToRange, _excelApp.ActiveCell) != null);
         }
 
         private void AddRightClickSubItems(int contextMenuIndex, List<SubMenuItem> subMenuItems)

@@ -24,7 +24,7 @@ Namespace Prilelia.Excelerator.Shared
             ' validation passed.
             Me.OKCommand = New RelayCommand(Sub(obj)
                                                 Result = MessageBoxWindowResult.OK
-                                                CloseWindow()
+                                                CloseWindow.Invoke()
                                             End Sub,
                                             Function(obj)
                                                 ' Null, empty or whitespace-only names fail. Any

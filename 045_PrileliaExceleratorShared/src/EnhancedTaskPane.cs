@@ -5,7 +5,6 @@ using System.Linq;
 using System.Windows.Forms;
 using AddinExpress.XL;
 using Prilelia.Excelerator.Types.Interfaces;
-using Prilelia.Excelerator.UI.Exceptions;
 
 namespace Prilelia.Excelerator.Shared
 {

@@ -162,5 +162,22 @@ namespace Prilelia.Excelerator.Shared
 
         [DataMember]
         public string ModuleName { get; set; }
+
+        private List<Prilelia.Excelerator.Plugin.Types.ICustomisationStartup> _customisationItems;
+
+        /// <summary>
+        /// The customisations (user extensions) whose assembly types name this module.
+        /// </summary>
+        public List<Prilelia.Excelerator.Plugin.Types.ICustomisationStartup> CustomisationItems
+        {
+            get
+            {
+                if (_customisationItems == null)
+                {
+                    _customisationItems = new List<Prilelia.Excelerator.Plugin.Types.ICustomisationStartup>();
+                }
+                return _customisationItems;
+            }
+        }
     }
 }

@@ -55,7 +55,7 @@ Public Class FileSaveOptionsVM
             Return _IsSaveToFile
         End Get
         Set(value As Boolean)
-            SetPropertyValue("IsSaveToFile", _IsSaveToFile, value)
+            SetPropertyValue(value, _IsSaveToFile, "IsSaveToFile")
             ' The OK button state is re-queried on every change.
             OKCommand.RaiseCanExecuteChanged()
         End Set
@@ -66,7 +66,7 @@ Public Class FileSaveOptionsVM
             Return _IsPromptOnSave
         End Get
         Set(value As Boolean)
-            SetPropertyValue("IsPromptOnSave", _IsPromptOnSave, value)
+            SetPropertyValue(value, _IsPromptOnSave, "IsPromptOnSave")
             OKCommand.RaiseCanExecuteChanged()
         End Set
     End Property
@@ -88,7 +88,7 @@ Public Class FileSaveOptionsVM
         End Get
 
         Set(value As String)
-            SetPropertyValue("FilePath", _FilePath, value)
+            SetPropertyValue(value, _FilePath, "FilePath")
             _IsFilePathValid.Invoke()
             OKCommand.RaiseCanExecuteChanged()
         End Set
@@ -108,7 +108,7 @@ Public Class FileSaveOptionsVM
             Return _FileFormat
         End Get
         Set(value As String)
-            SetPropertyValue("FileFormat", _FileFormat, value)
+            SetPropertyValue(value, _FileFormat, "FileFormat")
             _IsFileFormatValid.Invoke()
             OKCommand.RaiseCanExecuteChanged()
         End Set

@@ -28,7 +28,7 @@ Namespace Prilelia.Excelerator.Shared
             ' only from this path.
             Me.OKCommand = New RelayCommand(Sub(obj)
                                                 Result = MessageBoxWindowResult.OK
-                                                CloseWindow()
+                                                CloseWindow.Invoke()
                                             End Sub,
                                             Function(obj)
                                                 ' An empty or whitespace-only entry fails before any

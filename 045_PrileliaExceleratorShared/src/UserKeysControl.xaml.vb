@@ -37,13 +37,13 @@ Partial Public Class UserKeysControl
     ''' and all others show the textbox.
     ''' </summary>
     Private Sub OnTextBoxLoaded(sender As Object, e As RoutedEventArgs)
-        If CType(sender, System.Windows.Controls.TextBox).DataContext.ValueType = Prilelia.Excelerator.Configuration.ValueType.Bool Then
+        If CType(sender, System.Windows.Controls.TextBox).DataContext.ValueType = Prilelia.Excelerator.Types.Configuration.OptionValueType.Bool Then
             CType(sender, System.Windows.Controls.TextBox).Visibility = Visibility.Collapsed
         End If
     End Sub
 
     Private Sub OnCheckBoxLoaded(sender As Object, e As RoutedEventArgs)
-        If CType(sender, System.Windows.Controls.CheckBox).DataContext.ValueType <> Prilelia.Excelerator.Configuration.ValueType.Bool Then
+        If CType(sender, System.Windows.Controls.CheckBox).DataContext.ValueType <> Prilelia.Excelerator.Types.Configuration.OptionValueType.Bool Then
             CType(sender, System.Windows.Controls.CheckBox).Visibility = Visibility.Collapsed
         End If
     End Sub

@@ -2,6 +2,7 @@ using Prilelia.API.Types.Interfaces;
 using Prilelia.API.Types.Models;
 using Prilelia.DTO.Base.Interfaces;
 using Prilelia.Excelerator.LoginUI;
+using ISageApplication = Prilelia.Sage200.Server.Types.ISageApplication;
 using Prilelia.Excelerator.UI.UserControls;
 using Prilelia.Excelerator.UI.ViewModels;
 using System;

@@ -5,8 +5,8 @@ Public NotInheritable Class Ensure
     Private Sub New()
     End Sub
 
-    Public Shared Sub IsNotNull(Of T)(name As String, value As T)
-        If value Is Nothing Then Throw New ArgumentNullException(name)
+    Public Shared Sub IsNotNull(Of T)(name As String, value As T, Optional message As String = Nothing)
+        If value Is Nothing Then Throw New ArgumentNullException(name, message)
     End Sub
 
     Public Shared Sub IsValid(name As String, isValid As Boolean, message As String)

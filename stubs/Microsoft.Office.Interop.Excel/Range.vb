@@ -559,8 +559,16 @@ Namespace Microsoft.Office.Interop.Excel
         Public Overrides Function TryInvokeMember(binder As InvokeMemberBinder, args() As Object, ByRef result As Object) As Boolean
             Dim m = GetType(Range).GetMethods().FirstOrDefault(Function(x) String.Equals(x.Name, binder.Name, StringComparison.OrdinalIgnoreCase) AndAlso
                                                                    x.GetParameters().Length >= args.Length AndAlso x.GetParameters().Skip(args.Length).All(Function(q) q.IsOptional))
-            If m Is Nothing Then Return False
-            result = m.Invoke(Me, args.Concat(m.GetParameters().Skip(args.Length).Select(Function(q) q.DefaultValue)).ToArray())
+            If m IsNot Nothing Then
+                result = m.Invoke(Me, args.Concat(m.GetParameters().Skip(args.Length).Select(Function(q) q.DefaultValue)).ToArray())
+                Return True
+            End If
+            ' A parameterized property called as a method, as COM late binding allows: range.Offset(-1).
+            Dim p = GetType(Range).GetProperties().FirstOrDefault(Function(x) String.Equals(x.Name, binder.Name, StringComparison.OrdinalIgnoreCase) AndAlso
+                                                                      x.GetIndexParameters().Length >= args.Length AndAlso x.GetIndexParameters().Length > 0 AndAlso
+                                                                      x.GetIndexParameters().Skip(args.Length).All(Function(q) q.IsOptional))
+            If p Is Nothing Then Return False
+            result = p.GetValue(Me, args.Concat(p.GetIndexParameters().Skip(args.Length).Select(Function(q) q.DefaultValue)).ToArray())
             Return True
         End Function
 

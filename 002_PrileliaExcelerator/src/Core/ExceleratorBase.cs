@@ -4,7 +4,6 @@ using Prilelia.API.Types.Interfaces;
 using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Core;
 using Prilelia.DTO.Base.Models;
-using Prilelia.Excelerator.Core.Exceptions;
 using Prilelia.Excelerator.Menu;
 using Prilelia.Excelerator.Types;
 using Prilelia.Excelerator.Types.Configuration;
@@ -21,6 +20,7 @@ using Microsoft.VisualBasic.CompilerServices;
 using System;
 using System.Collections.Generic;
 using System.Linq;
+using WarningEventArgs = Prilelia.DTO.Base.WarningEventArgs;
 
 namespace Prilelia.Excelerator.Core
 {
@@ -414,7 +414,7 @@ namespace Prilelia.Excelerator.Core
 				// AlreadyProcessed carries the running offset into the sub-batch; it is advanced
 				// after each chunk below.
 				subBatch.AlreadyProcessed = origBatch.AlreadyProcessed;
-				subBatch.Children.AddRange(subChildList);
+				subChildList.ForEach(child => subBatch.Children.AddChild(child));
 
 				// A null return here means the user cancelled at a warning; the children are then
 				// read from a null reference below.
@@ -434,7 +434,7 @@ namespace Prilelia.Excelerator.Core
 						break; // Stop everything, return what's got so far.
 					}
 				}
-				mainBusinessDTO.Children.AddRange(savedBatch.Children as List<THeader>);
+				foreach (var child in savedBatch.Children.Cast<THeader>().ToList()) mainBusinessDTO.Children.AddChild(child);
 
 				// The following is needed as each subBatch save has a new IgnoreWarnings list.
 				// These then need to be transferred back into to the original list
@@ -473,21 +473,21 @@ namespace Prilelia.Excelerator.Core
 				foreach (TDTO child in batch.Children)
 				{	// child.SourceID is an object that is the index to the row. It could be an int or IPropertyToRow (PrileliaDataSet)
 					// Fails when read in Excelerator if data does not exist for batch export (as this would be used for index).
-					SpreadsheetIOAPI.PutValue<TDTO>(Conversions.ToInteger(child.SourceID), x => x.UpdateStatus, child.UpdateStatus.ToString());
+					SpreadsheetIOAPI.PutValue<TDTO>(Conversions.ToInteger(child.SourceId), x => x.UpdateStatus, child.UpdateStatus.ToString());
 
 					if (!child.IsValid)
 					{
 						// Errors are matched to the child by SourceId using Visual Basic object
 						// comparison, so an int and a numeric string compare equal.
-						var errorForChild = batch.ErrorList.Where(x => Operators.ConditionalCompareObjectEqual(x.SourceId, child.SourceID, false));
+						var errorForChild = batch.ErrorList.Where(x => Operators.ConditionalCompareObjectEqual(x.SourceId, child.SourceId, false));
 						if (errorForChild.Count() > 0)
 						{
-							SpreadsheetIOAPI.PutValue<TDTO>(Conversions.ToInteger(child.SourceID), x => x.ValidationFailureReason, errorForChild.ElementAtOrDefault(0).Description);
+							SpreadsheetIOAPI.PutValue<TDTO>(Conversions.ToInteger(child.SourceId), x => x.ValidationFailureReason, errorForChild.ElementAtOrDefault(0).Description);
 						}
 					}
 					else
 					{
-						SpreadsheetIOAPI.PutValue<TDTO>(Conversions.ToInteger(child.SourceID), x => x.ValidationFailureReason, "");
+						SpreadsheetIOAPI.PutValue<TDTO>(Conversions.ToInteger(child.SourceId), x => x.ValidationFailureReason, "");
 					}
 				}
 			}
@@ -834,12 +834,12 @@ namespace Prilelia.Excelerator.Core
 
 		protected bool ExcludeValidated<THeader>(Type t, Object obj) where THeader : BusinessDTO
 		{
-			return ExcludeDTO<THeader>(t, obj, UpdateStatusEnum.Validate); //NO_TRANSLATE
+			return ExcludeDTO<THeader>(t, obj, UpdateStatusEnum.Valid); //NO_TRANSLATE
 		}
 
 		protected bool ExcludeSaved<THeader>(Type t, Object obj) where THeader : BusinessDTO
 		{
-			return ExcludeDTO<THeader>(t, obj, UpdateStatusEnum.Save); //NO_TRANSLATE
+			return ExcludeDTO<THeader>(t, obj, UpdateStatusEnum.Saved); //NO_TRANSLATE
 		}
 
 		protected bool ExcludeDTO<THeader>(Type t, Object obj, UpdateStatusEnum statusToExclude) where THeader : BusinessDTO
@@ -1180,28 +1180,28 @@ namespace Prilelia.Excelerator.Core
 		{
 			switch (programName.ToUpperInvariant())
 			{
-				case "SAGE200CBRECEIPTSEXCELERATOR": return ModuleTypeEnum.C_B_Receipt;
+				case "SAGE200CBRECEIPTSEXCELERATOR": return ModuleTypeEnum.CBReceipts;
 				case "SAGE200CUSTOMERDELIVERYADDRESSEXCELERATOR": return ModuleTypeEnum.CustomerDeliveryAddress;
-				case "SAGE200CUSTOMERSEXCELERATOR": return ModuleTypeEnum.Customer;
-				case "SAGE200NLJOURNALSEXCELERATOR": return ModuleTypeEnum.NLPeriodEnter;
-				case "SAGE200NOMINALRECONCILIATION": return ModuleTypeEnum.Reconcile;
-				case "SAGE200PLINVOICEEXCELERATOR": return ModuleTypeEnum.PLHeader;
+				case "SAGE200CUSTOMERSEXCELERATOR": return ModuleTypeEnum.Customers;
+				case "SAGE200NLJOURNALSEXCELERATOR": return ModuleTypeEnum.NLJournal;
+				case "SAGE200NOMINALRECONCILIATION": return ModuleTypeEnum.NominalReconciliation;
+				case "SAGE200PLINVOICEEXCELERATOR": return ModuleTypeEnum.PLInvoice;
 				case "SAGE200PRICEBANDSEXCELERATOR": return ModuleTypeEnum.PriceBands;
-				case "SAGE200PURCHASELEDGERALLOCATIONEXCELERATOR": return ModuleTypeEnum.POLedgerAllocation;
-				case "SAGE200PURCHASEORDEREXCELERATOR": return ModuleTypeEnum.POHeader;
+				case "SAGE200PURCHASELEDGERALLOCATIONEXCELERATOR": return ModuleTypeEnum.PurchaseLedgerAllocation;
+				case "SAGE200PURCHASEORDEREXCELERATOR": return ModuleTypeEnum.PurchaseOrders;
 				case "SAGE200PURCHASERETURNSEXCELERATOR": return ModuleTypeEnum.PurchaseReturns;
-				case "SAGE200SALESINVOICEEXCELERATOR": return ModuleTypeEnum.SLInvoiceHeaderNet;
-				case "SAGE200SALESLEDGERALLOCATIONEXCELERATOR": return ModuleTypeEnum.SLLedgerAllocation;
-				case "SAGE200SALESORDEREXCELERATOR": return ModuleTypeEnum.SOHeader;
-				case "SAGE200SALESQUOTATIONEXCELERATOR": return ModuleTypeEnum.Quotation;
+				case "SAGE200SALESINVOICEEXCELERATOR": return ModuleTypeEnum.SLInvoice;
+				case "SAGE200SALESLEDGERALLOCATIONEXCELERATOR": return ModuleTypeEnum.SalesLedgerAllocation;
+				case "SAGE200SALESORDEREXCELERATOR": return ModuleTypeEnum.SalesOrder;
+				case "SAGE200SALESQUOTATIONEXCELERATOR": return ModuleTypeEnum.SalesQuotation;
 				case "SAGE200SALESRETURNSEXCELERATOR": return ModuleTypeEnum.SalesReturns;
 
-				case "SAGE200INVOICINGEXCELERATOR": return ModuleTypeEnum.SalesInvoicingEvo;
+				case "SAGE200INVOICINGEXCELERATOR": return ModuleTypeEnum.Invoicing;
 
 				case "SAGE200STOCKTRANSFERSEXCELERATOR": return ModuleTypeEnum.StockTransfers;
-				case "SAGE200STOCKEXCELERATOR": return ModuleTypeEnum.Stock;
+				case "SAGE200STOCKEXCELERATOR": return ModuleTypeEnum.Stocks;
 				case "SAGE200SUPPLIERPRICELISTEXCELERATOR": return ModuleTypeEnum.SupplierPriceList;
-				case "SAGE200SUPPLIEREXCELERATOR": return ModuleTypeEnum.Supplier;
+				case "SAGE200SUPPLIEREXCELERATOR": return ModuleTypeEnum.Suppliers;
 				case "SAGE200TAXSETTLEMENTCREDITNOTE": return ModuleTypeEnum.TaxSettlementCreditNote;
 				default: throw new Exception($"Couldn't get Module from program name {programName}");
 			}
@@ -1217,15 +1217,15 @@ namespace Prilelia.Excelerator.Core
 			int startingPoint = -1;
 			switch (clearOption)
 			{
-				case DownloadClearOptionEnum.EntireSheet:
+				case DownloadClearOptionEnum.ClearAll:
 					startingPoint = 1;
 					break;
 
-				case DownloadClearOptionEnum.CurrentRange:
+				case DownloadClearOptionEnum.AppendFromCurrent:
 					spreadsheetIOAPI.InAnyRange(ref startingPoint);
 					break;
 
-				case DownloadClearOptionEnum.OnlyExisting:
+				case DownloadClearOptionEnum.Append:
 					int extents = spreadsheetIOAPI.GetRangeExtent(spreadsheetIOAPI.GetKeyRange().RangeName);
 					startingPoint = extents + 1; // Don't remove headers
 					break;

@@ -1,9 +1,5 @@
 using Prilelia.API.Types.Interfaces;
-using Prilelia.DTO.Base.Types;
 using Prilelia.Excelerator.Types.Interfaces;
-using Prilelia.Excelerator.Types.Interfaces.Repositories;
-using Prilelia.Excelerator.UI.Menus;
-using Prilelia.Excelerator.UI.Menus.Classes;
 using log4net;
 using Newtonsoft.Json.Linq;
 

@@ -17,7 +17,7 @@ Imports Office = Microsoft.Office.Core
 
 Namespace Prilelia.Excelerator.ExcelInterface
 Partial Public Class ExcelSpreadsheetAPI
-    Inherits SpreadsheetAPIBase
+    Inherits SpreadsheetInterface.SpreadsheetAPIBase
 
 #Region "Declarations"
 
@@ -27,6 +27,7 @@ Partial Public Class ExcelSpreadsheetAPI
     ''' </summary>
     Private _sheetChangeRange As Excel.Range
     Private _checkFastEntry As Boolean
+    Private _resumeFastEntry As Boolean
     ''' <summary>
     ''' True only while a fast-entry value is being raised from SheetChange.
     ''' </summary>
@@ -246,7 +247,7 @@ Partial Public Class ExcelSpreadsheetAPI
     ''' <summary>
     ''' Unlike WorkbookActivate, the display is refreshed even when RangeGroupStatus is Nothing.
     ''' </summary>
-    Private Sub _currentApplication_SheetActivate(Sh As Object)
+    Private Sub _currentApplication_SheetActivate(Sh As Object) Handles _currentApplication.SheetActivate
         If RangeGroupStatus Is Nothing Then
         Else
             RangeGroupStatus.ResetRangeStatus()
@@ -260,6 +261,27 @@ Partial Public Class ExcelSpreadsheetAPI
         End Get
 
     End Property
+
+    ''' <summary>
+    ''' Fast entry raises each value typed into a cell as a value-entered event until it is
+    ''' stopped. Suspending keeps the setting for ResumeFastEntry to restore.
+    ''' </summary>
+    Public Overrides Sub StartFastEntry()
+        _checkFastEntry = True
+    End Sub
+
+    Public Overrides Sub StopFastEntry()
+        _checkFastEntry = False
+    End Sub
+
+    Public Overrides Sub SuspendFastEntry()
+        _resumeFastEntry = _checkFastEntry
+        _checkFastEntry = False
+    End Sub
+
+    Public Overrides Sub ResumeFastEntry()
+        _checkFastEntry = _resumeFastEntry
+    End Sub
 
     Public Property IsFastEntry As Boolean
         Get
@@ -277,7 +299,7 @@ Partial Public Class ExcelSpreadsheetAPI
     ''' handlers can change the sheet again, and the nested SheetChange then falls through at the
     ''' guard.
     ''' </summary>
-    Protected Overridable Sub _currentApplication_SheetChange(Sh As Object, target As Excel.Range)
+    Protected Overridable Sub _currentApplication_SheetChange(Sh As Object, target As Excel.Range) Handles _currentApplication.SheetChange
         If CheckFastEntry AndAlso target IsNot Nothing AndAlso Not IsFastEntry Then
             If target.Columns.Count <= 1 AndAlso target.Rows.Count <= 1 AndAlso Not String.IsNullOrWhiteSpace(target.Value) Then
                 IsFastEntry = True
@@ -305,7 +327,7 @@ Partial Public Class ExcelSpreadsheetAPI
         End If
     End Sub 'Application_SheetChange 
 
-    Private Sub _currentApplication_WorkbookActivate(Wb As Excel.Workbook)
+    Private Sub _currentApplication_WorkbookActivate(Wb As Excel.Workbook) Handles _currentApplication.WorkbookActivate
         If RangeGroupStatus IsNot Nothing Then
             RangeGroupStatus.ResetRangeStatus()
             RefreshRangeDisplay()
@@ -332,7 +354,7 @@ Partial Public Class ExcelSpreadsheetAPI
     End Function
 
     Protected Function GetExcelRange(Of T)(expression As System.Linq.Expressions.Expression(Of Func(Of T, Object))) As Excel.Range
-        Dim sPropertyName As String = Utils.GetFullPropertyName(expression)
+        Dim sPropertyName As String = MetaData.Utils.GetFullPropertyName(expression)
         Return GetExcelRange(sPropertyName)
     End Function
 
@@ -380,7 +402,7 @@ Partial Public Class ExcelSpreadsheetAPI
     ''' address. A RangeName that appears twice in StatusList makes dSheetNames.Add throw before
     ''' anything is copied.
     ''' </summary>
-    Protected Sub CopySheet(sourceSheet As Excel.Worksheet, newSheetName As String)
+    Protected Overloads Sub CopySheet(sourceSheet As Excel.Worksheet, newSheetName As String)
         Dim dSheetNames = New Dictionary(Of String, String)()
         Dim holdRebind As Rebind ' Rename names does something to the active sheet to it overides the copy event
         ' That's why we have to unhook the rebind event
@@ -901,10 +923,10 @@ Partial Public Class ExcelSpreadsheetAPI
                         rngSelected.NumberFormat = "0." & lString & "_ ;" & "-0." & lString
                     End If
                     rngSelected.HorizontalAlignment = Excel.Constants.xlRight
-                Case PropertyType.Character
+                Case PropertyType.String
                     rngSelected.NumberFormat = "@"
                     rngSelected.HorizontalAlignment = Excel.Constants.xlLeft
-                Case PropertyType.StringArray, PropertyType.IntConstant
+                Case PropertyType.Array, PropertyType.Integer
                     'To be filled in later
                     rngSelected.NumberFormat = "0"
                     rngSelected.HorizontalAlignment = Excel.Constants.xlRight
@@ -915,7 +937,7 @@ Partial Public Class ExcelSpreadsheetAPI
         With rngSelected.Validation
             ' Only the first matching branch applies. A Character field with Length 0 gets no
             ' length rule and, if tooltips are on, falls through to the input-only branch.
-            If extendedAttributes.AddValidation And excelRangeMetaData.PropertyType = PropertyType.Character And excelRangeMetaData.Length <> 0 Then
+            If extendedAttributes.AddValidation And excelRangeMetaData.PropertyType = PropertyType.String And excelRangeMetaData.Length <> 0 Then
                 'should cope when a range is bigger than the maximum allowed by another excel range
                 Const sMessagePostFix As String = " cannot have more than "
                 ' For example, Length 30 allows text of up to 30 characters, with the message
@@ -923,7 +945,7 @@ Partial Public Class ExcelSpreadsheetAPI
                 AddValidation(rngSelected.Validation, Excel.XlDVType.xlValidateTextLength, Excel.XlFormatConditionOperator.xlLessEqual, excelRangeMetaData.Length, currRangeName & sMessagePostFix & CStr(excelRangeMetaData.Length), "Input data error")
             ElseIf extendedAttributes.AddValidation And excelRangeMetaData.PropertyType = PropertyType.Decimal Then
                 AddValidation(rngSelected.Validation, Excel.XlDVType.xlValidateDecimal, Excel.XlFormatConditionOperator.xlGreater, "-9999999999", currRangeName & " can only have numbers entered", "Input data error")
-            ElseIf extendedAttributes.AddValidation And excelRangeMetaData.PropertyType = PropertyType.IntConstant Then
+            ElseIf extendedAttributes.AddValidation And excelRangeMetaData.PropertyType = PropertyType.Integer Then
                 AddValidation(rngSelected.Validation, Excel.XlDVType.xlValidateWholeNumber, Excel.XlFormatConditionOperator.xlGreater, "-9999999999", currRangeName & " can only have integers entered", "Input data error")
             ElseIf extendedAttributes.AddValidation And excelRangeMetaData.PropertyType = PropertyType.Date Then
                 AddValidation(rngSelected.Validation, Excel.XlDVType.xlValidateDate, Excel.XlFormatConditionOperator.xlGreater, "1900-01-01", currRangeName & " can only have dates entered", "Input data error")
@@ -953,10 +975,10 @@ Partial Public Class ExcelSpreadsheetAPI
                             Else
                                 .InputMessage = sToolTip & "Enter a number"
                             End If
-                        Case PropertyType.Character
+                        Case PropertyType.String
                             ' With Length 0 the message is only the description line.
                             .InputMessage = sToolTip & If(excelRangeMetaData.Length = 0, String.Empty, "Enter up to " & CStr(excelRangeMetaData.Length) & " characters")
-                        Case PropertyType.IntConstant
+                        Case PropertyType.Integer
                             .InputMessage = sToolTip & "Enter an integer"
                     End Select
 

@@ -96,7 +96,7 @@ Public Class ExcelMetaData
 #End Region
 
 #Region " Default Indexer "
-    Public Function Item(Of T)(
+    Public Shadows Function Item(Of T)(
         ByVal expression As System.Linq.Expressions.Expression(Of System.Func(Of T, Object))
         ) As ExcelMetaDataField
         Dim retVal As ExcelMetaDataField
@@ -113,6 +113,13 @@ Public Class ExcelMetaData
             Throw
         End Try
         Return retVal
+    End Function
+
+    ''' <summary>
+    ''' The string lookup of the base, which the expression overload above would otherwise hide.
+    ''' </summary>
+    Public Shadows Function Item(key As String) As ExcelMetaDataField
+        Return MyBase.Item(key)
     End Function
 
 #Region " Private Functions "
@@ -202,8 +209,8 @@ Public Class ExcelMetaData
             _complexProperties = apiMetadataList.ComplexProperties
 
             ExcelGroupHeadingsList.Clear()
-            For Each item In .GroupHeadingsList
-                ExcelGroupHeadingsList.Add(item)
+            For Each groupHeading In .GroupHeadingsList
+                ExcelGroupHeadingsList.Add(groupHeading)
             Next
 
             ' Download copies are made before arrays are expanded, so array element ranges never
@@ -233,8 +240,8 @@ Public Class ExcelMetaData
             Next
 
             MutuallyExclusiveRanges.Clear()
-            For Each item In .MutuallyExclusiveRanges
-                MutuallyExclusiveRanges.Add(item.Key, item.Value)
+            For Each exclusivePair In .MutuallyExclusiveRanges
+                MutuallyExclusiveRanges.Add(exclusivePair.Key, exclusivePair.Value)
             Next
         End With
 
@@ -418,8 +425,8 @@ Public Class ExcelMetaData
 
                     Dim newMetadata As ExcelMetaDataField
                     newMetadata = rangeNameMerger.MergeMetaData(basicMetadata, apiMetadataItem)
-                    ' Subtype fields are merged but never added as ranges.
-                    If newMetadata IsNot Nothing AndAlso apiMetadataItem.PropertyType <> PropertyType.Subtype Then
+                    ' Complex fields are merged but never added as ranges.
+                    If newMetadata IsNot Nothing AndAlso apiMetadataItem.PropertyType <> PropertyType.Complex Then
                         Me.Add(newMetadata)
                     End If
                 Else
@@ -492,8 +499,8 @@ Public Class ExcelMetaData
             Next
         End If
 
-        For Each item In addDownload.Where(Function(x) Not x.IsReadonly)
-            Me.Add(item.AddDownloadMetaDataField())
+        For Each downloadField In addDownload.Where(Function(x) Not x.IsReadonly)
+            Me.Add(downloadField.AddDownloadMetaDataField())
         Next
     End Sub
 

@@ -65,7 +65,7 @@ Private Function MergeMetaData(exBasic As ExcelBasicMetaDataField _
       If exBasic IsNot Nothing Then
         .ExcelData.CopyFrom(exBasic)
       Else
-        .ExcelData.PropertyName = New Prilelia.Excelerator.PropertyName(.KeyRoot, .Name)
+        .ExcelData.PropertyName = New Prilelia.Excelerator.MetaData.PropertyName(.KeyRoot, .Name)
       End If
       ' The substituted type is written to both PropertyName and KeyRoot before any name is built,
       ' so the map lookups below use it.

@@ -52,6 +52,10 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
                 Throw
             End Try
         End Function
+
+        Public Shadows Function Item(key As String) As RangeStatus
+            Return MyBase.Item(key)
+        End Function
     End Class
 
 End Namespace

@@ -661,14 +661,14 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
             If excelMeta.ExcelData.ValueConverter IsNot Nothing Then
                 rtnvalue = excelMeta.ExcelData.ValueConverter.ConvertBack(stringValue, GetType(String), Nothing, Nothing)
             Else
-                ' Currency and Decimal both come back as Double here; Int64_ has no case and
+                ' Decimal and Double both come back as Double here; Long has no case and
                 ' raises "Invalid property type".
                 Select Case .PropertyType
-                    Case PropertyType.BooleanY_ : rtnvalue = SetStringToBoolean(stringValue)
                     Case PropertyType.Boolean : rtnvalue = SetStringToBoolean(stringValue)
-                    Case PropertyType.Text : rtnvalue = stringValue
-                    Case PropertyType.Currency, PropertyType.Decimal : rtnvalue = SetStringToDouble(stringValue, .ExcelData.DecimalPlaces)
-                    Case PropertyType.DateTime : rtnvalue = SetStringToDate(stringValue)
+                    Case PropertyType.Boolean : rtnvalue = SetStringToBoolean(stringValue)
+                    Case PropertyType.String : rtnvalue = stringValue
+                    Case PropertyType.Decimal, PropertyType.Double : rtnvalue = SetStringToDouble(stringValue, .ExcelData.DecimalPlaces)
+                    Case PropertyType.Date : rtnvalue = SetStringToDate(stringValue)
                     Case PropertyType.Integer : rtnvalue = SetStringToInt(stringValue)
                     Case Else : Throw New ExceleratorException("Invalid property type")
                 End Select
@@ -724,11 +724,11 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
                     Case Is = GetType(String) : outValue = stringValue
                     Case Is = GetType(Double)
                         Dim preFormatValue As Double = SetStringToDouble(stringValue, .ExcelData.DecimalPlaces)
-                        ' Currency is rounded half to even at DecimalPlaces, e.g. with 2 places
+                        ' Decimal is rounded half to even at DecimalPlaces, e.g. with 2 places
                         ' 0.125 gives 0.12 and 0.375 gives 0.38. With ValidateDecimalPlaces on,
                         ' extra places have already been rejected, so this changes values only
                         ' when validation is off.
-                        If excelMeta.PropertyType = PropertyType.Currency Then
+                        If excelMeta.PropertyType = PropertyType.Decimal Then
                             outValue = Math.Round(preFormatValue, .ExcelData.DecimalPlaces, MidpointRounding.ToEven)
                         Else
                             outValue = preFormatValue
@@ -744,7 +744,7 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
                         ' The Double from SetStringToDouble is converted to Decimal here, so the
                         ' value carries at most Double precision.
                         Dim preFormatValue As Decimal = SetStringToDouble(stringValue, .ExcelData.DecimalPlaces)
-                        If excelMeta.PropertyType = PropertyType.Currency Then
+                        If excelMeta.PropertyType = PropertyType.Decimal Then
                             outValue = Math.Round(preFormatValue, .ExcelData.DecimalPlaces, MidpointRounding.ToEven)
                         Else
                             outValue = preFormatValue
@@ -805,7 +805,7 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
 
                     Case Is = GetType(Double)
                         Dim preFormatValue As Double = SpreadsheetIO.GetValue(Of Double)(lineIndex, RangeName)
-                        If excelMeta.PropertyType = PropertyType.Currency Then
+                        If excelMeta.PropertyType = PropertyType.Decimal Then
                             newValue = Math.Round(preFormatValue, .ExcelData.DecimalPlaces, MidpointRounding.ToEven)
                         Else
                             newValue = preFormatValue
@@ -818,7 +818,7 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
                     Case Is = GetType(Boolean) : newValue = SpreadsheetIO.GetValue(Of Boolean)(lineIndex, RangeName)
                     Case Is = GetType(Decimal)
                         Dim preFormatValue As Decimal = SpreadsheetIO.GetValue(Of Decimal)(lineIndex, RangeName)
-                        If excelMeta.PropertyType = PropertyType.Currency Then
+                        If excelMeta.PropertyType = PropertyType.Decimal Then
                             newValue = Math.Round(preFormatValue, .ExcelData.DecimalPlaces, MidpointRounding.ToEven)
                         Else
                             newValue = preFormatValue
@@ -864,15 +864,15 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
 
         With excelMeta
             ' This reader is used where no CLR type is known. No ValueConverter is applied, and
-            ' types without a case here, such as BooleanY_, return Nothing. Currency goes through
-            ' SetStringToDecimal and Decimal through SetStringToDouble, and both return Double.
+            ' types without a case here, such as Char, return Nothing. Decimal goes through
+            ' SetStringToDecimal and Double through SetStringToDouble, and both return Double.
             Select Case .PropertyType
-                Case PropertyType.Text : outValue = stringValue
-                Case PropertyType.Decimal : outValue = SetStringToDouble(stringValue, .ExcelData.DecimalPlaces)
-                Case PropertyType.DateTime : outValue = SetStringToDate(stringValue)
+                Case PropertyType.String : outValue = stringValue
+                Case PropertyType.Double : outValue = SetStringToDouble(stringValue, .ExcelData.DecimalPlaces)
+                Case PropertyType.Date : outValue = SetStringToDate(stringValue)
                 Case PropertyType.Integer : outValue = SetStringToInt(stringValue)
-                Case PropertyType.Int64_ : outValue = SetStringToLong(stringValue)
-                Case PropertyType.Currency : outValue = SetStringToDecimal(stringValue, .ExcelData.DecimalPlaces)
+                Case PropertyType.Long : outValue = SetStringToLong(stringValue)
+                Case PropertyType.Decimal : outValue = SetStringToDecimal(stringValue, .ExcelData.DecimalPlaces)
                 Case PropertyType.Boolean : outValue = SetStringToBoolean(stringValue)
             End Select
         End With
@@ -919,7 +919,7 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
         With excelMeta
             ' A Length of 0 or less means no limit. Over the limit, text either fails the load or
             ' is cut, e.g. Length 5 turns "ABCDEFG" into "ABCDE".
-            If .PropertyType = PropertyType.Text AndAlso .Length > 0 AndAlso sVal.Length > .Length Then
+            If .PropertyType = PropertyType.String AndAlso .Length > 0 AndAlso sVal.Length > .Length Then
                 ' _spreadsheetIOConfiguration is set by InitializeBeforeLoad, which must have run
                 ' before any text overrun reaches here.
                 If _spreadsheetIOConfiguration.ValidateLengthOnLoad Then
@@ -2103,7 +2103,7 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
         If Not _keyStatus.UsedAsHeader OrElse RangeGroupStatus.GroupSizes.Count = 2 Then
             ' With IgnoreZeroValues on a Decimal key, zero means no key. A blank also counts as no
             ' key, because GetValue(Of Double) returns 0 for it.
-            If IgnoreZeroValues And _keyRangeMeta.PropertyType = PropertyType.Decimal Then
+            If IgnoreZeroValues And _keyRangeMeta.PropertyType = PropertyType.Double Then
                 ' use decimals and perform simple tests
                 CriteriaExists = Not Utilities.IsZero(GetValue(Of Double)(rowIndex, _keyRangeMeta))
             Else
@@ -2127,7 +2127,7 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
                     If rowIndex = 1 Then '  -> This causes a problem if the key range is a member of a collection of keys
                         ' A header key marks only row 1 as having a key; other rows depend on the
                         ' extra key ranges below.
-                        If IgnoreZeroValues AndAlso _keyRangeMeta.PropertyType = PropertyType.Decimal Then
+                        If IgnoreZeroValues AndAlso _keyRangeMeta.PropertyType = PropertyType.Double Then
                             ' use decimals and perform simple tests
                             CriteriaExists = Not Utilities.IsZero(GetValue(Of Double)(rowIndex, _keyRangeMeta))
                         Else
@@ -2144,7 +2144,7 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
                 ' first with a value on this row decides.
                 For Each excelMeta As ExcelMetaDataField In _multiRangeList
                     If Not _multiKeyStatus(excelMeta.PropertyName.FullName).UsedAsHeader Then
-                        If IgnoreZeroValues AndAlso excelMeta.PropertyType = PropertyType.Decimal Then
+                        If IgnoreZeroValues AndAlso excelMeta.PropertyType = PropertyType.Double Then
                             ' use decimals and perform simple tests
                             CriteriaExists = Not Utilities.IsZero(GetValue(Of Double)(rowIndex, excelMeta))
                         Else

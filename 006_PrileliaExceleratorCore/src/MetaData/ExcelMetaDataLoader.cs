@@ -334,8 +334,8 @@ namespace Prilelia.Excelerator.Core.MetaData
                     {
                         var apiMetaData = apiMetadataList[fname];
                         var metadata = rangeNameMerger.MergeMetaData(excelBasicMetaData, apiMetaData);
-                        // Fields of type ListNativeType are merged but never added as ranges.
-                        if (metadata != null && apiMetaData.PropertyType != PropertyType.ListNativeType)
+                        // Fields of type ChildList are merged but never added as ranges.
+                        if (metadata != null && apiMetaData.PropertyType != PropertyType.ChildList)
                         {
                             excelMetaDTO.Add(metadata);
                         }

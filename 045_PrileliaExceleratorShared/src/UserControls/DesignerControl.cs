@@ -1,5 +1,4 @@
 using Prilelia.Excelerator.UI.ViewModels;
-using Prilelia.Wpf.CustomMessage;
 using System;
 using System.ComponentModel;
 using System.Runtime.CompilerServices;

@@ -11,7 +11,7 @@ Namespace Prilelia.Excelerator.[Shared].UserControls
 ''' notifications so bound cells refresh.
 ''' </summary>
 Public Class DiscontinuedPropertyView
-    Inherits RangeNameDTO
+    Inherits Prilelia.Excelerator.UI.ViewModels.RangeNameDTO
 
     Private _replacedWith As String
     Public Property ReplacedWith As String
@@ -41,7 +41,7 @@ Public Class DiscontinuedRangeNamesViewModel
     Inherits BaseViewModel
 
     Private _rangeGroupStatus As IRangeGroupStatus
-    Private _spreadSheetAPI As Interfaces.ISpreadsheetAPI
+    Private _spreadSheetAPI As Prilelia.Excelerator.Interfaces.ISpreadsheetAPI
 
     ''' <summary>
     ''' This reads the field rather than Ranges, so it never triggers binding. Before Ranges is

@@ -11,7 +11,7 @@ Namespace Prilelia.Excelerator.[Shared].UserControls
 Public Class RangeNamesViewModel
     Inherits BaseViewModel
 
-    Private _spreadSheetAPI As Interfaces.ISpreadsheetAPI
+    Private _spreadSheetAPI As Prilelia.Excelerator.Interfaces.ISpreadsheetAPI
 
     Public ReadOnly Property IsEnabled As Boolean
         Get
@@ -40,7 +40,7 @@ Public Class RangeNamesViewModel
         End If
 
         _ranges = _spreadSheetAPI.GetUnusedRanges().Select(Function(r)
-                                                               Return New RangeNameDTO() With {.RangeName = r, .IsSelected = True}
+                                                               Return New Prilelia.Excelerator.UI.ViewModels.RangeNameDTO() With {.RangeName = r, .IsSelected = True}
                                                            End Function).ToList
 
         OnPropertyChanged("Ranges")
@@ -49,8 +49,8 @@ Public Class RangeNamesViewModel
 
     End Sub
 
-    Private _ranges As List(Of RangeNameDTO)
-    Public Property Ranges As List(Of RangeNameDTO)
+    Private _ranges As List(Of Prilelia.Excelerator.UI.ViewModels.RangeNameDTO)
+    Public Property Ranges As List(Of Prilelia.Excelerator.UI.ViewModels.RangeNameDTO)
         Get
             If _ranges Is Nothing Then
                 BindRanges()
@@ -58,7 +58,7 @@ Public Class RangeNamesViewModel
 
             Return _ranges
         End Get
-        Set(value As List(Of RangeNameDTO))
+        Set(value As List(Of Prilelia.Excelerator.UI.ViewModels.RangeNameDTO))
             _ranges = value
 
             OnPropertyChanged("Ranges")

@@ -68,7 +68,7 @@ Public Class WarningCtl
         Dim btn As System.Windows.Forms.Button = sender
 
         If ButtonClickedHandler IsNot Nothing Then
-            ButtonClickedHandler(btn.Name)
+            ButtonClickedHandler.Invoke(btn.Name)
         End If
 
     End Sub

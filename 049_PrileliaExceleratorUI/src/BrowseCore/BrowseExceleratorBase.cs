@@ -10,6 +10,7 @@ using Prilelia.DTO.Base.Models;
 using Prilelia.Excelerator.Types;
 using Prilelia.Excelerator.Types.Browse;
 using Prilelia.Excelerator.Types.Interfaces;
+using Prilelia.Excelerator.Types.MetaData;
 using Prilelia.Excelerator.Types.Ranges;
 using Prilelia.Excelerator.UI.Properties;
 using Prilelia.Excelerator.UI.ViewModels;
@@ -230,7 +231,7 @@ namespace Prilelia.Excelerator.UI.BrowseCore
             {
                 // Single-record downloads always clear; multi-record downloads clear only when the
                 // user chose ClearData.
-                if (!this.ViewModel.ShowMultipleRecordsForSelection || this.ViewModel.DownloadClearOption == DownloadClearOptionEnum.ClearData)
+                if (!this.ViewModel.ShowMultipleRecordsForSelection || this.ViewModel.DownloadClearOption == DownloadClearOptionEnum.ClearAll)
                 {
                     this.SpreadsheetIOAPI.ClearAllRanges(this.DontClearheaders);
                 }
@@ -307,7 +308,7 @@ namespace Prilelia.Excelerator.UI.BrowseCore
 
             switch (clearOption)
             {
-                case DownloadClearOptionEnum.ClearData:
+                case DownloadClearOptionEnum.ClearAll:
                     startIndex = 1;
                     break;
                 

@@ -31,7 +31,7 @@ namespace Prilelia.Excelerator.UI.BrowseCore
         {
             var model = new BrowseFormViewModel(this.ActionOnOk);
             model.Caption = "Browse Data";
-            model.Buttons = Prilelia.Wpf.Enums.MessageBoxWindowButtons.OkCancel;
+            model.Buttons = Prilelia.Wpf.Enums.MessageBoxWindowButtons.OKCancel;
 
             this.ViewModel = model;
             this.ViewModel.FormMaxHeight = 700;

@@ -305,7 +305,7 @@ namespace Prilelia.Excelerator.UI.BrowseCore
                 // list until ForceRefresh is set.
                 result.BrowseData = CacheManager is null ?
                 await GetSourceData(getDataArgs) :
-                (List<object>)await CacheManager.GetCacheItemWithRefreshOptionAsync(CacheLevel.Browse, CacheName, "BrowseData", async key => await GetSourceData(getDataArgs), getDataArgs.ForceRefresh );
+                (List<object>)await CacheManager.GetCacheItemWithRefreshOptionAsync(CacheLevel.CompanyLevel, CacheName, "BrowseData", async key => await GetSourceData(getDataArgs), getDataArgs.ForceRefresh );
 
                 return result;
             }

@@ -64,7 +64,7 @@ namespace Prilelia.Excelerator.UI.BrowseCore
             switch ((((RadioButton)sender).Content.ToString() ?? ""))
             {
                 case var @case when @case == ClearCaption:
-                    this._downloadClearOption = DownloadClearOptionEnum.ClearData;
+                    this._downloadClearOption = DownloadClearOptionEnum.ClearAll;
                     break;
 
                 case var case1 when case1 == AppendCaption:

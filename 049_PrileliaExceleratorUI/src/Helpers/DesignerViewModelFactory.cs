@@ -217,7 +217,7 @@ namespace Prilelia.Excelerator.UI.Helpers
             foreach (var rngStat in rngData.StatusList)
             {
                 var excelMd = exMetaData[rngStat.PropertyName.FullName()];
-                if (excelMd.ExcelData.HeaderDetailIndicator != HeadDetailInd.HeaderOnly &&
+                if (excelMd.ExcelData.HeaderDetailIndicator != HeadDetailInd.Header &&
                     rngStat.RangeSize > 1)
                 {
                     return rngStat.RangeSize;
@@ -241,7 +241,7 @@ namespace Prilelia.Excelerator.UI.Helpers
                 var excelMetaData = excelMetaDataFile.ExcelData;
                 if (excelMetaData.CanBeHeader == false)
                 {
-                    if (excelMetaData.HeaderDetailIndicator == HeadDetailInd.HeaderOnly ||
+                    if (excelMetaData.HeaderDetailIndicator == HeadDetailInd.Header ||
                         excelMetaData.HeaderDetailIndicator == HeadDetailInd.HeaderDetail)
                     {
                         return rngStat.RangeSize;
@@ -619,7 +619,7 @@ namespace Prilelia.Excelerator.UI.Helpers
             }
 
             rvm.FullPropertyName = excelMetaDataField.RangeName;
-            rvm.IsDownloadOnly = excelMetaDataField.ExcelData.SpecialProperties == ExcelSpecialProperties.DownloadOnly;
+            rvm.IsDownloadOnly = excelMetaDataField.ExcelData.SpecialProperties == ExcelSpecialProperties.IsDownloadOnly;
             rvm.IsMirrorDownloadOnly = excelMetaDataField.IsMirroredDownloadOnlyRange;
             rvm.IsSublist = excelMetaDataField.IsSublist;
             rvm.DataType = DataTypeDesc(excelMetaDataField.PropertyType);
@@ -627,8 +627,8 @@ namespace Prilelia.Excelerator.UI.Helpers
             // Unmapped indicators keep the RangeVM's default value.
             rvm.HeaderDetailIndicator = excelMetaDataField.ExcelData.HeaderDetailIndicator switch
             {
-                HeadDetailInd.HeaderOnly => EnumHeadDetailInd.HeaderOnly,
-                HeadDetailInd.DetailOnly => EnumHeadDetailInd.DetailOnly,
+                HeadDetailInd.Header => EnumHeadDetailInd.HeaderOnly,
+                HeadDetailInd.Detail => EnumHeadDetailInd.DetailOnly,
                 HeadDetailInd.HeaderDetail => EnumHeadDetailInd.HeaderDetail,
                 _ => rvm.HeaderDetailIndicator
             };
@@ -644,9 +644,9 @@ namespace Prilelia.Excelerator.UI.Helpers
         {
             switch (headDetailInd)
             {
-                case HeadDetailInd.HeaderOnly:
+                case HeadDetailInd.Header:
                     return "Header";
-                case HeadDetailInd.DetailOnly:
+                case HeadDetailInd.Detail:
                     return "Detail";
                 case HeadDetailInd.HeaderDetail:
                     return "Header/Detail";
@@ -659,15 +659,15 @@ namespace Prilelia.Excelerator.UI.Helpers
         {
             switch (dataType)
             {
-                case PropertyType.FIELD_TYPE_STRING:
+                case PropertyType.String:
                     return "String";
-                case PropertyType.FIELD_TYPE_DOUBLE:
+                case PropertyType.Double:
                     return "Double";
-                case PropertyType.FIELD_TYPE_DATETIME:
+                case PropertyType.Date:
                     return "Date";
-                case PropertyType.FIELD_TYPE_INTEGER:
+                case PropertyType.Integer:
                     return "Integer";
-                case PropertyType.FIELD_TYPE_DECIMAL:
+                case PropertyType.Decimal:
                     return "Decimal";
             }
 
@@ -710,7 +710,7 @@ namespace Prilelia.Excelerator.UI.Helpers
                 if (_isLoading) return;
 
                 // Header-only fields always take a single row, whatever the caller asked for.
-                if (excelMetaDataField.ExcelData.HeaderDetailIndicator == HeadDetailInd.HeaderOnly)
+                if (excelMetaDataField.ExcelData.HeaderDetailIndicator == HeadDetailInd.Header)
                 {
                     rowsToAdd = 1;
                 }
@@ -756,7 +756,7 @@ namespace Prilelia.Excelerator.UI.Helpers
                     }
                 }
 
-                else if (excelMetaDataField.ExcelData.HeaderDetailIndicator != HeadDetailInd.HeaderOnly &&
+                else if (excelMetaDataField.ExcelData.HeaderDetailIndicator != HeadDetailInd.Header &&
                          excelMetaDataField.IsSublist == false &&
                          rowsToAdd != checkRangeSize &&
                          checkRangeSize != -1)
@@ -838,7 +838,7 @@ namespace Prilelia.Excelerator.UI.Helpers
                 foreach (var rngStat in rngData.StatusList)
                 {
                     var excelFld = exMetaData[rngStat.PropertyName.FullName()];
-                    if (excelFld.ExcelData.HeaderDetailIndicator == HeadDetailInd.DetailOnly
+                    if (excelFld.ExcelData.HeaderDetailIndicator == HeadDetailInd.Detail
                         && excelFld.ExcelData.CanBeHeader == false
                         && excelFld.IsSublist == false)
                     {
@@ -847,7 +847,7 @@ namespace Prilelia.Excelerator.UI.Helpers
                     }
                 }
             }
-            else if (excelMd.ExcelData.HeaderDetailIndicator == HeadDetailInd.DetailOnly)
+            else if (excelMd.ExcelData.HeaderDetailIndicator == HeadDetailInd.Detail)
             {
                 if (rangeSizeOfSameType != -1)
                 {

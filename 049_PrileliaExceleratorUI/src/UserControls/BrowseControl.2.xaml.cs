@@ -1,4 +1,3 @@
-using Prilelia.Excelerator.UI.Models;
 using Prilelia.Excelerator.UI.ViewModels;
 using Prilelia.Wpf.UserControls;
 using C1.WPF.DataGrid;

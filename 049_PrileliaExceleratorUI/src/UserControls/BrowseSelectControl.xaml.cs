@@ -9,7 +9,6 @@ using Prilelia.Wpf.Core;
 using Prilelia.Wpf.Converters;
 using C1.WPF.DataGrid;
 using Prilelia.Excelerator.UI.ViewModels;
-using Prilelia.Wpf.Behaviors;
 
 namespace Prilelia.Excelerator.UI.UserControls
 {

@@ -3,7 +3,6 @@ using System.Reflection;
 using System.Windows;
 using System.Windows.Media;
 using System.Windows.Threading;
-using Prilelia.API.Types.Base;
 using Prilelia.API.Types.Models;
 using Prilelia.Wpf.UserControls;
 using C1.WPF.DataGrid;

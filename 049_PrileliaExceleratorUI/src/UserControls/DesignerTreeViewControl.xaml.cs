@@ -6,12 +6,9 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
 using System.Windows.Media;
-using Prilelia.Excelerator.UI.Extensions;
 using Prilelia.Wpf.Themes.Extensions;
-using Prilelia.Excelerator.UI.Menus;
 using Prilelia.Excelerator.Types;
 using System.Windows.Threading;
-using Prilelia.Wpf.Commands;
 
 namespace Prilelia.Excelerator.UI.UserControls
 {

@@ -11,9 +11,6 @@ namespace Prilelia.Excelerator.UI.UserControls
     using System.Windows.Input;
     using System.Windows.Media;
     using Prilelia.Excelerator.Types.Ranges;
-    using Prilelia.Excelerator.Types.Services;
-    using Prilelia.Excelerator.Telemetry;
-    using collectionDictionary = Prilelia.Generic.Collections.PrileliaDictionary<Prilelia.Excelerator.Types.Ranges.IRange>;
     using Prilelia.Wpf;
     using Prilelia.Wpf.Models;
     using Prilelia.Excelerator.UI.ViewModels;

@@ -14,17 +14,12 @@ using Prilelia.DTO.Base.Interfaces;
 using Prilelia.DTO.Base.MetaData;
 using Prilelia.DTO.Base.Models;
 using Prilelia.Excelerator.Types;
-using Prilelia.Excelerator.Types.ApiRequests;
-using Prilelia.Excelerator.Types.ApiResults;
 using Prilelia.Excelerator.Types.Events;
 using Prilelia.Excelerator.Types.Plugin;
-using Prilelia.Excelerator.UI.Events;
-using Prilelia.Excelerator.UI.Services;
 using Prilelia.Wpf;
 using Prilelia.Wpf.Async;
 using Prilelia.Wpf.Core;
 using Prilelia.Wpf.Enums;
-using Prilelia.Wpf.Utilities;
 using Prilelia.Wpf.ViewModels;
 using log4net;
 using C1DataGrid = C1.WPF.DataGrid.C1DataGrid;
@@ -233,7 +228,7 @@ namespace Prilelia.Excelerator.UI.ViewModels
 
             // A download that would clear the sheet needs confirmation first. Declining returns
             // before Result is set, so the window stays open.
-            if (IsDownload && ShowMultipleRecordsForSelection && DownloadClearOption == DownloadClearOptionEnum.Clear)
+            if (IsDownload && ShowMultipleRecordsForSelection && DownloadClearOption == DownloadClearOptionEnum.ClearAll)
             {
                 var msg = new DisplayConfirmationEvent($"Do you want to clear {rangeMessage} on the sheet?");
                 _eventPublisher?.Publish(msg);
@@ -241,7 +236,7 @@ namespace Prilelia.Excelerator.UI.ViewModels
                     return;
             }
 
-            if (IsDownload && !ShowMultipleRecordsForSelection && DownloadClearOption == DownloadClearOptionEnum.Clear)
+            if (IsDownload && !ShowMultipleRecordsForSelection && DownloadClearOption == DownloadClearOptionEnum.ClearAll)
             {
                 var msg = new DisplayConfirmationEvent("Confirm Download ?");
                 _eventPublisher?.Publish(msg);
@@ -250,7 +245,7 @@ namespace Prilelia.Excelerator.UI.ViewModels
             }
             // Result is set to Ok before the selected data is fetched, so the window closes as OK
             // even if that fetch was vetoed.
-            Result = MessageBoxWindowResult.Ok;
+            Result = MessageBoxWindowResult.OK;
             await GetSelectedData();
             CloseWindow();
         }
@@ -323,8 +318,8 @@ namespace Prilelia.Excelerator.UI.ViewModels
             TopFormPosition = settings.Top;
             // AddFromCurrent is only kept when appending from the current position is allowed now.
             // Otherwise the option falls back to Clear.
-            if ((DownloadClearOption == DownloadClearOptionEnum.AddFromCurrent) && (!IsAppendFromCurrentEnabled))
-                DownloadClearOption = DownloadClearOptionEnum.Clear;
+            if ((DownloadClearOption == DownloadClearOptionEnum.AppendFromCurrent) && (!IsAppendFromCurrentEnabled))
+                DownloadClearOption = DownloadClearOptionEnum.ClearAll;
         }
 
         protected async Task RefreshBrowse()
@@ -716,7 +711,7 @@ namespace Prilelia.Excelerator.UI.ViewModels
                     case "System.Decimal":
                     case "System.Double":
                         dgColumn = new DataGridNumericColumn();
-                        dgColumn.HorizontalAlignment = HorizontalAlignment.Right;
+                        dgColumn.HorizontalAlignment = System.Windows.HorizontalAlignment.Right;
 
                         if (column.Scale > 0)
                         {
@@ -728,13 +723,13 @@ namespace Prilelia.Excelerator.UI.ViewModels
 
                     case "System.Integer":
                         dgColumn = new DataGridNumericColumn();
-                        dgColumn.HorizontalAlignment = HorizontalAlignment.Right;
+                        dgColumn.HorizontalAlignment = System.Windows.HorizontalAlignment.Right;
                         break;
 
                     case "System.DateTime":
                     case "System.Date":
                         dgColumn = new DataGridDateTimeColumn();
-                        dgColumn.HorizontalAlignment = HorizontalAlignment.Right;
+                        dgColumn.HorizontalAlignment = System.Windows.HorizontalAlignment.Right;
 
                         dgColumn.Format = "d";
 
@@ -742,7 +737,7 @@ namespace Prilelia.Excelerator.UI.ViewModels
 
                     default:
                         dgColumn = new DataGridTextColumn();
-                        dgColumn.HorizontalAlignment = column.Alignment;
+                        dgColumn.HorizontalAlignment = (System.Windows.HorizontalAlignment)Enum.Parse(typeof(System.Windows.HorizontalAlignment), column.Alignment.ToString());
                         break;
                 }
                 // With no bound property, the column binds by position through an indexer. For
@@ -1218,9 +1213,9 @@ namespace Prilelia.Excelerator.UI.ViewModels
             set
             {
                 if (value)
-                    DownloadClearOption = DownloadClearOptionEnum.Clear;
+                    DownloadClearOption = DownloadClearOptionEnum.ClearAll;
             }
-            get => DownloadClearOption == DownloadClearOptionEnum.Clear;
+            get => DownloadClearOption == DownloadClearOptionEnum.ClearAll;
         }
 
         public bool AppendSelected
@@ -1239,10 +1234,10 @@ namespace Prilelia.Excelerator.UI.ViewModels
             set
             {
                 if (value)
-                    DownloadClearOption = DownloadClearOptionEnum.AddFromCurrent;
+                    DownloadClearOption = DownloadClearOptionEnum.AppendFromCurrent;
                 RaisePropertyChanged(PropertyChangedEventArgsCache.Instance.Get(nameof(AppendFromCurrentSelected)));
             }
-            get => DownloadClearOption == DownloadClearOptionEnum.AddFromCurrent;
+            get => DownloadClearOption == DownloadClearOptionEnum.AppendFromCurrent;
         }
 
         public bool ShowStartOptions

@@ -37,7 +37,7 @@ namespace Prilelia.Excelerator.UI.ViewModels
 
         public FileSaveOptionsVM()
         {
-            Buttons = MessageBoxWindowButtons.OK_Cancel;
+            Buttons = MessageBoxWindowButtons.OKCancel;
 
             // The path is required only while saving to file, and its error is cleared when saving
             // is off.
@@ -81,7 +81,7 @@ namespace Prilelia.Excelerator.UI.ViewModels
             get { return _isSaveToFile; }
             set
             {
-                SetPropertyValue(nameof(IsSaveToFile), ref _isSaveToFile, value);
+                SetPropertyValue(value, ref _isSaveToFile, nameof(IsSaveToFile));
                 OKCommand.RaiseCanExecuteChanged();
             }
         }
@@ -91,7 +91,7 @@ namespace Prilelia.Excelerator.UI.ViewModels
             get { return _isPromptOnSave; }
             set
             {
-                SetPropertyValue(nameof(IsPromptOnSave), ref _isPromptOnSave, value);
+                SetPropertyValue(value, ref _isPromptOnSave, nameof(IsPromptOnSave));
                 OKCommand.RaiseCanExecuteChanged();
             }
         }
@@ -101,7 +101,7 @@ namespace Prilelia.Excelerator.UI.ViewModels
             get { return _filePath; }
             set
             {
-                SetPropertyValue(nameof(FilePath), ref _filePath, value);
+                SetPropertyValue(value, ref _filePath, nameof(FilePath));
                 // Validation runs on every assignment, including the initial load.
                 _isFilePathValid();
                 OKCommand.RaiseCanExecuteChanged();
@@ -113,7 +113,7 @@ namespace Prilelia.Excelerator.UI.ViewModels
             get { return _fileName; }
             set
             {
-                SetPropertyValue(nameof(FileName), ref _fileName, value);
+                SetPropertyValue(value, ref _fileName, nameof(FileName));
                 _isFileFormatValid();
                 OKCommand.RaiseCanExecuteChanged();
             }

@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using Prilelia.DTO.Base;
 using Prilelia.Wpf;
-using Prilelia.Wpf.AttachedProperties;
 using Prilelia.Wpf.Enums;
 using Prilelia.Wpf.ViewModels;
 using WpfStatusListTest;
@@ -26,7 +25,7 @@ namespace Prilelia.Excelerator.UI.ViewModels
             // type, including subclasses of it, is shown as an error.
             foreach (var item in errorsAndWarnings)
                 StatusList.Add(new StatusItemViewModel(item.Description,
-                    item.GetType() == typeof(WarningMessageDTO) ? StatusEnum.Warning : StatusEnum.Error));
+                    item.GetType() == typeof(WarningMessageDTO) ? StatusEnum.Warning : StatusEnum.Invalid));
 
             // OK records the result and runs ActionOnOk, if set, before the window is closed.
             OKCommand = new RelayCommand(_ =>

@@ -1,25 +1,14 @@
 using System;
 using C1.WPF.DataGrid;
-using Prilelia.Excelerator.LoginUI.ViewModels;
-using Prilelia.Excelerator.Types.Models;
-using Prilelia.Excelerator.UI.Adapters;
-using Prilelia.Excelerator.UI.CheckedValueConverter;
-using Prilelia.Excelerator.UI.Controls;
 using Prilelia.Excelerator.UI.Helpers;
-using Prilelia.Excelerator.UI.Message;
-using Prilelia.Excelerator.UI.Utilities;
 using Prilelia.Wpf;
 using Prilelia.Wpf.Async;
 using Prilelia.Wpf.Enums;
-using Prilelia.Wpf.ViewModel.Validation;
 using System.Windows;
 using System.Windows.Controls;
 using Prilelia.Excelerator.UI.ViewModels;
 using Prilelia.Wpf.Models;
-using Prilelia.Wpf.ValueConverters;
 using Prilelia.Excelerator.Types;
-using Prilelia.Excelerator.LoginUI.AppFlow;
-using Prilelia.Excelerator.LoginUI.Services;
 using Microsoft.VisualBasic.CompilerServices;
 using Window = System.Windows.Window;
 

@@ -4,7 +4,6 @@ using System.Windows.Input;
 using System.Windows.Media;
 using System.Windows.Media.Animation;
 using Prilelia.API.Types.Models;
-using Prilelia.Excelerator.LoginUI;
 using Prilelia.Wpf;
 using Prilelia.Wpf.Async;
 using Prilelia.Wpf.Core;
@@ -105,7 +104,7 @@ namespace Prilelia.Excelerator.UI.ViewModels
             }
         }
 
-        public Func<System.Threading.Tasks.Task<LoginResult>> LoginHandler { get; set; }
+        public Func<string, string, bool, System.Threading.Tasks.Task<LoginResult>> LoginHandler { get; set; }
         public Action<UserPasswordViewModel, LoginResult> AfterLoginHandler { get; set; }
         public Action<string> LoginFailedHandler { get; set; }
 
@@ -219,7 +218,7 @@ namespace Prilelia.Excelerator.UI.ViewModels
             // Password, which writes it back through SetPassword.
             Password = GetPassword();
             SetIsBusy(true);
-            var result = await LoginHandler();
+            var result = await LoginHandler(UserName, Password, RememberMe);
             SetIsBusy(false);
 
             if (result.success)

@@ -7,7 +7,6 @@ using Prilelia.DTO.Base.Models;
 using Prilelia.Wpf;
 using Prilelia.Wpf.Async;
 using Prilelia.Wpf.ViewModels;
-using Prilelia.Wpf.WPFRibbonFramework;
 
 namespace Prilelia.Excelerator.UI.ViewModels
 {
@@ -63,6 +62,11 @@ namespace Prilelia.Excelerator.UI.ViewModels
                 return _asyncStatusBarViewModel;
             }
         }
+
+        /// <summary>
+        /// True while monitored work runs behind the overlay.
+        /// </summary>
+        public bool IsLoading => AsyncAdornerStatusViewModel.ShowAdorner;
 
         private AsyncAdornerStatusViewModel _asyncAdornerStatusViewModel;
         public AsyncAdornerStatusViewModel AsyncAdornerStatusViewModel

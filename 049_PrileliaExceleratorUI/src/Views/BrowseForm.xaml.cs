@@ -17,7 +17,7 @@ namespace Prilelia.Excelerator.UI.Views
     /// Hosts the browse control, swaps its grid panel to match the filter mode and shows the result
     /// count beside the buttons.
     /// </summary>
-    public class BrowseForm : ValidationFormWithAsync<BrowseControl>
+    public class BrowseForm : ValidationFormWithAsync<AdvBrowseControl>
     {
         public BrowseForm()
         {

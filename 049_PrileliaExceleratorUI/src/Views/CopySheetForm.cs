@@ -1,6 +1,5 @@
 using Prilelia.Excelerator.UI.ViewModels;
 using Prilelia.Wpf;
-using Prilelia.Wpf.Validation.Rule;
 using System.Windows;
 using System.Windows.Controls;
 using Prilelia.Wpf.Core;

@@ -2,7 +2,6 @@ using System;
 using System.Windows;
 using Prilelia.Excelerator.UI.ViewModels;
 using Prilelia.Wpf;
-using Prilelia.Wpf.Commands;
 using Prilelia.Wpf.Enums;
 using Prilelia.Wpf.ViewModels;
 

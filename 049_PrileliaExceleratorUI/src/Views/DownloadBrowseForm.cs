@@ -21,7 +21,7 @@ namespace Prilelia.Excelerator.UI.Views
         protected override FrameworkElement CreateDetailAreaContent()
         {
             var stackSelectionOptions = new DownloadBrowseOptions();
-            stackSelectionOptions.SetBinding(VisibilityProperty, new Binding(nameof(ViewModels.DownloadBrowseViewModel.ShowMultipleRecordsForSelection)) { Converter = new System.Windows.Controls.BooleanToVisibilityConverter() });
+            stackSelectionOptions.SetBinding(VisibilityProperty, new Binding(nameof(ViewModels.BasicBrowseViewModel.ShowMultipleRecordsForSelection)) { Converter = new System.Windows.Controls.BooleanToVisibilityConverter() });
             return stackSelectionOptions;
         }
     }

@@ -1,4 +1,3 @@
-using Prilelia.Excelerator.UI.Exceptions;
 
 namespace Prilelia.Excelerator.UI.Views
 {

@@ -4,10 +4,7 @@ using System.Windows.Controls.Primitives;
 using Prilelia.Wpf;
 using Prilelia.Wpf.Core;
 using Prilelia.Wpf.Enums;
-using Prilelia.Wpf.Images;
 using Prilelia.Wpf.ViewModels;
-using Prilelia.Wpf.Views;
-using Prilelia.Wpf.Interfaces;
 
 namespace Prilelia.Excelerator.UI.Views
 {

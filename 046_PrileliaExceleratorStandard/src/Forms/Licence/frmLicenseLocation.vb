@@ -7,7 +7,7 @@ Namespace Forms.Licence
     Public Class LicenceEmailInfo
         Public Property Product As String
         Public Property LicenceMethod As String
-        Public Property LicenceType As LicenseType
+        Public Property LicenceType As Prilelia.API.Types.Licence.LicenceType
         Public Property CompanyName As String
         Public Property PhoneNumber As String
         Public Property AdditionalInformation As String
@@ -19,7 +19,7 @@ Namespace Forms.Licence
         ''' <summary>
         ''' Product and LicenceMethod are not set here and stay Nothing.
         ''' </summary>
-        Public Sub New(ByVal LicenceType As LicenseType, ByVal CompanyName As String, ByVal PhoneNumber As String, ByVal AdditionalInformation As String, ByVal PurchaseOrderNumber As String)
+        Public Sub New(ByVal LicenceType As Prilelia.API.Types.Licence.LicenceType, ByVal CompanyName As String, ByVal PhoneNumber As String, ByVal AdditionalInformation As String, ByVal PurchaseOrderNumber As String)
             Me.LicenceType = LicenceType
             Me.CompanyName = CompanyName
             Me.PhoneNumber = PhoneNumber
