@@ -27,5 +27,6 @@ for project in tests/*/*.??proj; do
   fi
   rm -f "$log"
 done
+scripts/ixlevo-db.sh stop >/dev/null 2>&1 || true
 echo "$passed passed, $failed failed"
 [ "$passed" -gt 0 ] && [ "$failed" -eq 0 ] && [ "$status" -eq 0 ]

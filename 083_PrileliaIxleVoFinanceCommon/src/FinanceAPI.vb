@@ -24,32 +24,32 @@ Public MustInherit Class FinanceAPI
     ''' These members must be set before use. Only SystemValidator, PostDetailsValidator,
     ''' DownloadedPostDetails and APIAudit are checked for Nothing.
     ''' </summary>
-    Public Property AccountDefaultGroup As PrileliaValidatorGroup Implements Types.IFinanceAPI.AccountDefaultGroup
-    Public Property BatchValidator As PrileliaValidatorGroup Implements Types.IFinanceAPI.BatchValidator
-    Public Property ItemValidator As PrileliaValidatorGroup Implements Types.IFinanceAPI.ItemValidator
-    Public Property DetailValidator As PrileliaValidatorGroup Implements Types.IFinanceAPI.DetailValidator
-    Public Property PostDetailsValidator As PrileliaValidatorGroup Implements Types.IFinanceAPI.PostDetailsValidator
-    Public Property PostItemsValidator As PrileliaValidatorGroup Implements Types.IFinanceAPI.PostItemsValidator
-    Public Property SystemValidator As PrileliaValidatorGroup Implements Types.IFinanceAPI.SystemValidator
-    Public Property TransactionManager As Spring.Transaction.IPlatformTransactionManager Implements Types.IFinanceAPI.TransactionManager
-    Public Property NextNumberProvider As INextBatchNumber Implements Types.IFinanceAPI.NextNumberProvider
-    Public Property NominalCodeDAO As INominalCodeDAO Implements Types.IFinanceAPI.NominalCodeDAO
-    Public Property VATCodeDAO As IVATCodeDAO Implements Types.IFinanceAPI.VATCodeDAO
-    Public Property FinanceBatchDAO As IFinanceBatchDAO Implements Types.IFinanceAPI.FinanceBatchDAO
-    Public Property PRProjectDAO As IPRProjectDAO Implements Types.IFinanceAPI.PRProjectDAO
-    Public Property PRExpRevDAO As IPRExpRevDAO Implements Types.IFinanceAPI.PRExpRevDAO
-    Public Property NLShortCodeDAO As INLShortCodeDAO Implements Types.IFinanceAPI.NLShortCodeDAO
-    Public Property CERegsdDAO As ICERegsdDAO Implements Types.IFinanceAPI.CERegsdDAO
-    Public Property CustomerDAO As ICustomerDAO Implements Types.IFinanceAPI.CustomerDAO
-    Public Property APIAudit As Prilelia.API.Types.Interfaces.IAPIAudit Implements Types.IFinanceAPI.APIAudit
-    Public Property JobCostingDAO As IJobCostingDAO Implements Types.IFinanceAPI.JobCostingDAO
-    Public Property BatchSplitter As IBatchSplitter Implements Types.IFinanceAPI.BatchSplitter
-    Public Property ChangeConnectionProvider As Prilelia.API.Types.Interfaces.IChangeConnectionProvider Implements Types.IFinanceAPI.ChangeConnectionProvider
+    Public Property AccountDefaultGroup As PrileliaValidatorGroup
+    Public Property BatchValidator As PrileliaValidatorGroup
+    Public Property ItemValidator As PrileliaValidatorGroup
+    Public Property DetailValidator As PrileliaValidatorGroup
+    Public Property PostDetailsValidator As PrileliaValidatorGroup
+    Public Property PostItemsValidator As PrileliaValidatorGroup
+    Public Property SystemValidator As PrileliaValidatorGroup
+    Public Property TransactionManager As Spring.Transaction.IPlatformTransactionManager
+    Public Property NextNumberProvider As INextBatchNumber
+    Public Property NominalCodeDAO As INominalCodeDAO
+    Public Property VATCodeDAO As IVATCodeDAO
+    Public Property FinanceBatchDAO As IFinanceBatchDAO
+    Public Property PRProjectDAO As IPRProjectDAO
+    Public Property PRExpRevDAO As IPRExpRevDAO
+    Public Property NLShortCodeDAO As INLShortCodeDAO
+    Public Property CERegsdDAO As ICERegsdDAO
+    Public Property CustomerDAO As ICustomerDAO
+    Public Property APIAudit As Prilelia.API.Types.Interfaces.IAPIAudit
+    Public Property JobCostingDAO As IJobCostingDAO
+    Public Property BatchSplitter As IBatchSplitter
+    Public Property ChangeConnectionProvider As Prilelia.API.Types.Interfaces.IChangeConnectionProvider
 
-    Public Property DownloadedItemValidator As PrileliaValidatorGroup Implements Types.IFinanceAPI.DownloadedItemValidator
-    Public Property DownloadedDetailValidator As PrileliaValidatorGroup Implements Types.IFinanceAPI.DownloadedDetailValidator
-    Public Property DownloadedPostDetails As PrileliaValidatorGroup Implements Types.IFinanceAPI.DownloadedPostDetails
-    Public Property DownloadedPostItems As PrileliaValidatorGroup Implements Types.IFinanceAPI.DownloadedPostItems
+    Public Property DownloadedItemValidator As PrileliaValidatorGroup
+    Public Property DownloadedDetailValidator As PrileliaValidatorGroup
+    Public Property DownloadedPostDetails As PrileliaValidatorGroup
+    Public Property DownloadedPostItems As PrileliaValidatorGroup
 
 
 #Region "Save/Validate API"

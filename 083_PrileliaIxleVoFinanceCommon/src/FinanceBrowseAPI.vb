@@ -17,22 +17,22 @@ Public Class FinanceBrowseAPI : Inherits SageBusinessObject
     ''' These DAOs are set from outside the class; calling a method whose DAO is unset raises
     ''' NullReferenceException.
     ''' </summary>
-    Public Property NominalCodeDAO As Data.GL.INominalCodeDAO Implements IFinanceBrowseAPI.NominalCodeDAO
-    Public Property PLAnalysisCodeDAO As Data.GL.IPLAnalysisCodeDAO Implements IFinanceBrowseAPI.PLAnalysisCodeDAO
-    Public Property VATCodeDAO As Data.CE.IVATCodeDAO Implements IFinanceBrowseAPI.VATCodeDAO
-    Public Property FinanceBatchDAO As IFinanceBatchDAO Implements IFinanceBrowseAPI.FinanceBatchDAO
-    Public Property PRProjectDAO As Data.PR.IPRProjectDAO Implements IFinanceBrowseAPI.PRProjectDAO
-    Public Property PRExpRevDAO As Data.PR.IPRExpRevDAO Implements IFinanceBrowseAPI.PRExpRevDAO
-    Public Property NLShortCodeDAO As Data.GL.INLShortCodeDAO Implements IFinanceBrowseAPI.NLShortCodeDAO
-    Public Property CERegsdDAO As Data.CE.ICERegsdDAO Implements IFinanceBrowseAPI.CERegsdDAO
-    Public Property CustomerDAO As Data.SL.ICustomerDAO Implements IFinanceBrowseAPI.CustomerDAO
-    Public Property PLSupplierDAO As Data.PL.ISupplierDAO Implements IFinanceBrowseAPI.PLSupplierDAO
-    Public Property JobCostingDAO As Data.JC.IJobCostingDAO Implements IFinanceBrowseAPI.JobCostingDAO
-    Public Property CECurrencyDAO As Types.CE.ICECurrencyDAO Implements IFinanceBrowseAPI.CECurrencyDAO
-    Public Property CECenacodeDAO As Types.CE.ICECenacodeDAO Implements IFinanceBrowseAPI.CECenacodeDAO
-    Public Property CESettDAO As Data.CE.ICESettDAO Implements IFinanceBrowseAPI.CESettDAO
-    Public Property EcvregmDAO As IEcvregmDAO Implements IFinanceBrowseAPI.EcvregmDAO
-    Public Property CERacodeDAO As Data.CE.ICERaCodeDAO Implements IFinanceBrowseAPI.CERacodeDAO
+    Public Property NominalCodeDAO As Data.GL.INominalCodeDAO
+    Public Property PLAnalysisCodeDAO As Data.GL.IPLAnalysisCodeDAO
+    Public Property VATCodeDAO As Data.CE.IVATCodeDAO
+    Public Property FinanceBatchDAO As IFinanceBatchDAO
+    Public Property PRProjectDAO As Data.PR.IPRProjectDAO
+    Public Property PRExpRevDAO As Data.PR.IPRExpRevDAO
+    Public Property NLShortCodeDAO As Data.GL.INLShortCodeDAO
+    Public Property CERegsdDAO As Data.CE.ICERegsdDAO
+    Public Property CustomerDAO As Data.SL.ICustomerDAO
+    Public Property PLSupplierDAO As Data.PL.ISupplierDAO
+    Public Property JobCostingDAO As Data.JC.IJobCostingDAO
+    Public Property CECurrencyDAO As Types.CE.ICECurrencyDAO
+    Public Property CECenacodeDAO As Types.CE.ICECenacodeDAO
+    Public Property CESettDAO As Data.CE.ICESettDAO
+    Public Property EcvregmDAO As IEcvregmDAO
+    Public Property CERacodeDAO As Data.CE.ICERaCodeDAO
 
     ''' <summary>
     ''' The injected NominalCodeDAO must also implement IMasterCodeDAO for these DTO types, or

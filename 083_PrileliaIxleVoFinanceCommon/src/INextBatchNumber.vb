@@ -40,4 +40,6 @@ Public Interface INextBatchNumber
     ''' Hold the maximum value possible
     ''' </summary>
     Property MaximumValue() As Integer
+    Property SystemKeyDAO As Prilelia.IxleVo.Common.Types.Interfaces.ISystemKeyDAO
+    ReadOnly Property AlphaNumericUsed As String
 End Interface

@@ -9,4 +9,6 @@ Public Interface IPostingCodeStructure : Inherits IStructuredCode
     ''' postingCode is ByRef, so the implementation may rewrite the caller's variable.
     ''' </summary>
     Function ValidateCode(ByRef postingCode As String) As String
+    ReadOnly Property CostCentre As String
+    ReadOnly Property AccountCode As String
 End Interface

@@ -36,4 +36,7 @@ Public Interface IStructuredCode
     Function GetCodeElement(ByVal code As String, ByVal elementNo As Integer) As String
     Function IsDashAt(ByVal offset As Short) As Boolean
     Property AllowInsertOfDashes As Boolean
+    Property Segments As String()
+    Property TrailingElements As String()
+    Sub ExtractSegments(ByVal code As String)
 End Interface

@@ -66,5 +66,7 @@ Public Interface IVATAllocationService
     ''' </summary>
     ''' <remarks>From the setAnItem code in the PL VATAllocationService.TransItem</remarks>
     Sub PopulateVATDetailsFromVATLines(ByVal financialTransItem As IFinancialTransItem)
+    Property VATCodeDAO As Data.CE.IVATCodeDAO
+    Property CERRuleDAO As Data.CE.ICERRuleDAO
 
 End Interface

@@ -10,4 +10,5 @@ Public Interface IVATList
     ''' Maximum accuracy is 8 decimal places
     ''' </summary>
     Property RoundDecimalPlaces As Integer
+    Property VATList1 As List(Of VATItemDTO)
 End Interface

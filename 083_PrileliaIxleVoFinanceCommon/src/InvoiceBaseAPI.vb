@@ -7,7 +7,7 @@ Public MustInherit Class InvoiceBaseAPI
     Inherits FinanceAPI
     Implements IInvoiceBaseAPI
 
-    Public Property AccountDefaultGroup As IDTOValidatorGroup Implements IInvoiceBaseAPI.AccountDefaultGroup
+    Public Property AccountDefaultGroup As IDTOValidatorGroup
 
     ''' <summary>
     ''' Takes a list of DTOs and validates each of them against the account default group

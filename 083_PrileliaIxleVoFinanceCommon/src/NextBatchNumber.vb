@@ -24,7 +24,7 @@ Public MustInherit Class NextBatchNumber : Inherits Global.Prilelia.IxleVo.Commo
 
     Protected MustOverride ReadOnly Property KeyFormat As String
     Protected MustOverride ReadOnly Property UseAlphaNumeric As Boolean
-    Protected MustOverride ReadOnly Property Prefix As String
+    Protected MustOverride ReadOnly Property Prefix As String Implements INextBatchNumber.Prefix
     Protected MustOverride ReadOnly Property KeyFieldName As String
     Protected MustOverride ReadOnly Property SystemKey As String
 
@@ -41,7 +41,7 @@ Public MustInherit Class NextBatchNumber : Inherits Global.Prilelia.IxleVo.Commo
     ''' <summary>
     ''' Expects the code laid out like KeyFormat: with "AB###X", "AB041X" gives "041".
     ''' </summary>
-    Public Function NumFromFormatted(ByVal full As String) As String
+    Public Function NumFromFormatted(ByVal full As String) As String Implements INextBatchNumber.NumFromFormatted
         Dim ret As String = full.Substring(_hashStart, _hashEnd + 1 - _hashStart)
         Return ret
 

@@ -30,7 +30,7 @@ Public Class PostingCodeStructure : Inherits StructuredCode
         End Get
     End Property
 
-    Public Function ValidateCode(ByRef postingCode As String) As String Implements IPostingCodeStructure.ValidateCode
+    Public Overloads Function ValidateCode(ByRef postingCode As String) As String Implements IPostingCodeStructure.ValidateCode
 
         Dim structureCostCentre As StructuredCode = Nothing
 

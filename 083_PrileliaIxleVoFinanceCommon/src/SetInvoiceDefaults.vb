@@ -78,7 +78,7 @@ Public MustInherit Class SetInvoiceDefaultsNew
   ''' </summary>
   Protected Overridable Sub SetAddressLine4(transItem As IFinancialTransItem, accountBaseDTO As AccountBaseDTO)
     With transItem
-      If .Address4 Is Nothing Then .Address4 = accountBaseDTO.Address4
+      If .Address4 Is Nothing Then .Address4 = CType(accountBaseDTO, IAddressArray).County
     End With
   End Sub
 
@@ -167,7 +167,7 @@ Public MustInherit Class SetInvoiceDefaults
 
   Protected Overridable Sub SetAddressLine4(transItem As IFinancialTransItem, accountBaseDTO As AccountBaseDTO)
     With transItem
-      If .Address4 Is Nothing Then .Address4 = accountBaseDTO.Address4
+      If .Address4 Is Nothing Then .Address4 = CType(accountBaseDTO, IAddressArray).County
     End With
   End Sub
 

@@ -361,7 +361,7 @@ Public Class StructuredCode : Inherits SageBusinessObject : Implements IStructur
     Next
   End Sub
 
-  Public Function IsDashAt(offset As Short) As Boolean
+  Public Function IsDashAt(offset As Short) As Boolean Implements IStructuredCode.IsDashAt
     For i = 0 To 4
       ' Zero entries are skipped, so offset 0 is never a dash. The last used entry equals
       ' CodeLength, one past the final character.
@@ -388,7 +388,7 @@ Public Class StructuredCode : Inherits SageBusinessObject : Implements IStructur
     Next
   End Sub
 
-  Public Function GetCodeElement(code As String, elementNo As Integer) As String
+  Public Function GetCodeElement(code As String, elementNo As Integer) As String Implements IStructuredCode.GetCodeElement
     If (elementNo > Me.ElementsUsed) Then Throw New ArgumentException("Invalid elementNo argument - higher than elements available")
     Return code.Substring(0, CInt(Me.ElementLengths(0)))
   End Function

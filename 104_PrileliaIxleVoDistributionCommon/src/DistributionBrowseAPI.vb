@@ -32,7 +32,7 @@ Public Class DistributionBrowseAPI
 
 #End Region
 
-    Public Property StkwhDAO() As Types.ST.IStkwhDAO Implements Types.IDistributionBrowseAPI.StkwhDAO
+    Public Property StkwhDAO() As Types.ST.IStkwhDAO
         Get
             Return _StkwhDAO
         End Get
@@ -41,7 +41,7 @@ Public Class DistributionBrowseAPI
         End Set
     End Property
 
-    Public Property OPPriceListDAO() As Finance.Common.Data.IPriceListDAO Implements Types.IDistributionBrowseAPI.OPPriceListDAO
+    Public Property OPPriceListDAO() As Finance.Common.Data.IPriceListDAO
         Get
             Return _OPPriceListDAO
         End Get
@@ -50,7 +50,7 @@ Public Class DistributionBrowseAPI
         End Set
     End Property
 
-    Public Property WarehouseAndProduct() As Finance.Common.Data.IWarehouseProductDAO Implements Types.IDistributionBrowseAPI.WarehouseAndProduct
+    Public Property WarehouseAndProduct() As Finance.Common.Data.IWarehouseProductDAO
         Get
             Return _WarehouseAndProduct
         End Get
@@ -59,7 +59,7 @@ Public Class DistributionBrowseAPI
         End Set
     End Property
 
-    Public Property STUnitDDAO() As Types.ST.ISTUnitDDAO Implements Types.IDistributionBrowseAPI.STUnitDDAO
+    Public Property STUnitDDAO() As Types.ST.ISTUnitDDAO
         Get
             Return _STUnitDDAO
         End Get
@@ -68,7 +68,7 @@ Public Class DistributionBrowseAPI
         End Set
     End Property
 
-    Public Property StkpgDAO() As Types.ST.IStkpgDAO Implements Types.IDistributionBrowseAPI.StkpgDAO
+    Public Property StkpgDAO() As Types.ST.IStkpgDAO
         Get
             Return _StkpgDAO
         End Get
@@ -77,7 +77,7 @@ Public Class DistributionBrowseAPI
         End Set
     End Property
 
-    Public Property ReplenishCategoryDAO() As Finance.Common.Data.ST.IReplenishCategoryDAO Implements Types.IDistributionBrowseAPI.ReplenishCategoryDAO
+    Public Property ReplenishCategoryDAO() As Finance.Common.Data.ST.IReplenishCategoryDAO
         Get
             Return _ReplenishCategoryDAO
         End Get
@@ -86,7 +86,7 @@ Public Class DistributionBrowseAPI
         End Set
     End Property
 
-    Public Property StockBinDAO() As Finance.Common.Data.ST.IStockBinDAO Implements Types.IDistributionBrowseAPI.StockBinDAO
+    Public Property StockBinDAO() As Finance.Common.Data.ST.IStockBinDAO
         Get
             Return _StockBinDAO
         End Get
@@ -95,7 +95,7 @@ Public Class DistributionBrowseAPI
         End Set
     End Property
 
-    Public Property VatTypeDAO() As Finance.Common.Data.IVatTypeDAO Implements Types.IDistributionBrowseAPI.VatTypeDAO
+    Public Property VatTypeDAO() As Finance.Common.Data.IVatTypeDAO
         Get
             Return _VatTypeDAO
         End Get
@@ -104,7 +104,7 @@ Public Class DistributionBrowseAPI
         End Set
     End Property
 
-    Public Property StockCodeBrowseDAO() As IStockCodeBrowseDAO Implements Types.IDistributionBrowseAPI.StockCodeBrowseDAO
+    Public Property StockCodeBrowseDAO() As IStockCodeBrowseDAO
         Get
             Return _StockCodeBrowseDAO
         End Get
@@ -113,7 +113,7 @@ Public Class DistributionBrowseAPI
         End Set
     End Property
 
-    Public Property STnlrefDAO() As Data.ST.ISTnlrefDAO Implements Types.IDistributionBrowseAPI.STnlrefDAO
+    Public Property STnlrefDAO() As Data.ST.ISTnlrefDAO
         Get
             Return _STnlrefDAO
         End Get
@@ -122,7 +122,7 @@ Public Class DistributionBrowseAPI
         End Set
     End Property
 
-    Public Property OPCosmDAO() As Data.Sales.IOPCosmDAO Implements Types.IDistributionBrowseAPI.OPCosmDAO
+    Public Property OPCosmDAO() As Data.Sales.IOPCosmDAO
         Get
             Return _OPCosmDAO
         End Get

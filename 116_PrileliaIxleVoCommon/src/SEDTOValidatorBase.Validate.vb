@@ -75,7 +75,7 @@ Public Class DTOPropertyValidatorBase(Of T As BusinessDTO)
 
         Dim checkingKeyRoot As String = String.Empty
         Dim objType As Type = busObj.GetType
-        Dim cachedProperties As List(Of API.Types.PropsAndAttributesDTO) = PropsAndAttributesCache.GetCachedProperties(objType)
+        Dim cachedProperties As List(Of PropsAndAttributesDTO) = PropsAndAttributesCache.GetCachedProperties(objType)
         For Each currentMetaData As MetaData.MetaDataField In metaDataList
             If Not currentMetaData.KeyRoot = baseTypeName Then
                 ' Only the previous root is remembered. Fields that share a KeyRoot should
@@ -102,7 +102,7 @@ Public Class DTOPropertyValidatorBase(Of T As BusinessDTO)
                 'get the value of the property to validate
                 Dim value As Object
                 ' Indexing with (0) throws when no cached property has the field's name.
-                value = (From piDTO As API.Types.PropsAndAttributesDTO In cachedProperties _
+                value = (From piDTO As PropsAndAttributesDTO In cachedProperties _
                          Where piDTO.PropInfo.Name = currentMetaData.Name)(0).PropInfo.GetValue(busObj, Nothing)
 
                 ' The checks run as length, then mandatory, then read-only, and the first
@@ -247,7 +247,7 @@ Public Class DTOPropertyValidatorBase(Of T As BusinessDTO)
     Protected Function ValidateLength(busObj As T, obj As Object, mdf As MetaData.MetaDataField, sourceID As Object) As Boolean
         'Validate Length
 
-        If mdf.DataLength > 0 And mdf.PropertyType = PropertyType.TEXT AndAlso obj IsNot Nothing Then
+        If mdf.DataLength > 0 And mdf.PropertyType = PropertyType.String AndAlso obj IsNot Nothing Then
 
             Dim sTemp As String
             sTemp = CStr(obj).TrimEnd
@@ -316,7 +316,7 @@ Public Class DTOPropertyValidatorBase(Of T As BusinessDTO)
     ''' Message parameters are always the field key and then the value. The value is Nothing for
     ''' mandatory and read-only messages.
     ''' </summary>
-    Protected Sub AddMessage(ByVal objectToValidate As T, ByVal id As String, ByVal sourceID As Object, ByVal propName As String, ByVal propValue As String)
+    Protected Overloads Sub AddMessage(ByVal objectToValidate As T, ByVal id As String, ByVal sourceID As Object, ByVal propName As String, ByVal propValue As String)
         AddMessage(objectToValidate, id, {propName, propValue}.ToList)
     End Sub
 

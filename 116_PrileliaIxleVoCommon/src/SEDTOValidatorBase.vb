@@ -5,7 +5,7 @@ Imports Prilelia.API.Framework
 ''' Base for plain validators over IBusinessObjectWithSource. It only holds the Sage and project
 ''' configuration.
 ''' </summary>
-Public MustInherit Class SEDTOValidator(Of T As Core.IBusinessObjectWithSource)
+Public MustInherit Class SEDTOValidator(Of T As DTO.Base.Core.IBusinessObjectWithSource)
     Inherits API.Framework.Validation.DTOValidator(Of T)
 
 #Region "Properties"
@@ -34,6 +34,12 @@ Public MustInherit Class SEDTOValidator(Of T As Core.IBusinessObjectWithSource)
     End Property
 #End Region
 
+    ''' <summary>
+    ''' The base properties followed by the given ones.
+    ''' </summary>
+    Protected Shared Function AppendedProperties(ByVal baseProperties As String(), ByVal ParamArray properties As String()) As String()
+        Return baseProperties.Concat(properties).ToArray()
+    End Function
 
 End Class
 
@@ -69,5 +75,12 @@ Public MustInherit Class SEDTOValidatorNew(Of T As DTO.Base.BusinessDTO)
         End Set
     End Property
 #End Region
+
+    ''' <summary>
+    ''' Adds the message with its parameters given one by one.
+    ''' </summary>
+    Protected Overloads Sub AddMessage(ByVal messageId As String, ByVal ParamArray additionalParameters As String())
+        MyBase.AddMessage(messageId, additionalParameters)
+    End Sub
 
 End Class

@@ -160,7 +160,7 @@ Public Class POOrderQueryBuilder
                 If where Is Nothing Then
                     where = MyBase.AddWhere("line_type", element)
                 Else
-                    where.AddClause(QueryBuilder.Enums.LogicOperator.OpOr, element)
+                    where.AddClause(QueryBuilder.Enums.LogicOperator.Or, element)
                 End If
             Next
         End If

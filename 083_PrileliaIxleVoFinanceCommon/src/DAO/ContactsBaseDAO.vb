@@ -25,7 +25,7 @@ Namespace DAO
         ''' <value></value>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Overridable ReadOnly Property TableName() As String
+        Public Overridable ReadOnly Property TableName() As String Implements IContactsBaseDAO.TableName
             Get
                 ' Empty by default. A subclass has to override this, or the generated SQL has no
                 ' table name.
@@ -39,7 +39,7 @@ Namespace DAO
         ''' <value></value>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Overridable ReadOnly Property FieldName() As String
+        Public Overridable ReadOnly Property FieldName() As String Implements IContactsBaseDAO.FieldName
             Get
                 Return ""
             End Get

@@ -27,7 +27,7 @@ Namespace DAO
 
 #Region " Public Properties "
         'if inherited class does not implement these properties it will save to DB but not to table. 
-        Public Overridable ReadOnly Property TableName() As String
+        Public Overridable ReadOnly Property TableName() As String Implements INotesBaseDAO.TableName
             Get
                 Return ""
             End Get
@@ -37,7 +37,7 @@ Namespace DAO
         ''' FieldName is used as both the fourth column name and its parameter name, so it must be a
         ''' plain column identifier of the subclass table.
         ''' </summary>
-        Public Overridable ReadOnly Property FieldName() As String
+        Public Overridable ReadOnly Property FieldName() As String Implements INotesBaseDAO.FieldName
             Get
                 Return ""
             End Get
@@ -58,7 +58,7 @@ Namespace DAO
             pb.Create().Name("account_code").Type(DbType.String).Size(8).Value(note.AccountCode.GetValueOrDefault())
             ' line_number is stored as a right-aligned 3-character string. UpdateRow formats it
             ' the same way, so its where clause matches rows written here.
-            pb.Create().Name("line_number").Type(DbType.String).Size(3).Value(FormatLineNumber(note.LineNumber))
+            pb.Create().Name("line_number").Type(DbType.String).Size(3).Value(FormatLineNumber(note.ArrayOffset))
             pb.Create().Name("text").Type(DbType.String).Size(70).Value(note.NoteText.GetValueOrDefault())
             pb.Create().Name(FieldName).Type(DbType.String).Size(1).Value(note.StatementPos.GetValueOrDefault())
 
@@ -86,7 +86,7 @@ Namespace DAO
 
         Public Overridable Sub Delete(ByVal note As NotesDTO) Implements INotesBaseDAO.Delete
 
-            Dim stmt As String = "delete from " & TableName & " where account_code=@account_code and line_number = " & note.LineNumber
+            Dim stmt As String = "delete from " & TableName & " where account_code=@account_code and line_number = " & note.ArrayOffset
 
             Dim pb As IDbParametersBuilder = CreateDbParametersBuilder()
             pb.Create().Name("account_code").Type(DbType.String).Size(8).Value(note.AccountCode.TrimEnd())
@@ -111,7 +111,7 @@ Namespace DAO
             Public Function MapRow(ByVal reader As System.Data.IDataReader, ByVal rowNum As Integer) As NotesDTO Implements Spring.Data.Generic.IRowMapper(Of NotesDTO).MapRow
                 ' Columns are read by position, so select * needs the order account_code,
                 ' line_number, text, then the field column. CInt turns "  7" back into 7.
-                Return New NotesDTO With {.AccountCode = reader.GetString(0), .LineNumber = CInt(reader.GetString(1)),
+                Return New NotesDTO With {.AccountCode = reader.GetString(0), .ArrayOffset = CInt(reader.GetString(1)),
                                             .NoteText = reader.GetString(2), .StatementPos = reader.GetString(3)}
             End Function
         End Class
@@ -127,7 +127,7 @@ Namespace DAO
             Dim pb As IDbParametersBuilder = CreateDbParametersBuilder()
             pb.Create().Name("text").Type(DbType.String).Size(70).Value(note.NoteText.GetValueOrDefault())
             pb.Create().Name("account_code").Type(DbType.String).Size(8).Value(note.AccountCode.TrimEnd())
-            pb.Create().Name("line_number").Type(DbType.String).Size(3).Value(FormatLineNumber(note.LineNumber))
+            pb.Create().Name("line_number").Type(DbType.String).Size(3).Value(FormatLineNumber(note.ArrayOffset))
 
             AdoTemplate.ExecuteScalar(CommandType.Text, stmt, pb.GetParameters)
         End Sub

@@ -45,7 +45,7 @@ Public MustInherit Class ValidCreditCategory
     Public Property SystemKeyDAO As ISystemKeyDAO Implements IValidCreditCategory.SystemKeyDAO
 
 
-    Public Function Exists(category As String) As Boolean Implements Interfaces.IPolicy.Exists
+    Public Function Exists(category As String) As Boolean Implements IValidCreditCategory.Exists
         ' SystemKeyDAO must be set before this is called. A Nothing category looks up the bare
         ' prefix.
         Return SystemKeyDAO.Exists(Prefix & category)

@@ -10,6 +10,13 @@ Namespace Validation
         Property AllowShortCodes() As Boolean
         Property IsShortCode() As Boolean
         Property AllowSuspended() As Boolean
+        ReadOnly Property PostingCodeData As Finance.Types.GL.PostingCodeDTO
+        ReadOnly Property ShortCodeData As Finance.Types.GL.NLShortCodeDTO
+        Property NominalCodeDAO As Data.GL.INominalCodeDAO
+        Property AccountCodeDAO As Data.GL.IAccountCodeDAO
+        Property CostCentreDAO As Data.GL.ICostCentreDAO
+        Property NLShortCodeDAO As Data.GL.INLShortCodeDAO
+        Property CodeStructureProvider As CodeStructureProvider
 
         ''' <summary>
         ''' Validate returns nothing, so its outcome must come from this object's state or an

@@ -49,7 +49,7 @@ Namespace Validation
     ''' <summary>
     ''' Code structure for Cost Centre
     ''' </summary>
-    Public Property CostCentre() As StructuredCode
+    Public Property CostCentre() As StructuredCode Implements IPostCodeValidator.CostCentre
       Get
         Return _costCodeStructure
       End Get
@@ -63,7 +63,7 @@ Namespace Validation
     ''' <summary>
     ''' Full Posting Code
     ''' </summary>
-    Public Property FullCode() As String
+    Public Property FullCode() As String Implements IPostCodeValidator.FullCode
       Get
         Return _fullCode
       End Get
@@ -77,7 +77,7 @@ Namespace Validation
     ''' <summary>
     ''' Account Code
     ''' </summary>
-    Public Property AccountCode() As String
+    Public Property AccountCode() As String Implements IPostCodeValidator.AccountCode
       Get
         Return _accountCode
       End Get
@@ -123,7 +123,7 @@ Namespace Validation
     ''' <param name="costCodeStructure">Cost Centre</param>
     ''' <returns>True / False</returns>
     ''' <remarks></remarks>
-    Public Function Validate(Optional ByVal fullCode As String = "", Optional ByVal codeStructure As Object = Nothing, Optional ByVal accountCodeStructure As Object = Nothing, Optional ByVal costCodeStructure As Object = Nothing) As Boolean
+    Public Function Validate(Optional ByVal fullCode As String = "", Optional ByVal codeStructure As Object = Nothing, Optional ByVal accountCodeStructure As Object = Nothing, Optional ByVal costCodeStructure As Object = Nothing) As Boolean Implements IPostCodeValidator.Validate
       Dim start As Integer
 
       Dim validateOK As Boolean
@@ -199,7 +199,7 @@ Namespace Validation
     ''' <summary>
     ''' Cost Centre Code
     ''' </summary>
-    Public Property CostCentreCode() As String
+    Public Property CostCentreCode() As String Implements IPostCodeValidator.CostCentreCode
       Get
         Return _CostCentreCode
       End Get

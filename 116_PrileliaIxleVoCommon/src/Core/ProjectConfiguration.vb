@@ -90,32 +90,32 @@ Namespace Core
         ''' On S1000 this is always True, because DA0262 is in the mandatory list. Elsewhere the
         ''' provider decides. This project is not in the version list, so it never throws.
         ''' </summary>
-        Public Overridable ReadOnly Property DA0262() As Boolean
+        Public Overridable ReadOnly Property DA0262() As Boolean Implements IProjectConfiguration.DA0262
             Get
                 Return CheckS1000Project("CODDA0262")
             End Get
         End Property
-        Public Overridable ReadOnly Property DA0370() As Boolean
+        Public Overridable ReadOnly Property DA0370() As Boolean Implements IProjectConfiguration.DA0370
             Get
                 Return CheckS1000Project("CODDA0370")
             End Get
         End Property
-        Public Overridable ReadOnly Property DA0383() As Boolean
+        Public Overridable ReadOnly Property DA0383() As Boolean Implements IProjectConfiguration.DA0383
             Get
                 Return CheckS1000Project("CODDA0383")
             End Get
         End Property
-        Public Overridable ReadOnly Property DA0403() As Boolean
+        Public Overridable ReadOnly Property DA0403() As Boolean Implements IProjectConfiguration.DA0403
             Get
                 Return CheckS1000Project("CODDA0403")
             End Get
         End Property
-        Public Overridable ReadOnly Property DA0512() As Boolean
+        Public Overridable ReadOnly Property DA0512() As Boolean Implements IProjectConfiguration.DA0512
             Get
                 Return CheckS1000Project("CODDA0512")
             End Get
         End Property
-        Public Overridable ReadOnly Property DA0533() As Boolean
+        Public Overridable ReadOnly Property DA0533() As Boolean Implements IProjectConfiguration.DA0533
             Get
                 Return CheckS1000Project("CODDA0533")
             End Get
@@ -124,12 +124,12 @@ Namespace Core
         ''' On S1000 this is always True (mandatory list). Otherwise the provider's answer is
         ''' returned unchanged.
         ''' </summary>
-        Public Overridable ReadOnly Property DA0567() As Boolean
+        Public Overridable ReadOnly Property DA0567() As Boolean Implements IProjectConfiguration.DA0567
             Get
                 Return CheckS1000Project("CODDA0567")
             End Get
         End Property
-        Public Overridable ReadOnly Property DA0583() As Boolean
+        Public Overridable ReadOnly Property DA0583() As Boolean Implements IProjectConfiguration.DA0583
             Get
                 Return CheckS1000Project("CODDA0583")
             End Get
@@ -138,7 +138,7 @@ Namespace Core
         ''' On S1000 this is always True (mandatory list). Otherwise the provider's answer is
         ''' returned unchanged.
         ''' </summary>
-        Public Overridable ReadOnly Property DA0659() As Boolean
+        Public Overridable ReadOnly Property DA0659() As Boolean Implements IProjectConfiguration.DA0659
             Get
                 Return CheckS1000Project("CODDA0659")
             End Get
@@ -148,17 +148,17 @@ Namespace Core
                 Return CheckS1000Project("CODDA0814")
             End Get
         End Property
-        Public Overridable ReadOnly Property DA0904() As Boolean
+        Public Overridable ReadOnly Property DA0904() As Boolean Implements IProjectConfiguration.DA0904
             Get
                 Return CheckS1000Project("CODDA0904")
             End Get
         End Property
-        Public Overridable ReadOnly Property DA1161() As Boolean
+        Public Overridable ReadOnly Property DA1161() As Boolean Implements IProjectConfiguration.DA1161
             Get
                 Return CheckS1000Project("CODDA1161")
             End Get
         End Property
-        Public Overridable ReadOnly Property DA1169() As Boolean
+        Public Overridable ReadOnly Property DA1169() As Boolean Implements IProjectConfiguration.DA1169
             Get
                 Return CheckS1000Project("CODDA1169")
             End Get
@@ -168,12 +168,12 @@ Namespace Core
         ''' Sage500Version is below 6, reading this property throws ProjectNotAllowedException.
         ''' Callers on old versions must be ready for that.
         ''' </summary>
-        Public Overridable ReadOnly Property DA1170() As Boolean
+        Public Overridable ReadOnly Property DA1170() As Boolean Implements IProjectConfiguration.DA1170
             Get
                 Return CheckS1000Project("CODDA1170")
             End Get
         End Property
-        Public Overridable ReadOnly Property DA1173() As Boolean
+        Public Overridable ReadOnly Property DA1173() As Boolean Implements IProjectConfiguration.DA1173
             Get
                 Return CheckS1000Project("CODDA1173")
             End Get
@@ -441,7 +441,7 @@ Namespace Core
                 Return CheckS1000Project("CODDA0514")
             End Get
         End Property
-        Public Overridable ReadOnly Property DA0534() As Boolean
+        Public Overridable ReadOnly Property DA0534() As Boolean Implements IProjectConfiguration.DA0534
             Get
                 Return CheckS1000Project("CODDA0534")
             End Get

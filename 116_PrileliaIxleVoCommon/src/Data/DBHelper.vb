@@ -386,7 +386,7 @@ Namespace Data
                     }
                 Select Case stype
                     Case GetType(String)
-                        dbParam.Value = CStr(newValue).GetValueOrDefault()
+                        dbParam.Value = Global.Prilelia.DTO.Base.StringExtensions.GetValueOrDefault(CStr(newValue))
                         dbParam.StringLength = strLen
                     Case GetType(Nullable(Of Date))
                         dbParam.Value = SetNullableDateField(propName, DirectCast(newValue, Nullable(Of Date)))
@@ -558,7 +558,7 @@ Namespace Data
 
         Protected MustOverride Function UpdateWhereCondition(tableName As String, masterTableDTO As TDTO, paramsForChanges As MasterTablesUpdateResults) As String
 
-        Protected Sub ExcludeSaveStatusFields(bindings As DTOToDBBindings, tableName As String)
+        Protected Sub ExcludeSaveStatusFields(bindings As DTOToDBBindings, Optional tableName As String = "")
             ' An empty table name gives bare "IsSaved", and "Info" gives "Info.IsSaved". The empty
             ' field name with IsMissing means these are neither read nor saved.
             Dim dotOrNot = If(String.IsNullOrWhiteSpace(tableName), "", ".")

@@ -30,7 +30,9 @@ Namespace Data
 	''' </summary>
 	Public MustInherit Class ConversionBinder
 
-		Public MustOverride Function ConvertFrom(ByVal value As Object) As Object
+		Public Overridable Function ConvertFrom(ByVal value As Object) As Object
+			Return value
+		End Function
 
 		Public MustOverride Function ConvertTo(ByVal value As Object) As Object
 

@@ -11,5 +11,17 @@ Namespace Data
 
         InActive = 8
         IsMissing = 16
+
+        ' Other names the bindings use for the same modes.
+        ReadWrite = TwoWay
+        All = TwoWay
+        KeyField = TwoWay
+        DBToDTO = OneWay
+        [Static] = OneWay
+        DTOToOptionalDB = OneWayToSource
+        InsertOnly = InActive
+        [ReadOnly] = IsMissing
+        Excluded = IsMissing
+        Ignored = IsMissing
     End Enum
 End Namespace

@@ -34,7 +34,7 @@ Namespace Data
 			MyBase.Add(New DTOBinding(dtoProp, dbField))
 		End Sub
 
-		Public Overloads Sub Add(dtoProp As String, dbField As String, secondaryTables As String())
+		Public Overloads Sub Add(dtoProp As String, dbField As String, ByVal ParamArray secondaryTables As String())
 			MyBase.Add(New DTOBinding(dtoProp, dbField, secondaryTables))
 		End Sub
 

@@ -79,7 +79,7 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
         Return GetData(dto.Key)
     End Function
 
-    Protected MustOverride Function CreateQueryBuilder() As MasterDataExtQueryBuilderBase
+    Protected MustOverride Overloads Function CreateQueryBuilder() As MasterDataExtQueryBuilderBase
     Protected MustOverride Function CreateBrowseQueryBuilder() As MasterDataQueryBuilderBase
     Protected MustOverride Function CreateExistsQueryBuilder() As MasterDataExistsQueryBuilderBase
     Protected MustOverride Function CreateBrowseMapper() As Spring.Data.Generic.IRowMapper(Of TBrowseDTO)
@@ -107,7 +107,12 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
         AddRestrictions(sql)
 
         ' The key is bound as DbType.String with the builder's KeyColumnLength.
-        results = MyBase.AdoTemplate.QueryForObject(Of TDTO)(CommandType.Text, sql, CreateMapper(), qb.KeyColumn, DbType.String, qb.KeyColumnLength, code)
+        ' A code with no record gives Nothing, which callers test for (a new record, a code not found).
+        Try
+            results = MyBase.AdoTemplate.QueryForObject(Of TDTO)(CommandType.Text, sql, CreateMapper(), qb.KeyColumn, DbType.String, qb.KeyColumnLength, code)
+        Catch ex As Spring.Dao.EmptyResultDataAccessException
+            results = Nothing
+        End Try
         Return results
 
     End Function

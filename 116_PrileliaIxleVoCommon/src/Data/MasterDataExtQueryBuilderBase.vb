@@ -39,11 +39,11 @@ Public MustInherit Class MasterDataExtQueryBuilderBase
         Else
             ' Blank or whitespace bounds are left out, and each bound is inclusive.
             If Not String.IsNullOrWhiteSpace(FromCode) Then
-                Dim fCode = New WhereClause(KeyColumnWithTable, Comparison.GreaterThanEqualTo, FromCode)
+                Dim fCode = New WhereClause(KeyColumnWithTable, Comparison.GreaterOrEquals, FromCode)
                 Me.AddWhere(fCode)
             End If
             If Not String.IsNullOrWhiteSpace(ToCode) Then
-                Dim tCode = New WhereClause(KeyColumnWithTable, Comparison.LessThanEqualTo, ToCode)
+                Dim tCode = New WhereClause(KeyColumnWithTable, Comparison.LessOrEquals, ToCode)
                 Me.AddWhere(tCode)
             End If
 

@@ -63,8 +63,8 @@ Namespace Data
             End Get
         End Property
 
-        Public Overridable Sub AddOrderBy()
-            MyBase.AddOrderBy(KeyColumnWithTable, Sorting.ASC)
+        Public Overridable Overloads Sub AddOrderBy()
+            MyBase.AddOrderBy(KeyColumnWithTable, Sorting.Ascending)
         End Sub
 
         Protected Overridable Sub JoinMasterTables()

@@ -44,7 +44,7 @@ Namespace Data
 		End Sub
 
 		<InvalidateCache(_cacheName)>
-		Public Sub CreateKey(systemKey As String, value As String, description As String)
+		Public Sub CreateKey(systemKey As String, value As String, description As String) Implements ISystemKeyDAO.CreateKey
 
 			' The insert relies on column order: key, value, description, then a fourth column
 			' left at its default.

@@ -30,12 +30,12 @@ Namespace Validation
             End Set
         End Property
 
-        Private _MessageMapper As IMessageMapper
-        Public Property MessageMapper As IMessageMapper
+        Private _MessageMapper As API.Framework.IMessageMapper
+        Public Property MessageMapper As API.Framework.IMessageMapper
             Get
                 Return _MessageMapper
             End Get
-            Set(value As IMessageMapper)
+            Set(value As API.Framework.IMessageMapper)
                 _MessageMapper = value
             End Set
         End Property
@@ -63,6 +63,13 @@ Namespace Validation
 
             Return warningMessageDTO
         End Function
+
+        ''' <summary>
+        ''' Adds the message with its parameters given one by one.
+        ''' </summary>
+        Protected Overloads Sub AddMessage(ByVal messageId As String, ByVal ParamArray additionalParameters As String())
+            MyBase.AddMessage(messageId, additionalParameters)
+        End Sub
 
     End Class
 End Namespace

@@ -27,7 +27,7 @@ Public Class CECenatypeDAO
     End Function
 
     <CacheResult("SageCompanyCache", "#kind")>
-    Function Exist(kind As String) As Boolean
+    Function Exist(kind As String) As Boolean Implements ICECenatypeDAO.Exist
         ' Unlike GetData, kind is not trimmed here, so a padded value matches only identically
         ' padded rows.
         Dim querystr As String = String.Format("select count(*) from {0} where kind='{1}'", FullTableName("cenatypem"), Replace(kind, "'", "''"))

@@ -143,7 +143,7 @@ Public Class CECurrencyDAO
     ''' </summary>
     <CacheResultsByParameter(_cacheName, _useTypeNameInCacheKey)> _
     Public Function GetData(ByVal base As String, ByVal year As String, _
-    ByVal currency As String, ByVal type As String) As CECurrencyDTO
+    ByVal currency As String, ByVal type As String) As CECurrencyDTO Implements ICECurrencyDAO.GetData
         DataAccessed += 1
         Dim qb As CencurQueryBuilder
         qb = CreateQueryBuilder(Of CencurQueryBuilder)()
@@ -188,7 +188,7 @@ Public Class CECurrencyDAO
 
     ' need invalidation
     <InvalidateCache(_cacheName)>
-    Public Sub Save(cecurrDTO As CECurrencyDTO)
+    Public Sub Save(cecurrDTO As CECurrencyDTO) Implements ICECurrencyDAO.Save
 
         Dim fields As String = "(" & "[currency_base],[currency_year],[currency_code]," & _
         "[currency_type],[currency_desc],[conv_operator],[type_desc]," & _
@@ -282,7 +282,7 @@ Public Class CECurrencyDAO
 
     <CacheResultsByParameter(_cacheName, _useTypeNameInCacheKey)> _
     Public Function GetClosest(ByVal base As String, ByVal currency As String, _
-    ByVal type As String) As CECurrencyDTO
+    ByVal type As String) As CECurrencyDTO Implements ICECurrencyDAO.GetClosest
         Return GetClosest(base, currency, type, String.Empty)
     End Function
 
@@ -292,7 +292,7 @@ Public Class CECurrencyDAO
     ''' </summary>
     <CacheResultsByParameter(_cacheName, _useTypeNameInCacheKey)> _
     Public Function GetClosest(ByVal base As String, ByVal currency As String, _
-    ByVal type As String, ByVal year As String) As CECurrencyDTO
+    ByVal type As String, ByVal year As String) As CECurrencyDTO Implements ICECurrencyDAO.GetClosest
         DataAccessed += 1
         Dim retObj As CECurrencyDTO
         Dim qb As CencurQueryBuilderClosest
@@ -328,7 +328,7 @@ Public Class CECurrencyDAO
 
     <CacheResultsByParameter(_cacheName, _useTypeNameInCacheKey)> _
     Public Function Exists(ByVal base As String, ByVal year As String, _
-    ByVal currency As String, ByVal type As String) As Boolean
+    ByVal currency As String, ByVal type As String) As Boolean Implements ICECurrencyDAO.Exists
         DataAccessed += 1
         Dim retVal As Boolean = False
         Dim sSQL As String = String.Format("select count(*) from {0} {1}", _
@@ -341,7 +341,7 @@ Public Class CECurrencyDAO
     End Function
 
     <CacheResultsByParameter(_cacheName, _useTypeNameInCacheKey)> _
-    Public Function Exists(ByVal currencyCode As String) As Boolean
+    Public Function Exists(ByVal currencyCode As String) As Boolean Implements ICECurrencyDAO.Exists
         ' Matches on code alone, so any base, year or type counts.
         DataAccessed += 1
         Dim retVal As Boolean = False
@@ -421,7 +421,7 @@ Public Class CECurrencyDAO
     ' needs invalidation
     <InvalidateCache(_cacheName)>
     Public Sub Delete(ByVal base As String, ByVal year As String, _
-    ByVal currency As String, ByVal type As String)
+    ByVal currency As String, ByVal type As String) Implements ICECurrencyDAO.Delete
         ' The cencurm row is removed first. The cencurem row follows with the same key parameters
         ' when DA0659 is on.
         Dim sSQL As String

@@ -109,19 +109,19 @@ Namespace Data.CE
         End Function
 
         <CacheResultsByParameterAttribute(_cacheName, _useTypeNameInCacheKey)>
-        Public Function GetClosestRate(base As String, currency As String, type As String, spotDate As Date?) As CERateDTO
+        Public Function GetClosestRate(base As String, currency As String, type As String, spotDate As Date?) As CERateDTO Implements ICERateDAO.GetClosestRate
             ' Lookup by spot date alone, with no year or period.
             Return GetClosestRate(base, String.Empty, currency, type, spotDate, String.Empty)
         End Function
 
         <CacheResultsByParameterAttribute(_cacheName, _useTypeNameInCacheKey)>
-        Public Function GetClosestRate(base As String, year As String, currency As String, type As String) As CERateDTO
+        Public Function GetClosestRate(base As String, year As String, currency As String, type As String) As CERateDTO Implements ICERateDAO.GetClosestRate
             ' Lookup by exact currency year.
             Return GetClosestRate(base, year, currency, type, Nothing, String.Empty)
         End Function
 
         <CacheResultsByParameterAttribute(_cacheName, _useTypeNameInCacheKey)>
-        Public Function GetClosestRate(base As String, year As String, currency As String, type As String, period As String) As CERateDTO
+        Public Function GetClosestRate(base As String, year As String, currency As String, type As String, period As String) As CERateDTO Implements ICERateDAO.GetClosestRate
             ' Closest year and period at or before the given ones.
             Return GetClosestRate(base, year, currency, type, Nothing, period)
         End Function

@@ -83,7 +83,7 @@ Public Class CESettDAO
     ''' Returns an empty list, not Nothing, when the table is empty. Rows come in whatever order the
     ''' database returns them.
     ''' </summary>
-    Public Function GetAllData() As List(Of CESettDTO)
+    Public Function GetAllData() As List(Of CESettDTO) Implements ICESettDAO.GetAllData
         Try
             Dim sql As String
             sql = _

@@ -91,7 +91,7 @@ Namespace Data.CE
             If ProjectConfig.DA0659 Then
                 ' A left outer join still returns a master row that has no detail row; its
                 ' cencurem columns then come back null.
-                Dim join As New JoinClause(JoinType.LeftOuterJoin, Cencure, Cencur)
+                Dim join As New JoinClause(JoinType.LeftJoin, Cencure, Cencur)
                 With join
                     .ColumnList.Add(New JoinColumn("currency_base", "currency_base", Comparison.Equals))
                     .ColumnList.Add(New JoinColumn("currency_year", "currency_year", Comparison.Equals))

@@ -10,19 +10,19 @@ Public Class CencurQueryBuilderClosest
     ''' </summary>
     Protected Overrides Sub AddConditions()
         If Not String.IsNullOrWhiteSpace(Code) Then
-            AddWhere(Cencur & ".currency_code" , QueryBuilder.Enums.Comparison.EqualType, Code)
+            AddWhere(Cencur & ".currency_code" , QueryBuilder.Enums.Comparison.Equals, Code)
         End If
 
         If Not String.IsNullOrWhiteSpace(Year) Then
-            AddWhere(Cencur & ".currency_year", QueryBuilder.Enums.Comparison.LessTolerance, Year)
+            AddWhere(Cencur & ".currency_year", QueryBuilder.Enums.Comparison.LessOrEquals, Year)
         End If
 
         If Not String.IsNullOrWhiteSpace(Base) Then
-            AddWhere(Cencur & ".currency_base", QueryBuilder.Enums.Comparison.EqualType, Base)
+            AddWhere(Cencur & ".currency_base", QueryBuilder.Enums.Comparison.Equals, Base)
         End If
 
         If Not String.IsNullOrWhiteSpace(Type) Then
-            AddWhere(Cencur & ".currency_type", QueryBuilder.Enums.Comparison.EqualType, Type)
+            AddWhere(Cencur & ".currency_type", QueryBuilder.Enums.Comparison.Equals, Type)
         End If
     End Sub
 End Class

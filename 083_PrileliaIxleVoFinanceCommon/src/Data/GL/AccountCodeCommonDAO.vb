@@ -25,7 +25,7 @@ Namespace Data.GL
         Public Overrides Sub Delete(accountCode As String)
             ' A null code becomes an empty string and single quotes are doubled, so AB'C is sent
             ' as 'AB''C'.
-            Dim sqlString = "delete from " & MyBase.MasterTableName & " where account_code = '" & If(accountCode, String.Empty).Replace("'", "''") & "'"
+            Dim sqlString = "delete from " & Me.MasterTableName & " where account_code = '" & If(accountCode, String.Empty).Replace("'", "''") & "'"
             MyBase.AdoTemplate.ExecuteNonQuery(CommandType.Text, sqlString)
         End Sub
 

@@ -25,6 +25,8 @@ Namespace Data.GL
 
             ' Adjustments - this property is a list of 2 types and we therefore treat this collection as a read-only property.
             nlMastMap.Add(New DTOBinding("Adjustments", String.Empty, DTOBindingMode.ReadOnly))
+            nlMastMap.Add(New DTOBinding("PreviousYearMovement", String.Empty, DTOBindingMode.ReadOnly))
+            nlMastMap.Add(New DTOBinding("PreviousYearMovementRep", String.Empty, DTOBindingMode.ReadOnly))
 
             ExcludeSaveStatusFields(nlMastMap, "")
 
@@ -81,7 +83,7 @@ Namespace Data.GL
             Return p
         End Function
 
-        Protected Overrides Sub AddParamsForBinding(dto As T, binding As DTOBindingField, newValue As Object, propAttrInf As API.Types.PropsAndAttributesDTO, isNew As Boolean)
+        Protected Overrides Sub AddParamsForBinding(dto As T, binding As DTOBindingField, newValue As Object, propAttrInf As PropsAndAttributesDTO, isNew As Boolean)
             ' To make sure that this passes through to all tables that inherit from this
             MyBase.AddParamsForBinding(dto, binding, newValue, propAttrInf, isNew)
         End Sub

@@ -45,8 +45,8 @@ Namespace Data.GL
             Protected Overrides Sub AddWhereConditions()
 
                 If DetailOnly Then
-                    Dim myCostCentreStructure As API.Framework.StructuredCode = CodeStructureProvider.GetCostCentre
-                    Dim myCostCentreClause As Prilelia.API.Framework.QueryBuilder.WhereClause = New Prilelia.API.Framework.QueryBuilder.WhereClause("{fn length(cost_code)}", Prilelia.API.Framework.QueryBuilder.Enums.Comparison.EqualTo, myCostCentreStructure.ElementLengths(0))
+                    Dim myCostCentreStructure As StructuredCode = CodeStructureProvider.GetCostCentre
+                    Dim myCostCentreClause As Prilelia.API.Framework.QueryBuilder.WhereClause = New Prilelia.API.Framework.QueryBuilder.WhereClause("{fn length(cost_code)}", Prilelia.API.Framework.QueryBuilder.Enums.Comparison.Equals, myCostCentreStructure.ElementLengths(0))
                     _whereStatement.Add(myCostCentreClause)
                 End If
 

@@ -21,6 +21,7 @@ Namespace Data.GL
             base.Add("ShortDescription", "short_description") 'VARCHAR(10),
             ' create_flag is stored as Y/N and read as a Boolean.
             base.Add(New DTOBinding("AllowCreate", "create_flag", New ConvertYNToBoolean()))
+            ExcludeSaveStatusFields(base)
             Return base
         End Function
 

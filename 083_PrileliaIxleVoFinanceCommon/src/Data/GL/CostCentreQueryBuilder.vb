@@ -47,8 +47,8 @@ Public Class CostCentreQueryBuilder : Inherits GLCodeQueryBuilder
             ' centre structure. If that length is 3, only 3-character codes are returned. {fn
             ' length()} is the ODBC scalar escape.
             If DetailOnly Then
-                Dim myCostCentreStructure As API.Framework.StructuredCode = CodeStructureProvider.GetCostCentre
-                Dim myCostCentreClause As Prilelia.API.Framework.QueryBuilder.WhereClause = New Prilelia.API.Framework.QueryBuilder.WhereClause("{fn length(cost_code)}", Prilelia.API.Framework.QueryBuilder.Enums.Comparison.EqualTo, myCostCentreStructure.ElementLengths(0))
+                Dim myCostCentreStructure As StructuredCode = CodeStructureProvider.GetCostCentre
+                Dim myCostCentreClause As Prilelia.API.Framework.QueryBuilder.WhereClause = New Prilelia.API.Framework.QueryBuilder.WhereClause("{fn length(cost_code)}", Prilelia.API.Framework.QueryBuilder.Enums.Comparison.Equals, myCostCentreStructure.ElementLengths(0))
                 _whereStatement.Add(myCostCentreClause)
             End If
 

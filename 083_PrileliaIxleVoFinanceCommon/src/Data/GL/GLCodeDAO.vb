@@ -42,7 +42,7 @@ Namespace Data.GL
             MyBase.BeforeCreateBrowseSQL(masterDataQueryBuilderBase)
         End Sub
 
-        Protected Overrides Function CreateQueryBuilder(Of TQueryBuilder As {New, MasterDataQueryBuilderBaseAbs})() As TQueryBuilder
+        Protected Overrides Function CreateQueryBuilder(Of TQueryBuilder As {New, SageQueryBuilder})() As TQueryBuilder
             Dim builder = MyBase.CreateQueryBuilder(Of TQueryBuilder)()
             ' The cast goes through Object because TQueryBuilder is not constrained to
             ' IGLCodeQueryBuilder. Any builder created here that lacks that interface throws
@@ -94,7 +94,7 @@ Namespace Data.GL
                 ' The doubled braces emit a literal {fn length(...)} escape. For example, with an
                 ' account structure length of 8, only 8-character codes are returned and shorter
                 ' codes are excluded.
-                Dim whereLength As New WhereClause($"{{fn length({KeyColumn})}}", Enums.Comparison.EqualTo, accountCodeStruct.CodeLength)
+                Dim whereLength As New WhereClause($"{{fn length({KeyColumn})}}", Enums.Comparison.Equals, accountCodeStruct.CodeLength)
                 _whereStatement.Add(whereLength)
             End If
         End Sub
@@ -136,7 +136,7 @@ Namespace Data.GL
                 Dim accountCodeStruct = CodeStructureProvider.GetAccountCode()
                 ' This applies the same code-length filter as the lookup builder. For example, a
                 ' structure length of 8 keeps only codes of exactly 8 characters.
-                Dim whereLength As New WhereClause($"{{fn length({KeyColumn})}}", Enums.Comparison.EqualTo, accountCodeStruct.CodeLength)
+                Dim whereLength As New WhereClause($"{{fn length({KeyColumn})}}", Enums.Comparison.Equals, accountCodeStruct.CodeLength)
                 _whereStatement.Add(whereLength)
             End If
         End Sub

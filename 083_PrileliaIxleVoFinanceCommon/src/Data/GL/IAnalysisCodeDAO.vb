@@ -10,5 +10,7 @@ Namespace Data.GL
         ''' </summary>
         Function Validate(ByVal codeType As analysisCodeType, ByVal analysisCode As String) As Boolean
         Function GetAnalysisCodes(ByVal analysisCode As analysisCodeType) As List(Of CECenacodeDTO)
+        Property CECenacodeDAO As ICECenacodeDAO
+        Property CECenatypeDAO As ICECenatypeDAO
     End Interface
 End Namespace

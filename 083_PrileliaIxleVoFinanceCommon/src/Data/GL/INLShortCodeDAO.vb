@@ -13,5 +13,6 @@ Namespace Data.GL
         Function Exist(ByVal code As String) As Boolean
         Function GetCode(ByVal code As String) As NLShortCodeDTO
         Function GetCodes() As List(Of NLShortCodeDTO)
+        Property CodeStructureProvider As CodeStructureProvider
     End Interface
 End Namespace

@@ -9,4 +9,11 @@ Namespace Data.GL
 
         Property GetDa0567 As Boolean
     End Interface
+
+    ''' <summary>
+    ''' The nominal codes DAO over PostingCodeDTO.
+    ''' </summary>
+    Public Interface INominalCodeDAO
+        Inherits INominalCodeDAO(Of PostingCodeDTO)
+    End Interface
 End Namespace

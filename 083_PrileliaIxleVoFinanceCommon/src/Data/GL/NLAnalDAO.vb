@@ -137,7 +137,7 @@ Namespace Data.GL
         ''' <summary>
         ''' Removes every analysis row of the journal. Nothing is treated as an empty journal.
         ''' </summary>
-        Public Sub DeleteJournal(ByVal Journal As String)
+        Public Sub DeleteJournal(ByVal Journal As String) Implements INLAnalDAO.DeleteJournal
             Dim sql As String = " Delete from " & FullTableName("nlanalm") & " where journal='" & If(Journal, String.Empty).Replace("'", "''") & "'"
             MyBase.AdoTemplate.ExecuteScalar(CommandType.Text, sql)
         End Sub

@@ -44,7 +44,7 @@ Namespace Data.GL
         ''' The value is copied into each query builder when the builder is created. Changing it
         ''' afterwards affects only builders created later.
         ''' </summary>
-        Public Property GetDa0567 As Boolean
+        Public Property GetDa0567 As Boolean Implements INominalCodeDAO(Of T).GetDa0567
 
         ''' <summary>
         ''' Returns the DTO for the given code.
@@ -55,6 +55,7 @@ Namespace Data.GL
         <CacheResultsByParameter("SageMasterCompanyCache", True)>
         Public Overrides Function GetData(code As String) As T
             Dim dto As T = MyBase.GetData(code)
+            If dto Is Nothing Then Return dto
             Dim CodeStructure As PostingCodeStructure
 
             ' AccountCode and CostCentre are read from the structure after ValidateCode has

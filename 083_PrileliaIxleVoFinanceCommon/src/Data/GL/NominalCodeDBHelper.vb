@@ -216,7 +216,7 @@ Public Class NominalCodeQueryBuilder
         ' example, with CodeLength 8 a 4-character code is excluded.
         If Me.DetailOnly Then
             Dim accountCode = CodeStructureProvider.GetPostingCode()
-            Dim whereCondition As New WhereClause("{fn length(nominal_code)}", Enums.Comparison.Equal, accountCode.CodeLength)
+            Dim whereCondition As New WhereClause("{fn length(nominal_code)}", Enums.Comparison.Equals, accountCode.CodeLength)
 
             _whereStatement.Add(whereCondition)
         End If
@@ -234,7 +234,7 @@ Public Class NominalCodeQueryBuilder
         If Me.GetDa0567 Then
             ' Left join, so nominal codes with no nlprxm row are still returned. nlprxm.nl_key is
             ' matched to nlmastm.nominal_code.
-            AddJoin(Enums.JoinType.LeftJoin, NLPrxFullName, "nl_key", Enums.Comparison.Equal, Me.MainTableFullName(), "nominal_code")
+            AddJoin(Enums.JoinType.LeftJoin, NLPrxFullName, "nl_key", Enums.Comparison.Equals, Me.MainTableFullName(), "nominal_code")
         End If
     End Sub
 End Class
@@ -266,7 +266,7 @@ Public Class NominalCodeBrowseQueryBuilder
     Protected Overrides Sub AddWhereConditions()
         If Me.DetailOnly Then
             Dim accountCode = Me.CodeStructureProvider.GetPostingCode
-            Dim whereCondition As New WhereClause("{fn length(nominal_code)}", Enums.Comparison.Equal, accountCode.CodeLength)
+            Dim whereCondition As New WhereClause("{fn length(nominal_code)}", Enums.Comparison.Equals, accountCode.CodeLength)
 
             _whereStatement.Add(whereCondition)
         End If

@@ -23,7 +23,7 @@ Namespace Data.PL
         ''' Wrapper for the _useDeptForAnalysis variable 
         ''' </summary>
         ''' <remarks></remarks>
-        Public Property UseDeptForAnalysis() As Boolean
+        Public Property UseDeptForAnalysis() As Boolean Implements Common.Data.GL.IPLAnalysisCodeDAO.UseDeptForAnalysis
             Get
                 Return _useDeptForAnalysis
             End Get

@@ -24,7 +24,7 @@ Namespace Data.PL
             MyBase.New(SageModules.Plinv)
         End Sub
 
-        Public Function DeleteForBatch(ByVal batch As String) As Boolean
+        Public Function DeleteForBatch(ByVal batch As String) As Boolean Implements IPLItemExtDAO.DeleteForBatch
             Return False
         End Function
         ''' <summary>

@@ -68,7 +68,7 @@ Namespace Data.PL
         ''' Define the Data you want to order the Query by</remarks>
         Public Overrides Sub AddOrderBy()
             'Add Orders Clause - request sorted by Alpha
-            AddOrderBy(MainTableName & ".alpha", Sorting.asc)
+            AddOrderBy(MainTableName & ".alpha", Sorting.Ascending)
         End Sub ' AddOrderBy
 
         ''' <summary>

@@ -89,13 +89,13 @@ Public Class SupplierQueryBuilder
         Dim joined As New JoinClause(Enums.JoinType.LeftJoin, PLSUPPEM, PLSUPPM)
         ' Left join, so suppliers with no plsuppem row are still returned, with those columns
         ' null.
-        joined.ColumnList.Add(New JoinColumn("supplier", "supplier", Enums.Comparison.Equal))
+        joined.ColumnList.Add(New JoinColumn("supplier", "supplier", Enums.Comparison.Equals))
         MyBase.AddJoin(joined)
 
         ' plsuppgm is joined only under UseDA0370, the same switch AddColumns uses.
         If Me.UseDA0370 Then
             joined = New JoinClause(Enums.JoinType.LeftJoin, PLSUPPGM, PLSUPPM)
-            joined.ColumnList.Add(New JoinColumn("supplier", "supplier", Enums.Comparison.Equal))
+            joined.ColumnList.Add(New JoinColumn("supplier", "supplier", Enums.Comparison.Equals))
             MyBase.AddJoin(joined)
         End If
 

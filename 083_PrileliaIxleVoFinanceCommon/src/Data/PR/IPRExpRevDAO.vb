@@ -7,6 +7,7 @@ Namespace Data.PR
         Function Insert(ByVal prExpRevDAO As PRExpRevDTO) As Boolean
         Function Update(ByVal prExpRevDTO As PRExpRevDTO) As Boolean
         Function GetData(ByVal ExpCode As String) As PRExpRevDTO
+        Property CodeStructureProvider As ICodeStructureProvider
 
         ''' <summary>
         ''' GetAllData takes an exp_rev_ind value, while GetData fetches one record by expense code.

@@ -133,7 +133,7 @@ Namespace Data.SL
 
         End Sub
 
-        Protected Sub AddOrderBy()
+        Protected Overloads Sub AddOrderBy()
             ' Only the unfiltered list is sorted by customer. Reads for a given code list keep the
             ' database's own order.
             If CodeList Is Nothing Then

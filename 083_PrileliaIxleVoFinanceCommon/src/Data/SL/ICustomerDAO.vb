@@ -11,6 +11,8 @@ Namespace Data.SL
         ''' Returns the customer's currency as a String code.
         ''' </summary>
         Function GetCurrencyForCustomer(ByVal customer As String) As String
+        Overloads Function GetData(ByVal keyList As List(Of String)) As IEnumerable(Of CustomerDTO)
+        Overloads Function GetData(ByVal code As String) As CustomerDTO
 
     End Interface
 End Namespace

@@ -25,7 +25,7 @@ Namespace Validation.GL
         ''' <summary>
         ''' Suspended codes are rejected unless this is switched on.
         ''' </summary>
-        Public Property AllowSuspended As Boolean = False
+        Public Property AllowSuspended As Boolean = False Implements IGLCodeValidator.AllowSuspended
         Protected Overrides ReadOnly Property BaseProperties As String()
             Get
                 Return New String() {"SourceID", "NominalCode"}
@@ -89,7 +89,7 @@ Namespace Validation.GL
                 Return Me.ValidGLCode.IsShortCode
             End Get
         End Property
-        Public Property AllowSuspended As Boolean = False
+        Public Property AllowSuspended As Boolean = False Implements IGLCodeValidatorNew.AllowSuspended
 
 
 #End Region 'Properties
@@ -170,7 +170,7 @@ Namespace Validation.GL
             Me.MessageId = messageId
         End Sub
 
-        Public Sub New(ByVal messageId As String, ByVal additionFieldNames As String())
+        Public Sub New(ByVal messageId As String, ByVal ParamArray additionFieldNames As String())
             Me.MessageId = messageId
             Me.AdditionFieldNames = additionFieldNames
         End Sub

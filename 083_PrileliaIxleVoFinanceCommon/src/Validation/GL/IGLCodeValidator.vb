@@ -5,6 +5,7 @@ Namespace Validation.GL
         ViaProjectOnly
         NotViaProject
         None
+        Direct = ViaProjectOnly
     End Enum
 
     ''' <summary>

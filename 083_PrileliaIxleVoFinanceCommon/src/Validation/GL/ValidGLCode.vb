@@ -104,7 +104,7 @@ Namespace Validation.GL
         ''' <value></value>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public ReadOnly Property IsShortCode() As Boolean
+        Public ReadOnly Property IsShortCode() As Boolean Implements IValidGLCode.IsShortCode
             Get
                 Return _isShortCode
             End Get

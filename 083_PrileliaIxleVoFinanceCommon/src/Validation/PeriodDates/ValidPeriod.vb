@@ -203,7 +203,7 @@ Namespace Validation.PeriodDates
         End Function
 
         Private _userGroup As String
-        Public Property UserGroup() As String
+        Public Property UserGroup() As String Implements IValidPeriod.UserGroup
             Get
                 Return Me._userGroup
             End Get
@@ -385,7 +385,7 @@ Namespace Validation.PeriodDates
 
         End Function
 
-        Public Overridable Function GetDefaultLastPeriod() As Int16
+        Public Overridable Function GetDefaultLastPeriod() As Int16 Implements IValidPeriod.GetDefaultLastPeriod
             Return SageConfig.GetShort("LASTPERIOD")
         End Function
 

@@ -37,8 +37,8 @@ Namespace Data.ST
                 _sageVersion = sageVersion
             End Sub
 
-            Public Function MapRow(reader As IDataReader, rowNum As Integer) As StockEMDTO Implements IRowMapper(Of DTO.StockEMDTO).MapRow
-                Dim resultReader As Data.NullMappingDataReader = reader
+            Public Function MapRow(reader As IDataReader, rowNum As Integer) As StockEMDTO Implements IRowMapper(Of StockEMDTO).MapRow
+                Dim resultReader As API.Framework.Data.NullMappingDataReader = reader
                 Dim resultDTO As New StockEMDTO
                 With resultDTO
                     If _sageVersion < 6 Then

@@ -53,17 +53,17 @@ Namespace Data.ST
             Dim updateParamsAndValuesByTable As MasterTablesUpdateResults = MyBase.CreateNewFieldsList(stock)
 
             ' Item(...) expects the base result to already hold an entry for each bound table.
-            updateParamsAndValuesByTable.Item(MasterTableName).UpdateParams.Add(New DBParamAndValueDTO("last_where_used_ru") With {.Value = 0, .DBType = Data.DbType.Int64})
+            updateParamsAndValuesByTable.Item(MasterTableName).UpdateParams.Add(New DBParamAndValueDTO("last_where_used_ru") With {.Value = 0, .DBType = DbType.Int64})
 
-            updateParamsAndValuesByTable.Item(StockEM).UpdateParams.Add(New DBParamAndValueDTO("ssdstate") With {.Value = String.Empty, .DBType = Data.DbType.String})
+            updateParamsAndValuesByTable.Item(StockEM).UpdateParams.Add(New DBParamAndValueDTO("ssdstate") With {.Value = String.Empty, .DBType = DbType.String})
             ' The spare column in stockem is written only on layouts before version 6.
             If SageConfig.Sage500Version < 6 Then
-                updateParamsAndValuesByTable.Item(StockEM).UpdateParams.Add(New DBParamAndValueDTO("spare") With {.Value = String.Empty, .DBType = Data.DbType.String})
+                updateParamsAndValuesByTable.Item(StockEM).UpdateParams.Add(New DBParamAndValueDTO("spare") With {.Value = String.Empty, .DBType = DbType.String})
             End If
 
             ' consumer_unit gets an empty default here, and it is also bound to
             ' Stockxpg.ConsumerUnit below.
-            updateParamsAndValuesByTable.Item(StockxPGM).UpdateParams.Add(New DBParamAndValueDTO("consumer_unit") With {.Value = String.Empty, .DBType = Data.DbType.String})
+            updateParamsAndValuesByTable.Item(StockxPGM).UpdateParams.Add(New DBParamAndValueDTO("consumer_unit") With {.Value = String.Empty, .DBType = DbType.String})
 
             Return updateParamsAndValuesByTable
 
@@ -72,7 +72,7 @@ Namespace Data.ST
         ''' <summary>
         ''' Inserts only. Updates find the row through UpdateWhereCondition instead.
         ''' </summary>
-        Protected Overrides Sub AddParamsForBinding(stock As StockDTO, binding As DTOBindingField, newValue As Object, propAttrInf As API.Types.PropsAndAttributesDTO, isNew As Boolean)
+        Protected Overrides Sub AddParamsForBinding(stock As StockDTO, binding As DTOBindingField, newValue As Object, propAttrInf As PropsAndAttributesDTO, isNew As Boolean)
 
             If isNew Then
 

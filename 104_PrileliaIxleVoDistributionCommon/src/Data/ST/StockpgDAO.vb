@@ -25,7 +25,7 @@ Namespace Data.ST
 
             Public Function MapRow(reader As IDataReader, rowNum As Integer) As StockxpgDTO Implements IRowMapper(Of StockxpgDTO).MapRow
 
-                Dim resultReader As Data.NullMappingDataReader = reader
+                Dim resultReader As API.Framework.Data.NullMappingDataReader = reader
                 Return New StockxpgDTO With
                     {
                         .Warehouse = resultReader.GetString("warehouse"),

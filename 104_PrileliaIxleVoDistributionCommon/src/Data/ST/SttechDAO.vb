@@ -21,7 +21,7 @@ Namespace Data.ST
         Private Class SttechRowMapper
             Implements IRowMapper(Of SttechDTO)
             Public Function MapRow(reader As IDataReader, rowNum As Integer) As SttechDTO Implements IRowMapper(Of SttechDTO).MapRow
-                Dim resultReader As Data.NullMappingDataReader = reader
+                Dim resultReader As API.Framework.Data.NullMappingDataReader = reader
                 Return New SttechDTO With
                    {
                        .WareHouse = resultReader.GetString("warehouse"),

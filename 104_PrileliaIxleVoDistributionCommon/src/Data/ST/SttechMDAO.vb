@@ -73,7 +73,7 @@ Namespace Data.ST
 
         Public Function MapRow(reader As IDataReader, rowNum As Integer) As STUnitCDTO Implements IRowMapper(Of STUnitCDTO).MapRow
 
-            Dim nullMapReader As Data.NullMappingDataReader = reader
+            Dim nullMapReader As API.Framework.Data.NullMappingDataReader = reader
 
             Return New STUnitCDTO() With {.BaseName = nullMapReader.GetString("base_name"),
                                             .ConvertedUnit = nullMapReader.GetString("converted_unit"),
@@ -153,7 +153,7 @@ Namespace Data.ST
         Implements IRowMapper(Of STUnitDDTO)
 
         Public Function MapRow(reader As IDataReader, rowNum As Integer) As STUnitDDTO Implements IRowMapper(Of STUnitDDTO).MapRow
-            Dim resultReader As Data.NullMappingDataReader = reader
+            Dim resultReader As API.Framework.Data.NullMappingDataReader = reader
             Return New STUnitDDTO() With {.UnitCode = resultReader.GetString("unit_code"),
                                     .Description = resultReader.GetString("description"),
                                     .LongDescription = resultReader.GetString("long_desc"),

@@ -47,7 +47,7 @@ Namespace Validation.Account.Utility
                         If Trim(noteSpace).Length > maxLength Then
                             noteSpace = previousNoteSpace
                             parsedNotes.Add(New NotesDTO() With {.AccountCode = accountCode.Trim(),
-                                                                     .LineNumber = lineNumber,
+                                                                     .ArrayOffset = lineNumber,
                                                                      .NoteText = Trim(noteSpace),
                                                                      .StatementPos = "n"})
                             ' The For increment then moves i to j, so the next line starts with
@@ -57,7 +57,7 @@ Namespace Validation.Account.Utility
                             Exit For
                         ElseIf j = lastWordPos Then
                             parsedNotes.Add(New NotesDTO() With {.AccountCode = accountCode.Trim(),
-                                                                     .LineNumber = lineNumber,
+                                                                     .ArrayOffset = lineNumber,
                                                                      .NoteText = Trim(noteSpace),
                                                                      .StatementPos = "n"})
                             ' This pushes i past the last index so the outer loop ends.
@@ -69,7 +69,7 @@ Namespace Validation.Account.Utility
                 Next
             Else
                 parsedNotes.Add(New NotesDTO() With {.AccountCode = accountCode.Trim(),
-                                                         .LineNumber = 1,
+                                                         .ArrayOffset = 1,
                                                          .NoteText = notes.Trim(),
                                                          .StatementPos = "n"})
             End If
@@ -85,7 +85,7 @@ Namespace Validation.Account.Utility
 
             ' Lines are sorted by LineNumber, so list order does not matter. Every NoteText must
             ' be non-null, and an empty list gives "".
-            For Each notesLine In From currentNotesDTO In notes Order By currentNotesDTO.LineNumber
+            For Each notesLine In From currentNotesDTO In notes Order By currentNotesDTO.ArrayOffset
                 currentNote = notesLine.NoteText
                 ' One space goes between lines unless the previous line ended with, or this one
                 ' starts with, a space. This joins lines back into the text that SplitNotes

@@ -24,7 +24,7 @@ Namespace Validation.FinancialTransaction.Item
                     Else
                         .AccountBaseCurrConv = CurrencyFactory.Create(.AccountCurrency, .EffectiveDate, .TransPeriod, .TransYear)
                     End If
-                Catch ex As Types.CurrencyConversionException
+                Catch ex As CurrencyConversionException
                     Dim messageName = Replace(ex.GetType().Name, "Exception", "")
                     ' The message key is built as in AccountBaseCurrencyNew, but the four
                     ' arguments are field names, not values. New String(3) holds four elements.

@@ -22,7 +22,7 @@ Namespace Validation.FinancialTransaction.Item
                     financialTransItem.AccountBaseCurrConv = CurrencyFactory.Create(financialTransItem.AccountCurrency,
                                                             financialTransItem.EffectiveDate, financialTransItem.TransPeriod, financialTransItem.TransYear)
                 End If
-            Catch ex As IxleVo.Common.Types.CurrencyConversionException
+            Catch ex As CurrencyConversionException
                 ' The message key is the exception type name with "Exception" removed, so
                 ' CurrencyConversionException gives "CurrencyConversion". The arguments are the
                 ' values used for the rate lookup.

@@ -33,7 +33,7 @@ Namespace Validation.FinancialTransaction.Item
                 .UserItemTotal = 0
                 .UserItemVATTotal = 0
 
-                For Each detail In .Details
+                For Each detail As IFinancialTransDetail In .Details
                     ' "V" lines count toward the VAT total. Every line except "R" counts toward
                     ' the item total, so VAT lines are counted in both.
                     If detail.GoodsVATIndicator = "V" Then

@@ -62,7 +62,7 @@ Namespace Validation.FinancialTransaction.PostDetails
 
 
                         Dim itemNumber As Integer = 1
-                        For Each detail In .Details
+                        For Each detail As IFinancialTransDetail In .Details
                             Dim lineDetail = detail
                             Dim nonRecVATFound = False
                             lineDetail.LineNumber = itemNumber
@@ -97,7 +97,7 @@ Namespace Validation.FinancialTransaction.PostDetails
                     ' Other methods add no lines; VAT total is the sum of lines already marked
                     ' "V".
                     .VATTotal = 0
-                    For Each detail In .Details
+                    For Each detail As IFinancialTransDetail In .Details
 
                         If detail.GoodsVATIndicator = "V" Then
                             .VATTotal = .VATTotal + detail.TransactionValue
@@ -151,7 +151,7 @@ Namespace Validation.FinancialTransaction.PostDetails
                     VATAllocationService.RoundCurrNonRecVAT(vatItem)
                 Next
 
-                For Each detail In transItem.Details
+                For Each detail As IFinancialTransDetail In transItem.Details
                     For Each vatItem In detail.VATData
                         VATAllocationService.RoundVATItem(vatItem)
                     Next

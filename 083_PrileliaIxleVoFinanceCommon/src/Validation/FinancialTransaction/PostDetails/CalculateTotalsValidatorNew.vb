@@ -183,7 +183,7 @@ Public Class CalculateTotalsAndVATNew
                 .VATTotal = 0
                 For Each detail As IFinancialTransDetail In .Details()
                     If CType(detail, IVatableFinancialDetail).GoodsVATIndicator = "V" Then
-                        .VATTotal = .VATTotal + CType(detail, IVatableFinancialDetail).TransactionValue
+                        .VATTotal = .VATTotal + detail.TransactionValue
 
                     End If
                 Next
@@ -264,7 +264,7 @@ Public Class CalculateTotalsAndVATNew
             End If
 
             For Each vatItem In (From financialTransDetail In transItem.Details _
-                                 From vatItem1 In financialTransDetail.VATData)
+                                 From vatItem1 In financialTransDetail.VATData Select vatItem1)
                 vatItem.DebugMe()
             Next
         End With

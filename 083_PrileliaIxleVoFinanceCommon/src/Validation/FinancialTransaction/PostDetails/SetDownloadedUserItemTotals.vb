@@ -1,7 +1,7 @@
 Imports Prilelia.IxleVo.Finance.Types.Financial
 Namespace Validation.FinancialTransaction.PostDetails
     Public Class SetDownloadedUserItemTotals
-        Inherits Item.ItemValidator
+        Inherits Validation.Item.ItemValidator
 
         Protected Overrides Function Validate(ByVal transItem As IFinancialTransItem) As Boolean
             With transItem

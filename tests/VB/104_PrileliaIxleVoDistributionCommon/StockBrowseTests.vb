@@ -1,0 +1,40 @@
+Imports System.Diagnostics
+Imports System.IO
+Imports Prilelia.IxleVo.Common.Cache
+Imports Prilelia.IxleVo.Common.Core
+Imports Prilelia.IxleVo.Common.Data
+Imports Prilelia.IxleVo.Common.SageConfiguration
+Imports Prilelia.IxleVo.Distribution.Common.Data.ST
+Imports Xunit
+
+Namespace IxleVoDistribution
+
+    <Collection("IxleVo company")>
+    Public Class StockBrowseTests
+
+        <Fact>
+        Public Sub StockItemsAreListedByWarehouseAndProduct()
+            Dim root As String = AppDomain.CurrentDomain.BaseDirectory
+            While Not File.Exists(Path.Combine(root, "scripts", "ixlevo-db.sh"))
+                root = Path.GetDirectoryName(root.TrimEnd(Path.DirectorySeparatorChar))
+            End While
+            Using reset = Process.Start(New ProcessStartInfo("bash", "scripts/ixlevo-db.sh reset") With {.WorkingDirectory = root, .UseShellExecute = False})
+                reset.WaitForExit()
+            End Using
+            Dim provider As New SageDBProvider(Spring.Data.Common.DbProviderFactory.GetDbProvider("MySqlConnector")) With {
+                .ConnectionString = "Server=" & Path.Combine(root, "build", "ixlevo-db", "mysqld.sock") & ";Database=ixlevo;User ID=ixlevo;Password=ixlevo"}
+            Dim template As New Spring.Data.Generic.AdoTemplate(provider) With {.DataReaderWrapperType = GetType(Prilelia.API.Framework.Data.NullMappingDataReader)}
+            Dim config As New SageConfig() With {.Policy = New SystemKeyDAO() With {.AdoTemplate = template}}
+            ' Made as its object definition makes it (its constructor is not public).
+            Dim stock = DirectCast(Activator.CreateInstance(GetType(StockDAO), True), StockDAO)
+            stock.AdoTemplate = template
+            stock.SageConfig = config
+            stock.ProjectConfig = New ProjectConfiguration() With {.ProjectProvider = DirectCast(config.Policy, SystemKeyDAO), .SageConfig = config}
+            stock.SageCompanyCache = New SageCompanyCache()
+
+            Dim items = stock.GetBrowseData()
+            Assert.Equal({"01GADGET", "01WIDGET"}, items.Select(Function(i) i.StockCode))
+            Assert.Equal("EACH", items(1).Unit)
+        End Sub
+    End Class
+End Namespace
