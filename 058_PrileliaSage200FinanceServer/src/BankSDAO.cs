@@ -2,7 +2,7 @@ using System.Collections.Generic;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Server.Core;
 using Prilelia.Sage200.Types.DAO;
-using Sage.Accounting.Application;
+using static Sage.Accounting.Application;
 using Sage.Accounting.CashBook;
 
 namespace Prilelia.Sage200.Finance.Server

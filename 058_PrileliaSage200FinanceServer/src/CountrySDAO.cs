@@ -46,7 +46,7 @@ namespace Prilelia.Sage200.Finance.Server
         public CountryCode GetCounty(string code, ICacheManager cacheManager)
         {
             bool wasCached = false;
-            return (CountryCode)cacheManager.GetCacheItem(CacheLevel.Permanent, "County", code, this.GetCounty, ref wasCached);
+            return (CountryCode)cacheManager.GetCacheItem(CacheLevel.ProcessLevel, "County", code, this.GetCounty, ref wasCached);
         }
     }
 }

@@ -1,7 +1,7 @@
 using Prilelia.DTO.Base;
 using Prilelia.Sage200.Finance.Server.CrmSupport;
 using Prilelia.Sage200.Finance.Types;
-using Prilelia.Sage200.Server.CrmService;
+using Prilelia.Sage200.CrmService;
 using Microsoft.VisualBasic.CompilerServices;
 using System;
 using System.Collections.Generic;

@@ -1,4 +1,5 @@
 using Autofac;
+using Autofac.Events;
 using Autofac.Extras.AggregateService;
 
 using Prilelia.DTO.Base.Interfaces;
@@ -9,7 +10,6 @@ using Prilelia.Sage200.Finance.Server.LedgerInvoice.Allocation;
 using Prilelia.Sage200.Finance.Server.NominalLedger;
 using Prilelia.Sage200.Finance.Server.POP;
 using Prilelia.Sage200.Finance.Server.ProjectAccounting;
-using Prilelia.Sage200.Finance.Server.PurchaseDeliveryAddress;
 using Prilelia.Sage200.Finance.Server.PurchaseLedger;
 using Prilelia.Sage200.Finance.Server.SalesLedger;
 using Prilelia.Sage200.Finance.Server.Stock;

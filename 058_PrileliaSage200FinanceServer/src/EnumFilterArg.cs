@@ -9,6 +9,11 @@ namespace Prilelia.Sage200.Finance.Server
     /// </summary>
     public class EnumFilterArg
     {
+        public EnumFilterArg(System.Type source)
+        : this(source, null)
+        {
+        }
+
         public EnumFilterArg(System.Type source, IEnumerable<string> itemsToReplace)
         : this(source, itemsToReplace, false)
         {

@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using Prilelia.DTO.Base;
 using Prilelia.Sage200.Finance.Types;
-using Prilelia.Sage200.Server.CrmService;
+using Prilelia.Sage200.CrmService;
 
 namespace Prilelia.Sage200.Finance.Server
 {

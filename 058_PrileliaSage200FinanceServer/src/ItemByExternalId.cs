@@ -54,7 +54,7 @@ namespace Prilelia.Sage200.Finance.Server
 
         public void PopulateExternalId(T sageObject, BusinessDTO dto)
         {
-             dto.SourceID = GetExternalId(sageObject, dto);
+             dto.SourceId = GetExternalId(sageObject, dto);
         }
 
         public ExternalIdResult<T> GetExistingItem(BusinessDTO dto)
@@ -75,7 +75,7 @@ namespace Prilelia.Sage200.Finance.Server
 
                 if (!string.IsNullOrWhiteSpace(columnName))
                 {
-                    externalId = Convert.ToString(dto.SourceID);
+                    externalId = Convert.ToString(dto.SourceId);
                     if (!string.IsNullOrWhiteSpace(externalId))
                     {
                         objectFound = Find(columnName, externalId);
@@ -153,7 +153,7 @@ namespace Prilelia.Sage200.Finance.Server
                     // Reads through the property descriptor first and falls back to the raw field
                     // value if that throws.
                     try { 
-                        value= ((Sage.ObjectStore.Builder.Field)sageObject.Fields[columnName]).PropertyDescriptor.GetValue(sageObject);
+                        value= ((Sage.ObjectStore.Field)sageObject.Fields[columnName]).PropertyDescriptor.GetValue(sageObject);
                     }
                     catch (Exception)
                     {
@@ -172,11 +172,11 @@ namespace Prilelia.Sage200.Finance.Server
         /// </summary>
         public bool ValidExternalId(T sageObject, BusinessDTO dto)
         {
-            if (dto.SourceID == null || string.IsNullOrWhiteSpace(dto.SourceID.ToString()))
+            if (dto.SourceId == null || string.IsNullOrWhiteSpace(dto.SourceId.ToString()))
                 return true; // not supplied is always OK
 
             var val = GetExternalId(sageObject, dto);
-            if (String.IsNullOrWhiteSpace(val) || (val.TrimEnd() ?? "") != (dto.SourceID.ToString().TrimEnd() ?? ""))
+            if (String.IsNullOrWhiteSpace(val) || (val.TrimEnd() ?? "") != (dto.SourceId.ToString().TrimEnd() ?? ""))
                 return false;
 
             return true;

@@ -7,7 +7,6 @@ using Prilelia.API.Common.Validation;
 using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Core;
 using Prilelia.DTO.Base.Enums;
-using Prilelia.DTO.Base.Exception;
 using Prilelia.Sage200.Finance.Server.OrderProcessing;
 using Prilelia.Sage200.Finance.Server.POP;
 using Prilelia.Sage200.Finance.Server.PurchaseLedger;
@@ -26,7 +25,7 @@ using Prilelia.Sage200.Finance.Types.PurchaseOrder;
 using Prilelia.Sage200.Server.Core;
 using Prilelia.Sage200.Server.Types;
 using Prilelia.Sage200.Types;
-using Sage.Accounting.Application;
+using static Sage.Accounting.Application;
 using Sage.Accounting.Common;
 using Sage.Accounting.Exceptions;
 using Sage.Accounting.Exceptions.Common;
@@ -378,7 +377,7 @@ namespace Prilelia.Sage200.Finance.Server {
                 foreach (PurchaseOrderDTOBase purchaseOrderDTOBase in purchaseOrderBaseDTOBase.Children)
                     purchaseOrderDTOBase.DeleteNonExistingLine = false;
 
-                if (InternalValidate(purchaseOrderBaseDTOBase, ValidationMode.Price).ErrorList.Count == 0)
+                if (InternalValidate(purchaseOrderBaseDTOBase, ValidationMode.Calculate).ErrorList.Count == 0)
                     purchaseOrderBaseDTOBase = PopulateValues(purchaseOrderBaseDTOBase);
 
                 MapMessagesInBatch(purchaseOrderBaseDTOBase);

@@ -157,7 +157,7 @@ namespace Prilelia.Sage200.Finance.Server
                 var returnValueISCACHITEMADDED = false;
                 // Entries are cached per session under the raw code text, so "5" and "05" become
                 // separate entries even though both parse to code 5.
-                return (TaxCode)cacheManager.GetCacheItem(CacheLevel.Session, "TaxCodeByCodeCache", code, new Func<string, object>(GetTaxCode), ref returnValueISCACHITEMADDED);
+                return (TaxCode)cacheManager.GetCacheItem(CacheLevel.CompanyLevel, "TaxCodeByCodeCache", code, new Func<string, object>(GetTaxCode), ref returnValueISCACHITEMADDED);
             }
 
             return GetTaxCode(code);
@@ -186,7 +186,7 @@ namespace Prilelia.Sage200.Finance.Server
                 // The cache key is the code as text, and the loader is the string overload, which
                 // parses it back to a short. For example, 12 is stored under "12" in the
                 // "TaxCodeByShortCache" session cache.
-                return (TaxCode)cacheManager.GetCacheItem(CacheLevel.Session, "TaxCodeByShortCache", code.ToString(), new Func<string, object>(GetTaxCode), ref returnValueISCACHITEMADDED);
+                return (TaxCode)cacheManager.GetCacheItem(CacheLevel.CompanyLevel, "TaxCodeByShortCache", code.ToString(), new Func<string, object>(GetTaxCode), ref returnValueISCACHITEMADDED);
             }
 
             return GetTaxCode(code);

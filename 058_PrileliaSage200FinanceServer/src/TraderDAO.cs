@@ -1,7 +1,6 @@
 using Prilelia.DTO.Base;
 using Prilelia.Sage200.Finance.Server.Master;
 using Prilelia.Sage200.Finance.Server.Types;
-using Prilelia.Sage200.Server.Common;
 using Prilelia.Sage200.Server.Types;
 using Prilelia.Sage200.Server.Types.Interfaces;
 using Prilelia.Sage200.Types.DAO;

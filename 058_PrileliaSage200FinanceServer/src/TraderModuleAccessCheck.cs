@@ -1,5 +1,4 @@
 using Prilelia.DTO.Base;
-using Prilelia.Sage200.Server.Common.ModuleAccessCheck;
 using Prilelia.Sage200.Server.Types.Interfaces;
 using System;
 

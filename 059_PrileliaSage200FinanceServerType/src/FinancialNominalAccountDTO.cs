@@ -14,18 +14,22 @@ namespace Prilelia.Sage200.Finance.Server.Types
     public class FinancialNominalAccountDTO : INominalAnalysis
     {
         String _AccountReference;
+        [DTOField("Nominal Account", 8)]
         public virtual String AccountReference { get; set; }
 
         String _Department;
+        [DTOField("Department", 3)]
         public virtual String Department { get; set; }
 
         String _CostCentre;
+        [DTOField("Cost Centre", 3)]
         public virtual String CostCentre { get; set; }
 
         String _Description;
         public String Description { get; set; }
 
         String _Name;
+        [DTOField("Nominal Account Name", 60)]
         public String Name { get; set; }
 
         String _NominalCode;

@@ -155,6 +155,19 @@ namespace Prilelia.Sage200.Finance.Server.Types
         [IgnoreDataMember]
         public object ProjectCoordinator { get; set; }
 
+        private ConfirmationDTO _exceedLimitConfirmation;
+
+        /// <summary>
+        /// The user's answer to the credit limit warning; created empty on first read, like the
+        /// order confirmations.
+        /// </summary>
+        [DataMember]
+        public ConfirmationDTO ExceedLimitConfirmation
+        {
+            get { return _exceedLimitConfirmation ?? (_exceedLimitConfirmation = new ConfirmationDTO()); }
+            set { _exceedLimitConfirmation = value; }
+        }
+
         /// <summary>
         /// The batch that holds this invoice.
         /// </summary>

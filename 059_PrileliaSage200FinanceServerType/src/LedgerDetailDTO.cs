@@ -14,6 +14,7 @@ namespace Prilelia.Sage200.Finance.Server.Types
         /// <summary>
         /// TaxCode, TaxRate and TaxCodeShort carry no DataMember, so they are not serialized.
         /// </summary>
+        [DTOField("Tax Code")]
         public string TaxCode { get; set; }
 
         [DataMember]
@@ -24,8 +25,10 @@ namespace Prilelia.Sage200.Finance.Server.Types
         [DTOField("Tax Value")]
         public decimal? TaxValue { get; set; }
 
+        [DTOField("Tax Rate")]
         public string TaxRate { get; set; }
 
+        [DTOField("Tax Code Number")]
         public short? TaxCodeShort { get; set; }
 
         [DataMember]
@@ -42,6 +45,7 @@ namespace Prilelia.Sage200.Finance.Server.Types
         /// Not serialized. The getter never returns null: an empty account is created on first
         /// read.
         /// </summary>
+        [DTOField("Nominal Account", SpecialProperties.Internal)]
         public FinancialNominalAccountDTO NominalAccountDTO
         {
             get

@@ -30,7 +30,7 @@ namespace Prilelia.Sage200.Finance.Server.Types
         /// </summary>
         private BinList _bins;
 
-        [DataMember, DTOField("Bins", SpecialProperties.Array)]
+        [DataMember, DTOField("Bins", SpecialProperties.Array | SpecialProperties.ChildList)]
         public BinList BinItems
         {
             get

@@ -14,7 +14,7 @@ namespace Prilelia.Sage200.Finance.Server.Types
         /// Not a DataMember, so the parent link is not serialized. It is rebuilt from the owning
         /// list, and with no ParentList the getter and setter both throw.
         /// </summary>
-        [DTOField("PL Invoice", SpecialProperties.Parent)]
+        [DTOField("PL Invoice", SpecialProperties.Parent | SpecialProperties.NotPersisted)]
         public PLInvoiceDTO PLInvoiceDTO
         {
             // The cast throws if the list's parent is not a PLInvoiceDTO.

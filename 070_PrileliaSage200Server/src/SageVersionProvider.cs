@@ -23,7 +23,7 @@ namespace Prilelia.Sage200.Server
         public SageVersionProvider(API.Types.Interfaces.ISageApplication sageApplication)
         {
             // Checked before any property is read from sageApplication.
-            API.Types.Ensure.IsNotNull(nameof(sageApplication), sageApplication, null);
+            API.Types.Ensure.IsNotNull(nameof(sageApplication), sageApplication);
             SageVersion = sageApplication.SageVersion;
             SageBuildVersion = sageApplication.SageBuildVersion;
             ActiveUserName = sageApplication.ActiveUserName;

@@ -27,4 +27,13 @@ Public Enum ModuleTypeEnum
     SupplierPriceList
     Suppliers
     TaxSettlementCreditNote
+    ' The Sage 200 module groups whose ledger a transaction date is checked against (058
+    ' TransactionDatesValidator).
+    Sales
+    Purchasing
+    Cashbook
+    Opportunities
+    Projects
+    Core
+    Nominal
 End Enum

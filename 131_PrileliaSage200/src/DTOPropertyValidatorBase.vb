@@ -213,7 +213,7 @@ Public Class DTOPropertyValidatorBase(Of T As BusinessDTO)
     'If the length is defined for the string and and if the string length exceeds the maximum
     'length, add a validation error (InvalidLength) and validate it failed. 
     If mdf.DataLength > 0 And
-      mdf.PropertyType = PropertyType.ptString AndAlso
+      mdf.PropertyType = PropertyType.[String] AndAlso
       obj IsNot Nothing Then
       ' Trailing spaces are ignored. With DataLength 5, "ABC   " passes and "ABCDEF" fails.
       Dim s As String = CType(obj, String).TrimEnd()

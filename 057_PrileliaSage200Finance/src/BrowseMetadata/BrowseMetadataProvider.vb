@@ -104,7 +104,7 @@ Public Class BrowseMetadataProvider
             'Stock Revenue Code Details
             newList.Add(New DTO.Base.MetaData.BrowseMetadata(StockItemSchema.StockNominalCode, "Stock Nominal Code"))
             newList.Add(New DTO.Base.MetaData.BrowseMetadata(StockItemSchema.StockNominalDepartment, "Stock Department"))
-            newList.Add(New DTO.Base.MetaData.BrowseMetadata(StockItemSchema.StockNominalDepartment, "Stock Cost Centre"))
+            newList.Add(New DTO.Base.MetaData.BrowseMetadata(StockItemSchema.StockNominalCostCentre, "Stock Cost Centre"))
 
             ' As with the sales list, later calls return this stored list and do not reread the
             ' stock columns.

@@ -1,6 +1,7 @@
 namespace Prilelia.Sage200.Finance.Server.Core
 {
     using Prilelia.Sage200.Finance.Server.SystemKeys;
+    using Prilelia.Sage200.Server.Core;
     using Prilelia.Sage200.Types.DAO;
 
     using Sage.ObjectStore;

@@ -1,7 +1,5 @@
 using System;
-using Prilelia.Sage200.Finance.Server.Address;
 using Prilelia.Sage200.Finance.Server.CustomerDeliveryAddress;
-using Prilelia.Sage200.Finance.Server.GeneralLedger;
 using Prilelia.Sage200.Finance.Server.POP;
 using Prilelia.Sage200.Finance.Server.ProjectAccounting;
 

@@ -10,9 +10,12 @@ using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Server.Types.BrowseSchema;
 using Prilelia.Sage200.Finance.Types.Browse;
 using Prilelia.Sage200.Server.Core;
+using Sage.MMS.View.Data;
 
 namespace Prilelia.Sage200.Finance.Server.CoreBrowse
 {
+    using BrowseMetadata = Prilelia.DTO.Base.MetaData.BrowseMetadata;
+
     public class NLBrowseServices : BrowseServicesBase, INLBrowseServices
     {
         private readonly INominalAccountSDAO _nominalAccountSDAO;

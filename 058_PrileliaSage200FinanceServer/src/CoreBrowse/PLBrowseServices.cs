@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using Prilelia.DTO.Base;
-using Prilelia.DTO.Base.Attributes.Caching;
 using Prilelia.DTO.Base.MetaData;
 using Prilelia.DTO.Base.Models;
 using Prilelia.Sage200.Finance.Server.LedgerInvoice.Allocation;
@@ -18,6 +17,8 @@ using Sage.MMS.View.Data.PurchaseLedger;
 
 namespace Prilelia.Sage200.Finance.Server.CoreBrowse
 {
+    using BrowseMetadata = Prilelia.DTO.Base.MetaData.BrowseMetadata;
+
     public class PLBrowseServices : BrowseServicesBase, IPLBrowseServices
     {
         private readonly ISupplierDAO _supplierDAO;

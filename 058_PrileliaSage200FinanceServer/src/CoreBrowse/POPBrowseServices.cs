@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Linq;
 using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Attributes;
-using Prilelia.DTO.Base.Attributes.Caching;
 using Prilelia.DTO.Base.MetaData;
 using Prilelia.DTO.Base.Models;
 using Prilelia.Sage200.Finance.Server.POP;
@@ -18,6 +17,8 @@ using Sage.MMS.View.Data.POP;
 
 namespace Prilelia.Sage200.Finance.Server.CoreBrowse
 {
+    using BrowseMetadata = Prilelia.DTO.Base.MetaData.BrowseMetadata;
+
     public class POPBrowseServices : BrowseServicesBase, IPOPBrowseServices
     {
         private readonly IPurchaseOrderSDAO _purchaseOrderSDAO;

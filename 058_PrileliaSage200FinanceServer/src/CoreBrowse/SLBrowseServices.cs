@@ -19,6 +19,8 @@ using Prilelia.Sage200.Finance.Server.Types;
 
 namespace Prilelia.Sage200.Finance.Server.CoreBrowse
 {
+    using BrowseMetadata = Prilelia.DTO.Base.MetaData.BrowseMetadata;
+
     /// <summary>
     /// Sales ledger browse service. Each data method calls CheckLicence before handing the request
     /// to its DAO.

@@ -17,6 +17,8 @@ using Sage.Accounting.Stock;
 
 namespace Prilelia.Sage200.Finance.Server.CoreBrowse
 {
+    using BrowseMetadata = Prilelia.DTO.Base.MetaData.BrowseMetadata;
+
     /// <summary>
     /// Sales order browse service. Each data method checks the licence first, then delegates to the
     /// SOP DAO.

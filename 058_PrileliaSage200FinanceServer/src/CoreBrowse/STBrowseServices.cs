@@ -15,6 +15,8 @@ using Prilelia.DTO.Base.Models;
 
 namespace Prilelia.Sage200.Finance.Server.CoreBrowse
 {
+    using BrowseMetadata = Prilelia.DTO.Base.MetaData.BrowseMetadata;
+
     /// <summary>
     /// Stock browse service. It covers warehouses, units, stock analysis codes and the column
     /// metadata for stock, POP and SOP stock browses.
@@ -129,7 +131,7 @@ namespace Prilelia.Sage200.Finance.Server.CoreBrowse
             popMetadata.Add(new BrowseMetadata(StockItemSchema.TaxCodeDescription, "Tax Code"));
             popMetadata.Add(new BrowseMetadata(StockItemSchema.StockNominalCode, "Stock Nominal Code"));
             popMetadata.Add(new BrowseMetadata(StockItemSchema.StockNominalDepartment, "Stock Department"));
-            popMetadata.Add(new BrowseMetadata(StockItemSchema.StockNominalDepartment, "Stock Cost Centre"));
+            popMetadata.Add(new BrowseMetadata(StockItemSchema.StockNominalCostCentre, "Stock Cost Centre"));
             _popStockMetadata = popMetadata;
             return popMetadata;
         }

@@ -2,15 +2,14 @@ namespace Prilelia.Sage200.Finance.Server.CrmSupport
 {
     using System.Collections.Generic;
     using System.Linq;
+    using static Sage.Accounting.Application;
 
     using Prilelia.DTO.Base;
     using Prilelia.Sage200.Finance.Types;
-    using Prilelia.Sage200.Server.CrmService;
-    using Prilelia.Sage200.Types.Exceptions;
+    using Prilelia.Sage200.CrmService;
 
     using Microsoft.VisualBasic.CompilerServices;
 
-    using Sage.Accounting.Application;
 
     /// <summary>
     /// A request helper to be used when accessing CRM data through the web service. This means that SOAP calls need to be made

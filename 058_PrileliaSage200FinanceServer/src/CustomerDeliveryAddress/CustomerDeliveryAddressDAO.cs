@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using Prilelia.DTO.Base.Models;
 using Prilelia.Sage200.Finance.Types;
-using Prilelia.Sage200.Finance.Types.CustomerDeliveryAddress;
 using Prilelia.Sage200.Types;
 using Prilelia.Sage200.Types.DAO;
 using Sage.MMS.View.Data.SalesLedger;
@@ -11,7 +10,6 @@ namespace Prilelia.Sage200.Finance.Server.CustomerDeliveryAddress
 {
     using Prilelia.Sage200.Finance.Server.SalesLedger;
     using Prilelia.Sage200.Finance.Server.Types.CustomerDeliveryAddress;
-    using Prilelia.Sage200.Finance.Types.Operations;
     using Prilelia.Sage200.Server.Core;
 
     using Sage.Accounting.Common;

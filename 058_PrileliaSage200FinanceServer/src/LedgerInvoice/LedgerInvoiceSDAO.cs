@@ -1,9 +1,7 @@
 using Prilelia.DTO.Base.Interfaces;
-using Prilelia.Sage200.Finance.Server.Common;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Types.Browse;
 using Prilelia.Sage200.Server.Core;
-using Prilelia.Sage200.Server.Types.Extensions;
 using Prilelia.Sage200.Server.Types.Interfaces;
 using Prilelia.Sage200.Types.DAO;
 using Sage.Accounting;
@@ -26,6 +24,8 @@ using System.Linq;
 
 namespace Prilelia.Sage200.Finance.Server.LedgerInvoice
 {
+    using Trader = Sage.Accounting.TradeLedger.Trader;
+
     /// <summary>
     /// Shared reader for posted supplier and customer ledger entries. Subclasses supply the entry
     /// factories, the account ID column name, the control nominal type and the DTO types, so the
@@ -164,20 +164,20 @@ namespace Prilelia.Sage200.Finance.Server.LedgerInvoice
 
             // Logic to turn flags into an inFilter
             // if any of the flags are set for items or credits
-            if (dataArgs.ItemTypes.HasFlag(TradingItemTypeEnum.Invoices) ||
+            if (dataArgs.ItemTypes.HasFlag(TradingItemTypeEnum.ItemTypeTypeInvoice) ||
                 dataArgs.CreateOrDebits.HasFlag(CreditsOrDebitsEnum.Credits))
             {
                 // then add the "Invoice" item to the list
                 itemType.Add(TradingAccountEntryTypeEnum.Invoice);
             }
             // Same again for the remaining flags
-            if (dataArgs.ItemTypes.HasFlag(TradingItemTypeEnum.Payments) ||
+            if (dataArgs.ItemTypes.HasFlag(TradingItemTypeEnum.ItemTypeTypePurchasePaymentSalesReceipt) ||
                 dataArgs.CreateOrDebits.HasFlag(CreditsOrDebitsEnum.Debits))
             {
                 itemType.Add(TradingAccountEntryTypeEnum.Payment);
             }
 
-            if (dataArgs.ItemTypes.HasFlag(TradingItemTypeEnum.CreditNotes) ||
+            if (dataArgs.ItemTypes.HasFlag(TradingItemTypeEnum.ItemTypeTypeCreditNote) ||
                 dataArgs.CreateOrDebits.HasFlag(CreditsOrDebitsEnum.Debits))
             {
                 itemType.Add(TradingAccountEntryTypeEnum.CreditNote);
@@ -216,7 +216,7 @@ namespace Prilelia.Sage200.Finance.Server.LedgerInvoice
         /// purchase and sales control accounts do not collide. Only the first miss reads the
         /// control nominal codes.
         /// </summary>
-        private string GetControlAccount(ICacheManager cacheManager) => (string)cacheManager.GetCacheItem(CacheLevel.Automatic, "LedgerControlAccount" + ControlNominalCodeType.ToString(),
+        private string GetControlAccount(ICacheManager cacheManager) => (string)cacheManager.GetCacheItem(CacheLevel.CompanyLevel, "LedgerControlAccount" + ControlNominalCodeType.ToString(),
                     _ =>
                         GetControlAccount());
         private string GetControlAccount() => ControlNominalCodesFactory.Factory.CreateNew()[ControlNominalCodeType].NominalSpecification.Reference;
@@ -229,7 +229,7 @@ namespace Prilelia.Sage200.Finance.Server.LedgerInvoice
         {
             switch (documentTypeAsEnum)
             {
-                case InvoiceDocumentTypeEnum.DebitNote:
+                case InvoiceDocumentTypeEnum.Invoice:
                     return (int)TradingAccountEntryTypeEnum.CreditNote;
                 case InvoiceDocumentTypeEnum.CreditNote:
                     return (int)TradingAccountEntryTypeEnum.FinanceCharge;
@@ -350,7 +350,7 @@ namespace Prilelia.Sage200.Finance.Server.LedgerInvoice
             var documentTypeString = Utility.GetEnumData(new EnumFilterArg(typeof(TradingAccountEntryTypeEnum)) { EnumType = typeof(TradingAccountEntryTypeEnum) }).FirstOrDefault((EnumItemDTO x) => x.EnumValue == (int)entry.EntryType).Description;
             // Only "Credit Note" is respaced. Other multi-word descriptions keep their spaces.
             ledgerDTO.DocumentType = documentTypeString == "Credit Note" ? "CreditNote" : documentTypeString;
-            ledgerDTO.DocumentTypeAsEnum = entry.EntryType;
+            ledgerDTO.DocumentTypeAsEnum = (InvoiceDocumentTypeEnum)entry.EntryType;
             // This uses exact decimal equality, matching the OpenOnly query filter, so partly
             // allocated entries count as open.
             ledgerDTO.IsFullyAllocated = ledgerDTO.GrossValue == ledgerDTO.AllocatedValue;

@@ -62,7 +62,7 @@ namespace Prilelia.Sage200.Finance.Server.LedgerInvoice
             {
                 // Validation in SAVE mode keeps the Sage objects alive, so the posting below works
                 // on instruments that have already been validated.
-                if (InternalValidate((TBase)batchDTO, ValidationMode.SAVE).ErrorList.Count != 0)
+                if (InternalValidate((TBase)batchDTO, ValidationMode.Save).ErrorList.Count != 0)
                     return batchDTO;
 
                 // Every invoice in the batch is posted inside this single transaction, so a cancel
@@ -119,7 +119,7 @@ namespace Prilelia.Sage200.Finance.Server.LedgerInvoice
                         .Where(x => x.IsValid && !x.IsIgnored))
                     {
                         invoice.IsSaved = true;
-                        invoice.UpdateStatus = UpdateStatusEnum.Updated;
+                        invoice.UpdateStatus = UpdateStatusEnum.Saved;
                         InvoiceSageObjectDisposal.DisposeItem(invoice);
                     }
                 }
@@ -149,7 +149,7 @@ namespace Prilelia.Sage200.Finance.Server.LedgerInvoice
             RegisterInstancesAndReset();
             try
             {
-                InternalValidate(batchDTO, ValidationMode.TAX);
+                InternalValidate(batchDTO, ValidationMode.Calculate);
                 // In TAX mode the validator releases the Sage objects itself, and the finally
                 // block releases them again; DisposeItem nulls each reference, so the second pass
                 // does nothing.
@@ -217,8 +217,8 @@ namespace Prilelia.Sage200.Finance.Server.LedgerInvoice
                 TradingInstrumentGroupValidator.ValidationMode = validationMode;
                 // Fast validation applies only to a save that stops at the first error.
                 TradingInstrumentGroupValidator.FastValidate =
-                    validationMode == ValidationMode.SAVE && !batchDTO.ContinueSaveAfterError;
-                TradingInstrumentGroupValidator.PreserveSageObjects = validationMode == ValidationMode.SAVE;
+                    validationMode == ValidationMode.Save && !batchDTO.ContinueSaveAfterError;
+                TradingInstrumentGroupValidator.PreserveSageObjects = validationMode == ValidationMode.Save;
                 var validationPassed = TradingInstrumentGroupValidator.Validate(batchDTO);
                 RaiseValidationEndEvent(CurrentModule, batchDTO);
                 if (!validationPassed)

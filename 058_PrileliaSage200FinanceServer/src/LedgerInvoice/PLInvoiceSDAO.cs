@@ -1,5 +1,4 @@
 using Prilelia.DTO.Base.Interfaces;
-using Prilelia.Sage200.Finance.Server.Common;
 using Prilelia.Sage200.Finance.Server.PurchaseLedger;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Types.DAO;
@@ -11,6 +10,8 @@ using System;
 
 namespace Prilelia.Sage200.Finance.Server.LedgerInvoice
 {
+    using Trader = Sage.Accounting.TradeLedger.Trader;
+
     /// <summary>
     /// Purchase ledger specialisation. It reads supplier entries keyed by PLSupplierAccountID and
     /// excludes the purchase ledger control account.
@@ -20,12 +21,14 @@ namespace Prilelia.Sage200.Finance.Server.LedgerInvoice
         #region Abstract implementations
 
         #region Fields
-        /// <summary>
-        /// This field is not assigned anywhere in this class, so GetSupplier depends on it being
-        /// set elsewhere before use.
-        /// </summary>
         private ISupplierDAO _supplierDAO;
         #endregion
+
+        public PLInvoiceSDAO(IDAOServiceAggregate daoServiceAggregate, ISupplierDAO supplierDAO, ICacheManager cacheManager)
+            : base(daoServiceAggregate, cacheManager)
+        {
+            _supplierDAO = supplierDAO;
+        }
         public Supplier GetSupplier(string reference)
         {
             return this._supplierDAO.GetSupplier(reference);

@@ -1,5 +1,4 @@
 using Prilelia.DTO.Base.Interfaces;
-using Prilelia.Sage200.Finance.Server.Common;
 using Prilelia.Sage200.Finance.Server.SalesLedger;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Server.Types.SalesInvoice;
@@ -12,6 +11,8 @@ using System;
 
 namespace Prilelia.Sage200.Finance.Server.LedgerInvoice
 {
+    using Trader = Sage.Accounting.TradeLedger.Trader;
+
     /// <summary>
     /// Sales ledger specialisation. It reads customer entries keyed by SLCustomerAccountID,
     /// excludes the sales ledger control account and copies custom fields when support is set.
@@ -21,12 +22,14 @@ namespace Prilelia.Sage200.Finance.Server.LedgerInvoice
         #region Abstract implementations
 
         #region Fields
-        /// <summary>
-        /// This field has no constructor assignment in this class, so GetCustomer needs it set
-        /// before any lookup.
-        /// </summary>
         private readonly ICustomerDAO _customerDAO;
         #endregion
+
+        public SalesInvoiceSDAO(IDAOServiceAggregate daoServiceAggregate, ICustomerDAO customerDAO, ICacheManager cacheManager)
+            : base(daoServiceAggregate, cacheManager)
+        {
+            _customerDAO = customerDAO;
+        }
 
         public Customer GetCustomer(string reference)
         {

@@ -56,7 +56,7 @@ namespace Prilelia.Sage200.Finance.Server.Master
             var error = new ErrorMessageDTO();
             error.MessageId = "Generic";
             error.Parameters = new[] { ex.Message };
-            error.SourceId = dto.SourceID;
+            error.SourceId = dto.SourceId;
             error.GroupBaseParameters = new[] { string.IsNullOrWhiteSpace(dto.Code) ? dto.Reference : dto.Code };
             error.GroupMessageID = "MasterCodeProcessing";
             return error;
@@ -88,12 +88,12 @@ namespace Prilelia.Sage200.Finance.Server.Master
             {
                 if (dto.SageObject != null)
                 {
-                    dto.SageObject.Dispose();
+                    ((IDisposable)dto.SageObject).Dispose();
                     dto.SageObject = null;
                 }
                 if (disposeLock && dto.SageActiveLock != null)
                 {
-                    dto.SageActiveLock.Dispose();
+                    ((IDisposable)dto.SageActiveLock).Dispose();
                     dto.SageActiveLock = null;
                 }
                 RaiseCleanupObjectsEvent(CurrentModule, Prilelia.Sage200.Server.Types.Interfaces.CleanupType.AfterSetDirtytFalse, dto);
@@ -400,7 +400,7 @@ namespace Prilelia.Sage200.Finance.Server.Master
                 if (!RaiseValidationStartEvent(CurrentModule, dto))
                     return false;
                 // Every item is marked as new before the validators run.
-                dto.UpdateStatus = UpdateStatusEnum.IsNew;
+                dto.UpdateStatus = UpdateStatusEnum.Awaiting;
                 SetGroupBase(dto);
                 Result = _singleValidatorGroup.Validate(dto);
                 dto.IsValid = Result;

@@ -1,4 +1,3 @@
-using Prilelia.COM.Models.Global;
 using Prilelia.DTO.Base.Models;
 using Prilelia.Sage200.Server.Core;
 using Prilelia.Sage200.Server.Types;

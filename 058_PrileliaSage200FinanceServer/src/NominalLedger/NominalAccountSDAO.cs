@@ -20,7 +20,6 @@ using System.Collections.Generic;
 using System.Data;
 using System.Linq;
 using Sage.Accounting;
-using DbKeyIndex = Sage.Accounting.Common.DbKeyIndex;
 using Sage.Accounting.NominalLedger;
 using Prilelia.API.Common;
 using Sage.Accounting.Common;
@@ -190,8 +189,8 @@ namespace Prilelia.Sage200.Finance.Server.NominalLedger
         {
             var nomKey = new NominalCodeKey(nominalCode);
             var isInvalid = false;
-            return (NominalCode)cacheManager.GetCacheItem(CacheLevel.Process, "NominalCodeObjectCache", nomKey.Key,
-                FetchNominalCodeObject, out isInvalid);
+            return (NominalCode)cacheManager.GetCacheItem(CacheLevel.ProcessLevel, "NominalCodeObjectCache", nomKey.Key,
+                FetchNominalCodeObject, ref isInvalid);
         }
 
         /// <summary>
@@ -231,6 +230,14 @@ namespace Prilelia.Sage200.Finance.Server.NominalLedger
             var nominalCode = FetchNominalCodeObject(accountNumber, costCentre, department);
             if (nominalCode == null) return null;
             return nominalCode.NominalSpecification;
+        }
+
+        /// <summary>
+        /// As above, through the cached account lookup; null when no account matches.
+        /// </summary>
+        public Sage.Accounting.Common.NominalSpecification GetNominalSpecification(NominalCodeDTO nominalCode, ICacheManager cacheManager)
+        {
+            return FetchNominalCodeObject(nominalCode, cacheManager)?.NominalSpecification;
         }
 
         /// <summary>

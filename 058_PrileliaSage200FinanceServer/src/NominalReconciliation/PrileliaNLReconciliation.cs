@@ -71,7 +71,7 @@ namespace Prilelia.Sage200.Finance.Server.NominalReconciliation
                 // equals this record's key; later reads reuse that cached collection.
                 if (_PrileliaNLReconciliationTran_NominalReconciliationObject.IsNull)
                 {
-                    _PrileliaNLReconciliationTran_NominalReconciliationObject.ValueRaw = base.GetForeignObjects(new PrileliaNLReconciliationTrans(), PrileliaNLReconciliation.FIELD_NOMINALRECONCILIATION, PrileliaNLReconciliationTran.FIELD_NOMINALRECONCILIATION);
+                    _PrileliaNLReconciliationTran_NominalReconciliationObject.ValueRaw = base.GetForeignObjects(new PrileliaNLReconciliationTrans(), PrileliaNLReconciliation.FIELD_NOMINALRECONCILIATION, PrileliaNLReconciliationTran.FIELD_NOMINALRECONCILIATIONDBKEY);
                 }
                 return (PrileliaNLReconciliationTrans)_PrileliaNLReconciliationTran_NominalReconciliationObject.Value;
             }

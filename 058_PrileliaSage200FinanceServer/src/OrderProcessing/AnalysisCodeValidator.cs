@@ -19,7 +19,7 @@ namespace Prilelia.Sage200.Finance.Server.OrderProcessing
     /// <summary>
     /// Responsible for validating Analyses Codes when a user is trying to save an Order or a Quotation-type
     /// </summary>
-    public class AnalysisCodeValidator : DTOValidatorBase<BusinessDTO>
+    public class AnalysisCodeValidator : Sage200.Server.Validation.DTOValidatorBase<BusinessDTO>
     {
         /// <summary>
         /// Placeholder {0} takes the index 1 to 20, giving names such as AnalysisCode7.

@@ -16,7 +16,6 @@ using Prilelia.API.Types.Interfaces;
 using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Attributes;
 using Prilelia.DTO.Base.Core;
-using Prilelia.DTO.Base.Exceptions;
 using Prilelia.Sage200.Finance.Types;
 using Prilelia.Sage200.Finance.Types.Browse;
 using Prilelia.Sage200.Finance.Server.Stock;
@@ -24,7 +23,6 @@ using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Header;
 using Prilelia.Sage200.Finance.Server.Types.Stock;
 using Prilelia.Sage200.Server.Core;
-using Prilelia.Sage200.Server.Core.Utils;
 
 using Sage.Accounting.Analysis;
 using Sage.Accounting.BankStatement;
@@ -162,7 +160,7 @@ namespace Prilelia.Sage200.Finance.Server.OrderProcessing
         [CacheResultByCompany]
         public List<TaxCodeDTO> GetTaxCodes()
         {
-            return TaxCodesAndTypesSDAO.GetTaxCodes(TaxCodeFilter.OnlyActive);
+            return TaxCodesAndTypesSDAO.GetTaxCodes(TaxCodeFilter.AllInUse);
         }
 
         #endregion

@@ -1,16 +1,12 @@
 using System.Data.SqlClient;
-using Prilelia.API.Exceptions;
 using Prilelia.Sage200.Finance.Server.Core;
 using Prilelia.Sage200.Server.Types;
 using Prilelia.Sage200.Server.Core;
 using Prilelia.Sage200.Types;
 using Prilelia.Sage200.Types.DAO;
-using Prilelia.Sage200.Types.Types;
-using Prilelia.Sage200.Utility;
 using Sage.Accounting.POP;
 using Sage.Common.Data;
 using Sage.ObjectStore;
-using EngineerTypeEnum = Prilelia.Sage200.Finance.Server.Types.EngineerTypeEnum;
 
 namespace Prilelia.Sage200.Finance.Server.POP
 {

@@ -125,7 +125,7 @@ namespace Prilelia.Sage200.Finance.Server.POP
             // This is published before the lines are mapped, so a handler sees the header DTO with
             // no children yet. The Sage order is still live because disposal only happens at the
             // end of the method.
-            EventPublisher.Publish(new DownloadArgument(ModuleTypeEnum.PurchaseOrderProcess, popOrder, purchaseOrder));
+            EventPublisher.Publish(new DownloadArgument(ModuleTypeEnum.PurchaseOrders, popOrder, purchaseOrder));
             if (!headerOnly)
             {
                 foreach (POPOrderReturnLine orderLine in popOrder.Lines)
@@ -134,7 +134,7 @@ namespace Prilelia.Sage200.Finance.Server.POP
                     purchaseOrder.Children.AddChild(purchaseOrderDetail);
                     // This is published before the line may be disposed below, so handlers can
                     // still read the Sage line object.
-                    EventPublisher.Publish(new DownloadArgument(ModuleTypeEnum.PurchaseOrderProcess, orderLine, purchaseOrderDetail));
+                    EventPublisher.Publish(new DownloadArgument(ModuleTypeEnum.PurchaseOrders, orderLine, purchaseOrderDetail));
                     if (preserveSageObj)
                         purchaseOrderDetail.SageObject = orderLine;
                     else orderLine.Dispose();
@@ -599,7 +599,7 @@ namespace Prilelia.Sage200.Finance.Server.POP
             // Any status value not listed here adds no status filter, so every status is returned.
             switch (orderStatusFetchEnum)
             {
-                case OrderStatusFetchEnum.ActiveOrders:
+                case OrderStatusFetchEnum.NotCompleted:
                     orders.Query.Filters.Add(new Filter("DocumentStatus", FilterOperator.NotEquals, DocumentStatusEnum.EnumDocumentStatusComplete));
                     break;
 
@@ -608,7 +608,7 @@ namespace Prilelia.Sage200.Finance.Server.POP
                     orders.Query.Filters.Add(new Filter("DocumentStatus", FilterOperator.NotEquals, DocumentStatusEnum.EnumDocumentStatusOnHold));
                     break;
 
-                case OrderStatusFetchEnum.Outstanding:
+                case OrderStatusFetchEnum.Live:
                     orders.Query.Filters.Add(new Filter("DocumentStatus", DocumentStatusEnum.EnumDocumentStatusLive));
                     orders.Query.Filters.Add(new Filter("DocumentStatus", FilterOperator.NotEquals, DocumentStatusEnum.EnumDocumentStatusOnHold));
                     break;
@@ -750,7 +750,7 @@ namespace Prilelia.Sage200.Finance.Server.POP
                 // An OrderStatus not listed here adds no status filter.
                 switch (orderArgs.OrderStatus)
                 {
-                    case OrderStatusFetchEnum.ActiveOrders:
+                    case OrderStatusFetchEnum.NotCompleted:
                         pos.Query.Filters.Add(new Filter("DocumentStatusID", FilterOperator.NotEquals, DocumentStatusEnum.EnumDocumentStatusComplete));
                         break;
 
@@ -759,7 +759,7 @@ namespace Prilelia.Sage200.Finance.Server.POP
                         pos.Query.Filters.Add(new Filter("DocumentStatusID", FilterOperator.NotEquals, DocumentStatusEnum.EnumDocumentStatusOnHold));
                         break;
 
-                    case OrderStatusFetchEnum.Outstanding:
+                    case OrderStatusFetchEnum.Live:
                         pos.Query.Filters.Add(new Filter("DocumentStatusID", DocumentStatusEnum.EnumDocumentStatusLive));
                         pos.Query.Filters.Add(new Filter("DocumentStatusID", FilterOperator.NotEquals, DocumentStatusEnum.EnumDocumentStatusOnHold));
                         break;
@@ -877,8 +877,8 @@ namespace Prilelia.Sage200.Finance.Server.POP
             // The setting is cached per company under the module name and the key "POPSetting".
             // GetPOPSettingInternal is called only when no cached item exists.
             return (POPSetting)cacheManager.GetCacheItem(
-                CacheLevel.Company,
-                ModuleTypeEnum.PurchaseOrderProcess.ToString(),
+                CacheLevel.CompanyLevel,
+                ModuleTypeEnum.PurchaseOrders.ToString(),
                 "POPSetting",
                 GetPOPSettingInternal,
                 ref cacheHit);

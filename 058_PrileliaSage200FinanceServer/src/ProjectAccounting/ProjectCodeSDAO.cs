@@ -6,7 +6,6 @@ using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Server.Core;
 using Prilelia.Sage200.Server.Types;
 using Prilelia.Sage200.Types.DAO;
-using Prilelia.Sage200.Types.Types;
 using Sage.Accounting.Financials;
 using Sage.Accounting.ProjectCosting;
 using Sage.Accounting.ProjectCosting.Views;

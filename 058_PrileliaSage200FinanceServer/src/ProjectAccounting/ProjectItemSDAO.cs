@@ -6,15 +6,11 @@ using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Server.Core;
 using Prilelia.Sage200.Server.Types;
 using Prilelia.Sage200.Types.DAO;
-using Prilelia.Sage200.Types.Types;
 using Sage.Accounting.Financials;
 using Sage.Accounting.ProjectCosting;
 using Sage.Accounting.ProjectCosting.Views;
 using Sage.Common.Data;
 using Sage.ObjectStore;
-using Enums = Sage.Accounting.ProjectCosting.Enums;
-using ProjectCostingManager = Sage.Accounting.ProjectCosting.ManagersFactory;
-using SalesLedgerManager = Sage.Accounting.SalesLedger.ManagersFactory;
 
 
 namespace Prilelia.Sage200.Finance.Server.ProjectAccounting

@@ -352,7 +352,7 @@ Namespace Prilelia.Sage200.Finance.Server.CoreBrowse
   ''' Common browse features. E.g. browse by fields.
   ''' </summary>
   Public Interface ICommonBrowse
-    Inherits Prilelia.Sage200.Server.Types.Interfaces.IReset
+    Inherits Prilelia.DTO.Base.Interfaces.IReset
 
     ''' <summary>
     ''' Performs a browse query on requested Customer fields, and returns results within a List in a List of strings.

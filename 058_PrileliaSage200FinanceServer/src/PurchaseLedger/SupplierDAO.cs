@@ -3,22 +3,16 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using Prilelia.COM.Models.Global;
 using Prilelia.DTO.Base.Models;
-using Prilelia.Sage200.Common.Exceptions;
-using Prilelia.Sage200.Common.Helpers;
 using Prilelia.Sage200.Finance.Server.Master;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Server.Types.PurchaseLedger;
 using Prilelia.Sage200.Server.Core;
-using Prilelia.Sage200.Server.Core.Utility;
 using Prilelia.Sage200.Types.DAO;
 using Prilelia.Sage200.Server.Types.Interfaces;
-using Prilelia.Sage200.Server.Upgrade.Exceptions;
-using Prilelia.Sage200.Server.Upgrade.Services;
 using Prilelia.Sage200.Server.Utility;
-using Prilelia.Sage200.Server.Utility.VersionSpecific;
 using Prilelia.Sage200.Types.Browse;
+using Prilelia.Sage200.Finance.Types.Browse;
 using Microsoft.VisualBasic.CompilerServices;
 using Sage.Accounting;
 using Sage.Accounting.PurchaseLedger;
@@ -30,9 +24,6 @@ using Sage.Common.Expressions;
 using Sage.Common.Helper;
 using Sage.MMS.View.Data.PurchaseLedger;
 using Sage.ObjectStore;
-using SageBatchItem = Sage.Accounting.SystemManager.BatchItem;
-using SageBatchItemLine = Sage.Accounting.SystemManager.BatchItemLine;
-using SageCompanyDetails = Sage.Accounting.SystemManager.CompanyDetails;
 using SageFactorHouse = Sage.Accounting.PurchaseLedger.FactorHouse;
 using SagePaymentGroup = Sage.Accounting.PurchaseLedger.PaymentGroup;
 
@@ -40,6 +31,8 @@ using SagePaymentGroup = Sage.Accounting.PurchaseLedger.PaymentGroup;
 
 namespace Prilelia.Sage200.Finance.Server.PurchaseLedger
 {
+    using Trader = Sage.Accounting.TradeLedger.Trader;
+
     public class SupplierDAO : TraderDAO<SupplierDTO>, ISupplierDAO
     {
 

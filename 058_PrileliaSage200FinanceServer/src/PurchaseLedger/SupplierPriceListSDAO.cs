@@ -106,7 +106,7 @@ namespace Prilelia.Sage200.Finance.Server.PurchaseLedger
             supplierPriceList.AccountReference = supplier.Reference;
             supplierPriceList.ShortName = supplier.ShortName;
             supplierPriceList.Name = supplier.Name;
-            supplierPriceList.SourceID = supplierStockItemsFetchDTO.SourceId;
+            supplierPriceList.SourceId = supplierStockItemsFetchDTO.SourceId;
 
             // This looks the supplier up a second time by the same reference to get its stock item
             // links.
@@ -132,7 +132,7 @@ namespace Prilelia.Sage200.Finance.Server.PurchaseLedger
                     // SourceID is copied only when a requested entry matched, so items returned
                     // for an empty code list keep their default SourceID.
                     if (stockItemSupplierSourceId != null)
-                            itemSupplierDTO.SourceID = stockItemSupplierSourceId.SourceId;
+                            itemSupplierDTO.SourceId = stockItemSupplierSourceId.SourceId;
 
                     supplierPriceList.StockItemSupplierList.Add(itemSupplierDTO);
                 }

@@ -3,13 +3,13 @@ using Prilelia.Sage200.Finance.Server.Types.SalesLedger;
 using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Detail;
 using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header;
 using Prilelia.Sage200.Finance.Types;
-using Prilelia.Sage200.Server.CrmService;
+using Prilelia.Sage200.CrmService;
 using Prilelia.Sage200.Server.Core;
 using Microsoft.VisualBasic.CompilerServices;
 using Sage.Accounting.Common;
 using Sage.Accounting.SalesLedger;
 using Sage.Accounting.SOP;
-using Sage.Accounting.Application;
+using static Sage.Accounting.Application;
 using Sage.ObjectStore;
 using System;
 using System.Collections.Generic;
@@ -17,6 +17,8 @@ using System.Linq;
 
 namespace Prilelia.Sage200.Finance.Server.Quotation
 {
+    using Helper = Prilelia.Sage200.Finance.Server.CrmSupport.Helper;
+
     public class OpportunityHelper : IOpportunityHelper
     {
         private ICrmServiceProvider _crmServiceProvider;

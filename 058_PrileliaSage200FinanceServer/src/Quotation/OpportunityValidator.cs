@@ -1,6 +1,6 @@
 using Prilelia.Sage200.Finance.Server.CrmSupport;
 using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header;
-using Prilelia.Sage200.Server.CrmService;
+using Prilelia.Sage200.CrmService;
 using Prilelia.Sage200.Server.Core;
 using Sage.Accounting.SOP;
 using System.Collections.Generic;
@@ -9,6 +9,8 @@ using Microsoft.VisualBasic.CompilerServices;
 
 namespace Prilelia.Sage200.Finance.Server.Quotation
 {
+    using Helper = Prilelia.Sage200.Finance.Server.CrmSupport.Helper;
+
     /// <summary>
     /// Links a quotation to a CRM opportunity. It writes the id onto the Sage quote only when the
     /// id changed and passes the CRM check.

@@ -12,7 +12,7 @@ namespace Prilelia.Sage200.Finance.Server.SOP
         public virtual MetaDataDefinition GetMetaData()
         {
             // The description is derived from typeof(TBase) on every call; nothing is cached here.
-            return DTOUtils.GetDTOInformation(typeof(TBase), null);
+            return DTOUtils.GetDTOInformation(typeof(TBase));
         }
 
 

@@ -16,7 +16,7 @@ namespace Prilelia.Sage200.Finance.Server.SOP
     using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header;
     using Prilelia.Sage200.Finance.Types.Browse;
     using Prilelia.Sage200.Types.DAO;
-    using global::Sage.Accounting.Application;
+    using static global::Sage.Accounting.Application;
     using global::Sage.Accounting.Common;
     using global::Sage.Accounting.Exceptions;
     using global::Sage.Accounting.Exceptions.Commercials;
@@ -592,16 +592,16 @@ namespace Prilelia.Sage200.Finance.Server.SOP
             // added in pairs. Any status not listed adds no status filter.
             switch (orderStatusFetchEnum)
             {
-                case OrderStatusFetchEnum.Complete:
+                case OrderStatusFetchEnum.NotCompleted:
                     sopOrderCollection.Query.Filters.Add(new Filter("DocumentStatus", FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusCompleted));
                     break;
 
-                case OrderStatusFetchEnum.Live:
+                case OrderStatusFetchEnum.Completed:
                     sopOrderCollection.Query.Filters.Add(new Filter("DocumentStatus", DocumentStatusEnum.EnumDocumentStatusCompleted));
                     sopOrderCollection.Query.Filters.Add(new Filter("DocumentStatus", FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusOnHold));
                     break;
 
-                case OrderStatusFetchEnum.OnHold:
+                case OrderStatusFetchEnum.Live:
                     sopOrderCollection.Query.Filters.Add(new Filter("DocumentStatus", DocumentStatusEnum.EnumDocumentStatusLive));
                     sopOrderCollection.Query.Filters.Add(new Filter("DocumentStatus", FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusOnHold));
                     break;
@@ -816,6 +816,15 @@ namespace Prilelia.Sage200.Finance.Server.SOP
             return null;
         }
 
+        /// <summary>
+        /// Not implemented here, as in the VB SalesOrderSDAOBase; the server APIs list layouts
+        /// through their own GetPrintLayouts(DocumentTypeEnum).
+        /// </summary>
+        public virtual List<string> GetPrintLayouts()
+        {
+            throw new NotImplementedException();
+        }
+
         public List<object> OrdersByFieldsAsObjects(BrowseGetDataArgs dataArgs)
         {
             var result = new List<object>();
@@ -855,16 +864,16 @@ namespace Prilelia.Sage200.Finance.Server.SOP
 
                 switch (salesOrderDataArgs.OrderStatus)
                 {
-                    case OrderStatusFetchEnum.Complete:
+                    case OrderStatusFetchEnum.NotCompleted:
                         orders.Query.Filters.Add(new Filter("DocumentStatusID", FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusCompleted));
                         break;
 
-                    case OrderStatusFetchEnum.Live:
+                    case OrderStatusFetchEnum.Completed:
                         orders.Query.Filters.Add(new Filter("DocumentStatusID", DocumentStatusEnum.EnumDocumentStatusCompleted));
                         orders.Query.Filters.Add(new Filter("DocumentStatusID", FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusOnHold));
                         break;
 
-                    case OrderStatusFetchEnum.OnHold:
+                    case OrderStatusFetchEnum.Live:
                         orders.Query.Filters.Add(new Filter("DocumentStatusID", DocumentStatusEnum.EnumDocumentStatusLive));
                         orders.Query.Filters.Add(new Filter("DocumentStatusID", FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusOnHold));
                         break;
@@ -1404,7 +1413,7 @@ namespace Prilelia.Sage200.Finance.Server.SOP
             var fromCache = false;
             // Settings are cached at customer level under the SalesOrder module key "SOPSetting".
             // The loader runs only when the cache has no entry.
-            return (SOPSetting)cacheManager.GetCacheItem(CacheLevel.Customer, ModuleTypeEnum.SalesOrder.ToString(), "SOPSetting", this.GetSOPSettingInternal, ref fromCache);
+            return (SOPSetting)cacheManager.GetCacheItem(CacheLevel.CompanyLevel, ModuleTypeEnum.SalesOrder.ToString(), "SOPSetting", this.GetSOPSettingInternal, ref fromCache);
         }
 
         private SOPSetting GetSOPSettingInternal(string cacheKey)

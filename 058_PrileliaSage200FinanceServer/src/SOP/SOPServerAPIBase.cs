@@ -25,7 +25,7 @@ using Prilelia.Sage200.Finance.Server.SOP.Customisation;
 using Prilelia.Sage200.Finance.Server.Stock;
 using Prilelia.Sage200.Finance.Server.Validation.SOP.Order;
 using Microsoft.VisualBasic.CompilerServices;
-using Sage.Accounting.Application;
+using static Sage.Accounting.Application;
 using Sage.Accounting.Exceptions;
 using Sage.Accounting.OrderProcessing;
 using Sage.Accounting.SOP;
@@ -496,7 +496,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
           IgnoreById = true
         });
         // Validation does not clean up here because the finally block always does it.
-        if (this.SalesOrderInternalValidate((MainBusinessDTO) baseDto, ValidationMode.CalculatePrices, false).ErrorList.Count == 0)
+        if (this.SalesOrderInternalValidate((MainBusinessDTO) baseDto, ValidationMode.Calculate, false).ErrorList.Count == 0)
           baseDto = this.CalculatePricesOnly(baseDto);
         this.MapMessagesInBatch((MainBusinessDTO) baseDto);
         return (MainBusinessDTO) baseDto;
@@ -566,7 +566,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
     /// <summary>
     /// Excludes layout versions 3066 and 3067 from the layouts offered for the document type.
     /// </summary>
-    protected List<string> GetPrintLayouts(DocumentTypeEnum documentType)
+    protected List<string> GetPrintLayouts(Prilelia.Sage200.Finance.Types.DocumentTypeEnum documentType)
     {
       List<string> stringList = new List<string>();
       SYSDocumentLayoutVersions versions = new SYSDocumentLayoutVersions();

@@ -1,5 +1,4 @@
 using Prilelia.API.Common.MetaData;
-using Prilelia.API.Types.AttributeValidation;
 using Prilelia.API.Types.Interfaces;
 using Prilelia.API.Types.MetaData;
 using Prilelia.Sage200.Finance.Server.Types.SalesOrder;

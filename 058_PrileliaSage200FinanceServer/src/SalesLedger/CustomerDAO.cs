@@ -4,16 +4,12 @@ using System.Linq;
 using Autofac;
 using Prilelia.DTO.Base.Models;
 using Prilelia.Sage200.Finance.Server.PriceBook;
-using Prilelia.Sage200.Finance.Server.TaxCode;
 using Prilelia.Sage200.Types.Browse;
+using Prilelia.Sage200.Finance.Types.Browse;
 using Prilelia.Sage200.Finance.Server.Master;
 using Prilelia.Sage200.Finance.Server.Trader;
 using Sage.ObjectStore;
-using Prilelia.Sage200.Server.Master;
-using Prilelia.Sage200.Server.Types.Data;
-using Prilelia.Sage200.Server.Types.Exception;
 using Prilelia.Sage200.Server.Types.Interfaces;
-using Prilelia.Sage200.Finance.Server.Types.Attribute;
 using Prilelia.Sage200.Finance.Server.Types.BrowseSchema;
 using Sage.Common.DataAccess;
 using Sage.Accounting;
@@ -24,14 +20,11 @@ using Sage.Accounting.SystemManager;
 using Sage.Accounting.TradeLedger;
 using Prilelia.Sage200.Types.DAO;
 using Prilelia.Sage200.Finance.Server.Types.SalesLedger;
-using Prilelia.Sage200.Server.Types.Exceptions;
 
 using Sage.Common.Data;
 using Prilelia.Sage200.Server.Utility;
 using Sage.Accounting.PersistentObjects;
 using Sage.Accounting.Financials;
-using Prilelia.Sage200.Server.Types.Logging;
-using Prilelia.Sage200.Finance.Types.LowLevel;
 using Microsoft.VisualBasic.CompilerServices;
 using Sage.MMS.View.Data.SalesLedger;
 using Sage.MMS.View.Data.SystemManager;
@@ -40,10 +33,11 @@ using StockItemDiscount = Prilelia.Sage200.Finance.Server.Types.StockItemDiscoun
 using Discount = Prilelia.Sage200.Finance.Server.Types.Discount;
 using StockQuantityBreakDiscount = Prilelia.Sage200.Finance.Server.Types.StockQuantityBreakDiscount;
 using TraderDTO = Prilelia.Sage200.Finance.Server.Types.TraderDTO;
+using DocumentTypeEnum = Prilelia.Sage200.Finance.Types.DocumentTypeEnum;
 
 namespace Prilelia.Sage200.Finance.Server.SalesLedger
 {
-    public class CustomerDAO : Prilelia.Sage200.Finance.Server.Trader.TraderDAO<CustomerDTO>, ICustomerDAO, Prilelia.Sage200.Finance.Server.Master.IMasterDAO<CustomerDTO>
+    public class CustomerDAO : Prilelia.Sage200.Finance.Server.TraderDAO<CustomerDTO>, ICustomerDAO, Prilelia.Sage200.Finance.Server.Master.IMasterDAO<CustomerDTO>
     {
 
         /// <summary>

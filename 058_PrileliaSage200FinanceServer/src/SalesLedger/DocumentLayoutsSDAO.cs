@@ -9,9 +9,9 @@ using Prilelia.Sage200.Server.Core;
 using Prilelia.Sage200.Server.Types;
 using Prilelia.Sage200.Types;
 using Prilelia.Sage200.Types.DAO;
-using Prilelia.Sage200.Types.Types;
 using Sage.Accounting;
 using Sage.Accounting.Commercials;
+using Sage.Accounting.Common;
 using Sage.Accounting.Financials;
 using Sage.Accounting.SalesLedger;
 using Sage.Accounting.SalesLedger.Visitors;
@@ -20,8 +20,6 @@ using Sage.Accounting.SystemManager;
 using Sage.Common.Data;
 using Sage.Common.Syndication;
 using Sage.ObjectStore;
-using Enums = Sage.Accounting.Commercials.Enums;
-using SysManagersFactories = Sage.Accounting.SystemManager.ManagersFactory;
 
 namespace Prilelia.Sage200.Finance.Server.SalesLedger
 {
@@ -48,7 +46,7 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
             return financeChargesDTO;
         }
 
-        public List<CodeAndNameDTO> GetDocumentLayouts(Prilelia.Sage200.Finance.Server.Types.DocumentTypeEnum enumValue)
+        public List<CodeAndNameDTO> GetDocumentLayouts(Prilelia.Sage200.Finance.Types.DocumentTypeEnum enumValue)
         {
 
             // The service enum is cast straight to the Sage enum, so both must keep the same

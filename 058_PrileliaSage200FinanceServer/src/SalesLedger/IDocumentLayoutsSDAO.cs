@@ -9,7 +9,7 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger {
     /// </summary>
     public interface IDocumentLayoutsSDAO : ISageBaseDAO {
         List<CodeAndNameDTO> GetFinanceCharges();
-        List<CodeAndNameDTO> GetDocumentLayouts(DocumentTypeEnum enumValue);
+        List<CodeAndNameDTO> GetDocumentLayouts(Prilelia.Sage200.Finance.Types.DocumentTypeEnum enumValue);
         List<CodeAndNameDTO> GetStatementLayouts();
     }
 }

@@ -1,5 +1,4 @@
 using Prilelia.Sage200.Server.Core;
-using Prilelia.Sage200.Server.Core.Interfaces;
 using Prilelia.Sage200.Server.Validation;
 using Prilelia.Sage200.Types;
 using Prilelia.Sage200.Types.DAO;

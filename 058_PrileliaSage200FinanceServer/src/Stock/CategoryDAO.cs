@@ -109,7 +109,7 @@ namespace Prilelia.Sage200.Finance.Server.Stock
             bool itemFromCache = false;
             // Results are cached per service instance under "ProductCodeCategories" keyed by group
             // code; on a miss the uncached overload below fills the entry.
-            return (List<CategoryDTO>)cacheManager.GetCacheItem(CacheLevel.ServiceInstance, "ProductCodeCategories", productGroupCode, this.GetCategoriesByProductGroup, ref itemFromCache);
+            return (List<CategoryDTO>)cacheManager.GetCacheItem(CacheLevel.CompanyLevel, "ProductCodeCategories", productGroupCode, this.GetCategoriesByProductGroup, ref itemFromCache);
         }
 
         /// <summary>
@@ -165,7 +165,7 @@ namespace Prilelia.Sage200.Finance.Server.Stock
             bool itemFromCache = false;
             // Results are cached per service instance under "GetCategoriesByStockCode", keyed by
             // stock code, separately from the product-group cache.
-            return (List<CategoryDTO>)cacheManager.GetCacheItem(CacheLevel.ServiceInstance, "GetCategoriesByStockCode", code, this.GetCategoriesByStockCode, ref itemFromCache);
+            return (List<CategoryDTO>)cacheManager.GetCacheItem(CacheLevel.CompanyLevel, "GetCategoriesByStockCode", code, this.GetCategoriesByStockCode, ref itemFromCache);
         }
 
         /// <summary>

@@ -66,7 +66,7 @@ namespace Prilelia.Sage200.Finance.Server.Stock
             bool itemFromCache = false;
             // Groups are cached per service instance under "ProductGroup", so later calls with the
             // same code reuse the object found first.
-            return (ProductGroup)cacheManager.GetCacheItem(CacheLevel.ServiceInstance, "ProductGroup", productGroupCode, this.GetProductGroup, ref itemFromCache);
+            return (ProductGroup)cacheManager.GetCacheItem(CacheLevel.CompanyLevel, "ProductGroup", productGroupCode, this.GetProductGroup, ref itemFromCache);
         }
     }
 }

@@ -1,14 +1,13 @@
 namespace Prilelia.Sage200.Finance.Server.Stock
 {
-    using Prilelia.Sage200.Finance.Server.Stock.SageConstants;
     using Prilelia.Sage200.Finance.Server.StockTransfer;
     using Prilelia.Sage200.Finance.Server.Types;
     using Prilelia.Sage200.Finance.Server.Types.BrowseSchema;
     using Prilelia.Sage200.Finance.Server.Types.Stock;
     using Prilelia.Sage200.Finance.Types.Browse;
-    using Prilelia.Sage200.Server.Types.Exceptions;
     using Prilelia.Sage200.Server.Utility;
     using DTO.Base;
+    using DTO.Base.Models;
     using Sage.Accounting.Stock;
     using Sage.Accounting.TaxModule;
     using Sage.Common.Data;
@@ -19,12 +18,9 @@ namespace Prilelia.Sage200.Finance.Server.Stock
     using Sage.MMS.View.Data.Stock;
     using Sage.MMS.XtraReports.BusinessViews;
     using Sage.ObjectStore;
-    using Server.Utility;
     using System;
     using System.Collections.Generic;
     using System.Linq;
-    using Types.Browse;
-    using Prilelia.Sage200.Finance.Stock.SageConstants;
     using Prilelia.Sage200.Types.DAO;
     using Microsoft.VisualBasic.CompilerServices;
 
@@ -145,7 +141,7 @@ namespace Prilelia.Sage200.Finance.Server.Stock
                 stockView.Query.Sorts.Add(new Sort("Code"));
             }
 
-            var activeBrowseDataArgs = dataArgs as Prilelia.Sage200.Types.Browse.ActiveBrowseGetDataArgs;
+            var activeBrowseDataArgs = dataArgs as Prilelia.Sage200.Finance.Types.Browse.ActiveBrowseGetDataArgs;
 
             List<Field> viewFields = null;
             List<string> fieldsToRead = null;
@@ -821,8 +817,8 @@ namespace Prilelia.Sage200.Finance.Server.Stock
         {
             var fromCache = false;
             var stockUnit =
-                cacheManager.GetCacheItem(Prilelia.DTO.Base.Interfaces.CacheLevel.File, "StockUnits", unitName,
-                    GetSageStockUnit, out fromCache) as Unit;
+                cacheManager.GetCacheItem(Prilelia.DTO.Base.Interfaces.CacheLevel.ProcessLevel, "StockUnits", unitName,
+                    GetSageStockUnit, ref fromCache) as Unit;
             return stockUnit;
         }
 

@@ -79,7 +79,7 @@ namespace Prilelia.Sage200.Finance.Server.Stock
         {
             var wasCached = false;
 
-            var whs = cacheManager.GetCacheItem(CacheLevel.CacheLevelPrefs, "Warehouse", warehouseCode,
+            var whs = cacheManager.GetCacheItem(CacheLevel.CompanyLevel, "Warehouse", warehouseCode,
                 new Func<string, object>(FindWarehouse), ref wasCached);
 
             return (Warehouse) whs;

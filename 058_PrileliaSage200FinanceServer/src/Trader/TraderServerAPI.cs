@@ -161,7 +161,7 @@ namespace Prilelia.Sage200.Finance.Server.Trader
             {
                 item.AccountReference = traderObject.Reference;
             }
-            item.UpdateStatus = DTO.Base.UpdateStatusEnum.Updated;
+            item.UpdateStatus = DTO.Base.UpdateStatusEnum.Saved;
         }
 
         /// <summary>

@@ -27,14 +27,14 @@ namespace Prilelia.Sage200.Finance.Server.Validation
 		{
 			var result = false;
 			// The DTO's Sage object must be a Trader, otherwise the cast throws.
-			var sageObject = (Trader)objectToValidate.SageObject;
+			var sageObject = (Sage.Accounting.TradeLedger.Trader)objectToValidate.SageObject;
 			// The status field is read only when the reported Sage version is above 19.
 			if (_sageVersionProvider.SageVersion > 19)
 			{
 				// Hidden account.
 				if (Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(sageObject.TradingAccount.Fields["SYSAccountStatusDbKey"].Value) == 1)
 				{
-					AddMessage("HiddenAccount", null);
+					AddMessage("HiddenAccount", (string)null);
 					return false;
 				}
 			}

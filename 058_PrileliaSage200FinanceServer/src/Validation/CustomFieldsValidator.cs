@@ -49,7 +49,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation
 				var errorMessage = string.Empty;
 				if (CustomFieldsSupport.Validate(sageObject, extendedMainBusinessDTO, ref errorMessage) == false)
 				{
-					AddMessage(objectToValidate, errorMessage, null);
+					AddMessage(objectToValidate, errorMessage, (List<string>)null);
 					return false;
 				}
 			}
@@ -64,7 +64,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation
 				var errorMessage = string.Empty;
 				if (CustomFieldsSupport.Validate(sageObject, extendedBusinessDto, ref errorMessage) == false)
 				{
-					AddMessage(objectToValidate, errorMessage, null);
+					AddMessage(objectToValidate, errorMessage, (List<string>)null);
 					return false;
 				}
 			}

@@ -1,10 +1,8 @@
 using System.Collections.Generic;
 using Prilelia.DTO.Base.Interfaces;
-using Prilelia.Sage200.Finance.Server.Finance;
 using Prilelia.Sage200.Finance.Server.NominalLedger;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Server.Validation.Ledger;
-using Prilelia.Sage200.Finance.Types.Constants;
 using Sage.Accounting.Common;
 using Sage.Accounting.TradeLedger;
 using Sage.Common.Collections.Generic;
@@ -30,7 +28,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation
             }
 
             // Only nominal lines get analysis entries; other line types pass unchanged.
-            if (FindLineType(objectToValidate) == PurchaseLedgerBatchType.NominalLine)
+            if (FindLineType(objectToValidate) == LineType.Nominal)
             {
                 // The parent ledger object must be a TradingNotificationInstrument, or this cast
                 // throws InvalidCastException.

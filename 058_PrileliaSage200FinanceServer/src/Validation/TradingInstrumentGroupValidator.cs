@@ -82,7 +82,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation
             // reached stay invalid with status None.
             foreach (LedgerDTO ledger in list)
             {
-                ledger.UpdateStatus = UpdateStatusEnum.None;
+                ledger.UpdateStatus = UpdateStatusEnum.Awaiting;
                 ledger.IsValid = false;
             }
 
@@ -102,7 +102,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation
                 Action fail = delegate { 
                     allValid = false;
                     thisIsValid = false;
-                    ledger.UpdateStatus = UpdateStatusEnum.Fail;
+                    ledger.UpdateStatus = UpdateStatusEnum.Invalid;
                 };
 
 
@@ -160,7 +160,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation
                     // Reached even after earlier failures in normal mode, so thisIsValid carries
                     // the result from the checks above.
                     ledger.IsValid = thisIsValid;
-                    ledger.UpdateStatus = thisIsValid ? UpdateStatusEnum.No : UpdateStatusEnum.Fail;
+                    ledger.UpdateStatus = thisIsValid ? UpdateStatusEnum.Valid : UpdateStatusEnum.Invalid;
                     // Final validation has already copied the totals, so the Sage objects are
                     // disposed unless the caller needs them later.
                     if (!PreserveSageObjects) InvoiceSageObjectDisposal.DisposeItem(ledger);

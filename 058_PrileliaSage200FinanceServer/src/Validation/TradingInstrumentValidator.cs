@@ -45,7 +45,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation
             // a value.
             if (String.IsNullOrEmpty(objectToValidate.DocumentType))
             {
-                objectToValidate.DocumentType = InvoiceDocumentTypeEnum.INV.ToString();
+                objectToValidate.DocumentType = InvoiceDocumentTypeEnum.Invoice.ToString();
             }
 
             // Later steps build messages from the account reference, so its absence stops
@@ -77,12 +77,12 @@ namespace Prilelia.Sage200.Finance.Server.Validation
 
             // Missing rights throw rather than add a message, so the caller sees an access failure
             // instead of a validation result.
-            if ((objectToValidate.DocumentTypeAsEnum == InvoiceDocumentTypeEnum.CRN) && !accessCheck.CanCreateCreditNotes())
+            if ((objectToValidate.DocumentTypeAsEnum == InvoiceDocumentTypeEnum.CreditNote) && !accessCheck.CanCreateCreditNotes())
             {
                 throw new Sage200AccessException("You cannot create a credit note as you do not have access to the Enter Credit Note feature in Sage.  Please contact your Sage administrator.");
             }
 
-            if ((objectToValidate.DocumentTypeAsEnum == InvoiceDocumentTypeEnum.INV) && !ModuleAccessCheck.CanAdd())
+            if ((objectToValidate.DocumentTypeAsEnum == InvoiceDocumentTypeEnum.Invoice) && !ModuleAccessCheck.CanAdd())
             {
                 throw new Sage200AccessException("You cannot create an invoice as you do not have access to the Enter Invoice feature in Sage.  Please contact your Sage administrator.");
             }

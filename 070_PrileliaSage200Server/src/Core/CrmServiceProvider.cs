@@ -1,6 +1,6 @@
 using Prilelia.Sage200.Server.Types.Interfaces;
 using Prilelia.Sage200.Server.Types;
-using Prilelia.Sage200.Server.CrmService;
+using Prilelia.Sage200.CrmService;
 namespace Prilelia.Sage200.Server.Core
 {
     /// <summary>

@@ -75,7 +75,7 @@ namespace Prilelia.Sage200.Server.Core
                        Length = (short)((Field)f).Precision,
                        Name = ((Field)f).Name,
                        Value = ((Field)f).DefaultValue,
-                       PartOf = PartOf.AddIn
+                       PartOf = PartOf.Both
                    }));
             
             // Dictionary.Add throws on a duplicate key, and the dictionary has no locking, so

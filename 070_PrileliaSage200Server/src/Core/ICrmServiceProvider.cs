@@ -1,4 +1,4 @@
-using Prilelia.Sage200.Server.CrmService;
+using Prilelia.Sage200.CrmService;
 
 namespace Prilelia.Sage200.Server.Core
 {

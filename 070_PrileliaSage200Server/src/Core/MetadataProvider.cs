@@ -13,7 +13,7 @@ namespace Prilelia.Sage200.Server.Core
     public class MetadataProvider : IBrowseMetadataGenerator
     {
         public IEnumerable<BrowseMetadata> GetMetadata(object metadata, IEnumerable<string> mandatoryFields,
-            bool allowFilterOnMandatory)
+            bool allowFilterOnMandatory = true)
         {
             return GetMetadataList(metadata, mandatoryFields, allowFilterOnMandatory, null, null);
         }

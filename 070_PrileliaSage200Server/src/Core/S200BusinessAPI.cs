@@ -125,6 +125,8 @@ namespace Prilelia.Sage200.Server.Core
 
         public event IWarningValidator.WarningEventEventHandler WarningEvent;
 
+        public bool RunIfNotDirty => false;
+
         protected void InvokeGC()
         {
             

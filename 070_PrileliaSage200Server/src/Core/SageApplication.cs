@@ -5,7 +5,6 @@ using System.Reflection;
 using System.Threading;
 using Prilelia.API.Types.Interfaces;
 using Prilelia.API.Types.Models;
-using Prilelia.Sage200.Server.Models;
 using Prilelia.Sage200.Server.Types;
 using Prilelia.Sage200.Server.Utility;
 using log4net;
@@ -19,7 +18,7 @@ namespace Prilelia.Sage200.Server.Core
     /// Wraps the Sage Application object and re-applies the cached session principal before calls
     /// that reach Sage.
     /// </summary>
-    public class SageApplication : ISageApplication
+    public class SageApplication : API.Types.Interfaces.ISageApplication
     {
         private Application _application;
         private ISessionContext _sessionContext;

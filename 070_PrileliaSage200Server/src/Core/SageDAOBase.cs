@@ -239,7 +239,7 @@ namespace Prilelia.Sage200.Server.Core
         {
             bool found = false;
             // The cache key must parse as a long, which it is when the DbKey string is numeric.
-            var taxCode  =(TaxCode)CacheManager.GetCacheItem(CacheLevel.Session, "GetTaxCodeByKey", dbKey.ToString(), x => TaxCodeFactory.Factory.Fetch((DbKey)long.Parse(x)),
+            var taxCode  =(TaxCode)CacheManager.GetCacheItem(CacheLevel.CompanyLevel, "GetTaxCodeByKey", dbKey.ToString(), x => TaxCodeFactory.Factory.Fetch((DbKey)long.Parse(x)),
                 ref found);
             return taxCode;
         }

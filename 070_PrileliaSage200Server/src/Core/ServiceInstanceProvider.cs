@@ -1,5 +1,5 @@
 using System;
-using Prilelia.Sage200.Server.CrmService;
+using Prilelia.Sage200.CrmService;
 
 namespace Prilelia.Sage200.Server.Core
 {

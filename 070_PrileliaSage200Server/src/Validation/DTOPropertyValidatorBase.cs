@@ -3,6 +3,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Linq;
 using System.Reflection;
+using Prilelia.API.Common;
 using Prilelia.API.Common.Validation;
 using Prilelia.API.Types;
 using Prilelia.API.Types.MetaData;
@@ -98,13 +99,13 @@ namespace Prilelia.Sage200.Server.Validation
                 var objValue = propsCache.Where(pi => pi.PropInfo.Name == mdf.Name).ElementAtOrDefault(0)?.PropInfo
                     .GetValue(busObj, null);
 
-                if (!ValidateLength(busObj, objValue, mdf, busObj.SourceID))
+                if (!ValidateLength(busObj, objValue, mdf, busObj.SourceId))
                     return false;
 
-                if (!ValidateMandatory(busObj, objValue, mdf, busObj.SourceID))
+                if (!ValidateMandatory(busObj, objValue, mdf, busObj.SourceId))
                     return false;
 
-                if (!ValidateReadOnly(busObj, objValue, mdf, busObj.SourceID))
+                if (!ValidateReadOnly(busObj, objValue, mdf, busObj.SourceId))
                     return false;
             }
 

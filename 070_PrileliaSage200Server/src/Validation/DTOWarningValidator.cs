@@ -78,8 +78,8 @@ namespace Prilelia.Sage200.Server.Validation
         {
             base.OnRaiseEvent(warningEventArgs);
 
-            //When Validation Mode is OnSave, then only send to Sage.
-            if (ValidationMode == ValidationMode.OnSave) MessageMapper.MapErrorMessage((ErrorMessageDTO)warningEventArgs.WarningData);
+            //When Validation Mode is Save, then only send to Sage.
+            if (ValidationMode == ValidationMode.Save) MessageMapper.MapErrorMessage((ErrorMessageDTO)warningEventArgs.WarningData);
 
             EventPublisher.Publish(new ValidationWarningEvent(warningEventArgs, ValidationMode));
         }

@@ -17,7 +17,7 @@ Namespace Attributes
         ' The same meanings under the names that the DTOs and the metadata code use.
         Mandatory = MandatoryData
         IsMandatory = MandatoryData
-        AlwaysRequired = MandatoryData
+        AlwaysRequired = MandatoryData Or ComplexType
         List = ChildList
         IsList = ChildList
         ListProperty = ChildList
@@ -33,10 +33,10 @@ Namespace Attributes
         ChildSequenced = ChildList
         IsComplexDTO = ChildList
         ListPropertyAttribute = ChildList
-        ParentProperty = Parent
-        ParentDTOProperty = Parent
-        ParentList = Parent
-        IsParentReference = Parent
+        ParentProperty = Parent Or NotDBField
+        ParentDTOProperty = Parent Or NotDBField
+        ParentList = Parent Or NotDBField
+        IsParentReference = Parent Or NotDBField
         IsComplexType = ComplexType
         IsComplex = ComplexType
         [Class] = ComplexType
@@ -48,27 +48,29 @@ Namespace Attributes
         Embedded = ComplexType
         TreatAsOneItem = ComplexType
         ChildObjectEvenIfEmpty = ComplexType
-        IsArray = [Array]
+        IsArray = [Array] Or ChildList
         ArrayProperty = [Array]
         [ReadOnly] = IsReadOnly
-        ReadOnlyDTO = IsReadOnly
+        ReadOnlyDTO = IsReadOnly Or ComplexType
         DisplayOnly = IsReadOnly
         NotEditable = IsReadOnly
         NotPersisted = NotDBField
         SubList = SimpleSubList
         IsSubList = SimpleSubList
 
-        ' Further markers; each has a bit of its own.
+        ' Further markers; each has a bit of its own. Those that the DTOs set on child lists, related
+        ' objects or back-references also carry ChildList, ComplexType or NotDBField, which the
+        ' metadata readers go by.
         Key = 256L
         KeyField = Key
         IsKey = Key
         PrimaryKey = Key
         MainKey = Key
         AdditionalKeyPart = Key
-        PrimaryKeyOnly = Key
+        PrimaryKeyOnly = ComplexType
         Calculated = 512L
         IsCalculated = Calculated
-        Hidden = 1024L
+        Hidden = 1024L Or NotDBField
         HiddenProperty = Hidden
         Ignore = 2048L
         IgnoreProperty = Ignore
@@ -78,7 +80,7 @@ Namespace Attributes
         SourceLookup = LookUp
         LookupDTOProperty = LookUp
         Searchable = 8192L
-        OnlySearch = Searchable
+        OnlySearch = Searchable Or ComplexType
         CriteriaField = Searchable
         DoNotUpdate = 16384L
         DoNotExport = 32768L
@@ -99,11 +101,11 @@ Namespace Attributes
         Command = 1073741824L
         CustomSubResult = 2147483648L
         DbField = 4294967296L
-        DbRelationship = 8589934592L
-        ForeignKey = 17179869184L
-        Link = 34359738368L
-        SideBySide = 68719476736L
-        TableData = 137438953472L
+        DbRelationship = 8589934592L Or ComplexType
+        ForeignKey = 17179869184L Or NotDBField
+        Link = 34359738368L Or ChildList
+        SideBySide = 68719476736L Or ComplexType
+        TableData = 137438953472L Or ChildList
         Transaction = 274877906944L
         PurchaseLedger = 549755813888L
         RightPaddingOnly = 1099511627776L
@@ -114,18 +116,18 @@ Namespace Attributes
         NewInstanceOnInit = 35184372088832L
         IgnoreProblemsIfFetchJoinedRecordIsAbsent = 70368744177664L
         IgnoreInBatchModification = 140737488355328L
-        Internal = 281474976710656L
-        ExtendedProperty = 562949953421312L
-        ProtectFromColumnChooser = 1125899906842624L
-        AllowSubFormExtraColumns = 2251799813685248L
+        Internal = 281474976710656L Or ComplexType
+        ExtendedProperty = 562949953421312L Or ChildList
+        ProtectFromColumnChooser = 1125899906842624L Or ChildList
+        AllowSubFormExtraColumns = 2251799813685248L Or ChildList
         LineData = 4503599627370496L
         Details = 9007199254740992L
         SubResultSectionDisplay = 18014398509481984L
         INCLUDED = 36028797018963968L
         CollectionObject = 72057594037927936L
         LocalCollection = 144115188075855872L
-        All = 288230376151711744L
-        SecretField = 576460752303423488L
-        NoCreate = 1152921504606846976L
+        All = 288230376151711744L Or ComplexType
+        SecretField = 576460752303423488L Or ChildList
+        NoCreate = 1152921504606846976L Or ComplexType
     End Enum
 End Namespace

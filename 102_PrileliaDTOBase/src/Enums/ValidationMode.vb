@@ -11,5 +11,7 @@ Namespace Enums
         Full = 4
         SaveOnCriticalFail = 5
         ReportWarningsNonCritical = 6
+        ' 058's patch of existing order lines.
+        Patch = 7
     End Enum
 End Namespace

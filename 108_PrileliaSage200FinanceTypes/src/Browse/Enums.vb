@@ -23,6 +23,10 @@ Namespace Browse
         ItemTypeTypeCreditNote = 8
         ItemTypeTypeOpeningBalanceInvoice = 16
         ItemTypeTypeOpeningBalanceCreditNote = 32
+        ' The other posted entry types that 058's account item browse filters on.
+        FinanceCharges = 64
+        JournalIns = 128
+        JournalOuts = 256
 
     End Enum
 

@@ -63,16 +63,16 @@ Namespace Core
             End If
             ' Field.MaxLength returns 0 all the time, so Precision is used as the value for Length.
             ' For a Text database field, the max length is defined by a field with Type = Text, Precision = max length of this field.
-            result.AddRange(metaDataObject.Fields.Where(Function(f) f.IsAddInField AndAlso String.IsNullOrWhiteSpace(DirectCast(f, Sage.ObjectStore.Builder.Field).AddInRelationField)) _
+            result.AddRange(metaDataObject.Fields.Where(Function(f) f.IsAddInField AndAlso String.IsNullOrWhiteSpace(DirectCast(f, Sage.ObjectStore.Field).AddInRelationField)) _
                 .Select(Function(f) New CustomFieldDTO With {
                     .DTOType = parentType,
-                    .DataType = Me.GetPropertyType(DirectCast(f, Sage.ObjectStore.Builder.Field).DbType),
-                    .Description = DirectCast(f, Sage.ObjectStore.Builder.Field).Description,
-                    .IsRequired = Not DirectCast(f, Sage.ObjectStore.Builder.Field).IsNullable,
-                    .Length = CStr(DirectCast(f, Sage.ObjectStore.Builder.Field).Precision),
-                    .Name = DirectCast(f, Sage.ObjectStore.Builder.Field).Name,
-                    .Value = DirectCast(f, Sage.ObjectStore.Builder.Field).DefaultValue,
-                    .PartOf = PartOf.Generic
+                    .DataType = Me.GetPropertyType(DirectCast(f, Sage.ObjectStore.Field).DbType),
+                    .Description = DirectCast(f, Sage.ObjectStore.Field).Description,
+                    .IsRequired = Not DirectCast(f, Sage.ObjectStore.Field).IsNullable,
+                    .Length = CStr(DirectCast(f, Sage.ObjectStore.Field).Precision),
+                    .Name = DirectCast(f, Sage.ObjectStore.Field).Name,
+                    .Value = DirectCast(f, Sage.ObjectStore.Field).DefaultValue,
+                    .PartOf = PartOf.Both
                 }))
 
             ' Reached only when the key is absent, so Add does not hit a duplicate key on this

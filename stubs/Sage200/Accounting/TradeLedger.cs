@@ -237,7 +237,12 @@ namespace Sage.Accounting.TradeLedger
         public virtual string CreditReference { get; set; }
         public virtual bool TermsAgreed { get; set; }
         public virtual string TradingTerms { get; set; }
-        public virtual string TraderCreditMemoNote { get; set; }
+        /// <summary>The text of the credit memo note, as stored.</summary>
+        public virtual string CreditMemoNoteText { get; set; }
+
+        /// <summary>The credit memo note; null when none was written.</summary>
+        public virtual TraderCreditMemoNote TraderCreditMemoNote =>
+            CreditMemoNoteText == null ? null : new TraderCreditMemoNote { Note = CreditMemoNoteText };
         public virtual DbKey SYSCreditBureauDbKey { get; set; }
         public virtual DbKey SYSCreditPositionDbKey { get; set; }
 
@@ -253,8 +258,22 @@ namespace Sage.Accounting.TradeLedger
             set => SYSCreditPositionDbKey = Key(value);
         }
 
-        public virtual void SetTraderCreditMemoNote(string note) => TraderCreditMemoNote = note;
-        public virtual void SetTraderCreditMemoNote(string note, string userName) => TraderCreditMemoNote = note;
+        public virtual void SetTraderCreditMemoNote(string note) => CreditMemoNoteText = note;
+        public virtual void SetTraderCreditMemoNote(string note, string userName) => CreditMemoNoteText = note;
+    }
+
+    /// <summary>A trader's credit memo note.</summary>
+    public partial class TraderCreditMemoNote
+    {
+        public virtual string Note { get; set; }
+    }
+
+    /// <summary>The values of one kind (telephones, e-mails ...) of a contact; the first is the default.</summary>
+    public partial class TraderContactValueList : List<TraderContactValue>
+    {
+        public TraderContactValueList(IEnumerable<TraderContactValue> values) : base(values) { }
+
+        public TraderContactValue First => Count == 0 ? null : this[0];
     }
 
     /// <summary>A document type of a trader (invoice, credit note ...) and its layout.</summary>
@@ -307,7 +326,7 @@ namespace Sage.Accounting.TradeLedger
         public virtual IList<TraderContactValue> Emails => new[] { DefaultEmail };
         public virtual IList<TraderContactValue> Faxes => new[] { DefaultFax };
         public virtual IList<TraderContactValue> Mobiles => new[] { DefaultMobile };
-        public virtual IList<TraderContactValue> Telephones => new[] { DefaultTelephone };
+        public virtual TraderContactValueList Telephones => new TraderContactValueList(new[] { DefaultTelephone });
         public virtual IList<TraderContactValue> Websites => new[] { DefaultWebsite };
 
         public virtual bool IsSameObject(TraderContact other) => ReferenceEquals(this, other) || (other != null && IsStored && Key(this) == Key(other));

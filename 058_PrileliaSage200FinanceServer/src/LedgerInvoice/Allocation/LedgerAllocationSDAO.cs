@@ -4,7 +4,6 @@ using System.Collections.Generic;
 using System.Linq;
 using Prilelia.DTO.Base.Models;
 using Prilelia.Sage200.Finance.Server.Types.LedgerInvoice.Allocation;
-using Prilelia.Sage200.Finance.Server.Utility;
 using Prilelia.Sage200.Finance.Types.Browse;
 using Prilelia.Sage200.Server.Core;
 using Prilelia.Sage200.Server.Utility;
@@ -13,7 +12,6 @@ using Sage.Accounting;
 using Sage.Accounting.PurchaseLedger;
 using Sage.Accounting.SalesLedger;
 using Sage.Accounting.TradeLedger;
-using Utility = Prilelia.Sage200.Server.Utility.Utility;
 
 namespace Prilelia.Sage200.Finance.Server.LedgerInvoice.Allocation
 {
@@ -84,6 +82,14 @@ namespace Prilelia.Sage200.Finance.Server.LedgerInvoice.Allocation
                 traderDebitCreditEntriesDTO.DebitEntries.AddRange(getDebitEntries());
             }
             return traderDebitCreditEntriesDTO;
+        }
+
+        /// <summary>
+        /// Not implemented: no browse reads tax settlement rows through the allocation DAO.
+        /// </summary>
+        public virtual List<object> TaxSettlementByFieldsAsObjects(BrowseGetDataArgs dataArgs)
+        {
+            throw new NotImplementedException();
         }
 
         /// <summary>

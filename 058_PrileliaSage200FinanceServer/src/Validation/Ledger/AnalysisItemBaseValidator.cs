@@ -51,7 +51,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger
             // missing.
             if (string.IsNullOrEmpty(ledgerDetailDTO.NominalAccountDTO.AccountReference))
             {
-                AddMessage("NominalAccountReferenceRequired", null);
+                AddMessage("NominalAccountReferenceRequired", (string)null);
                 return null;
             }
 
@@ -64,8 +64,8 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger
             // no nominal specification.
             if (nominalSpecification == null)
             {
-                AddMessage("InvalidNominalCode", ledgerDetailDTO.NominalAccountDTO.AccountReference,
-                    ledgerDetailDTO.NominalAccountDTO.CostCentre, ledgerDetailDTO.NominalAccountDTO.Department);
+                AddMessage("InvalidNominalCode", new[] { ledgerDetailDTO.NominalAccountDTO.AccountReference,
+                    ledgerDetailDTO.NominalAccountDTO.CostCentre, ledgerDetailDTO.NominalAccountDTO.Department });
 
                 return null;
             }
@@ -125,7 +125,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger
             {
                 if (ledgerDetailDto.TaxValue.HasValue && ledgerDetailDto.TaxValue.Value != decimal.Zero)
                 {
-                    AddMessage("TaxCodeRequired", null);
+                    AddMessage("TaxCodeRequired", (string)null);
                     return false;
                 }
             }

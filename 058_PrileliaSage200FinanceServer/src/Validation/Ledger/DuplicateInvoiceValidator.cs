@@ -11,7 +11,7 @@ using Prilelia.Sage200.Server.Validation;
 
 namespace Prilelia.Sage200.Finance.Server.Validation.Ledger
 {
-    public class DuplicateInvoiceValidator<TLedgerDTO> : DTOWarningValidator<TLedgerDTO>
+    public class DuplicateInvoiceValidator<TLedgerDTO> : Sage200.Server.Validation.DTOWarningValidator<TLedgerDTO>
         where TLedgerDTO : LedgerDTO
     {
         private ILedgerInvoiceSDAO _ledgerInvoiceSDAO;
@@ -52,7 +52,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger
                 }
                 // The lookup runs even when CheckReferenceInExistingTransactions is false, because
                 // a header-only update below needs to know whether the transaction exists.
-                var transactionExists = _ledgerInvoiceSDAO.IsTransactionExists(ledgerDTO.SageObject.Trader.PrimaryKey.GetDbKey(),
+                var transactionExists = _ledgerInvoiceSDAO.IsTransactionExists(((Sage.Accounting.TradeLedger.TradingNotificationInstrument)ledgerDTO.SageObject).Trader.PrimaryKey.GetDbKey(),
                     ledgerDTO.Reference,
                     ledgerDTO.InvoiceDate.Value.Date,
                     ledgerDTO.DocumentTypeAsEnum);
@@ -63,7 +63,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger
                         ledgerDTO,
                         $"TransactionExists",
                         new[] { ledgerDTO.AccountReference, ledgerDTO.Reference, ledgerDTO.DocumentType, invoiceDateString },
-                        options, ignoreWarningMatchType: false))
+                        options))
                     {
                         continueValidation = false;
                     }
@@ -83,7 +83,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger
                 if (ledgerDTO.CheckReferenceInExistingTransactions && numberOfLinesWithSameReference > 1
                     && !IgnoreWarning(ledgerDTO, $"DuplicateReferenceExistsInSheet",
                         new[] { ledgerDTO.AccountReference, ledgerDTO.Reference, ledgerDTO.DocumentType, invoiceDateString },
-                        options, ignoreWarningMatchType: false))
+                        options))
                 {
                     continueValidation = false;
                 }
@@ -92,7 +92,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger
                 // rejected.
                 if (ledgerDTO.Children.Count == 0 && !transactionExists)
                 {
-                    AddMessage("CanOnlyUpdateHeaderOnly", null);
+                    AddMessage("CanOnlyUpdateHeaderOnly", (string)null);
                     return false;
                 }
             }
@@ -109,12 +109,11 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger
                 // reference.
                 if (!string.IsNullOrWhiteSpace(ledgerDTO.SecondReference))
                 {
-                    if (_ledgerInvoiceSDAO.IsSecondTransactionExists(ledgerDTO.SageObject.Trader.PrimaryKey.GetDbKey(), ledgerDTO.SecondReference,
+                    if (_ledgerInvoiceSDAO.IsSecondTransactionExists(((Sage.Accounting.TradeLedger.TradingNotificationInstrument)ledgerDTO.SageObject).Trader.PrimaryKey.GetDbKey(), ledgerDTO.SecondReference,
                         ledgerDTO.InvoiceDate.Value.Date, ledgerDTO.DocumentTypeAsEnum))
                     {
                         if (!IgnoreWarning(ledgerDTO, $"SecondReferenceExists",
-                            new[] { ledgerDTO.AccountReference, ledgerDTO.Reference, ledgerDTO.DocumentType, invoiceDateString }, options,
-                            ignoreWarningMatchType: false, lambdaExpression: x => x.SecondReference))
+                            new[] { ledgerDTO.AccountReference, ledgerDTO.Reference, ledgerDTO.DocumentType, invoiceDateString }, options, 0, null, x => x.SecondReference))
                         {
                             continueValidation = false;
                         }
@@ -133,8 +132,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger
                 if (numberOfLinesWithSecondReference > 1 && 
                     !IgnoreWarning(ledgerDTO, $"DuplicateSecondReferenceExistsInSheet",
                         new[] { ledgerDTO.AccountReference, ledgerDTO.Reference, ledgerDTO.DocumentType, invoiceDateString }, 
-                        options,
-                        ignoreWarningMatchType: false))
+                        options))
                 {
                     continueValidation = false;
                 }

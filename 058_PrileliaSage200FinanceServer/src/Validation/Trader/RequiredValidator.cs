@@ -1,5 +1,6 @@
-using Prilelia.API.Common.Util;
 using Prilelia.Sage200.Finance.Server.Types;
+using Prilelia.Sage200.Finance.Server.Types.PurchaseLedger;
+using Prilelia.Sage200.Finance.Server.Types.SalesLedger;
 using Prilelia.Sage200.Server.Types;
 using Prilelia.Sage200.Server.Types.Interfaces;
 using Prilelia.Sage200.Server.Validation;
@@ -74,7 +75,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Trader
 					{
 						throw new Exception($"Wrong Trader type {objectToValidate}");
 					}
-					AddMessage(messageCode, _externalIdResult.SageObject.Reference, _externalIdResult.ExternalId, ((TraderDTO)objectToValidate).AccountReference);
+					AddMessage(messageCode, new[] { _externalIdResult.SageObject.Reference, _externalIdResult.ExternalId, ((TraderDTO)objectToValidate).AccountReference });
 					return false;
 				}
 
@@ -93,7 +94,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Trader
 					{
 						throw new Exception($"Wrong Trader type {objectToValidate}");
 					}
-					AddMessage(messageCode, _externalIdResult.SageObject.Reference, _externalIdResult.ExternalId);
+					AddMessage(messageCode, new[] { _externalIdResult.SageObject.Reference, _externalIdResult.ExternalId });
 					return false;
 				}
 			}
@@ -211,7 +212,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Trader
 		            string activeStatus = objectToValidate.ActiveStatus.TrimEnd().ToUpper();
 		            if (activeStatus != "ACTIVE" && activeStatus != "HIDDEN")
 		            {
-			            AddMessage("InvalidActiveStatus", objectToValidate.Code, objectToValidate.ActiveStatus);
+			            AddMessage("InvalidActiveStatus", new[] { objectToValidate.Code, objectToValidate.ActiveStatus });
 			            return false;
 		            }
 

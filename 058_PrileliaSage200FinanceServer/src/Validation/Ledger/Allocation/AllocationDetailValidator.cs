@@ -26,7 +26,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger.Allocation
         {
             var batchResult = string.Empty;		// Sage200-1130
             // The adjustment is disposed when this method ends.
-            using (var adjustment = (TradingAllocationAdjustment)allocationDTO.TraderAllocation.SageAllocationObject)
+            using (var adjustment = (TradingAllocationAdjustment)((TraderAllocationBaseDTO)allocationDTO.TraderAllocation).SageAllocationObject)
             {
                 try
                 {
@@ -132,7 +132,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger.Allocation
             if (Math.Abs(entry.DocumentOutstandingValue) < Math.Abs(allocationDTO.AllocateAmount.GetValueOrDefault(0)))
             {
                 return CreateErrorMessageDTO(allocationDTO, "OutstandingValueLessThanAllocationValue", 
-                    new[] { allocationDTO.AllocateAmount.GetValueOrDefault(0).ToString(), entry.DocumentOutstandingValue.ToString(), allocationDTO.TraderAllocation.Account, allocationDTO.Reference}.ToList());
+                    new[] { allocationDTO.AllocateAmount.GetValueOrDefault(0).ToString(), entry.DocumentOutstandingValue.ToString(), ((TraderAllocationBaseDTO)allocationDTO.TraderAllocation).Account, allocationDTO.Reference}.ToList());
             }
 
             return null;

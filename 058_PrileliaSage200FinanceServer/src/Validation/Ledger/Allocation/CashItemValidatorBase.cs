@@ -19,11 +19,13 @@ using Sage.ObjectStore;
 
 namespace Prilelia.Sage200.Finance.Server.Validation.Ledger.Allocation
 {
+    using Trader = Sage.Accounting.TradeLedger.Trader;
+
     /// <summary>
     /// Builds and posts a cash receipt bank instrument for one allocation item; subclasses supply
     /// the instrument type, trader lookup, posted entries and duplicate message.
     /// </summary>
-    public abstract class CashItemValidatorBase<T> : DTOWarningValidator<T>
+    public abstract class CashItemValidatorBase<T> : Sage200.Server.Validation.DTOWarningValidator<T>
         where T : TraderAllocationDTO
     {
         /// <summary>
@@ -182,7 +184,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger.Allocation
                             cashItem.CashDate != null ? cashItem.CashDate.Value : DateTimeProvider.Now))
                     {
                         // A duplicate only fails when its warning is not ignored.
-                        if (!IgnoreWarning(cashItem, DuplicateEntryMessage, cashItem.Reference, cashItem.Account)) return false;
+                        if (!IgnoreWarning(cashItem, DuplicateEntryMessage, new[] { cashItem.Reference, cashItem.Account })) return false;
                     }
                 }
 

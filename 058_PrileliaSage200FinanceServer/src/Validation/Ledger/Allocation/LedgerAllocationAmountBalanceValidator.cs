@@ -86,7 +86,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger.Allocation
                 // to absorb a difference.
                 if (creditTotal != debitTotal)
                 {
-                    AddMessage("AllocationAmountDoNotBalance", debitTotal.ToString(), creditTotal.ToString());
+                    AddMessage("AllocationAmountDoNotBalance", new[] { debitTotal.ToString(), creditTotal.ToString() });
                     return false;
                 }
             }

@@ -8,6 +8,8 @@ using Sage.Accounting;
 
 namespace Prilelia.Sage200.Finance.Server.Validation.Ledger.Allocation
 {
+    using Trader = Sage.Accounting.TradeLedger.Trader;
+
     /// <summary>
     /// Builds the trading allocation adjustment for a cash or allocation request and fixes
     /// AllocateThisTime before the entry filters and the final validator run.
@@ -64,7 +66,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger.Allocation
             }
             // Relies on ValidateTransactionDates having ensured AllocationDate has a value; the
             // time part is dropped.
-            tradingAllocationAdjustment.AllocationDate = cashItem.AllocationDate.Value.Date;
+            tradingAllocationAdjustment.AllocationDate = cashItem.TransactionDate.Value.Date;
 
             // Allocation-only requests move no cash, so AllocateThisTime must be absent or not
             // positive; absent becomes 0.

@@ -16,7 +16,7 @@ using System.Collections.Generic;
 
 namespace Prilelia.Sage200.Finance.Server.Validation.POP.Detail
 {
-    public abstract class DetailLineMappingValidator : DTOWarningValidator<PurchaseOrderDTOBase>
+    public abstract class DetailLineMappingValidator : Sage200.Server.Validation.DTOWarningValidator<PurchaseOrderDTOBase>
     {
         protected IPurchaseOrderSDAO PurchaseOrderSDAO;
         protected IStockSDAO StockSDAO;

@@ -50,7 +50,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Detail
             // rejected before any lookup.
             if (String.IsNullOrWhiteSpace(objectToValidate.Code) && !String.IsNullOrWhiteSpace(objectToValidate.Warehouse))
             {
-                this.AddMessage("InvalidUseOfWarehouse", null);
+                this.AddMessage("InvalidUseOfWarehouse", (string)null);
                 return false;
             }
             bool ret = true;
@@ -80,7 +80,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Detail
                 // MessageParameters is set before AddMessage so that the "Generic" message can use
                 // the Sage exception text as its parameter.
                 this.MessageParameters = new string[] { sae.Message }.ToList();
-                this.AddMessage("Generic", null);
+                this.AddMessage("Generic", (string)null);
                 return false;
             }
             return ret;
@@ -211,7 +211,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Detail
             // item's first location is taken.
             if (String.IsNullOrWhiteSpace(objectToValidate.Warehouse) && stockItem.StockLedger.Setting.UseMultipleLocations == true)
             {
-                this.AddMessage("WarehouseRequired", null);
+                this.AddMessage("WarehouseRequired", (string)null);
                 return null;
             }
             if (warehouse == null)
@@ -226,7 +226,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Detail
                     // first location is used. An item with no locations cannot be placed in stock.
                     if (stockItem.Locations.Count == 0)
                     {
-                        this.AddMessage("WarehouseRequired", null);
+                        this.AddMessage("WarehouseRequired", (string)null);
                         return null;
                     }
                     warehouse = stockItem.Locations[0].WarehouseItem;
@@ -375,7 +375,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Detail
         {
             if (String.IsNullOrWhiteSpace(itemDescription))
             {
-                this.AddMessage("ItemDescriptionRequired", null);
+                this.AddMessage("ItemDescriptionRequired", (string)null);
                 return false;
             }
 
@@ -389,7 +389,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Detail
         {
             if (lineQuantity == null || lineQuantity.Value == 0) 
             {
-                this.AddMessage("LineQuantityRequired", null);
+                this.AddMessage("LineQuantityRequired", (string)null);
                 return false;
             }
 

@@ -2,7 +2,6 @@ using System.Collections.Generic;
 using Prilelia.API.Common.Validation;
 using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Enums;
-using Prilelia.Sage200.Finance.Server.PurchaseOrders;
 using Prilelia.Sage200.Server.Validation;
 
 namespace Prilelia.Sage200.Finance.Server.Validation.POP.Group

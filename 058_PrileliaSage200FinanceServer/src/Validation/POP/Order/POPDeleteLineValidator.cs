@@ -16,7 +16,6 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Order
     using Prilelia.Sage200.Finance.Server.Types.PurchaseOrder.Detail;
     using Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Header;
 
-    using Prilelia.Sage200.Server.Infrastructure;
     using Prilelia.Sage200.Finance.Server.Types;
     using Prilelia.Sage200.Finance.Server;
     using Prilelia.Sage200.Finance.Server.POP;

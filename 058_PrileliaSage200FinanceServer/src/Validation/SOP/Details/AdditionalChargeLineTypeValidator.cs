@@ -1,7 +1,6 @@
 using System;
 using System.Linq;
 using System.Linq.Expressions;
-using Prilelia.Sage200.Finance.Server.Config;
 using Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Detail;
 using Prilelia.Sage200.Finance.Server.SOP;
 using Prilelia.Sage200.Types;
@@ -107,7 +106,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Details
                 // The unknown code is set as the message parameter before AddMessage so the
                 // message can name it.
                 MessageParameters = new string[] { objectToValidate.Code }.ToList();
-                AddMessage("InvalidCode", null);
+                AddMessage("InvalidCode", (string)null);
                 returnValue = false;
             }
 

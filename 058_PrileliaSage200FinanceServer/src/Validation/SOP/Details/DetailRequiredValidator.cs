@@ -8,6 +8,7 @@ using Sage.Accounting.SalesLedger;
 using Sage.Accounting.SOP;
 using Sage.Accounting.Stock;
 using Sage.ObjectStore;
+using Application = Sage.Accounting.Application;
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -1,4 +1,3 @@
-using Prilelia.Sage200.Finance.Server.Extensions;
 using Prilelia.Sage200.Finance.Server.SOP;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Detail;

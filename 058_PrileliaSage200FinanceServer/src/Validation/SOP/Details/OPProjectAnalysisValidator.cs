@@ -46,7 +46,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Details
                 }.ToList();
 
             // Line types not listed here pass unchanged with isValid still true.
-            switch (objectToValidate.SageObject.LineType)
+            switch (((SOPOrderReturnLine)objectToValidate.SageObject).LineType)
             {
                 case LineTypeEnum.EnumLineTypeStandard:
                     var sopStandardItemLine = (SOPStandardItemLine)objectToValidate.SageObject;

@@ -142,7 +142,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Details
                                 // purchase order that is still to be raised.
                                 standardLine.StockUnitToAllocateQuantity = 0.0M;
                             }
-                            salesOrderItem.OrderDTO.GeneratePO = true;
+                            ((SalesOrderDTOBase)salesOrderItem.OrderDTO).GeneratePO = true;
                         }
                         else
                         {
@@ -168,7 +168,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Details
                             {
                                 standardLine.StockUnitToAllocateQuantity = 0.0M;
                             }
-                            salesOrderItem.OrderDTO.GeneratePO = true;
+                            ((SalesOrderDTOBase)salesOrderItem.OrderDTO).GeneratePO = true;
                         }
                         else
                         {
@@ -210,7 +210,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Details
             {
                 // LineQuantity.Value throws if the quantity is null. ValidateLineQuantity in
                 // PopulateStockItemAndWarehouse runs before this point.
-                standardLine.LineQuantity = objectToValidate.LineQuantity.Value;
+                standardLine.LineQuantity = (decimal)objectToValidate.LineQuantity.Value;
             }
             catch (StockItemHoldingInsufficientException)
             {
@@ -262,7 +262,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Details
 
             // With the default warehouse in use, any allocation that came in is reset to 0,
             // because it belonged to no named warehouse.
-            if(copyFrom.OrderDTO.SalesOrderBaseDTO.UseDefaultWarehouse && 
+            if(((SalesOrderDTOBase)copyFrom.OrderDTO).SalesOrderBaseDTO.UseDefaultWarehouse && 
                 string.IsNullOrWhiteSpace(copyFrom.Warehouse) && stockItem.Locations.Count > 1)
             {
                 try
@@ -329,7 +329,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Details
                 // set on them.
                 if (warehouseItem == null && !(copyFrom.OrderDTO is QuotationDTO))
                 {
-                    AddMessage("InvalidWarehouse", copyFrom.Code, copyFrom.Warehouse);
+                    AddMessage("InvalidWarehouse", new[] { copyFrom.Code, copyFrom.Warehouse });
                     warehouseValid = false;
                 }
             }

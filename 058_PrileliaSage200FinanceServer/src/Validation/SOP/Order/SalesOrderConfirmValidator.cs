@@ -106,7 +106,8 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Order
                 warning = CreateWarningMessageDTO(
                     objectToValidate,
                     OverCreditLimitMessageId,
-                    new[] { objectToValidate.Account, OverCreditLimitDocumentType });
+                    new[] { objectToValidate.Account, OverCreditLimitDocumentType },
+                    null);
             }
 
             if (IgnoreWarning(objectToValidate, warning))

@@ -17,7 +17,6 @@ using Sage.Accounting.SOP;
 using System;
 using System.Linq;
 using System.Linq.Expressions;
-using Prilelia.Sage200.Finance.Server.Tax;
 
 namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Order
 {
@@ -176,12 +175,12 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Order
                     // If doc   no is empty and external order no is not empty it will not validate
                     // if doc no is not empty and externalorderno is empty it will not validate
                     if ((order.DocumentNo ?? "") != (objectToValidate.DocumentNo.TrimEnd() ?? "") ||
-                        !_salesOrderByExternalId.ValidExternalId(order, objectToValidate))
+                        !_salesOrderByExternalId.ValidExternalId((SOPOrder)order, objectToValidate))
                     {
                         // This fails when the stored number differs from the trimmed incoming one,
                         // or when the external id does not match the order. It applies only to
                         // SOPOrder instances and only when the consistency check is switched on.
-                        AddMessage("InconsistentDocumentNumber", new string[] { objectToValidate.DocumentNo, _salesOrderByExternalId.GetExternalId(order, objectToValidate) }, x => x.DocumentNo);
+                        AddMessage("InconsistentDocumentNumber", new string[] { objectToValidate.DocumentNo, _salesOrderByExternalId.GetExternalId((SOPOrder)order, objectToValidate) }, x => x.DocumentNo);
                         return false;
                     }
                 }
