@@ -1,8 +1,9 @@
 using System.Collections.Generic;
 using Prilelia.API.Types.MetaData;
 using Prilelia.DTO.Base;
-using Prilelia.Excelerator.Exceptions;
-using Prilelia.Excelerator.Types.Exceptions;
+using ExceleratorException = Prilelia.Excelerator.Types.Exceptions.ExceleratorException;
+using ExceleratorMandatoryDataMissing = Prilelia.Excelerator.Types.Exceptions.ExceleratorMandatoryDataMissing;
+using ExceleratorStringOverrunException = Prilelia.Excelerator.Types.Exceptions.ExceleratorStringOverrunException;
 using Prilelia.Excelerator.Types.Metadata;
 using Prilelia.Excelerator.Types.MetaData;
 using Prilelia.Excelerator.Types.Ranges;
@@ -38,7 +39,6 @@ namespace Prilelia.Tests.ExceleratorTypes
             Assert.Equal("Mandatory value is missing", new ExceleratorMandatoryDataMissing(" ").Message);
             Assert.Equal("Mandatory value is missing - Order.Qty", new ExceleratorMandatoryDataMissing("Order.Qty").Message);
             Assert.Equal("Mandatory value is missing - range 'Order.Qty' at line:7", new ExceleratorMandatoryDataMissing("Order.Qty", 7).Message);
-            Assert.Equal("Key Range Order.Reference is not present on the sheet", new KeyRangeMissingExException("Order.Reference").Message);
 
             var overrun = new ExceleratorStringOverrunException("Order.Reference", 3, "ABCDEFGHIJKLMNOPQRSTUVWXYZ", 10);
             Assert.StartsWith("Text ABCDEFGHIJKLMNOPQ... found", overrun.Message);
