@@ -17,6 +17,12 @@ namespace Prilelia.Excelerator.Sage200.Browses
         where THeader : TraderAllocationBaseDTO
         where TDetail : AllocationDetailDTO
     {
+        public AllocationDetails(Func<BrowseGetDataArgs, List<object>> getDataFunc, Func<List<BrowseMetadata>> metadataFunc,
+            Prilelia.Excelerator.Types.Browse.IBrowseExceleratorBaseParams browseExceleratorBaseParams)
+            : base(getDataFunc, metadataFunc, browseExceleratorBaseParams, "AllocationDetails")
+        {
+        }
+
         public Func<string> GetTrader { get; set; }
         public Func<bool> IsSingleColumnAllocation { get; set; }
 
@@ -124,7 +130,7 @@ namespace Prilelia.Excelerator.Sage200.Browses
 
         public CodeAndNameItemsBrowse(
             CodeAndNameBrowseDTO codeAndNameBrowseDTO,
-            Types.Browse.IBrowseExceleratorBaseParams browseExceleratorBaseParams) : base(browseExceleratorBaseParams)
+            Prilelia.Excelerator.Types.Browse.IBrowseExceleratorBaseParams browseExceleratorBaseParams) : base(browseExceleratorBaseParams)
         {
             CodeAndNameBrowseDTO = codeAndNameBrowseDTO;
         }
@@ -168,7 +174,7 @@ namespace Prilelia.Excelerator.Sage200.Browses
             // An item source that already exists is kept, so a derived class can assign one before
             // configuration runs.
             if (ItemSource == null)
-                ItemSource = new Types.Browse.ItemSource<CodeAndNameDTO>();
+                ItemSource = new Prilelia.Excelerator.Types.Browse.ItemSource<CodeAndNameDTO>();
         }
     }
 
@@ -194,7 +200,7 @@ namespace Prilelia.Excelerator.Sage200.Browses
         /// </summary>
         protected virtual string FormCaption { get; private set; }
 
-        public CodeAndNameItemsBrowseNew(Types.Browse.IBrowseExceleratorBaseParams browseExceleratorBaseParams) : base(browseExceleratorBaseParams)
+        public CodeAndNameItemsBrowseNew(Prilelia.Excelerator.Types.Browse.IBrowseExceleratorBaseParams browseExceleratorBaseParams) : base(browseExceleratorBaseParams)
         {
         }
 
@@ -245,7 +251,7 @@ namespace Prilelia.Excelerator.Sage200.Browses
             // An item source that already exists is kept, so a derived class can assign one before
             // configuration runs.
             if (ItemSource == null)
-                ItemSource = new Types.Browse.ItemSource<CodeAndNameDTO>();
+                ItemSource = new Prilelia.Excelerator.Types.Browse.ItemSource<CodeAndNameDTO>();
         }
     }
 

@@ -47,7 +47,7 @@ namespace Prilelia.Excelerator.Sage200.Browses
 
             this.ItemSource.PropertiesToDisplay.Add(this.ColumnFactory.Create(nameof(BureauDTO.Name), x => x.Name));
             this.ItemSource.PropertiesToDisplay.Add(this.ColumnFactory.Create("Website", x => x.WebSite));
-            this.ItemSource.PropertiesToDisplay.Add(this.ColumnFactory.Create("Checking URL", x => x.CheckingUrl));
+            this.ItemSource.PropertiesToDisplay.Add(this.ColumnFactory.Create("Checking URL", x => x.CheckingURL));
             this.ItemSource.PropertiesToDisplay.Add(this.ColumnFactory.Create("Is Default", x => x.IsDefault));
             this.ItemSource.Caption = "Bureaus";
 

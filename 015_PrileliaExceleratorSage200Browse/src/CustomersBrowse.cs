@@ -4,7 +4,9 @@ using Prilelia.Excelerator.Types.Browse;
 using Prilelia.Excelerator.UI.BrowseCore;
 using Prilelia.Excelerator.UI.ViewModels;
 using Prilelia.Sage200.Finance.Server.Types.BrowseSchema;
+using Prilelia.Sage200.Finance.Types.Browse;
 using Prilelia.Sage200.Types.Browse;
+using BrowseSchema = Prilelia.Sage200.Finance.Server.Types.BrowseSchema;
 using System;
 using System.Collections.Generic;
 

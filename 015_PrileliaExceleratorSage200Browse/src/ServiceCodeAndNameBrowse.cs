@@ -1,7 +1,6 @@
 using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Models;
 using Prilelia.Excelerator.Types.Browse;
-using Prilelia.Excelerator.UI.BrowseCore.SheetBrowse.PopUps;
 using System;
 using System.Collections.Generic;
 using System.Linq;

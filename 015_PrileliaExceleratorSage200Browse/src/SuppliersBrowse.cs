@@ -3,7 +3,9 @@ using Prilelia.Excelerator.Types.Browse;
 using Prilelia.Excelerator.UI.BrowseCore;
 using Prilelia.Sage200.Finance.Server.Types;
 
+using Prilelia.Sage200.Finance.Types.Browse;
 using Prilelia.Sage200.Types.Browse;
+using BrowseSchema = Prilelia.Sage200.Finance.Server.Types.BrowseSchema;
 
 
 using System;

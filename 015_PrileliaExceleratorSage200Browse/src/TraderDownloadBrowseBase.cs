@@ -45,7 +45,7 @@ namespace Prilelia.Excelerator.Sage200.Browses
             CheckBoxTicked = @checked;
             SetDataSources();
             BrowseForm.SetDataSource(ItemSource);
-            BrowseForm.RefreshData(ItemSource);
+            BrowseForm.RefreshData<T>(ItemSource);
         }
 
 

@@ -5,7 +5,6 @@ using Prilelia.Excelerator.Sage200.Browses.NL;
 using Prilelia.Excelerator.Sage200.Browses.SL;
 using Prilelia.Excelerator.Sage200.Browses.Stocks;
 using Prilelia.Excelerator.Sage200.Browses.Trader;
-using Prilelia.Excelerator.Sage200.Support;
 using Prilelia.Excelerator.Sage200.Types.Browse;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Server.Types.Stock;

@@ -37,7 +37,7 @@ Namespace Prilelia.Excelerator.Sage200.Finance
 
 			Dim vm As New DeleteFormViewModel
 			vm.Caption = "Delete Confirmation"
-			vm.Buttons = MessageBoxWindowButtons.OK_Cancel
+			vm.Buttons = MessageBoxWindowButtons.OKCancel
 			vm.OKCommand = New Wpf.RelayCommand(
 				Sub(o)
 					vm.Result = MessageBoxWindowResult.OK

@@ -11,7 +11,6 @@ using Prilelia.Excelerator.Types.Browse;
 using Prilelia.Excelerator.Types.Configuration;
 using Prilelia.Excelerator.Types.Ranges;
 using Prilelia.Excelerator.Types.MetaData;
-using Prilelia.Excelerator.UI.DataEntry;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Types;
 using System;
@@ -23,9 +22,6 @@ using System.Runtime.Serialization;
 using System.Text;
 using Prilelia.Excelerator.Types;
 using Prilelia.Excelerator.Types.Events;
-using Prilelia.DTO.Base.Exceptions;
-using Prilelia.Excelerator.Sage200.Types.Configuration;
-using Prilelia.Excelerator.Sage200.UI.Common;
 using Prilelia.Sage200.Server.Types;
 using Microsoft.VisualBasic.CompilerServices;
 
@@ -367,7 +363,7 @@ namespace Prilelia.Excelerator.Sage200.Finance
             foreach (THeader dto in ((IEditableBusinessObject)batchDTO).Children)
             {
                 //used as typecast the businessObject.sourceid is an odject because a one to many list can have a description as a source id in the objects structure.
-                SpreadsheetIOAPI.PutValue<THeader>(Conversions.ToInteger(dto.SourceID), x => x.URN,
+                SpreadsheetIOAPI.PutValue<THeader>(Conversions.ToInteger(dto.SourceId), x => x.URN,
                     ((ExtendedMainBusinessDTO)dto).URN);
             }
             HideProgress();

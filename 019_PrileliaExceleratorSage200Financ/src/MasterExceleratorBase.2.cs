@@ -11,22 +11,15 @@ using Prilelia.DTO.Base.Core;
 using Prilelia.DTO.Base.Models;
 using Prilelia.Excelerator.Sage200.Types;
 using Prilelia.Excelerator.Sage200.Types.Interfaces;
-using Prilelia.Excelerator.Services.Core;
 using Prilelia.Excelerator.Sage200.Services.Master;
 using Prilelia.Excelerator.Types;
 using Prilelia.Excelerator.Types.Events;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.Types.MetaData;
-using Prilelia.Excelerator.Types.Services.Spreadsheet;
-using Prilelia.Excelerator.Types.Services.Workbook;
-using Prilelia.Excelerator.UI.Browse;
-using Prilelia.Excelerator.Sage200.UI.Browse;
-using Prilelia.Excelerator.Sage200.UI.Browse.Master;
 using Prilelia.Sage200.Server.Types;
 using Prilelia.Sage200.Types;
 using Prilelia.Sage200.Types.Browse;
 using Prilelia.Sage200.Types.Interfaces;
-using Prilelia.Sage200.Types.Types;
 using Prilelia.Wpf;
 
 namespace Prilelia.Excelerator.Sage200.Finance

@@ -4,34 +4,24 @@ using System.Linq;
 
 using Autofac;
 
-using Prilelia.API.Base;
 using Prilelia.API.Types;
-using Prilelia.API.Types.Attributes;
 using Prilelia.API.Types.MetaData;
+using Prilelia.API.Types.Interfaces;
 using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Attributes;
 using Prilelia.DTO.Base.Core;
-using Prilelia.Excelerator.Core.Interfaces;
 using Prilelia.Excelerator.Menu;
 using Prilelia.Excelerator.Sage200.Browses.Order;
-using Prilelia.Excelerator.Sage200.Helpers.MetaData.Helpers;
-using Prilelia.Excelerator.Sage200.Services.Core;
-using Prilelia.Excelerator.Sage200.Types.Attributes;
 using Prilelia.Excelerator.Sage200.Types.Interfaces;
 using Prilelia.Excelerator.Types;
-using Prilelia.Excelerator.Types.CoreInterfaces;
 using Prilelia.Excelerator.Types.Events;
-using Prilelia.Excelerator.Types.Exceleration;
-using Prilelia.Excelerator.Types.Exceleration.Events;
-using Prilelia.Excelerator.Types.Exceleration.Interfaces;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.Types.MetaData;
-using Prilelia.Excelerator.Types.MetaData.Exceptions;
 using Prilelia.Excelerator.Types.Ranges;
-using Prilelia.Excelerator.UI.BrowseCore.Interfaces;
 using Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Detail;
 using Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Header;
 using Prilelia.Sage200.Finance.Types;
+using Prilelia.Sage200.Server.Types;
 using Prilelia.Sage200.Finance.Types.Browse;
 
 using Microsoft.VisualBasic.CompilerServices;
@@ -184,9 +174,9 @@ namespace Prilelia.Excelerator.Sage200.Finance
             int docNoRowintDoc = -1;
             // Try and find the range of DocumentNo by checking if range with Status=1 exists.
             var status = this.SpreadsheetIOAPI.InAnyRangeWithStatus();
-            if (status.Item1 != null && status.offsets.Count > 0)
+            if (status.Item1 != null && status.Item3.Count > 0)
             {
-                row = status.offsets[0].offset;
+                row = status.Item3[0].Item1;
             }
 
             var orderNo = string.Empty;
@@ -332,6 +322,23 @@ namespace Prilelia.Excelerator.Sage200.Finance
             }
         }
 
+        /// <summary>
+        /// Deletes the order lines picked on the sheet (the line numbers the right-click menu
+        /// found) after the same confirmation as the deletion browse.
+        /// </summary>
+        private void InternalDeleteOrderItem(OrderDTO orderDTO)
+        {
+            if (!CanDeleteOrderItems(orderDTO))
+            {
+                return;
+            }
+
+            var lineNumbers = (_selLineNumbers ?? new List<(int databaseRow, int spreadsheetRow)>()).Select(x => x.databaseRow).ToList();
+            var selectedItems = orderDTO.Children.Cast<TDetail>()
+                .Where(x => x.LineNumber.HasValue && lineNumbers.Contains(x.LineNumber.Value)).ToList();
+            OnDeleteHandler(selectedItems, orderDTO);
+        }
+
         private OrderDTO GetOrderToDelete()
         {
             var orderId = InternalGetDocumentID();
@@ -471,19 +478,19 @@ namespace Prilelia.Excelerator.Sage200.Finance
             foreach (var hd in content)
             {
                 // Generated transaction number(s) returned to blank DocumentNo cell
-                SpreadsheetIOAPI.PutValue(Conversions.ToInteger(hd.SourceID),
+                SpreadsheetIOAPI.PutValue(Conversions.ToInteger(hd.SourceId),
                     ExUtils.GetFullPropertyName<THeader>(x => x.DocumentNo),
                     hd.DocumentNo);
 
                 foreach (var ln in (List<TDetail>) (BusinessListBase<TDetail>) hd.Children)
                 {
                     // Write generated line total
-                    SpreadsheetIOAPI.PutValue(Conversions.ToInteger(ln.SourceID),
+                    SpreadsheetIOAPI.PutValue(Conversions.ToInteger(ln.SourceId),
                         ExUtils.GetFullPropertyName<TDetail>(x => x.LineNet),
                         (object) ln.LineNet);
 
                     // Write generated line tax
-                    SpreadsheetIOAPI.PutValue(Conversions.ToInteger(ln.SourceID),
+                    SpreadsheetIOAPI.PutValue(Conversions.ToInteger(ln.SourceId),
                         ExUtils.GetFullPropertyName<TDetail>(x => x.LineTaxValue),
                         (object) ln.LineTaxValue);
                 }
@@ -498,7 +505,7 @@ namespace Prilelia.Excelerator.Sage200.Finance
         /// <param name="rngStatus"></param>
         protected override void AddCustomRightClickOptions(
             ref List<RightClickContextMenuItem> menuItems,
-            List<(int offset, int count)> offsets,
+            List<(int, int)> offsets,
             ExcelMetaDataField exMetaData,
             RangeStatus rngStatus)
         {

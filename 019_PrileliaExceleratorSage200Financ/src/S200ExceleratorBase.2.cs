@@ -30,7 +30,7 @@ namespace Prilelia.Excelerator.Sage200.Finance
             {
                 // SourceID holds the sheet row. Conversions.ToInteger throws when it is not
                 // numeric.
-                this.SpreadsheetIOAPI.PutValue<T>(Conversions.ToInteger(v.SourceID), x => x.UpdateStatus, v.UpdateStatus.ToString());
+                this.SpreadsheetIOAPI.PutValue<T>(Conversions.ToInteger(v.SourceId), x => x.UpdateStatus, v.UpdateStatus.ToString());
             }
         }
 

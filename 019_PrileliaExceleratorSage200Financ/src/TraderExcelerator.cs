@@ -3,11 +3,11 @@ namespace Prilelia.Excelerator.Sage200.Finance
     using System;
     using System.Collections;
     using System.Collections.Generic;
+    using System.Linq;
     using Autofac;
     using Prilelia.DTO.Base;
     using Prilelia.DTO.Base.Core;
     using Prilelia.Excelerator.Sage200.Services;
-    using Prilelia.Excelerator.Sage200.Services.Brokings.MasterData;
     using Prilelia.Excelerator.Sage200.Types;
     using Prilelia.Excelerator.Sage200.Types.Interfaces;
     using Prilelia.Excelerator.Types.Events;
@@ -85,7 +85,7 @@ namespace Prilelia.Excelerator.Sage200.Finance
         {
             base.DisplaySuccessfulValidation(validateResult);
             // Marks only sheet row 1 as Validated, whatever rows were validated.
-            this.SpreadsheetIOAPI.PutValue<T>(1, x => x.UpdateStatus, UpdateStatusEnum.Validated.ToString());
+            this.SpreadsheetIOAPI.PutValue<T>(1, x => x.UpdateStatus, UpdateStatusEnum.Valid.ToString());
         }
 
         /// <summary>
@@ -104,10 +104,10 @@ namespace Prilelia.Excelerator.Sage200.Finance
                 {
                     // SourceID holds the sheet row the DTO came from; a non-numeric value throws
                     // here and is passed to HandleAppException, skipping the remaining rows.
-                    this.SpreadsheetIOAPI.PutValue<T>(Conversions.ToInteger(dto.SourceID), x => x.AccountReference, dto.AccountReference);
+                    this.SpreadsheetIOAPI.PutValue<T>(Conversions.ToInteger(dto.SourceId), x => x.AccountReference, dto.AccountReference);
                         // Writes the status after the account code so each row shows the code
                         // generated for it.
-                        this.SpreadsheetIOAPI.PutValue<T>(Conversions.ToInteger(dto.SourceID), x => x.UpdateStatus, dto.UpdateStatus.ToString());
+                        this.SpreadsheetIOAPI.PutValue<T>(Conversions.ToInteger(dto.SourceId), x => x.UpdateStatus, dto.UpdateStatus.ToString());
                 }
             }
             catch (Exception ex)
@@ -124,7 +124,7 @@ namespace Prilelia.Excelerator.Sage200.Finance
 
                 // With account generation on, a row with a name but no code gets a new account on
                 // save, so the prompt warns about that.
-                displayMsg = this.BusinessAPI.GetGenerateAccountsSetting() ? @"Warning - New accounts will be generated where a name is entered but no account codes" : @"Save accounts entered on the sheet?";
+                displayMsg = this.Proxy.GetGenerateAccountsSetting() ? @"Warning - New accounts will be generated where a name is entered but no account codes" : @"Save accounts entered on the sheet?";
                 displayMsg +=  System.Environment.NewLine + @"Do you want to continue saving";
 
                 var selectedCompanyName = this.CompanyNameProvider.GetSelectedCompany();
@@ -148,7 +148,7 @@ namespace Prilelia.Excelerator.Sage200.Finance
 
         protected override List<T> GetDownloadDataForCodes(MasterDataServiceArgs masterDataServiceArgs)
         {
-            return this.Proxy.Downloads(masterDataServiceArgs);
+            return this.Proxy.Downloads(masterDataServiceArgs).ToList();
         }
 
         protected override ResultsEvent CreateResultsListViewModelHelper(IMainBusinessObject result, bool isSaved)
@@ -161,7 +161,7 @@ namespace Prilelia.Excelerator.Sage200.Finance
                                                         var value = ((CompanyBusinessDTO)(object)dto).IsIgnored ? "Ignored(not saved)" : ((TraderDTO) (object)dto).AccountReference;
 
                                                         return new List<string>() { value, ((TraderDTO)(object)dto).Name } as IList;
-                                                    }, new List<string>() { @"Account Reference", @"Name" }, this.CurrentModule == ModuleTypeEnum.Debtors ? @"Customer" : @"Supplier", isSaved);
+                                                    }, new List<string>() { @"Account Reference", @"Name" }, this.CurrentModule == ModuleTypeEnum.Customers ? @"Customer" : @"Supplier", isSaved);
         }
     }
 }

@@ -16,7 +16,7 @@ Namespace Prilelia.Excelerator.Sage200.Finance
 
 			Dim vm As New TransactionEnquiryVM
 			vm.Caption = "Transaction Enquiry"
-			vm.Buttons = MessageBoxWindowButtons.OK_Cancel
+			vm.Buttons = MessageBoxWindowButtons.OKCancel
 			' The cancel button is captioned Close.
 			vm.CancelButtonCaption = "Close"
 			Me.ViewModel = vm

@@ -1,5 +1,6 @@
 using System.Collections.Generic;
 using System.Linq;
+using JetBrains.Annotations;
 using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Core;
 using Prilelia.Excelerator.Core;

@@ -1,12 +1,9 @@
 using Prilelia.DTO.Base;
 using Prilelia.Excelerator.Sage200.Types;
 using Prilelia.Excelerator.Sage200.Types.Interfaces;
-using Prilelia.Excelerator.Sage200.Types.MetaData;
-using Prilelia.Excelerator.Types.Builders;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.Types.MetaData;
 using Prilelia.Sage200.Finance.Server.Types;
-using Prilelia.Sage200.Finance.Server.Types.DTOs;
 using Prilelia.Sage200.Finance.Types;
 using Prilelia.Sage200.Server.Types;
 using System;

@@ -19,7 +19,7 @@ namespace Prilelia.Excelerator.Sage200.UI
             var dfvm = new Master.DeleteFormViewModel
             {
                 Caption = "Delete Confirmation",
-                Buttons = MessageBoxWindowButtons.OkCancel
+                Buttons = MessageBoxWindowButtons.OKCancel
             };
 
             // OK is enabled only while the view model reports valid; the typed text is copied to

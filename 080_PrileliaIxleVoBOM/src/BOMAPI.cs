@@ -84,6 +84,8 @@ namespace Prilelia.IxleVo.BOM
         private bool InternalValidation(BOMBaseDTO batchDTO, bool validationOnlyMode)
         {
             bool ret = true;
+            // The licence is checked first (demo licences take at most 5 lines on each level).
+            CheckValidLicence(batchDTO, 5, 5, 5);
             ResetValidationErrors();
 
             // Fast validation is switched off only in validation-only mode, so a plain Validate

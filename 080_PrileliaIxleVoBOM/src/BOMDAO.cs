@@ -5,7 +5,6 @@ using Prilelia.IxleVo.Common.Data;
 using Prilelia.IxleVo.Common.Types;
 using Prilelia.IxleVo.Distribution.Common.Data;
 using Prilelia.IxleVo.Distribution.Common.Data.ST;
-using Prilelia.IxleVo.Distribution.Common.Methods;
 using Prilelia.IxleVo.Distribution.Types;
 using Prilelia.IxleVo.Distribution.Types.ST;
 using Prilelia.IxleVo.Finance.Types;
@@ -82,7 +81,7 @@ namespace Prilelia.IxleVo.BOM
         {
             string sqlCmd = "select unit_code, long_desc from " + this.FullTableName("stunitdm");
 
-            return AdoTemplate.QueryWithRowMapper<CodeAndNameDTO>(CommandType.Text, sqlCmd, new UnitsMapper());
+            return AdoTemplate.QueryWithRowMapper<CodeAndNameDTO>(CommandType.Text, sqlCmd, new UnitsMapper()).ToList();
         }
 
         /// <summary>

@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using Prilelia.DTO.Base;
 using Prilelia.IxleVo.Common;
-using Prilelia.IxleVo.Common.Exceptions;
 using Prilelia.IxleVo.Finance.Types.BOM;
 using Prilelia.IxleVo.Distribution.Types.ST;
 

@@ -29,7 +29,7 @@ namespace Prilelia.IxleVo.BOM
             string specialMaterials = string.Join(",", codes.Select(i => "'" + (i ?? string.Empty).Replace("'", "''") + "'"));
             // An empty list gives "in ()", which is not valid SQL.
             string sql = string.Format("select * from {0} where code in ({1})", TableName, specialMaterials);
-            return AdoTemplate.QueryWithRowMapper<SpecialMaterialDTO>(CommandType.Text, sql, new SMMapper());
+            return AdoTemplate.QueryWithRowMapper<SpecialMaterialDTO>(CommandType.Text, sql, new SMMapper()).ToList();
         }
     }
 }

@@ -296,7 +296,7 @@ Public Class POReceiptsAPI
         Return result
     End Function
 
-    Public Function GetOrder(poNumber As String, Optional lines As Integer() = Nothing) As POOrderDTO
+    Public Function GetOrder(poNumber As String, Optional lines As Integer() = Nothing) As POOrderDTO Implements IPOReceiptsAPI.GetOrder
         Return POOrderDAO.GetOrder(poNumber, lines, False, False)
     End Function
 

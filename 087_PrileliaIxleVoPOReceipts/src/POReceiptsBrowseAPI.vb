@@ -36,7 +36,7 @@ Public Class POReceiptsBrowseAPI
 
     Public Function GetSuppliersList(keys As System.Collections.Generic.List(Of String)) As System.Collections.Generic.List(Of Prilelia.IxleVo.Finance.Types.SupplierDTO) Implements IPOReceiptsBrowse.GetSuppliersList
 
-        Return PLSupplierDAO.GetData(keys).ToList()
+        Return CType(PLSupplierDAO, Prilelia.IxleVo.Common.Data.IMasterRecordDAO(Of Prilelia.IxleVo.Finance.Types.SupplierDTO)).GetData(keys).ToList()
 
     End Function
 

@@ -166,6 +166,8 @@ Public Class PriceListAPI
     ''' <param name="baseDTO">The Array DTO holding the SOP and POP lists</param>
     ''' <param name="isFastValidation">Flag to stop error checking on first failed validation</param>
     Protected Function InternalValidate(baseDTO As PriceListArrayMainDTO, isFastValidation As Boolean) As Boolean
+        ' The licence is checked first (demo licences take at most 5 lines on each level).
+        CheckValidLicence(baseDTO, 5, 5, 5)
         ' reset warnings and errors before start of validation
         ResetValidationErrors()
         ' The flag stays on the shared validator groups until the next call sets it: fast for

@@ -239,8 +239,8 @@ Public Class PriceListDAO
             .Create.Name("unit_qty_per_price").Type(DbType.Decimal).Value(0)
             ' Dates default to SQL NULL rather than a minimum date, so an undated row reads
             ' back with no StartDate or EndDate.
-            .Create.Name("price_start_date").Type(DbType.Date).Value(Data.SqlTypes.SqlDateTime.Null)
-            .Create.Name("price_end_date").Type(DbType.Date).Value(Data.SqlTypes.SqlDateTime.Null)
+            .Create.Name("price_start_date").Type(DbType.Date).Value(System.Data.SqlTypes.SqlDateTime.Null)
+            .Create.Name("price_end_date").Type(DbType.Date).Value(System.Data.SqlTypes.SqlDateTime.Null)
             .Create.Name("vat_inclusive_flag").Type(DbType.String).Size(1).Value("")
 
         End With

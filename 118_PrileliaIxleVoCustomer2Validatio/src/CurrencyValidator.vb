@@ -22,10 +22,10 @@ Public Class CurrencyValidator
                 AddMessage("CurrencyValidatorException.InvalidCurrency")
                 Return False
             Else
-                ' Original must be a CustomerDTO. AndAlso means the transaction query runs only
-                ' when the currency actually differs from the stored value. A changed currency
-                ' fails once the account has posted transactions.
-                If CType(objectToValidate.Original, CustomerDTO).CurrencyCode <> objectToValidate.CurrencyCode _
+                ' A new customer has no stored record to compare with. AndAlso means the
+                ' transaction query runs only when the currency actually differs from the stored
+                ' value. A changed currency fails once the account has posted transactions.
+                If objectToValidate.Original IsNot Nothing AndAlso CType(objectToValidate.Original, CustomerDTO).CurrencyCode <> objectToValidate.CurrencyCode _
                 AndAlso SLItemDAO.Exists(objectToValidate.AccountCode) Then
                     AddMessage("CurrencyValidatorException.TransactionsPosted")
                     Return False

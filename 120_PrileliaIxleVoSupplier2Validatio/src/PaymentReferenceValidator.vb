@@ -22,7 +22,7 @@ Public Class PaymentReferenceValidator
             ListOfSuppliers.Add(objectToValidate.PaymentReference)
 
             ' The lookup takes a one-item list, and an empty result fails the check.
-            If PLSupplierDAO.GetData(ListOfSuppliers).Count = 0 Then
+            If CType(PLSupplierDAO, Prilelia.IxleVo.Common.Data.IMasterRecordDAO(Of SupplierDTO)).GetData(ListOfSuppliers).Count = 0 Then
                 AddMessage("PaymentReferenceValidatorException.InvalidSupplier")
                 Return False
             End If

@@ -9,7 +9,7 @@ Public Class MasterBaseDTO
     <DataMember()> Public Property SavedValidatedImmediately As Boolean = False
     Public ReadOnly Property Items As IEnumerable(Of MasterDTO)
         Get
-            Return MyBase.Children
+            Return Children
         End Get
     End Property
     ''' <summary>

@@ -9,6 +9,10 @@ Public Enum PartOf
     <EnumMember()> Header
     <EnumMember()> Detail
     <EnumMember()> Both
+    ' Parts the client layouts map on their own: a field in neither header nor detail, and a
+    ' master record's account ranges.
+    <EnumMember()> None
+    <EnumMember()> Account
 
     ' The same parts under the names that the metadata sources use.
     HeaderOnly = Header

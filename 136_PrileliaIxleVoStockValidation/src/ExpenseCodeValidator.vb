@@ -37,7 +37,7 @@ Public Class ExpenseCodeValidator
 		Return True
 	End Function
 
-	Protected ReadOnly Property PropertiesValidated As List(Of String)
+	Protected ReadOnly Property PropertiesValidated As List(Of String) Implements Prilelia.IxleVo.Common.Validation.IMasterDTOValidator.PropertiesValidated
 		Get
 			Return New String() _
 	{"ExpRevCode"}.ToList

@@ -31,7 +31,7 @@ Public MustInherit Class ProductGroupValidatorBase
 
     Protected Overrides Function InternalValidate(stockDTO As StockDTO) As Boolean
         ' Letter and code are added first so any resulting message can name the slot.
-        MessageParameters.AddRange(New String() {Postfix, GetCode(stockDTO)})
+        MessageParameters = New List(Of String)(New String() {Postfix, GetCode(stockDTO)})
         ' A blank code passes; an unknown code fails unless its warning was accepted.
         If Not String.IsNullOrWhiteSpace(GetCode(stockDTO)) AndAlso StkpgDAO.GetData(GetCode(stockDTO)) Is Nothing AndAlso Not IgnoreWarning(stockDTO, "ProductGroupValidatorException.InvalidProductGroup") Then
             Return False

@@ -22,7 +22,7 @@ If SageConfig.Sage500Version <= 6 Then
 	Return True
 End If
 
-MessageParameters.AddRange(New String() {stockDTO.ReplenishCategory})
+MessageParameters = New List(Of String)(New String() {stockDTO.ReplenishCategory})
 
 ' A blank category passes; otherwise it must exist. ReplenishCategoryDAO must be
 ' assigned.

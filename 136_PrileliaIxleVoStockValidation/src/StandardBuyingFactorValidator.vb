@@ -17,7 +17,7 @@ Public Class StandardBuyingFactorValidator
 			Return True
 		End If
 
-		MessageParameters.AddRange(New String() {stockDTO.StandardBuyingFactor.ToString()})
+		MessageParameters = New List(Of String)(New String() {stockDTO.StandardBuyingFactor.ToString()})
 
 		' Zero and negative values fail; for example, 0 and -1 are rejected, while 0.5 passes.
 		If stockDTO.StandardBuyingFactor.Value <= 0 Then

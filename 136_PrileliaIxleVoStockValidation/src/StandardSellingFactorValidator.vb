@@ -18,7 +18,7 @@ Public Class StandardSellingFactorValidator
 		End If
 
 		' The value text is added before the test so the rejection message can show it.
-		MessageParameters.AddRange(New String() {stockDTO.StandardSellingFactor.ToString()})
+		MessageParameters = New List(Of String)(New String() {stockDTO.StandardSellingFactor.ToString()})
 
            ' Zero and negative values fail; 0.5 passes.
            If stockDTO.StandardSellingFactor.Value <= 0 Then

@@ -105,12 +105,12 @@ Public Class StockBinValidator
                             ' for example when another stock row chose Create for it. In that
                             ' case the bin is not added again and this Stockbin stays IsNew =
                             ' False.
-                            Dim binDTOList As List(Of StockBinDTO) = stockDTO.BaseDTO.StockBinList.Where(Function(x) x.Warehouse = .Warehouse And x.BinNumber = stockDTO.BinNumber).ToList
+                            Dim binDTOList As List(Of StockBinDTO) = CType(stockDTO.BaseDTO, StockBaseDTO).StockBinList.Where(Function(x) x.Warehouse = .Warehouse And x.BinNumber = stockDTO.BinNumber).ToList
                             If binDTOList.Count = 0 Then
 
                                 ' IsNew is ignored in kero
                                 .Stockbin.IsNew = True
-                                .BaseDTO.StockBinList.Add(.Stockbin)
+                                CType(.BaseDTO, StockBaseDTO).StockBinList.Add(.Stockbin)
                             Else
                                 .Stockbin.IsNew = False
                             End If

@@ -22,7 +22,7 @@ Public Class StockExistValidator
         Get
             ' Created on first use and reused for every later validation by this instance.
             If _dtoComparer Is Nothing Then
-                _dtoComparer = New StockComparer(True)
+                _dtoComparer = New DTOComparer(True)
             End If
 
             Return _dtoComparer

@@ -44,7 +44,7 @@ Public Class StockUnitValidator
                 'Default Value
                 objectToValidate.UnitCode = SageConfig.GetString("STUNITDEF")
             Else
-                Dim objSTUnit As STUnitDTO
+                Dim objSTUnit As STUnitDDTO
                 ' Only trailing spaces are trimmed for the lookup. The stored UnitCode keeps
                 ' them.
                 objSTUnit = STUnitDDAO.GetData(objectToValidate.UnitCode.TrimEnd())

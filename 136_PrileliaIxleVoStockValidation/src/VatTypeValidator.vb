@@ -35,7 +35,7 @@ Public Class VatTypeValidator : Inherits MasterDTOValidatorBase(Of StockDTO)
             Dim result As Boolean = True
 
             If Not String.IsNullOrWhiteSpace(objectToValidate.StockVatType) Then
-                Dim objSTVatType As VatTypeDTO
+                Dim objSTVatType As Prilelia.IxleVo.Finance.Types.CE.CECenacodeDTO
                 ' The first key is fixed at "005" for every lookup, and the type is passed
                 ' untrimmed.
                 objSTVatType = VatTypeDAO.GetData("005", objectToValidate.StockVatType)

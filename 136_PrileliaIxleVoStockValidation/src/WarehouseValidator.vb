@@ -44,7 +44,7 @@ Public Class WarehouseValidator
             AddMessage("WarehouseValidatorException.BlankWarehouse")
             result = False
         Else
-            Dim objSTStkwh As StkwhDTO
+            Dim objSTStkwh As Prilelia.IxleVo.Distribution.Types.DTO.StkwhDTO
             ' The code is passed untrimmed, unlike the unit and supplier lookups.
             objSTStkwh = StkwhDAO.GetData(stockDTO.Warehouse)
             If objSTStkwh Is Nothing Then

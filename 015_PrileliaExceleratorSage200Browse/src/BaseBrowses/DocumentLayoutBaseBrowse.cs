@@ -4,7 +4,6 @@ using System.Linq;
 using Prilelia.DTO.Base;
 using Prilelia.Excelerator.Sage200.Types.Browse;
 using Prilelia.Excelerator.Types.Interfaces;
-using Prilelia.Excelerator.UI.Common;
 using Prilelia.Sage200.Finance.Types;
 using Prilelia.Wpf.Enums;
 using Prilelia.Wpf.ViewModels;
@@ -46,10 +45,10 @@ namespace Prilelia.Excelerator.Sage200.Browses.BaseBrowses
             }
         }
         /// <summary>
-        /// Cancel is true when the user pressed OK or when no layouts existed. Value is the chosen
+        /// success is true when the user pressed OK or when no layouts existed. msg is the chosen
         /// code, or the earlier value in the no-data case.
         /// </summary>
-        public (bool Cancel, string Value) DisplayDocumentLayouts()
+        public (bool success, string msg) DisplayDocumentLayouts()
         {
             DisplayBrowse();
             return (

@@ -1,6 +1,5 @@
 using Prilelia.DTO.Base.MetaData;
 using Prilelia.DTO.Base.Models;
-using Prilelia.Excelerator.Sage200.Additions;
 using Prilelia.Excelerator.Sage200.Types.Browse;
 using Prilelia.Excelerator.Sage200.Types.Interfaces;
 using Prilelia.Excelerator.Types.Browse;
@@ -84,7 +83,7 @@ namespace Prilelia.Excelerator.Sage200.Browses.BaseBrowses
 
                 // With the "DownloadIgnoreCompleteOrders" option on, only open orders are fetched;
                 // otherwise all of them are.
-                OrderStatusFetchEnum = OptionsConfigurationService.GetBooleanValue("DownloadIgnoreCompleteOrders") ? OrderStatusFetchEnum.Open : OrderStatusFetchEnum.All;
+                OrderStatusFetchEnum = OptionsConfigurationService.GetBooleanValue("DownloadIgnoreCompleteOrders") ? OrderStatusFetchEnum.Live : OrderStatusFetchEnum.All;
                 return true;
             };
             AfterViewModelInitialise = action =>

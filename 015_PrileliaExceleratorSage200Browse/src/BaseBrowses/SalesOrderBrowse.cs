@@ -1,8 +1,6 @@
 using Prilelia.DTO.Base.MetaData;
 using Prilelia.DTO.Base.Models;
-using Prilelia.Excelerator.Sage200.Additions.Browse.SOP;
 using Prilelia.Excelerator.Sage200.Types.Browse;
-using Prilelia.Excelerator.UI.BrowseMain.Selection;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Header;
 using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Detail;

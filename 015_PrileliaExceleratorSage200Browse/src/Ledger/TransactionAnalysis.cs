@@ -6,6 +6,12 @@ namespace Prilelia.Excelerator.Sage200.Browses.Ledger
     /// </summary>
     public class TransactionAnalysis<TDetail>: ServiceCodeAndNameBrowse
     {
+        public TransactionAnalysis(Prilelia.Sage200.Finance.Types.Browse.INLBrowseServices nlBrowseServices,
+            Prilelia.Excelerator.Sage200.Types.Browse.IBrowseServiceBaseParams browseServiceBaseParams, string settingsFileName)
+            : base(nlBrowseServices.GetNominalTransactionAnalyses, browseServiceBaseParams, settingsFileName)
+        {
+        }
+
         protected override string FormCaption => "Transaction Analysis";
     }
 }

@@ -1,7 +1,6 @@
 using System;
 using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.MetaData;
-using Prilelia.Excelerator.CrossCutting.Reflection;
 using Prilelia.Excelerator.Sage200.Types.Browse;
 using Prilelia.Excelerator.Types.Browse;
 using Prilelia.Excelerator.Types.Interfaces;

@@ -1,8 +1,6 @@
 using Prilelia.DTO.Base;
-using Prilelia.Excelerator.CrossCutting.Diagnostics;
 using Prilelia.Excelerator.Sage200.Types.Browse;
 using Prilelia.Sage200.Finance.Server.Types.LedgerInvoice.Allocation;
-using Prilelia.Sage200.Finance.Server.Types.LedgerInvoice.Receipts;
 using Prilelia.Sage200.Finance.Types.Browse;
 using System;
 using System.Collections.Generic;

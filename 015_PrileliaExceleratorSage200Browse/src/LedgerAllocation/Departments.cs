@@ -5,7 +5,6 @@ using Prilelia.Excelerator.Types;
 using Prilelia.Sage200.Finance.Types.Browse;
 using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.MetaData;
-using Prilelia.Excelerator.CrossCutting.Reflection;
 using Prilelia.Excelerator.Types.Browse;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Sage200.Server.Types;

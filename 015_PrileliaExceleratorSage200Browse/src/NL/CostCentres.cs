@@ -9,6 +9,11 @@ namespace Prilelia.Excelerator.Sage200.Browses.NL
     /// </summary>
     public class CostCentres : ServiceCodeAndNameBrowse
     {
+        public CostCentres(INLBrowseServices nlBrowseServices, IBrowseServiceBaseParams browseServiceBaseParams, string settingsFileName)
+            : base(nlBrowseServices.GetCostCentres, browseServiceBaseParams, settingsFileName)
+        {
+        }
+
         protected override string FormCaption
         {
             get { return "Cost centres"; }

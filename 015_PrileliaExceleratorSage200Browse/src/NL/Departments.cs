@@ -9,6 +9,11 @@ namespace Prilelia.Excelerator.Sage200.Browses.NL
     /// </summary>
     public class Departments : ServiceCodeAndNameBrowse
     {
+        public Departments(INLBrowseServices nlBrowseServices, IBrowseServiceBaseParams browseServiceBaseParams, string settingsFileName)
+            : base(nlBrowseServices.GetDepartments, browseServiceBaseParams, settingsFileName)
+        {
+        }
+
 
         protected override string FormCaption
         {

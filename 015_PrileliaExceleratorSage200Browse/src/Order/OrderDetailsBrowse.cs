@@ -4,6 +4,7 @@ using System.Linq;
 using System.Threading.Tasks;
 using Prilelia.DTO.Base.MetaData;
 using Prilelia.DTO.Base.Models;
+using Prilelia.Excelerator.Types.Browse;
 using Prilelia.Excelerator.UI.BrowseCore;
 using Prilelia.Excelerator.UI.ViewModels;
 using Prilelia.Excelerator.UI.Views;

@@ -1,4 +1,3 @@
-using Prilelia.Excelerator.Sage200.Support;
 using Prilelia.Excelerator.Types.Browse;
 using Prilelia.Sage200.Finance.Server.Types;
 using System;

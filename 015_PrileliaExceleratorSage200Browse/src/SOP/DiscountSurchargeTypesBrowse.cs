@@ -23,7 +23,7 @@ namespace Prilelia.Excelerator.Sage200.Browses.SOP
         {
             // Throws when the parameters carry no server, so a browse can never be built that
             // would fail later on opening.
-            _browseServicesServer = browseServicesServer.BrowseServicesServer ?? throw new System.ArgumentNullException(nameof(BrowseServicesServer));
+            _browseServicesServer = browseServicesServer.BrowseServicesServer ?? throw new System.ArgumentNullException(nameof(browseServicesServer.BrowseServicesServer));
         }
 
         #endregion

@@ -22,7 +22,7 @@ namespace Prilelia.Excelerator.Sage200.Browses.SOP
         public PaymentMethodsBrowse(IBrowseServiceParams browseServicesServer) : base(browseServicesServer)
         {
             // Throws when the parameters carry no server, so an unusable browse is never built.
-            _browseServicesServer = browseServicesServer.BrowseServicesServer ?? throw new System.ArgumentNullException(nameof(BrowseServicesServer));
+            _browseServicesServer = browseServicesServer.BrowseServicesServer ?? throw new System.ArgumentNullException(nameof(browseServicesServer.BrowseServicesServer));
         }
 
         #endregion

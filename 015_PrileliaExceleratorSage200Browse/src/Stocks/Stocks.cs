@@ -2,7 +2,6 @@ using Prilelia.DTO.Base;
 using Prilelia.Excelerator.Types.Browse;
 using Prilelia.Excelerator.UI.BrowseCore;
 using Prilelia.Sage200.Finance.Server.Types.Stock;
-using Prilelia.Sage200.Finance.Types.SL;
 
 namespace Prilelia.Excelerator.Sage200.Browses.Stocks
 {

@@ -1,4 +1,4 @@
-Imports Prilelia.Excelerator.Sage200.Shared.Core
+Imports Prilelia.Excelerator.Shared.UserControls
 Imports Prilelia.Excelerator.Shared
 Imports Prilelia.Excelerator.MetaData
 Imports Prilelia.Excelerator.Forms

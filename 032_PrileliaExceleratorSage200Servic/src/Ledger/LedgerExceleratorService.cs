@@ -5,14 +5,11 @@ using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Core;
 using Prilelia.Excelerator.Core;
 using Prilelia.Excelerator.Sage200.Types.Events;
-using Prilelia.Excelerator.Sage200.Types.Extensions;
 using Prilelia.Excelerator.Types.Events;
-using Prilelia.Excelerator.Types.Extensions;
 using Prilelia.Excelerator.Types.Plugin;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Types;
 using Prilelia.Sage200.Finance.Types.Browse;
-using ILoggerAPI = Prilelia.Excelerator.Types.Interfaces.ILoggerAPI;
 using Prilelia.Excelerator.Sage200.Types;
 
 namespace Prilelia.Excelerator.Sage200.Services.Ledger
@@ -103,7 +100,7 @@ namespace Prilelia.Excelerator.Sage200.Services.Ledger
                 // ledger anything not marked Invoice is flipped, while for the other ledger only
                 // documents marked Invoice are flipped.
                 Func<LedgerDTO, bool> IsCreditNoteDelegate =
-                    item => ModuleType == ModuleTypeEnum.SalesLedger ? !IsInvoice(item) : IsInvoice(item);
+                    item => ModuleType == ModuleTypeEnum.SLInvoice ? !IsInvoice(item) : IsInvoice(item);
 
                 foreach (var invoice in invHeaders.Where(IsCreditNoteDelegate))
                 {
@@ -111,7 +108,7 @@ namespace Prilelia.Excelerator.Sage200.Services.Ledger
                     // child line, so a credit note of 100 with tax 20 lands on the sheet as -100
                     // and -20. This happens before CopyInvoiceDTOToSheet so the sheet receives the
                     // flipped values.
-                    invoice.Children.ForEach(tr =>
+                    invoice.Children.Cast<LedgerDetailDTO>().ToList().ForEach(tr =>
                     {
                         ((LedgerDetailDTO) tr).Amount = -((LedgerDetailDTO) tr).Amount;
                         ((LedgerDetailDTO) tr).DiscountValue = -((LedgerDetailDTO) tr).DiscountValue;
@@ -169,7 +166,7 @@ namespace Prilelia.Excelerator.Sage200.Services.Ledger
             {
                 // SourceID is the sheet row the header was read from; zero is mapped to row 1.
                 // Parsing its text form throws if SourceID is null or not a whole number.
-                rowIndex = int.Parse("" + plHeader.SourceID) == 0 ? 1 : int.Parse("" + plHeader.SourceID);
+                rowIndex = int.Parse("" + plHeader.SourceId) == 0 ? 1 : int.Parse("" + plHeader.SourceId);
 
                 SpreadsheetIOAPI.PutValue<THeader>(rowIndex, x => x.GrossValue, (double?) plHeader.GrossValue);
                 SpreadsheetIOAPI.PutValue<THeader>(rowIndex, x => x.TaxAnalysisTotal, (double?) plHeader.TaxAnalysisTotal);
@@ -189,7 +186,7 @@ namespace Prilelia.Excelerator.Sage200.Services.Ledger
                 {
                     // Each line goes back to its own SourceID row, which has no fallback for zero,
                     // unlike the header.
-                    var line = int.Parse(""+plLine.SourceID);
+                    var line = int.Parse(""+plLine.SourceId);
 
                     // Tax and discount values are written only when present, so an existing cell
                     // value is not overwritten by an empty one; the remaining tax fields are

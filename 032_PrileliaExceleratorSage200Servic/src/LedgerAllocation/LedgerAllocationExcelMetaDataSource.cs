@@ -174,7 +174,7 @@ namespace Prilelia.Excelerator.Sage200.Services.LedgerAllocation
             f.CarryForwardBlanks = true;
             mList.Add<THeader>(x => x.ShortName, _header, String.Empty,
                 "Short Name").SpecialProperties = ExcelSpecialProperties.Browse;
-            mList.Add<THeader>(x => (object)x.AllocationDate, _header, String.Empty, "Allocation Date");
+            mList.Add<THeader>(x => (object)x.TransactionDate, _header, String.Empty, "Allocation Date");
             f = mList.Add<THeader>(x => x.Name, _header, String.Empty, "Account Name");
             f.SpecialProperties = ExcelSpecialProperties.Browse;
             f.CanBeHeader = true;

@@ -1,10 +1,8 @@
 using Prilelia.DTO.Base;
 using Prilelia.Excelerator.Core;
 using Prilelia.Excelerator.Types;
-using Prilelia.Excelerator.Types.Extensions;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.Types.Ranges;
-using Prilelia.Excelerator.Types.Sage200.LedgerInvoice;
 using Prilelia.Sage200.Finance.Server.Types.LedgerInvoice.Allocation;
 using System.Collections.Generic;
 

@@ -8,7 +8,6 @@ using Prilelia.Excelerator.Types.Ranges;
 using Prilelia.Excelerator.Sage200.Types;
 
 using Prilelia.Sage200.Server.Types;
-using Prilelia.Sage200.Server.Types.Bank;
 using Prilelia.Sage200.Finance.Server.Types.LedgerInvoice.Allocation;
 
 using System.Collections.Generic;

@@ -1,7 +1,6 @@
 using System;
 using System.Linq.Expressions;
 using Prilelia.Excelerator.Sage200.Services.Stock;
-using Prilelia.Excelerator.Types.Constants;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.Types.MetaData;
 using Prilelia.Sage200.Finance.Server.Types;

@@ -1,6 +1,5 @@
 using Prilelia.Excelerator.Core;
 using Prilelia.Excelerator.Sage200.Types.Interfaces;
-using Prilelia.Excelerator.Types.Constants;
 using Prilelia.Excelerator.Types.Events;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.Types.MetaData;

@@ -16,7 +16,7 @@ namespace Prilelia.Excelerator.Sage200.Services.PLInvoice
 
         }
 
-        protected override ModuleTypeEnum ModuleType => ModuleTypeEnum.PurchaseLedger;
+        protected override ModuleTypeEnum ModuleType => ModuleTypeEnum.PLInvoice;
 
         protected override void PopulateHeaderExtraDetails(int rowIndex, PLInvoiceDTO header)
         {

@@ -11,7 +11,7 @@ namespace Prilelia.Excelerator.Sage200.Services.PriceBands
 
         public PriceBandInputType GetInputType()
         {
-            return _useSideBySide ? PriceBandInputType.SideBySide : PriceBandInputType.List;
+            return _useSideBySide ? PriceBandInputType.SideBySide : PriceBandInputType.ListType;
         }
 
         public void SetInputType(Boolean useSideBySide)

@@ -1,5 +1,4 @@
 using System;
-using Prilelia.Excelerator.Sage200.Types.Metadata;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.Types.MetaData;
 using Prilelia.Sage200.Finance.Server.Types.PriceBook;

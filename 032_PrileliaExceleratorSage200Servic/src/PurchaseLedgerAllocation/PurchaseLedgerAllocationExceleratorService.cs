@@ -1,7 +1,3 @@
-using Prilelia.API.Types.PaymentTerms;
-using Prilelia.API.Types.PurchaseLedgerAllocation;
-using Prilelia.API.Types.SalesOrderProcessing;
-using Prilelia.API.Types.TradeReferences;
 using Prilelia.DTO.Base;
 using Prilelia.Excelerator.Core;
 using Prilelia.Excelerator.Types.MetaData;

@@ -1,9 +1,5 @@
 using System;
-using Prilelia.API.Types.DocumentSeries;
-using Prilelia.API.Types.PaymentTerms;
-using Prilelia.DTO.Base.Server;
 using Prilelia.Excelerator.Core;
-using Prilelia.Excelerator.Sage200.Types.Sage200;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.Types.MetaData;
 using Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Detail;
@@ -66,7 +62,7 @@ namespace Prilelia.Excelerator.Sage200.Services.PurchaseOrder
             // supplier cell still maps to the range.
             excelBasicMetaDataFieldsList
                 .Item<TItem>(t => t.Account)
-                .BlankRangeExists("Supplier")
+                .BlankRangeExists()
                 .IsControlRange()
                 .Description("Supplier")
                 .RangeHeading("Supplier")

@@ -15,7 +15,7 @@ namespace Prilelia.Excelerator.Sage200.Services.SalesInvoice
         {
         }
 
-        protected override ModuleTypeEnum ModuleType { get; } = ModuleTypeEnum.SIN;
+        protected override ModuleTypeEnum ModuleType { get; } = ModuleTypeEnum.SLInvoice;
 
         /// <summary>
         /// Intentionally empty: sales invoice headers have no extra details to fill in.

@@ -1,5 +1,4 @@
 using System;
-using Prilelia.Excelerator.Types.Constants;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.Types.MetaData;
 using Prilelia.Sage200.Finance.Server.Types.SalesLedger.TaxSettlementCreditNote;

@@ -69,8 +69,8 @@ namespace Prilelia.Excelerator.Sage200.UI.Invoicing
 
                     // Raised every time, even when nothing was assigned, so the view rereads both
                     // selections after the lists change.
-                    vm.RaiseOnPropertyChanged(nameof(vm.SelectedInvoiceLayout));
-                    vm.RaiseOnPropertyChanged(nameof(vm.SelectedCreditNoteLayout));
+                    vm.RaisePropertyChanged(new System.ComponentModel.PropertyChangedEventArgs(nameof(vm.SelectedInvoiceLayout)));
+                    vm.RaisePropertyChanged(new System.ComponentModel.PropertyChangedEventArgs(nameof(vm.SelectedCreditNoteLayout)));
                 };
                 
                 ViewModel.BrowseHeadingText = "Please save any changes before printing.";

@@ -31,7 +31,7 @@ namespace Prilelia.Excelerator.Sage200.UI.NominalReconciliation
         public Boolean ShowFullyAllocatedTransactions
         {
             get => _showFullyAllocatedTransactions;
-            set => SetPropertyValue("ShowFullyAllocatedTransactions", ref _showFullyAllocatedTransactions, value);
+            set => SetPropertyValue(value, ref _showFullyAllocatedTransactions, "ShowFullyAllocatedTransactions");
         }
     }
 

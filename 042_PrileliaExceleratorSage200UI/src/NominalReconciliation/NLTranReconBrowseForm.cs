@@ -1,5 +1,4 @@
 using System.Windows;
-using Prilelia.Excelerator.UI.Extensions;
 using Prilelia.Excelerator.UI.Views;
 
 namespace Prilelia.Excelerator.Sage200.UI.NominalReconciliation

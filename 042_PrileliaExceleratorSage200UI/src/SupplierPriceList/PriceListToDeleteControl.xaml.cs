@@ -2,7 +2,6 @@ using System;
 using System.Windows.Controls;
 using System.Windows.Threading;
 using C1.WPF.DataGrid.Filters;
-using Prilelia.Excelerator.Types.ClientUI;
 
 namespace Prilelia.Excelerator.Sage200.UI.SupplierPriceList
 {

@@ -30,7 +30,7 @@ namespace Prilelia.Excelerator.UI.BrowseCore
     /// Browse that writes the selected records into named sheet ranges, either for a single lookup
     /// or for download of many rows.
     /// </summary>
-    public abstract class BrowseExceleratorBase<TSettings> : BrowseBaseNew<TSettings>, IBrowseEvents, IBrowseExcelerator
+    public abstract class BrowseExceleratorBase<TSettings> : BrowseBaseNew<TSettings>, IBrowseEvents, IBrowseExcelerator, IBrowse
         where TSettings : BrowseSettings, new()
     {
         protected string _settingsFileName;

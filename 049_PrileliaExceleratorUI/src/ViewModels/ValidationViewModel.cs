@@ -118,6 +118,31 @@ namespace Prilelia.Excelerator.UI.ViewModels
         }
 
         /// <summary>
+        /// Removes every message, whatever property it belongs to.
+        /// </summary>
+        protected void ClearStatusList()
+        {
+            foreach (var propertyName in StatusList.Select(x => x.PropertyName).Distinct().ToList())
+            {
+                AdjustStatusList(propertyName, null);
+            }
+        }
+
+        /// <summary>
+        /// One failed result per server error, by its description; with no errors, one passed
+        /// result carrying successMessage when one is given.
+        /// </summary>
+        protected List<ValidationResult> CreateValidationResultsFromErrorList(IEnumerable<DTO.Base.ErrorMessageDTO> errors, string successMessage = null)
+        {
+            var results = (errors ?? Enumerable.Empty<DTO.Base.ErrorMessageDTO>()).Select(x => new ValidationResult(false, x.Description)).ToList();
+            if (results.Count == 0 && successMessage != null)
+            {
+                results.Add(new ValidationResult(true, successMessage));
+            }
+            return results;
+        }
+
+        /// <summary>
         /// A blank or whitespace value fails with the message given.
         /// </summary>
         protected void ValidateMandatoryString(string value, string propertyName, string message)

@@ -7,6 +7,7 @@ using Sage.Accounting.TradeLedger;
 using Sage.Accounting.SystemManager;
 using Sage.ObjectStore;
 using Sage.Accounting.Common;
+using Sage.Accounting.Common.Enums;
 using Sage.Accounting;
 using Sage.Common.Data;
 

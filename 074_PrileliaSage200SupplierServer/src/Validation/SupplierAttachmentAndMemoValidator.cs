@@ -1,7 +1,5 @@
-using Prilelia.Sage200.Finance.Server.Models.Trader;
 
 using Prilelia.Sage200.Finance.Server.Validation.Trader;
-using Prilelia.Sage200.Finance.Types.Models.Trader;
 using Prilelia.Sage200.Server.Types.Interfaces;
 
 using Prilelia.Sage200.Finance.Server.Validation.Trader;

@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 using Prilelia.Sage200.Finance.Server.PurchaseLedger;
-using Sage.Accounting.Application;
+using static Sage.Accounting.Application;
 using Sage.Accounting.Exceptions;
 using Sage.Accounting.Stock;
 using Prilelia.Sage200.Server.Validation;
@@ -76,7 +76,7 @@ namespace Prilelia.Sage200.SupplierPriceList.Server.Validation
             }
             catch (SupplierHasOutstandingOrdersException)
             {
-                this.AddMessage("SupplierHasOutstandingOrdersException", supplier, objectToDelete.Item.Code);
+                this.AddMessage("SupplierHasOutstandingOrdersException", new[] { supplier, objectToDelete.Item.Code });
                 return (false, false);
             }
             catch (PreferredSupplierDeletedException)

@@ -17,7 +17,7 @@ namespace Prilelia.Sage200.SupplierPriceList.Server.Validation
                 {
                     if (stItem.UsualOrderQuantity.Value < stItem.MinimumOrderQuantity.Value)
                     {
-                        this.AddMessage("UsualOrderQuantityException", stItem.UsualOrderQuantity.Value.ToString("0.00"), stItem.MinimumOrderQuantity.Value.ToString("0.00"));
+                        this.AddMessage("UsualOrderQuantityException", new[] { stItem.UsualOrderQuantity.Value.ToString("0.00"), stItem.MinimumOrderQuantity.Value.ToString("0.00") });
                         return false;
                     }
                 }

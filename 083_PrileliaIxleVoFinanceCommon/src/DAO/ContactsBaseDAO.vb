@@ -89,8 +89,12 @@ Namespace DAO
 
             'explicitly define parameters
             Dim sql As String = String.Format("select * from {0} where {1} = @{1}", TableName, FieldName.TrimEnd())
-            Return Me.AdoTemplate.QueryForObject(Of List(Of ContactDTO))(CommandType.Text, sql, New ContactDTORowMapper(Of List(Of ContactDTO)),
+            Try
+                Return Me.AdoTemplate.QueryForObject(Of List(Of ContactDTO))(CommandType.Text, sql, New ContactDTORowMapper(Of List(Of ContactDTO)),
                                                                          FieldName.TrimEnd(), DbType.String, 8, account)
+            Catch ex As Spring.Dao.EmptyResultDataAccessException
+                Return New List(Of ContactDTO)
+            End Try
 
         End Function
 

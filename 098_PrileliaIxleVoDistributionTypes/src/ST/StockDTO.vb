@@ -219,23 +219,23 @@ Namespace ST
 
 
         ' StockXpf
-        <DataMember, DTOField("STTech", SpecialProperties.NewInstanceOnInit)>
+        <DataMember, DTOField("STTech", SpecialProperties.NewInstanceOnInit Or SpecialProperties.ComplexType)>
         Public Property STTech As New SttechDTO
 
 
         ' StockEm
-        <DataMember, DTOField("StockEM", SpecialProperties.NewInstanceOnInit)>
+        <DataMember, DTOField("StockEM", SpecialProperties.NewInstanceOnInit Or SpecialProperties.ComplexType)>
         Public Property StockEM As New StockEMDTO
 
 
         ' StockXpg
-        <DataMember, DTOField("Stockxpg", SpecialProperties.NewInstanceOnInit)>
+        <DataMember, DTOField("Stockxpg", SpecialProperties.NewInstanceOnInit Or SpecialProperties.ComplexType)>
         Public Property Stockxpg As New StockxpgDTO
 
 
         ' STOCK BIN Fields
         ' STOCKBIN record
-        <DataMember, DTOField("Stockbin", 0, SpecialProperties.NewInstanceOnInit Or SpecialProperties.IgnoreProblemsIfFetchJoinedRecordIsAbsent)>
+        <DataMember, DTOField("Stockbin", 0, SpecialProperties.NewInstanceOnInit Or SpecialProperties.ComplexType Or SpecialProperties.DoNotUpdate Or SpecialProperties.IgnoreProblemsIfFetchJoinedRecordIsAbsent)>
         Public Property Stockbin As New StockBinDTO
         ' 258 - 287 	: Alternatives
 
@@ -882,7 +882,7 @@ Namespace ST
         ''' IExpRevCode should allow for that. It sits outside the Fields region but is still a
         ''' DataMember, so it travels with the record.
         ''' </summary>
-        <DataMember, DTOField("PR.Exp.Rev - Ref #7 (Code)")>
+        <DataMember, DTOField("PR.Exp.Rev - Ref #7 (Code)", SpecialProperties.NotInUse)>
         Public Property PRExpRevDTO As PRExpRevDTO Implements IExpRevCode.PRExpRevDTO
 
     End Class

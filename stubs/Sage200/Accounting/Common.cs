@@ -212,6 +212,7 @@ namespace Sage.Accounting.Common
     {
         [Alias("SYSDocumentLayoutVersion")]
         public virtual DbKey SYSDocumentLayoutVersionID => PrimaryKey.GetDbKey();
+        [Alias("SYSDocumentTypeID")]
         public virtual long DocumentTypeID { get; set; }
         public virtual string Name { get; set; }
         public virtual string Layout { get; set; }

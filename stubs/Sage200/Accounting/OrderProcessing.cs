@@ -149,11 +149,13 @@ namespace Sage.Accounting.OrderProcessing
         public virtual void Post(bool keepCancelledLines) => Post();
         public virtual void Post(bool keepCancelledLines, bool allocate) => Post();
 
-        /// <summary>Confirms the document: it is saved and made live.</summary>
+        /// <summary>Confirms the document: it is made live and its values and lines are worked
+        /// out and checked; Post saves it.</summary>
         public virtual void Confirm()
         {
             if (DocumentStatus == DocumentStatusEnum.OnHold) DocumentStatus = DocumentStatusEnum.Live;
-            Post();
+            CalculateValues();
+            foreach (var l in DocumentLines) l.CheckLine();
         }
 
         public virtual void Confirm(bool keepCancelledLines) => Confirm();

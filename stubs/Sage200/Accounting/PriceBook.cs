@@ -14,8 +14,8 @@ namespace Sage.Accounting.PriceBook
 {
     public enum PriceBandTypeEnum
     {
-        Universal = 0, EnumPriceBandTypeUniversal = 0, PriceBandTypeArbitrary = 0, GrossPriceBandType = 0,
-        Limited = 1, EnumPriceBandTypeLimited = 1, PriceBandTypeDateRanged = 1,
+        Universal = 0,
+        Limited = 1,
     }
 
     public enum DiscountOrSurchargeTypeEnum { Discount = 0, Surcharge = 1 }
@@ -268,9 +268,8 @@ namespace Sage.Accounting.PriceBook
         public virtual PriceBookSetting Fetch() => Settings.Single<PriceBookSetting>();
     }
 
-    public partial class NewSellingPriceTerms
-    {
-    }
+    /// <summary>Where the prices of a new universal band start from.</summary>
+    public enum NewSellingPriceTerms { PriceUnchanged = 0, StandardPrice = 1, CopyPrices = 2 }
 }
 
 namespace Sage.Accounting.PriceBook.Views

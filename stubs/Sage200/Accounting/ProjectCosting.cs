@@ -152,7 +152,7 @@ namespace Sage.Accounting.ProjectCosting.Integration
     {
         public PCProjectAnalysisItem AddNew()
         {
-            var i = new PCProjectCostAnalysisItem();
+            var i = new PCProjectCostAnalysisItem { TaxCode = DefaultTaxCode };
             Add(i);
             return i;
         }
@@ -170,6 +170,7 @@ namespace Sage.Accounting.ProjectCosting.Integration
         internal T For<T>(IProjectAnalysed transaction) where T : PCProjectTradingAnalysisCoordinator
         {
             transaction?.ProjectCoordinators.Add(this);
+            ProjectAnalysisItems.DefaultTaxCode = (transaction as TradeLedger.TradingInstrument)?.Trader?.DefaultTaxCode;
             return (T)this;
         }
 

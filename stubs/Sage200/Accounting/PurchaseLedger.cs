@@ -39,7 +39,7 @@ namespace Sage.Accounting.PurchaseLedger
 
         public virtual FactorHouse FactorHouse
         {
-            get => Link<FactorHouse>(FactorHouseDbKey);
+            get => Link<FactorHouse>(FactorHouseDbKey) ?? new FactorHouse();
             set => FactorHouseDbKey = Key(value);
         }
 
@@ -48,7 +48,7 @@ namespace Sage.Accounting.PurchaseLedger
 
         public virtual PaymentGroup PaymentGroup
         {
-            get => Link<PaymentGroup>(PaymentGroupDbKey);
+            get => Link<PaymentGroup>(PaymentGroupDbKey) ?? new PaymentGroup();
             set => PaymentGroupDbKey = Key(value);
         }
 

@@ -80,7 +80,7 @@ namespace Sage.Accounting.Reporting
             if (string.IsNullOrEmpty(path))
             {
                 Directory.CreateDirectory(Folder);
-                var safe = string.Concat((FileName ?? "report").Select(ch => Path.GetInvalidFileNameChars().Contains(ch) ? '_' : ch));
+                var safe = string.Concat((FileName ?? "report").Select(ch => Path.GetInvalidFileNameChars().Contains(ch) || ch == '\\' ? '_' : ch));
                 path = Path.Combine(Folder, DateTime.Now.ToString("yyyyMMdd-HHmmss-fff", CultureInfo.InvariantCulture) + "-" + safe + ".txt");
             }
             File.WriteAllText(path, text.ToString());
@@ -94,7 +94,8 @@ namespace Sage.Accounting.Reporting
         private IEnumerable<Dictionary<string, object>> Rows()
         {
             var layouts = DataStore.Active.Table("ReportLayout").Rows.Values;
-            var name = (FileName ?? "").TrimStart('#');
+            // A layout is found by its file name; the folder the program names it under ("stock\...") is left aside.
+            var name = (FileName ?? "").TrimStart('#').Split('\\', '/').Last();
             var layout = layouts.FirstOrDefault(l => string.Equals(Convert.ToString(l["FileName"]), name, StringComparison.OrdinalIgnoreCase));
             if (layout == null) yield break;
             var map = (Convert.ToString(layout["Criteria"]) ?? "").Split(new[] { ';' }, StringSplitOptions.RemoveEmptyEntries)

@@ -112,8 +112,8 @@ namespace Sage.Accounting.SOP
     public enum SOPDocumentTypeEnum
     {
         SOPOrder = 0, ORDER = 0, EnumSOPDocumentTypeSalesOrder = 0,
-        SOPReturn = 1, CREDIT_RETURN = 1, EnumSOPDocumentTypeCreditNote = 1,
-        SalesQuote = 2, BLANKET = 3, Invoice = 4, CreditNote = 5,
+        SOPReturn = 1, CREDIT_RETURN = 1,
+        SalesQuote = 2, BLANKET = 3, Invoice = 4, CreditNote = 5, EnumSOPDocumentTypeCreditNote = 5,
     }
 
     public enum SOPInvoiceCreditTypeEnum { EnumSOPInvoiceCreditTypeInvoice = 0, tSOPInvoice = 0, EnumSOPInvoiceCreditTypeCreditNote = 1 }
@@ -195,7 +195,7 @@ namespace Sage.Accounting.SOP
         public virtual bool IsFullyDespatched => DespatchReceiptStatus == DocumentProgressStatusEnum.Complete;
         public virtual bool IsFullyInvoiced => InvoiceCreditStatus == DocumentProgressStatusEnum.Complete;
         public virtual bool IsPartiallyInvoiced => InvoiceCreditStatus == DocumentProgressStatusEnum.Partial;
-        public virtual bool LinesReadyToPrint => Lines.Count > 0;
+        public virtual IList<SOPOrderReturnLine> LinesReadyToPrint => Lines.Cast<SOPOrderReturnLine>().Where(l => !l.IsComplete).ToList();
 
         /// <summary>Whether the document would take the customer over the credit limit.</summary>
         public virtual bool IsCreditLimitExceeded => Customer != null && Customer.CreditLimit > 0 && Customer.Balance + TotalGrossValue > Customer.CreditLimit;
@@ -261,6 +261,9 @@ namespace Sage.Accounting.SOP
                 var copy = (SOPOrderReturnLine)Activator.CreateInstance(l.GetType());
                 foreach (var f in l.Fields)
                     if (f.Meta != null && !f.Meta.IsKey && !f.Meta.IsTransient && f.Name != "SOPOrderReturnID") copy.Fields[f.Name].Value = f.Value;
+                // A quote's lines hold no warehouse: the order's come from the item's first.
+                if (copy is SOPStandardItemLine s && (s.WarehouseItemDbKey == null || s.WarehouseItemDbKey.IsNull))
+                    s.WarehouseItem = s.Item?.Locations.Cast<BinItem>().FirstOrDefault()?.WarehouseItem;
                 order.Lines.Add(copy);
             }
             order.Post();
@@ -479,7 +482,7 @@ namespace Sage.Accounting.SOP
         internal override void CheckLine()
         {
             base.CheckLine();
-            if (WarehouseItemDbKey == null || WarehouseItemDbKey.IsNull)
+            if (FulfilmentMethod == SOPOrderFulfilmentMethodEnum.Stock && !(SOPOrderReturn is SOPQuote) && (WarehouseItemDbKey == null || WarehouseItemDbKey.IsNull))
                 throw new Ex20301Exception("A warehouse must be given for line " + ItemCode + ".");
         }
     }
@@ -695,7 +698,7 @@ namespace Sage.Accounting.SOP
             var customer = document.Customer;
             var record = new SOPInvoiceCredit
             {
-                DocumentNo = DataStore.Next(credit ? "SOPCreditNoteNo" : "SOPInvoiceNo").ToString("0000000000"),
+                DocumentNo = document is SOPInvoiceOrder ? document.DocumentNo : DataStore.Next(credit ? "SOPCreditNoteNo" : "SOPInvoiceNo").ToString("0000000000"),
                 DocumentDate = document.DocumentDate, InvoiceCreditType = type, CustomerDbKey = Key(customer),
                 CustomerReference = customer.Reference, CustomerName = customer.Name, InvoicedGrossValue = document.TotalGrossValue,
                 DocumentStatus = DocumentStatusEnum.Posted, SOPOrderReturnDbKey = Key(document),
@@ -716,6 +719,10 @@ namespace Sage.Accounting.SOP
             if (discount != 0 && instrument.NominalAnalysisItems.Count > 0) instrument.NominalAnalysisItems[0].Amount -= discount;
             instrument.NetValue = document.TotalNetValue;
             instrument.TaxValue = document.TotalTaxValue;
+            // The document's tax goes to one tax analysis line of the account's tax code.
+            instrument.TaxAnalysisItems.Clear();
+            var tax = instrument.TaxAnalysisItems.AddNew();
+            tax.TaxCode = customer.DefaultTaxCode; tax.Goods = document.TotalNetValue; tax.TaxAmount = document.TotalTaxValue;
             instrument.Update();
             record.URN = instrument.PostingReference.URN;
             record.Update();
@@ -788,6 +795,7 @@ namespace Sage.Accounting.SOP
     {
         [MetaDataField(IsPrimaryKey = true, ColumnName = "SOPInvoiceCreditID")]
         public virtual DbKey InvoiceCreditID => PrimaryKey.GetDbKey();
+        [Alias("InvoiceCreditNo")]
         public virtual string DocumentNo { get; set; }
         public virtual SOPInvoiceCreditTypeEnum InvoiceCreditType { get; set; }
     }
@@ -838,6 +846,11 @@ namespace Sage.Accounting.SOP
                     if (record == null) continue;
                     record.Printed = true;
                     record.Update();
+                    // An invoice or credit note entered through Invoicing shows that it is printed.
+                    var document = SOPInvoiceOrder.FetchInvoiceOrder(record.SOPOrderReturnDbKey);
+                    if (document == null || (document.DocumentType != SOPDocumentTypeEnum.Invoice && document.DocumentType != SOPDocumentTypeEnum.CreditNote)) continue;
+                    document.DocumentStatus = DocumentStatusEnum.EnumDocumentStatusPrinted;
+                    document.Update();
                 }
         }
 
@@ -936,19 +949,19 @@ namespace Sage.Accounting.SOP
 
         public ProjectCosting.PCProjectItem Project
         {
-            get => ObjectStoreEngine.Get<ProjectCosting.PCProjectItem>(OrderReturnLine?.ProjectDbKey);
+            get => ObjectStoreEngine.Get<ProjectCosting.PCProjectItem>(OrderReturnLine?.ProjectDbKey) ?? new ProjectCosting.PCProjectItem();
             set { foreach (var l in _lines) l.ProjectDbKey = value?.PrimaryKey.GetDbKey(); }
         }
 
         public ProjectCosting.PCProjectCostItem CostProjectCostItem
         {
-            get => ObjectStoreEngine.Get<ProjectCosting.PCProjectCostItem>(OrderReturnLine?.ProjectItemDbKey);
+            get => ObjectStoreEngine.Get<ProjectCosting.PCProjectCostItem>(OrderReturnLine?.ProjectItemDbKey) ?? new ProjectCosting.PCProjectCostItem();
             set { foreach (var l in _lines) l.ProjectItemDbKey = value?.PrimaryKey.GetDbKey(); }
         }
 
         public ProjectCosting.PCProjectCostItem RevenueProjectCostItem
         {
-            get => ObjectStoreEngine.Get<ProjectCosting.PCProjectCostItem>(OrderReturnLine?.RevenueProjectItemDbKey);
+            get => ObjectStoreEngine.Get<ProjectCosting.PCProjectCostItem>(OrderReturnLine?.RevenueProjectItemDbKey) ?? new ProjectCosting.PCProjectCostItem();
             set { foreach (var l in _lines) l.RevenueProjectItemDbKey = value?.PrimaryKey.GetDbKey(); }
         }
 
@@ -977,8 +990,10 @@ namespace Sage.Accounting.SOP
                 {
                     var supplier = line.Item?.Suppliers.FirstOrDefault(s => s.Preferred) ?? line.Item?.Suppliers.FirstOrDefault();
                     if (supplier == null) throw new SageAccountingException("The item " + line.ItemCode + " has no supplier to order from.");
-                    var po = new POP.POPOrder { Supplier = supplier.Supplier, WarehouseDbKey = line.WarehouseItem?.WarehouseDbKey, DocumentDate = DateTime.Today };
-                    var pl = new POP.POPStandardItemLine { Item = line.Item, LineQuantity = line.LineQuantity, UnitBuyingPrice = supplier.ListPrice, WarehouseItem = line.WarehouseItem };
+                    // A line fulfilled from a supplier holds no warehouse: the goods come into the item's first.
+                    var wi = line.WarehouseItem ?? line.Item?.Locations.Cast<BinItem>().FirstOrDefault()?.WarehouseItem;
+                    var po = new POP.POPOrder { Supplier = supplier.Supplier, WarehouseDbKey = wi?.WarehouseDbKey, DocumentDate = DateTime.Today };
+                    var pl = new POP.POPStandardItemLine { Item = line.Item, LineQuantity = line.LineQuantity, UnitBuyingPrice = supplier.ListPrice, WarehouseItem = wi };
                     pl.NominalSpecification = line.NominalSpecification;
                     po.Lines.Add(pl);
                     po.Post();

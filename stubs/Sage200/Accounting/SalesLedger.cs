@@ -81,7 +81,7 @@ namespace Sage.Accounting.SalesLedger
 
         public virtual FinanceCharge FinanceCharge
         {
-            get => Link<FinanceCharge>(FinanceChargeDbKey);
+            get => Link<FinanceCharge>(FinanceChargeDbKey) ?? DummyFinanceChargeFactory.Factory.CreateNew();
             set => FinanceChargeDbKey = Key(value);
         }
 

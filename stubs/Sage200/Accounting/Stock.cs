@@ -52,8 +52,8 @@ namespace Sage.Accounting.Stock
     public enum AutoGenerateOptionTypeEnum { None = 0, Off = 0, Batch = 1, Serial = 2 }
     public enum BOMItemTypeEnum
     {
-        NormalStockItem = 0, EnumBOMItemTypeNormal = 0, StockBOM = 1, Manufactured = 1, Component = 2,
-        Phantom = 3, BomItemTypePhantom = 3, EnumBOMItemTypePhantom = 3, EnumBOMItemTypeBuiltPhantom = 4,
+        NormalStockItem = 0, EnumBOMItemTypeNormal = 0, Manufactured = 1, StockBOM = 2, Component = 4,
+        Phantom = 3, BomItemTypePhantom = 3, EnumBOMItemTypePhantom = 3, EnumBOMItemTypeBuiltPhantom = 5,
     }
     public enum CostHeadingType { Stock = 0, Manual = 1 }
     public enum CostingMethodTypeEnum { Standard = 0, EnumCostingMethodTypeStandard = 0, Weighted = 1, FIFO = 2, NoStockControl = 3 }
@@ -66,7 +66,7 @@ namespace Sage.Accounting.Stock
         Issues = 2, NominalUsageTypeIssues = 2, AccruedReceipts = 3, NominalUsageTypeAccruedReceipts = 3,
     }
     public enum PricingSourceEnum { ListPrice = 0, EnumPricingSourceListPrice = 0, LastBuyingPrice = 1, EnumPricingSourceLastBuyingPrice = 1 }
-    public enum SOPOrderFulfilmentMethodEnum { Stock = 0, DirectDelivery = 1, BackToBack = 2 }
+    public enum SOPOrderFulfilmentMethodEnum { Stock = 0, DirectDelivery = 1, BackToBack = 2, EnumFulfilmentStock = Stock, EnumFulfilmentDirectDelivery = DirectDelivery, EnumFulfilmentBackToBack = BackToBack }
     public enum TimeUnitEnum { EnumTimeUnitDays = 0, EnumTimeUnitWeeks = 1, EnumTimeUnitMonths = 2 }
     public enum TraceableTypeEnum
     {
@@ -182,13 +182,14 @@ namespace Sage.Accounting.Stock
 
         public virtual ProductGroup ProductGroup
         {
-            get => Link<ProductGroup>(ProductGroupDbKey);
+            // An item without a group answers an empty (unsaved) group, as linked objects do.
+            get => Link<ProductGroup>(ProductGroupDbKey) ?? new ProductGroup();
             set => ProductGroupDbKey = Key(value);
         }
 
         public virtual TaxCode TaxCode
         {
-            get => Link<TaxCode>(TaxCodeDbKey);
+            get => Link<TaxCode>(TaxCodeDbKey) ?? new TaxCode();
             set => TaxCodeDbKey = Key(value);
         }
 
@@ -204,9 +205,9 @@ namespace Sage.Accounting.Stock
             set => STKAutoGenerateSeparatorDbKey = Key(value);
         }
 
-        public virtual CostingMethodTypeEnum CostingMethod => ProductGroup?.CostingMethod ?? CostingMethodTypeEnum.Weighted;
+        public virtual CostingMethodTypeEnum CostingMethod => ProductGroup.IsNull ? CostingMethodTypeEnum.Weighted : ProductGroup.CostingMethod;
         public virtual bool IsItemTraceable => TraceableType != TraceableTypeEnum.None;
-        public virtual bool IsCompleteItem => !string.IsNullOrEmpty(Code) && ProductGroup != null;
+        public virtual bool IsCompleteItem => !string.IsNullOrEmpty(Code) && !ProductGroup.IsNull;
         public virtual bool IsInUseByBOM => false;
         public virtual bool IsDeletable => Holding.QuantityInStock == 0;
         public virtual decimal FreeStockQuantity => Holding.FreeStockAvailable;
@@ -228,7 +229,7 @@ namespace Sage.Accounting.Stock
         public virtual StockItemNominalCodes StockItemNominalCodes => NominalCodes;
         public virtual StockItemSearchCatVals SearchCategories => ChildList(ref _categories, "ItemID");
         public virtual StockItemUnits Units => ChildList(ref _units, "ItemID");
-        public virtual StockItemUnitUOMTypes UnitUoMTypes => ChildList(ref _uoms, "ItemID");
+        public virtual StockItemUnitUOMTypes UnitUoMTypes => DefaultUnits(ChildList(ref _uoms, "ItemID"));
         public virtual StockItemPrices StockItemPrices => ChildList(ref _prices, "ItemID");
 
         public virtual StockItemUnitUOMType BaseUnitOfMeasure => UnitUoMTypes.FirstOrDefault(u => u.UnitOfMeasureType == UnitTypeEnum.Base);
@@ -560,7 +561,7 @@ namespace Sage.Accounting.Stock
 
         public virtual StockItemUnit StockItemUnit
         {
-            get => Link<StockItemUnit>(StockItemUnitDbKey);
+            get => PendingUnit ?? Link<StockItemUnit>(StockItemUnitDbKey);
             set => StockItemUnitDbKey = Key(value);
         }
 
@@ -594,7 +595,7 @@ namespace Sage.Accounting.Stock
         [Alias("PLSupplierAccountID")]
         public virtual DbKey SupplierDbKey { get; set; }
         public virtual DbKey CountryOfOriginDbKey { get; set; }
-        public virtual string SupplierStockCode { get; set; }
+        public virtual string SupplierStockCode { get; set; } = string.Empty;
         public virtual bool Preferred { get; set; }
         public virtual decimal ListPrice { get; set; }
         public virtual DateTime ListPriceExpiryDate { get; set; }
@@ -616,7 +617,7 @@ namespace Sage.Accounting.Stock
         public virtual StockItem Item
         {
             get => Link<StockItem>(ItemID);
-            set => ItemID = Key(value);
+            set { ItemID = Key(value); if (value != null && !value.Suppliers.Contains(this)) value.Suppliers.Add(this); }
         }
 
         public virtual PurchaseLedger.Supplier Supplier
@@ -915,6 +916,7 @@ namespace Sage.Accounting.Stock.Views
     [PersistentObject(TableName = "WarehouseItem")]
     public partial class WarehouseStockItemView : View
     {
+        [Alias("Item")]
         public virtual DbKey ItemID { get; set; }
         [Alias("WarehouseID")]
         public virtual DbKey WarehouseDbKey { get; set; }

@@ -71,7 +71,7 @@ namespace Sage.Accounting.TradeLedger
         public virtual string DefaultNominalAccountNumber { get; set; }
         public virtual string DefaultNominalCostCentre { get; set; }
         public virtual string DefaultNominalDepartment { get; set; }
-        [Alias("SYSAccountStatusID")]
+        [Alias("SYSAccountStatusID", "SYSAccountStatusDbKey")]
         public virtual int AccountStatus { get; set; }
         public virtual DbKey CountryCodeDbKey { get; set; }
         public virtual DbKey DefaultTaxCodeDbKey { get; set; }
@@ -303,7 +303,7 @@ namespace Sage.Accounting.TradeLedger
 
         public virtual Salutation Salutation
         {
-            get => Link<Salutation>(SalutationDbKey);
+            get => Link<Salutation>(SalutationDbKey) ?? new Salutation();
             set => SalutationDbKey = Key(value);
         }
 
@@ -716,6 +716,7 @@ namespace Sage.Accounting.TradeLedger
             entry.DocumentTaxValue = AccountSign * TaxValue;
             entry.DocumentGrossValue = AccountSign * GrossValue;
             entry.DocumentDiscountValue = AccountSign * DiscountValue;
+            entry.DocumentTaxDiscountValue = AccountSign * TaxDiscountValue;
             entry.DocumentOutstandingValue = entry.DocumentGrossValue;
             entry.UserName = Application.ActiveUserName;
             entry.PostedDate = DateTime.Today;
@@ -806,8 +807,20 @@ namespace Sage.Accounting.TradeLedger
 
     public partial class TaxAnalysisItem : MetaDataObject
     {
+        private decimal _goods;
+
         public virtual TaxCode TaxCode { get; set; }
-        public virtual decimal Goods { get; set; }
+        /// <summary>The goods value; unless the calculation flag is set, the tax follows it at the
+        /// rate of the tax code.</summary>
+        public virtual decimal Goods
+        {
+            get => _goods;
+            set
+            {
+                _goods = value;
+                if (!CalculationFlag && TaxCode != null) TaxAmount = Math.Round(value * TaxCode.Rate / 100m, 2);
+            }
+        }
         public virtual decimal TaxAmount { get; set; }
         public virtual decimal DiscountAmount { get; set; }
         public virtual decimal TaxDiscountAmount { get; set; }

@@ -11,7 +11,7 @@ using Sage.ObjectStore.Builder;
 
 namespace Sage.Manufacturing.BusinessObjects.Stock
 {
-    public enum BomStockItemType { Stocked = 0, Purchased = 1, Manufactured = 2, Phantom = 3, NormalStockItem = 4, Subcontract = 5, Requirement = 6, StockBom = 7 }
+    public enum BomStockItemType { NormalStockItem = 0, Manufactured = 1, StockBom = 2, Phantom = 3, Stocked = 4, Purchased = 5, Subcontract = 6, Requirement = 7 }
 
     /// <summary>The manufacturing settings of a stock item.</summary>
     [PersistentObject(TableName = "MseStockItem")]
@@ -42,7 +42,7 @@ namespace Sage.Manufacturing.BusinessObjects.Stock
 
         public virtual CostHeading CostHeading
         {
-            get => Link<CostHeading>(CostHeadingDbKey);
+            get => Link<CostHeading>(CostHeadingDbKey) ?? new CostHeading();
             set => CostHeadingDbKey = Key(value);
         }
 
@@ -52,7 +52,7 @@ namespace Sage.Manufacturing.BusinessObjects.Stock
 
         public virtual MseWarehouseItem DefaultWorksOrderWarehouseItem
         {
-            get => MseWarehouseItems.FirstOrDefault(w => w.IsDefaultWorksOrderWarehouse);
+            get => MseWarehouseItems.FirstOrDefault(w => w.IsDefaultWorksOrderWarehouse) ?? new MseWarehouseItem();
             set
             {
                 foreach (var w in ChildList(ref _warehouses, "MseStockItemID")) w.IsDefaultWorksOrderWarehouse = false;

@@ -157,6 +157,7 @@ namespace Sage.ObjectStore
                 case null: return null;
                 case DBNull _: return null;
                 case PersistentObject po: return (decimal)po.PrimaryKey.GetDbKey().Value;
+                case Field f: return Comparable(f.Value);
                 case DbKey k: return (decimal)k.Value;
                 case Enum e: return (decimal)Convert.ToInt64(e);
                 case bool b: return b ? 1m : 0m;

@@ -4,6 +4,7 @@ using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Linq;
+using System.Reflection;
 using Sage.Common.Data;
 
 namespace Sage.ObjectStore
@@ -49,7 +50,7 @@ namespace Sage.ObjectStore
 
         public virtual bool IsDirty
         {
-            get => Dirty;
+            get => Dirty || Fields.Any(f => f.Meta != null && !f.Meta.IsKey && !f.Meta.IsTransient && Values.Compare(Values.Store(f.Value), f.OriginalValue) != 0);
             set => Dirty = value;
         }
 
@@ -236,10 +237,14 @@ namespace Sage.ObjectStore
             return ObjectStoreEngine.Read(prototype, key) ? prototype : null;
         }
 
-        protected PersistentObjectCollection GetForeignObjects(PersistentObjectCollection collection, string childField, string parentField)
+        /// <summary>The child rows whose field (or the key field that an object field links to)
+        /// holds this object's parentField.</summary>
+        protected PersistentObjectCollection GetForeignObjects(PersistentObjectCollection collection, string parentField, string childField)
         {
             var parentValue = Fields[parentField]?.Meta?.IsKey == true || parentField == _key.Name ? (object)PrimaryKey.GetDbKey() : GetPathValue(parentField);
-            collection.Query.Filters.Add(new Filter(childField, parentValue));
+            var child = collection.Owner.Fields[childField]?.Meta;
+            var linked = child?.IsTransient == true ? child.Property.GetCustomAttribute<Builder.MetaDataFieldAttribute>(true)?.LinkedFieldName : null;
+            collection.Query.Filters.Add(new Filter(linked ?? childField, parentValue));
             return collection;
         }
 

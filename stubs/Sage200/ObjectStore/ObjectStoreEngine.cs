@@ -14,7 +14,7 @@ namespace Sage.ObjectStore
         public static void Fill(PersistentObject o, long key, Dictionary<string, object> row)
         {
             var meta = o.Meta;
-            o.PrimaryKey.ValueRaw = new DbKey(key);
+            o.PrimaryKey.ValueRaw = o.PrimaryKey.OriginalValue = new DbKey(key);
             foreach (var f in o.Fields)
             {
                 if (f.Meta == null || f.Meta.IsKey || f.Meta.IsTransient) continue;
@@ -76,6 +76,7 @@ namespace Sage.ObjectStore
             t.Rows[key] = row;
             foreach (var c in o.Children.ToList()) c.SaveChildren();
             o.Dirty = false;
+            foreach (var f in o.Fields) f.OriginalValue = Values.Store(f.Value);
             foreach (var l in o.Links.ToList())
             {
                 if (!l.Key.IsStored || !Differs(ToRow(l.Key), l.Value)) continue;
@@ -183,7 +184,8 @@ namespace Sage.ObjectStore
                     return r.TryGetValue(parts[1].Trim(']'), out var v) ? v : null;
             }
             var f = o.Fields[name.Trim('[', ']')];
-            if (f != null) return f.Meta?.IsKey == true ? o.PrimaryKey.GetDbKey() : f.Value;
+            // An object field is read through its property, which loads the object it links to.
+            if (f != null && f.Meta?.IsTransient != true) return f.Meta?.IsKey == true ? o.PrimaryKey.GetDbKey() : f.Value;
             if (string.Equals(name, o.Meta.KeyColumn, StringComparison.OrdinalIgnoreCase) || string.Equals(name, o.PrimaryKey.Name, StringComparison.OrdinalIgnoreCase))
                 return o.PrimaryKey.GetDbKey();
             var p = o.Meta.Property(name);

@@ -75,7 +75,7 @@ namespace Sage.ObjectStore
             {
                 foreach (var p in t.GetProperties(BindingFlags.Public | BindingFlags.Instance | BindingFlags.DeclaredOnly))
                 {
-                    if (p.GetIndexParameters().Length > 0 || !seen.Add(p.Name)) continue;
+                    if (p.GetIndexParameters().Length > 0 || seen.Contains(p.Name)) continue;
                     var md = (MetaDataFieldAttribute)p.GetCustomAttribute(typeof(MetaDataFieldAttribute), true);
                     FieldInfo backing = null;
                     if (md != null)
@@ -88,6 +88,8 @@ namespace Sage.ObjectStore
                     var simple = IsSimple(p.PropertyType);
                     if (md == null && !(simple && p.CanRead && p.GetSetMethod() != null)) continue;
                     if (md != null && backing == null && !simple) continue;
+                    // A derived property that is no field leaves the field of the base class it hides.
+                    seen.Add(p.Name);
                     var f = new FieldMeta
                     {
                         Name = p.Name,

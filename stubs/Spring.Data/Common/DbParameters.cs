@@ -103,7 +103,7 @@ namespace Spring.Data.Common
             foreach (IDataParameter parameter in parameters.DataParameterCollection)
             {
                 IDataParameter copy = parameter is ICloneable cloneable ? (IDataParameter)cloneable.Clone() : parameter;
-                if (copy.Value == null) copy.Value = DBNull.Value;
+                if (copy.Value == null || (copy.Value is System.Data.SqlTypes.INullable sqlValue && sqlValue.IsNull)) copy.Value = DBNull.Value;
                 command.Parameters.Add(copy);
             }
         }

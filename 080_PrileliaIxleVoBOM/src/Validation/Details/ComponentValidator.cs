@@ -76,7 +76,7 @@ namespace Prilelia.IxleVo.BOM.Validation.Details
             }
 
             products.Add(warehouse + detail.ComponentCode);
-            var result = StockDAO.GetData(products);
+            var result = StockDAO.GetData(products).ToList();
             // With no warehouse a missing stock record is allowed and the line keeps its own
             // values.
             if (!string.IsNullOrWhiteSpace(warehouse))

@@ -42,7 +42,7 @@ namespace Prilelia.IxleVo.BOM.Validation.Header
 
             // The warehouse is padded to two characters to form the stock key.
             products.Add(objectToValidate.Warehouse.PadRight(2) + objectToValidate.Product);
-            var result = StockDAO.GetData(products);
+            var result = System.Linq.Enumerable.ToList(StockDAO.GetData(products));
 
             if (result.Count == 0 || result[0] == null)
             {

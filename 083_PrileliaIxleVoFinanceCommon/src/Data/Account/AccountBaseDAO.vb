@@ -69,11 +69,12 @@ Namespace Data.Account
                 .Add("AnalysisCodes.Code2", "analysis_codes2")
                 .Add("AnalysisCodes.Code3", "analysis_codes3")
                 .Add("Telephone", "telephone")
-                For Each notHeld In {"TownCity", "StateRegion", "ISOCountryCode", "Country", "County", "Email", "DateCreated", "Bic", "IBAN"}
+                For Each notHeld In {"TownCity", "StateRegion", "ISOCountryCode", "Country", "County", "Email", "DateCreated", "Bic", "IBAN", "TransactionEmail", "SingleNoteText", "YTDSales", "CumulativeSales"}
                     .Add(New DTOBinding(notHeld, "", DTOBindingMode.IsMissing))
                 Next
             End With
             ExcludeSaveStatusFields(bindings, "")
+            ExcludeSaveStatusFields(bindings, "AnalysisCodes")
             Return bindings
         End Function
     End Class

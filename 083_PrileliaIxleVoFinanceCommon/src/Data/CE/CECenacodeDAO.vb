@@ -40,11 +40,12 @@ Public Class CECenacodeDAO
         Dim Sql As String
         Sql = "select * from " + FullTableName("cenacodem") + " where kind = '" + kind.Trim.Replace("'", "''") + "' and code = '" + code.Trim.Replace("'", "''") + "'"
         DataAccessed = DataAccessed + 1
-        ' Exactly one row is expected, and a missing or duplicated kind and code pair raises.
-        Dim row As CECenacodeDTO = AdoTemplate.QueryForObject(Of CECenacodeDTO)(CommandType.Text, Sql, New CeCenacodeDTORowMapper(Of CECenacodeDTO) _
-                ())
-
-        Return row
+        ' A missing kind and code pair gives Nothing; a duplicated pair raises.
+        Try
+            Return AdoTemplate.QueryForObject(Of CECenacodeDTO)(CommandType.Text, Sql, New CeCenacodeDTORowMapper(Of CECenacodeDTO)())
+        Catch ex As Spring.Dao.EmptyResultDataAccessException
+            Return Nothing
+        End Try
     End Function
     Public Function GetCodes(kind As String) As List(Of CECenacodeDTO) Implements ICECenacodeDAO.GetCodes
         Try

@@ -80,7 +80,7 @@ Namespace Data.ST
         ''' </summary>
         ''' <param name="dto">StockDTO containing Key</param>
         ''' <returns>StockDTO</returns>
-        Public Overloads Function GetData(ByVal dto As StockDTO) As StockDTO Implements IStockDAO.GetData
+        Public Overrides Function GetData(ByVal dto As StockDTO) As StockDTO Implements IStockDAO.GetData
             ' A blank key returns Nothing without querying.
             If String.IsNullOrWhiteSpace(dto.Key) Then Return Nothing
 

@@ -1,7 +1,6 @@
 namespace Prilelia.Excelerator.Sage200.PriceBands
 {
     using Prilelia.DTO.Base;
-    using Prilelia.DTO.Base.Extensions;
     using Prilelia.Excelerator.Types.Interfaces;
     using Prilelia.Excelerator.Types.MetaData;
     using Prilelia.Excelerator.Types.Ranges;
@@ -145,7 +144,7 @@ namespace Prilelia.Excelerator.Sage200.PriceBands
                     var keyRange = multiRowRangeValues.Keys.FirstOrDefault(k => ExcelMetaData().KeyRange.Contains(k.PropertyName.FullName()));
                     if (keyRange != null)
                     {
-                        var dto = new PriceBandsDTO {SourceID = rowCount};
+                        var dto = new PriceBandsDTO {SourceId = rowCount};
                         var rowDto = PopulateDto(dto, rangeValues, multiRowRangeValues, customerRangeValues, keyRange, populateDetails, productServicePriceRange);
                         // When details are loaded, a band with a blank name is dropped; without
                         // details every non-null row is kept.

@@ -13,7 +13,7 @@ using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Enums;
 using System.Runtime.Serialization;
 using Prilelia.DTO.Base.Interfaces;
-using Sage.Accounting.Application;
+using static Sage.Accounting.Application;
 using Sage.Accounting.SalesLedger;
 using Sage.Accounting.SOP;
 using Sage.ObjectStore;
@@ -48,7 +48,7 @@ namespace Prilelia.Sage200.CustomerDeliveryAddress.Server
                                     throw new System.ArgumentNullException(nameof(customerValidationItemGroup));
         }
 
-        protected override ModuleTypeEnum CurrentModule => ModuleTypeEnum.CDAS;
+        protected override ModuleTypeEnum CurrentModule => ModuleTypeEnum.CustomerDeliveryAddress;
 
         protected override LicenceService LicenceServiceFactory()
         {

@@ -1,5 +1,4 @@
 using Prilelia.Sage200.Finance.Server.Types.CustomerDeliveryAddress;
-using Prilelia.API.Types.Dto;
 using Prilelia.API.Types.Interfaces;
 using Prilelia.API.Types.MetaData;
 

@@ -11,7 +11,6 @@ namespace Prilelia.Excelerator.Sage200.NLJournals.TransactionEnquiry
     using System.Threading.Tasks;
     using Prilelia.DTO.Base.Models;
     using Prilelia.Excelerator.UI;
-    using Prilelia.Excelerator.UI.Extensions;
     using Prilelia.Excelerator.UI.Views;
 
     /// <summary>

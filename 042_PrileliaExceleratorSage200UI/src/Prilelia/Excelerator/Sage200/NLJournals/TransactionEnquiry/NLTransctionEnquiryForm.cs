@@ -4,7 +4,6 @@ using Prilelia.Wpf.ViewModels;
 
 namespace Prilelia.Excelerator.Sage200.NLJournals.TransactionEnquiry
 {
-    using Prilelia.Excelerator.Sage200.UI.NL;
 
     /// <summary>
     /// Download browse sized relative to the primary screen.

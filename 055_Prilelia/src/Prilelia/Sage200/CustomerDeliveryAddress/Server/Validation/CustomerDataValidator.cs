@@ -34,7 +34,7 @@ namespace Prilelia.Sage200.CustomerDeliveryAddress.Server.Validation
             var customer = this._customerDAO.GetCustomerData(objectToValidate.AccountReference);
             if (customer == null)
             {
-                AddMessage("CustomerDataValidator.InvalidAccount", objectToValidate.AccountReference, objectToValidate.AccountName);
+                AddMessage("CustomerDataValidator.InvalidAccount", new[] { objectToValidate.AccountReference, objectToValidate.AccountName });
                 return false;
             }
 

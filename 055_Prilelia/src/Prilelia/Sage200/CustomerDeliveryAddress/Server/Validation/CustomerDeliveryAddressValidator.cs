@@ -4,7 +4,7 @@ using Prilelia.API.Types;
 using Prilelia.Sage200.Finance.Server;
 using Prilelia.Sage200.Finance.Server.Types.CustomerDeliveryAddress;
 using Prilelia.Sage200.Server.Validation;
-using Sage.Accounting.Application;
+using static Sage.Accounting.Application;
 using Sage.Accounting.SalesLedger;
 using Sage.Accounting.SOP;
 using Sage.Accounting.SystemManager;

@@ -66,7 +66,7 @@ namespace Prilelia.Sage200.CustomerDeliveryAddress.Server.Validation
                     new[]
                     {
                          objectToValidate.AccountReference
-                    }, options, 0);
+                    }, options, 0, null);
                 // Apply-to-all is offered only when the update holds more than one address.
                 warning.AllowApplyToAll = objectToValidate.CustomerDeliveryAddressItemList.Count > 1;
                 // Returns false only when the warning has not been answered; the chosen option

@@ -1,0 +1,14 @@
+using Prilelia.API.Common.Licence;
+
+namespace Prilelia.Sage200.Supplier.Server
+{
+    /// <summary>
+    /// Shares its product codes with SupplierExLicence; the two differ only in type.
+    /// </summary>
+    public class SupplierLicence : LicenceService
+    {
+        public override string ProductCode => "ES200SUPSTPR";
+
+        public override string EnterpriseProductCode => "ES200SUPENPR";
+    }
+}

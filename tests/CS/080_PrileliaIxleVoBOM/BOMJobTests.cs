@@ -1,0 +1,85 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using Prilelia.API.Types.Core;
+using Prilelia.API.Types.Licence;
+using Prilelia.IxleVo.BOM;
+using Prilelia.IxleVo.Common.SageConfiguration;
+using Prilelia.IxleVo.Finance.Types.BOM;
+using Spring.Context.Support;
+using Xunit;
+
+namespace Prilelia.Tests.IxleVoBOM
+{
+    /// <summary>The only test double: the licence check the program hands in as "LicenceCheck".</summary>
+    public class LicenceCheckDouble : ILicenceCheck
+    {
+        public LicenceDataDTO Summary { get; set; }
+        public LicenceDataDTO GetLicenceSummary(string productCode) => Summary;
+        public LicenceType LicenceType => LicenceType.Standard;
+        public void Licensed(bool licensed) => Summary = new LicenceDataDTO { IsLicenced = licensed, LicenceType = LicenceType.Standard };
+    }
+
+    /// <summary>
+    /// The demo company's database, reset, and the bill of materials module as its object
+    /// definitions join it, pointed at that database as the loader points the provider.
+    /// </summary>
+    public class BOMCompany
+    {
+        public XmlApplicationContext Context { get; }
+        public LicenceCheckDouble Licence { get; } = new LicenceCheckDouble();
+
+        public BOMCompany()
+        {
+            string root = AppDomain.CurrentDomain.BaseDirectory;
+            while (!File.Exists(Path.Combine(root, "scripts", "ixlevo-db.sh")))
+                root = Path.GetDirectoryName(root.TrimEnd(Path.DirectorySeparatorChar));
+            using (var reset = Process.Start(new ProcessStartInfo("bash", "scripts/ixlevo-db.sh reset") { WorkingDirectory = root, UseShellExecute = false }))
+            {
+                reset.WaitForExit();
+                if (reset.ExitCode != 0) throw new InvalidOperationException("scripts/ixlevo-db.sh reset failed");
+            }
+            Context = new XmlApplicationContext(false, null, "assembly://Prilelia.IxleVo.BOM/Prilelia.IxleVo.BOM/BOMObjects.xml");
+            Context.ObjectFactory.RegisterSingleton("LicenceCheck", Licence);
+            Context.Refresh();
+            var provider = (SageDBProvider)Context.GetObject("SageDBProvider");
+            provider.TargetDbProvider = Spring.Data.Common.DbProviderFactory.GetDbProvider("MySqlConnector");
+            provider.ConnectionString = "Server=" + Path.Combine(root, "build", "ixlevo-db", "mysqld.sock") + ";Database=ixlevo;User ID=ixlevo;Password=ixlevo";
+        }
+    }
+
+    /// <summary>
+    /// The assemblies' download, validation and save read the stored lines with T-SQL column
+    /// aliases ("select componentref=drawing_number ..."), and the stock code look-up with
+    /// "select stockcode=warehouse+product", which MariaDB does not run.
+    /// </summary>
+    [Collection("IxleVo company")]
+    public class BOMJobTests : IClassFixture<BOMCompany>
+    {
+        private readonly BOMCompany _company;
+        private readonly IBOMAPI _api;
+
+        public BOMJobTests(BOMCompany company)
+        {
+            _company = company;
+            _company.Licence.Licensed(true);
+            _api = (IBOMAPI)company.Context.GetObject("BOMAPI");
+        }
+
+        [Fact]
+        public void ComponentUnitsAreLookedUp()
+        {
+            Assert.Contains("EACH", _api.GetUnits().Select(u => u.Code.Trim()));
+        }
+
+        [Fact]
+        public void UnlicensedSaveIsRefused()
+        {
+            _company.Licence.Licensed(false);
+            var batch = new BOMBaseDTO();
+            batch.BOMHeaderList.Add(new BOMHeaderDTO { Warehouse = "01", Product = "GADGET" });
+            Assert.Contains("not licenced", Assert.ThrowsAny<Exception>(() => _api.Save(batch)).Message);
+        }
+    }
+}

@@ -1,0 +1,71 @@
+Imports Prilelia.DTO.Base
+Imports Prilelia.IxleVo.Finance.Types.PriceList
+Imports Xunit
+
+Namespace IxleVoPriceList
+
+    ''' <summary>
+    ''' The price list module on a version 7 company with project DA0370 installed, as the
+    ''' supplier look-up of a purchase price list needs (see the supplier tests).
+    ''' </summary>
+    Public Class PriceListCompany
+        Inherits ModuleCompany
+
+        Public Sub New()
+            MyBase.New("assembly://Prilelia.IxleVo.PriceList/Prilelia.IxleVo.PriceList/PriceListObjects.xml")
+            GetObject(Of Prilelia.IxleVo.Common.SageConfiguration.SageConfig)("SageConfig").Sage500Version = 7
+            Execute("insert into sysdirm (system_key, key_value) values ('CODDA0370', 'YES')")
+        End Sub
+    End Class
+
+    <Collection("IxleVo company")>
+    Public Class PriceListJobTests
+        Implements IClassFixture(Of PriceListCompany)
+
+        Private ReadOnly _company As PriceListCompany
+        Private ReadOnly _api As IPriceListAPI
+
+        Public Sub New(company As PriceListCompany)
+            _company = company
+            _company.Licence.Licensed(True)
+            _api = company.GetObject(Of IPriceListAPI)("PriceListAPI")
+        End Sub
+
+        ''' <summary>A purchase price list of the supplier with one line per product given.</summary>
+        Private Shared Function PurchaseList(code As String, ParamArray products As String()) As PriceListArrayMainDTO
+            Dim list As New PriceListPOPDTO() With {.Account = "S001", .PriceList = code, .PriceListDescription = "Supplier prices", .CurrencyCode = "GBP", .SourceId = 1}
+            For i = 0 To products.Length - 1
+                list.PriceListDetailList.Add(New PriceListPOPDetailDTO() With {.ProductServiceCode = products(i), .Price = 2.4, .SequenceNumber = CStr(i + 1), .SourceId = 10 + i})
+            Next
+            Dim batch As New PriceListArrayMainDTO()
+            batch.PriceListPOP.PriceListPOPList.Add(list)
+            Return batch
+        End Function
+
+        <Fact>
+        Public Sub PurchasePriceListIsSavedAndDownloaded()
+            Dim saved = _api.Save(PurchaseList("Q1", "WIDGET"))
+            Assert.Empty(saved.ErrorList)
+            Dim downloaded = _company.GetObject(Of IPriceListBrowseAPI)("PriceListBrowseAPI").GetPOPData("S001", "Q1")
+            Dim line = Assert.Single(downloaded.PriceListDetailList)
+            Assert.Equal("WIDGET", line.ProductServiceCode)
+            Assert.Equal(2.4, line.Price.Value, 5)
+        End Sub
+
+        <Fact>
+        Public Sub UnknownProductIsReportedAgainstItsLine()
+            Dim errors = _api.Validate(PurchaseList("Q2", "WIDGET", "NOSUCH"))
+            Dim warning = Assert.Single(errors)
+            Assert.Equal("ProductCodeValidator.ProductOrServiceCodeNotExist", warning.MessageId)
+            Assert.Equal(11, warning.SourceId)
+        End Sub
+
+        <Fact>
+        Public Sub UnlicensedSaveIsRefused()
+            _company.Licence.Licensed(False)
+            Assert.Contains("not licenced", Assert.ThrowsAny(Of Exception)(Sub() _api.Save(PurchaseList("Q3", "WIDGET"))).Message)
+            _company.Licence.Licensed(True)
+            Assert.Empty(_company.GetObject(Of IPriceListBrowseAPI)("PriceListBrowseAPI").GetPOPData("S001", "Q3").PriceListDetailList)
+        End Sub
+    End Class
+End Namespace

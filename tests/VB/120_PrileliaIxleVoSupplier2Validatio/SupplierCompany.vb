@@ -1,0 +1,18 @@
+Imports Prilelia.IxleVo.Common.SageConfiguration
+
+Namespace IxleVoSupplier
+
+    ''' <summary>
+    ''' The supplier module on a version 7 company with project DA0370 installed (the suppliers'
+    ''' extra details, plsuppgm, are read and written with the supplier).
+    ''' </summary>
+    Public Class SupplierCompany
+        Inherits ModuleCompany
+
+        Public Sub New()
+            MyBase.New("assembly://Prilelia.IxleVo.Supplier2.Validation/Prilelia.IxleVo.Supplier2.Validation/SupplierObjects.xml")
+            GetObject(Of SageConfig)("SageConfig").Sage500Version = 7
+            Execute("insert into sysdirm (system_key, key_value) values ('CODDA0370', 'YES')")
+        End Sub
+    End Class
+End Namespace

@@ -1,0 +1,83 @@
+Imports Prilelia.DTO.Base
+Imports Prilelia.IxleVo.Distribution.Types
+Imports Prilelia.IxleVo.Distribution.Types.ST
+Imports Xunit
+
+Namespace IxleVoStock
+
+    Public Class StockCompany
+        Inherits ModuleCompany
+
+        Public Sub New()
+            MyBase.New("assembly://Prilelia.IxleVo.Stock.Validation/Prilelia.IxleVo.Stock.Validation/StockObjects.xml")
+        End Sub
+
+        Public Function Scalar(sql As String) As Object
+            Return GetObject(Of Spring.Data.Generic.AdoTemplate)("SageAdoTemplate").ExecuteScalar(Data.CommandType.Text, sql)
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' Stock items are amended here: the download by key (warehouse + product in SQL) and the
+    ''' validation-only pass (NOLOCK reads) run SQL that MariaDB does not.
+    ''' </summary>
+    <Collection("IxleVo company")>
+    Public Class StockJobTests
+        Implements IClassFixture(Of StockCompany)
+
+        Private ReadOnly _company As StockCompany
+        Private ReadOnly _api As IStockAPI
+
+        Public Sub New(company As StockCompany)
+            _company = company
+            _company.Licence.Licensed(True)
+            _api = company.GetObject(Of IStockAPI)("StockAPI")
+        End Sub
+
+        ''' <summary>An amendment of a stored item, its "already exists" warning answered.</summary>
+        Private Shared Function Amendment(item As StockDTO) As StockBaseDTO
+            Dim result As New StockBaseDTO() With {.IgnoreAllWarnings = True}
+            DirectCast(result.Children, StockList).Add(item)
+            Return result
+        End Function
+
+        <Fact>
+        Public Sub AmendedItemIsWritten()
+            Dim saved = _api.Save(Amendment(New StockDTO() With {.Warehouse = "01", .Product = "WIDGET", .Description = "Blue widget", .SourceId = 1}))
+            Assert.Empty(saved.ErrorList)
+            Assert.Equal("Blue widget", _company.Scalar("select description from stockm where warehouse = '01' and product = 'WIDGET'"))
+        End Sub
+
+        <Fact>
+        Public Sub NewBinIsCreatedWhenTheUserChoosesToCreateIt()
+            ' The bin as the client's bin dialog sends it with the row.
+            Dim item As New StockDTO() With {.Warehouse = "01", .Product = "GADGET", .BinNumber = "B07", .SourceId = 2}
+            item.Stockbin = New Prilelia.IxleVo.Distribution.Types.DTO.StockBinDTO() With {.Warehouse = "01", .BinNumber = "B07", .Status = "A"}
+            Dim batch = Amendment(item)
+            Dim warning = Assert.IsType(Of WarningMessageDTO)(Assert.Single(_api.Save(batch).ErrorList))
+            Assert.Equal(0, CInt(_company.Scalar("select count(*) from stkbinm where bin_code = 'B07'")))
+
+            warning.SelectedOption = warning.OptionList.Single(Function(o) o.Id = "Create")
+            batch.IgnoreWarnings.Add(warning)
+            batch.ErrorList.Clear()
+            Assert.Empty(_api.Save(batch).ErrorList)
+            Assert.Equal(1, CInt(_company.Scalar("select count(*) from stkbinm where warehouse = '01' and bin_code = 'B07'")))
+            Assert.Equal("B07", _company.Scalar("select bin_number from stockm where warehouse = '01' and product = 'GADGET'"))
+        End Sub
+
+        <Fact>
+        Public Sub BlankDescriptionIsReportedAgainstItsRow()
+            Dim saved = _api.Save(Amendment(New StockDTO() With {.Warehouse = "01", .Product = "GADGET", .Description = " ", .SourceId = 3}))
+            Assert.Contains(saved.ErrorList, Function(e) e.SourceId = 3 AndAlso e.MessageId = "CommonValidatorException.InvalidDescription")
+            Assert.Equal("Gadget", _company.Scalar("select description from stockm where warehouse = '01' and product = 'GADGET'"))
+        End Sub
+
+        <Fact>
+        Public Sub UnlicensedSaveIsRefused()
+            _company.Licence.Licensed(False)
+            Dim ex = Assert.ThrowsAny(Of Exception)(Sub() _api.Save(Amendment(New StockDTO() With {.Warehouse = "01", .Product = "WIDGET", .Description = "Red widget"})))
+            Assert.Contains("not licenced", ex.Message)
+            Assert.NotEqual("Red widget", _company.Scalar("select description from stockm where warehouse = '01' and product = 'WIDGET'"))
+        End Sub
+    End Class
+End Namespace
