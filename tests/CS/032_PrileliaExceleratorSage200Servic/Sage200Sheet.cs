@@ -14,6 +14,7 @@ using Prilelia.Excelerator.Types.Configuration;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Sage200.Finance.Server.Types;
 using Excel = Microsoft.Office.Interop.Excel;
+using OptionDefinitionList = Prilelia.Excelerator.Types.Configuration.OptionDefinitionList;
 
 namespace Prilelia.Tests.Sage200
 {
