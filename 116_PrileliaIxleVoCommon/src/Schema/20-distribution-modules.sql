@@ -431,6 +431,7 @@ CREATE TABLE IF NOT EXISTS podetpjm (
 
 -- System keys the supplier, customer, stock and PO receipt jobs read.
 INSERT IGNORE INTO sysdirm (system_key, key_value, description) VALUES
+  ('BASECURR', 'GBP', 'Base currency'),
   ('PLPAYTYPE', 'C', 'Default supplier payment type'),
   ('NLREVALUE', 'NO', 'Revalue profit and loss accounts'),
   ('NLDIRECT', 'YES', 'New accounts take direct postings'),
