@@ -17,6 +17,7 @@ using Prilelia.Sage200.Types;
 using Prilelia.Sage200.Types.Interfaces;
 using System;
 using System.Collections.Generic;
+using System.Linq;
 
 namespace Prilelia.Sage200.Manufacturing.Server
 {
@@ -69,7 +70,11 @@ namespace Prilelia.Sage200.Manufacturing.Server
 
             //	Override the validator group from Stock module to include new Manufacturing tab validators
             builder.Register(
-                    (c, p) => S200ObjectBindings.CreateValidatorGroup(commonComponents.GetValidators(), c))
+                    (c, p) => S200ObjectBindings.CreateValidatorGroup(commonComponents.GetValidators().Concat(new[]
+                    {
+                        typeof(MrpGeneralOptionsValidator), typeof(MrpInformationValidator), typeof(MrpReplenishmentOptionsValidator),
+                        typeof(OrderBatchQuantitiesValidator), typeof(WarehouseLocationValidator)
+                    }), c))
                 .Named<DTOValidatorGroup>("StockManufacturingValidatorGroup");
 
             //  Bind the API

@@ -6,11 +6,9 @@ using Prilelia.DTO.Base.Models;
 using Prilelia.Sage200.Finance.Server;
 using Prilelia.Sage200.Finance.Server.Types.PriceBook;
 using Prilelia.Sage200.Finance.Types.Browse;
-using Prilelia.Sage200.Finance.Types.Query;
 using Prilelia.Sage200.Server;
 using Prilelia.Sage200.Server.Core;
 using Prilelia.Sage200.Server.Types;
-using Prilelia.Sage200.Server.Types.TaskService;
 using Prilelia.Sage200.Types.DAO;
 using Sage.Accounting.PriceBook;
 using Sage.Accounting.PriceBook.Views;
@@ -215,7 +213,7 @@ namespace Prilelia.Sage200.PriceBands.Server
                 var fullCodes = SplitBySize(dto.PriceBandDetailList.Select(d => d.StockItemCode).ToList(), 100);
                 foreach (List<string> fullCode in fullCodes)
                 {
-                    var sagePriceBandDetailViews = GetStockItemPriceViews(fullCode, sagePriceBand, PriceBandDownloadType.Active);
+                    var sagePriceBandDetailViews = GetStockItemPriceViews(fullCode, sagePriceBand, PriceBandDownloadType.ALL);
                     foreach (StockItemStockItemPriceView sagePriceBandDetailView in sagePriceBandDetailViews)
                     {
                         if (stockItemCodeOfAPriceBand.ContainsKey(sagePriceBandDetailView.Code))
@@ -407,8 +405,8 @@ namespace Prilelia.Sage200.PriceBands.Server
 
         private DateTime? GetDateValue(PriceBand item, bool isStartDate)
         {
-            // Arbitrary bands have no active dates, so both dates are left null for them.
-            if (item.PriceBandType == PriceBandTypeEnum.PriceBandTypeArbitrary) return null;
+            // Universal bands have no active dates, so both dates are left null for them.
+            if (item.PriceBandType == PriceBandTypeEnum.Universal) return null;
             DateTime date = isStartDate ? item.ActiveDateTimeFrom : item.ActiveDateTimeTo;
             // DateTime.MinValue marks a date that is not set and is turned into null.
             if (date == DateTime.MinValue) return null;
@@ -458,17 +456,18 @@ namespace Prilelia.Sage200.PriceBands.Server
                 returnValue.Query.Filters.Add(InFilter.CreateNew("Code", Sage.Common.Expressions.InOperator.Contains, codes.ToArray()));
             }
 
-            // The NoPriceSet and UseStandardPrice filters apply only when the Active flag is
-            // absent; with Active set, every price row in the band is returned.
-            if (!HasValue(PriceBandDownloadType.Active, priceBandDownloadType))
+            // The IgnoreZeroPrice and IgnoreStandardPrice filters apply only when the ALL flag is
+            // absent; with ALL set, every price row in the band is returned.
+            if (!HasValue(PriceBandDownloadType.ALL, priceBandDownloadType))
             {
-                if (HasValue(PriceBandDownloadType.NoPriceSet, priceBandDownloadType))
+                if (HasValue(PriceBandDownloadType.IgnoreZeroPrice, priceBandDownloadType))
                 {
-                    // A price of zero or less counts as no price set.
-                    returnValue.Query.Filters.Add(new Filter("Price", Sage.Common.Data.FilterOperator.LessThanOrEquals, 0m));
+                    // A price of zero or less counts as no price set, so only prices above zero
+                    // are kept.
+                    returnValue.Query.Filters.Add(new Filter("Price", Sage.Common.Data.FilterOperator.GreaterThan, 0m));
                 }
 
-                if (HasValue(PriceBandDownloadType.UseStandardPrice, priceBandDownloadType))
+                if (HasValue(PriceBandDownloadType.IgnoreStandardPrice, priceBandDownloadType))
                 {
                     // A UseStandard value of 0 keeps only rows that are not set to use the
                     // standard price.
@@ -541,10 +540,10 @@ namespace Prilelia.Sage200.PriceBands.Server
 
             switch (sagePriceBand.PriceBandType)
             {
-                // Arbitrary bands leave StartDate and EndDate untouched on the DTO.
-                case PriceBandTypeEnum.PriceBandTypeArbitrary:
+                // Universal bands leave StartDate and EndDate untouched on the DTO.
+                case PriceBandTypeEnum.Universal:
                     break;
-                case PriceBandTypeEnum.PriceBandTypeDateRanged:
+                case PriceBandTypeEnum.Limited:
                     dto.StartDate = sagePriceBand.ActiveDateTimeFrom;
                     // An unset end date becomes null, but a start date is copied as is even when
                     // it is DateTime.MinValue.

@@ -14,11 +14,9 @@ using Prilelia.Sage200.Types;
 using Prilelia.Sage200.PriceBands.Server.Validation;
 using Prilelia.Sage200.PriceBands.Server.Validation.PriceBand;
 using Prilelia.Sage200.PriceBands.Server.Validation.Detail;
-using Prilelia.Sage200.Server.Services;
-using Prilelia.Sage200.Server.Types.Enums;
 using Autofac;
 using Prilelia.Sage200.Server.Core;
-using Sage.Accounting.Application;
+using static Sage.Accounting.Application;
 using Sage.Accounting.Exceptions;
 using Sage.Accounting.PriceBook;
 using Sage.Accounting.PriceBook.Views;
@@ -97,8 +95,8 @@ namespace Prilelia.Sage200.PriceBands.Server
 
             try
             {
-                // Nothing is written unless validation passes in AllErrors mode.
-                if (PriceBandsInternalValidation(pbBaseDto, ValidationMode.AllErrors))
+                // Nothing is written unless validation passes in Full mode.
+                if (PriceBandsInternalValidation(pbBaseDto, ValidationMode.Full))
                 {
                     InternalSavePriceList(pbBaseDto);
                 }
@@ -137,13 +135,14 @@ namespace Prilelia.Sage200.PriceBands.Server
 
         public override MainBusinessDTO Save(MainBusinessDTO batchDTO)
         {
+            CheckValidLicence(batchDTO, 5, 5);
             RegisterInstancesAndReset();
             if (batchDTO == null) throw new System.Exception("No data to save");
             var pbBaseDto = (PriceBandsBaseDTO)batchDTO;
 
             try
             {
-                if (PriceBandsInternalValidation(pbBaseDto, ValidationMode.AllErrors))
+                if (PriceBandsInternalValidation(pbBaseDto, ValidationMode.Full))
                 {
                     InternalSavePriceList(pbBaseDto);
                 }
@@ -204,7 +203,7 @@ namespace Prilelia.Sage200.PriceBands.Server
             var priceBandValidatorGroup = this._priceBandValidatorGroupFactory(validationMode);
             // Universal requests carry each band as an entry in PriceBandDetailList; limited
             // requests use the bands under MainPriceBand.
-            var priceBandsCollection = dto.PriceBandType != PriceBandType.Limited ? dto.PriceBandDetailList.Select(x => (PriceBandsDTO)x) : dto.MainPriceBand.PriceBands;
+            var priceBandsCollection = dto.PriceBandType != PriceBandType.SideBySide ? dto.PriceBandDetailList.Select(x => (PriceBandsDTO)x) : dto.MainPriceBand.PriceBands;
 
             foreach (var priceBandDTO in priceBandsCollection)
             {
@@ -219,7 +218,7 @@ namespace Prilelia.Sage200.PriceBands.Server
 
                 // In other modes a failure counts only when it left errors or warnings the user
                 // cancelled; accepted warnings let detail checks continue.
-                if (!isValid && (validationMode == ValidationMode.AllErrors || priceBandDTO.HasErrorsOrCancelledWarnings))
+                if (!isValid && (validationMode == ValidationMode.Full || priceBandDTO.HasErrorsOrCancelledWarnings))
                     validationIssue = true;
 
                 var priceBand = (PriceBand)priceBandDTO.SageObject;
@@ -245,7 +244,7 @@ namespace Prilelia.Sage200.PriceBands.Server
                             isValid = priceBandDetailValidatorGroup.Validate(priceBandDetailDTO);
                             if (!isValid)
                             {
-                                if (validationMode == ValidationMode.AllErrors || priceBandDetailDTO.HasErrorsOrCancelledWarnings)
+                                if (validationMode == ValidationMode.Full || priceBandDetailDTO.HasErrorsOrCancelledWarnings)
                                 {
                                     validationIssue = true;
                                     break;
@@ -258,12 +257,12 @@ namespace Prilelia.Sage200.PriceBands.Server
                 }
 
                 // If we have a limited price band, update the output messages
-                if (dto.PriceBandType == PriceBandType.Limited)
+                if (dto.PriceBandType == PriceBandType.SideBySide)
                     dto.ErrorList.AddRange(priceBandDTO.ErrorList);
 
-                // In AllErrors mode the first band with a problem stops validation of the
+                // In Full mode the first band with a problem stops validation of the
                 // remaining bands.
-                if (validationIssue && validationMode == ValidationMode.AllErrors)
+                if (validationIssue && validationMode == ValidationMode.Full)
                     break;
             }
 
@@ -278,7 +277,7 @@ namespace Prilelia.Sage200.PriceBands.Server
             var priceBandValidatorGroup = this._priceBandValidatorGroupFactory(validationMode);
             var priceBandDetailValidatorGroup = this._priceBandDetailValidatorGroupFactory(validationMode);
 
-            var priceBandsCollection = dto.PriceBandType != PriceBandType.Limited ? dto.PriceBandDetailList.Select(x => (PriceBandsDTO)x) : dto.MainPriceBand.PriceBands;
+            var priceBandsCollection = dto.PriceBandType != PriceBandType.SideBySide ? dto.PriceBandDetailList.Select(x => (PriceBandsDTO)x) : dto.MainPriceBand.PriceBands;
 
 
             foreach (var priceBandDTO in priceBandsCollection)
@@ -294,7 +293,7 @@ namespace Prilelia.Sage200.PriceBands.Server
                         continue;
                     }
 
-                    if (validationMode == ValidationMode.AllErrors || priceBandValidatorGroup.IsCritical ||
+                    if (validationMode == ValidationMode.Full || priceBandValidatorGroup.IsCritical ||
                         priceBandValidatorGroup.CriticalValidatorFailed)
                         return false;
 
@@ -323,7 +322,7 @@ namespace Prilelia.Sage200.PriceBands.Server
                 }
 
                 // If we have a limited price band, update the output messages
-                if (dto.PriceBandType == PriceBandType.Limited)
+                if (dto.PriceBandType == PriceBandType.SideBySide)
                     if (dto.HasErrorsOrCancelledWarnings)
                         dto.ErrorList.AddRange(priceBandDTO.ErrorList);
             }
@@ -345,12 +344,12 @@ namespace Prilelia.Sage200.PriceBands.Server
             var isUniversal = false;
             var clearAllPrices = false;
 
-            if (band.PriceBandType == PriceBandTypeEnum.EnumPriceBandTypeLimited)
+            if (band.PriceBandType == PriceBandTypeEnum.Limited)
             {
                 isUniversal = true;
-                // Override on an existing limited band wipes every stored price first, after which
+                // ReplaceAll on an existing limited band wipes every stored price first, after which
                 // each detail row is added fresh and the price cache is not consulted.
-                if (!band.IsNew && priceBandDTO.SaveOption == PriceListSaveOption.Override)
+                if (!band.IsNew && priceBandDTO.SaveOption == PriceListSaveOption.ReplaceAll)
                 {
                     band.StockItemPrices.Clear();
                     band.StockItemPrices.Update();
@@ -436,7 +435,7 @@ namespace Prilelia.Sage200.PriceBands.Server
 
         private void InternalSavePriceList(PriceBandsBaseDTO baseDto)
         {
-            var priceBands = (baseDto.PriceBandType != PriceBandType.Limited ? baseDto.PriceBandDetailList.Select(x => (PriceBandsDTO)x) : baseDto.MainPriceBand.PriceBands);
+            var priceBands = (baseDto.PriceBandType != PriceBandType.SideBySide ? baseDto.PriceBandDetailList.Select(x => (PriceBandsDTO)x) : baseDto.MainPriceBand.PriceBands);
             PersistentObjectTransaction transaction = null;
             try
             {
@@ -463,7 +462,7 @@ namespace Prilelia.Sage200.PriceBands.Server
                     if (band.IsNew)
                     {
                         EventPublisher.Publish(new ShowProgressEvent("Creating " + priceBandDTO.Name));
-                        if (band.PriceBandType != PriceBandTypeEnum.EnumPriceBandTypeUniversal)
+                        if (band.PriceBandType != PriceBandTypeEnum.Universal)
                         {
                             SaveLimitedOrExistingUniversalPriceList(priceBandDTO);
                         }
@@ -717,7 +716,7 @@ namespace Prilelia.Sage200.PriceBands.Server
         }
         public PriceBandsBaseDTO PopulatePriceBandsDetails(PriceBandsBaseDTO dto)
         {
-            if (dto.PriceBandType == PriceBandType.Universal)
+            if (dto.PriceBandType == PriceBandType.AsList)
             {
                 _priceBandsSDAO.PopulatePriceBands(dto.PriceBandDetailList);
             }

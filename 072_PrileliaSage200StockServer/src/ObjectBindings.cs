@@ -36,7 +36,7 @@ namespace Prilelia.Sage200.Stock.Server {
             builder.Register(c => GetValidatorGroup(commonComponents, c)).Named<DTOValidatorGroup>("SingleStockValidatorGroup");
             // The printing service is resolved optionally, so the API is still built when no
             // printing service is registered.
-            builder.Register<IStockAPI>(c => new StockAPIServer(c.Resolve<IAPIServiceAggregate>(), c.Resolve<StockServerDAO>(), c.Resolve<IStockSDAO>(), c.Resolve<ISupplierDAO>(), c.Resolve<ICategoryDAO>(), c.ResolveNamed<DTOValidatorGroup>("SingleStockValidatorGroup"), c.Resolve<ICacheManager>(), c.Resolve<INominalAccountSDAO>(), c.ResolveOptional<IPrintingService>()))
+            builder.Register(c => new StockAPIServer(c.Resolve<IAPIServiceAggregate>(), c.Resolve<StockServerDAO>(), c.Resolve<IStockSDAO>(), c.Resolve<ISupplierDAO>(), c.Resolve<ICategoryDAO>(), c.ResolveNamed<DTOValidatorGroup>("SingleStockValidatorGroup"), c.Resolve<ICacheManager>(), c.Resolve<INominalAccountSDAO>(), c.ResolveOptional<IPrintingService>()))
                 .As<IS200BusinessAPI>()
                 .As<IBusinessAPI>()
                 .As<IStockAPI>()

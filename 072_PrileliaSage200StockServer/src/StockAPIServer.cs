@@ -68,7 +68,7 @@ namespace Prilelia.Sage200.Stock.Server
 		{
 			get
 			{
-				return ModuleTypeEnum.Stock;
+				return ModuleTypeEnum.Stocks;
 			}
 		}
 
@@ -389,6 +389,16 @@ namespace Prilelia.Sage200.Stock.Server
 		}
 
 		/// <summary>
+		/// True when the Bill of Materials or Manufacturing module is enabled: only then does the
+		/// DTO hold manufacturing objects.
+		/// </summary>
+		protected virtual bool CheckManufacturingStatus()
+		{
+			return Sage.Accounting.Application.IsModuleEnabled(Sage.Accounting.LedgerNumberEnum.BillOfMaterials) ||
+				Sage.Accounting.Application.IsModuleEnabled(Sage.Accounting.LedgerNumberEnum.Manufacturing);
+		}
+
+		/// <summary>
 		/// Turns Sage save exceptions into plain exceptions whose message names the stock code.
 		/// </summary>
 		protected override bool SaveSingleItemWithHandle(StockBaseDto baseDTO, StockDto stockDto)
@@ -602,7 +612,7 @@ namespace Prilelia.Sage200.Stock.Server
 
 				if (portal.Categories == null)
 				{
-					validationFailures.AddValidationFailure(portal, "CategoriesProductGroupNotFound", productGroupCode);
+					validationFailures.AddValidationFailure(portal, "CategoriesProductGroupNotFound", new[] { productGroupCode });
 
 					return portal;
 				}
@@ -614,7 +624,7 @@ namespace Prilelia.Sage200.Stock.Server
 
 				if (portal.Categories == null)
 				{
-					validationFailures.AddValidationFailure(portal, "CategoriesProductNotFound", productCode);
+					validationFailures.AddValidationFailure(portal, "CategoriesProductNotFound", new[] { productCode });
 
 					return portal;
 				}

@@ -68,7 +68,7 @@ namespace Prilelia.Sage200.Stock.Server
             bool found = false;
             // Results are cached per property name at application level, so later changes to the
             // mappings are not picked up by this overload.
-            return (AnalysisCodeMapping)cacheManager.GetCacheItem(CacheLevel.APPLICATION,
+            return (AnalysisCodeMapping)cacheManager.GetCacheItem(CacheLevel.ProcessLevel,
                 "StockAnalysisCodeMappings", analysisCodeProperty, delegate { return GetAnalysisCodeMapping(analysisCodeProperty); },
                 ref found);
         }
@@ -188,10 +188,10 @@ namespace Prilelia.Sage200.Stock.Server
                 stockDto.URN = Convert.ToInt64(stock.Item);
                 var overallStockBalance = stockDto.OverallStockDetails;
                 // get overall balance
-                overallStockBalance.Allocated = stock.Holding.QuantityAllocated;
-                overallStockBalance.FreeStock = stock.Holding.FreeStockAvailable;
-                overallStockBalance.OnOrder = stock.Holding.QuantityOnPOPOrder;
-                overallStockBalance.TotalInStock = stock.Holding.QuantityInStock;
+                overallStockBalance.Allocated = (double)stock.Holding.QuantityAllocated;
+                overallStockBalance.FreeStock = (double)stock.Holding.FreeStockAvailable;
+                overallStockBalance.OnOrder = (double)stock.Holding.QuantityOnPOPOrder;
+                overallStockBalance.TotalInStock = (double)stock.Holding.QuantityInStock;
 
                 foreach (WarehouseItem wareItem in stock.Warehouses)
                 {
@@ -244,7 +244,7 @@ namespace Prilelia.Sage200.Stock.Server
             bool found = false;
             // Product groups are cached by key text; the factory parses that text back into a long
             // to fetch the group.
-            return (ProductGroup)cacheManager.GetCacheItem(CacheLevel.APPLICATION,
+            return (ProductGroup)cacheManager.GetCacheItem(CacheLevel.ProcessLevel,
                 "GetProductGroupByKey", dbKey.ToString(),
                 x => ProductGroup.Fetch(new Sage.Common.Data.DbKey(long.Parse(x))), ref found);
         }
@@ -267,7 +267,7 @@ namespace Prilelia.Sage200.Stock.Server
             retStock.TaxCode = taxCode.Name;
             retStock.AllowSalesOrders = si.AllowSalesOrder ? "Y" : "N";
             retStock.UseItemDescriptiononOrdersandInvoices = si.UseDescriptionOnDocs ? "Y" : "N";
-            retStock.AverageBuyingPrice = si.AverageBuyingPrice;
+            retStock.AverageBuyingPrice = (double)si.AverageBuyingPrice;
             retStock.URN = Convert.ToInt64(si.Item);
 
             //Stock Nomionals...
@@ -280,10 +280,10 @@ namespace Prilelia.Sage200.Stock.Server
             {
                 retStock.CountryOfOrigin = si.CountryOfOrigin.Code;
             }
-            retStock.Weight = si.Weight;
+            retStock.Weight = (double)si.Weight;
             retStock.StockTakeCyclePeriod = si.StocktakeCyclePeriod;
             retStock.UseSupplimentaryUnits = si.UsesSupplementaryUnit ? "Y" : "N";
-            retStock.SupplementaryUnitRatio = si.SupplementaryUnitConversionRatio;
+            retStock.SupplementaryUnitRatio = (double)si.SupplementaryUnitConversionRatio;
             retStock.SuppressMassOnDeclaration = si.SuppressNetMass ? "Y" : "N";
             retStock.UseReverseChargeVATRules = si.UsesRCV ? "Y" : "N";
             retStock.WEEEItem = si.IsWEEEItem ? "Y" : "N";
@@ -294,7 +294,7 @@ namespace Prilelia.Sage200.Stock.Server
             // would be overwritten.
             if (productGroup.CostingMethod == CostingMethodTypeEnum.Standard)
             {
-                retStock.AverageBuyingPrice = si.StandardCost;
+                retStock.AverageBuyingPrice = (double)si.StandardCost;
             }
             // The inactivation date is sent only for inactive items; for active ones the property
             // is left unset.
@@ -375,7 +375,7 @@ namespace Prilelia.Sage200.Stock.Server
                     {
                         var stockUnitUOM = new StockUnitUOM();
                         StockItemUnit stockUnit = uom.StockItemUnit;
-                        stockUnitUOM.MultipleOfBaseUnit = stockUnit.MultipleOfBaseUnit;
+                        stockUnitUOM.MultipleOfBaseUnit = (double)stockUnit.MultipleOfBaseUnit;
                         stockUnitUOM.UnitPrecision = stockUnit.UnitPrecision;
                         stockUnitUOM.UnitName = stockUnit.Unit.Name;
                         stockUnitUOM.UseOwnPrice = stockUnit.UseOwnPrice ? "Y" : "N";
@@ -424,10 +424,10 @@ namespace Prilelia.Sage200.Stock.Server
             {
                 var overallStockBalance = retStock.StockBalanceDto;
                 // get overall balance
-                overallStockBalance.Allocated = si.Holding.QuantityAllocated;
-                overallStockBalance.FreeStock = si.Holding.FreeStockAvailable;
-                overallStockBalance.OnOrder = si.Holding.QuantityOnPOPOrder;
-                overallStockBalance.TotalInStock = si.Holding.QuantityInStock;
+                overallStockBalance.Allocated = (double)si.Holding.QuantityAllocated;
+                overallStockBalance.FreeStock = (double)si.Holding.FreeStockAvailable;
+                overallStockBalance.OnOrder = (double)si.Holding.QuantityOnPOPOrder;
+                overallStockBalance.TotalInStock = (double)si.Holding.QuantityInStock;
             }
 
             //Spare Data
@@ -475,7 +475,7 @@ namespace Prilelia.Sage200.Stock.Server
             }
             // Published after every group has been filled, so subscribers see the finished DTO
             // together with the source StockItem.
-            EventPublisher.Publish(new DownloadArgument(ModuleTypeEnum.Stock, si, retStock));
+            EventPublisher.Publish(new DownloadArgument(ModuleTypeEnum.Stocks, si, retStock));
 
             return retStock;
         }
@@ -648,7 +648,7 @@ namespace Prilelia.Sage200.Stock.Server
                 // SepCharacter is not touched.
                 if (si.AutoGenerateOptionType != AutoGenerateOptionTypeEnum.None)
                 {
-                    stock.NextAvailableNumber = si.AutoGenerateNextNumber; //Next avail. NO.
+                    stock.NextAvailableNumber = (int)si.AutoGenerateNextNumber; //Next avail. NO.
                     stock.AutoGeneratePadding = si.AutoGeneratePadding; //Padding to N placeholders
                     stock.AutoGeneratePrefix = si.AutoGeneratePrefix; //Optional ahead-of-time text
                     // A missing separator becomes an empty string, not null.
@@ -801,17 +801,17 @@ namespace Prilelia.Sage200.Stock.Server
         protected void PopulateLocationWithBins(LocationStockDto location, WarehouseItem warehouseItem)
         {
             location.Warehouse = warehouseItem.Warehouse.Name;
-            location.MaximumLevel = warehouseItem.MaximumLevel;
-            location.MinimumLevel = warehouseItem.MinimumLevel;
-            location.ReorderLevel = warehouseItem.ReorderLevel;
+            location.MaximumLevel = (double)warehouseItem.MaximumLevel;
+            location.MinimumLevel = (double)warehouseItem.MinimumLevel;
+            location.ReorderLevel = (double)warehouseItem.ReorderLevel;
 
             WarehouseItemHolding WarehouseItemHolding = warehouseItem.Holding;
-            location.StockBalanceDto.Allocated = WarehouseItemHolding.QuantityAllocated;
+            location.StockBalanceDto.Allocated = (double)WarehouseItemHolding.QuantityAllocated;
             // The warehouse free stock here is the figure less reserved stock, while the bin and
             // overall balances use FreeStockAvailable.
             location.StockBalanceDto.FreeStock = WarehouseItemHolding.FreeStockAvailableLessReserved;
-            location.StockBalanceDto.OnOrder = WarehouseItemHolding.QuantityOnPOPOrder;
-            location.StockBalanceDto.TotalInStock = WarehouseItemHolding.QuantityInStock;
+            location.StockBalanceDto.OnOrder = (double)WarehouseItemHolding.QuantityOnPOPOrder;
+            location.StockBalanceDto.TotalInStock = (double)WarehouseItemHolding.QuantityInStock;
 
             List<BinDTO> sortedBinDto = new List<BinDTO>();
             foreach (BinItem bin in warehouseItem.Bins)
@@ -839,12 +839,12 @@ namespace Prilelia.Sage200.Stock.Server
 
             BinItemHolding binItemHolding = binItem.Holding;
             dto.Bin = binItem.BinName;
-            dto.Allocated = binItemHolding.QuantityAllocated;
+            dto.Allocated = (double)binItemHolding.QuantityAllocated;
             dto.AllocationPriority = binItem.AllocationPriority;
             var balance = dto.Balance;
-            balance.Allocated = binItemHolding.QuantityAllocated;
-            balance.FreeStock = binItemHolding.FreeStockAvailable;
-            balance.QuantityInStock = binItemHolding.QuantityInStock;
+            balance.Allocated = (double)binItemHolding.QuantityAllocated;
+            balance.FreeStock = (double)binItemHolding.FreeStockAvailable;
+            balance.QuantityInStock = (double)binItemHolding.QuantityInStock;
             balance.QuantityAllocatedSOP = binItemHolding.QuantityAllocatedSOP;
             balance.QuantityReserved = binItemHolding.QuantityReserved;
             return dto;

@@ -457,7 +457,7 @@ namespace Prilelia.Sage200.Stock.Server
                 };
 
             // use the cache
-            return (Unit)_cacheManager.GetCacheItem((CacheLevel) Sage200CacheLevel.Environment, "UOM", name, getObject,
+            return (Unit)_cacheManager.GetCacheItem(CacheLevel.ProcessLevel, "UOM", name, getObject,
                 ref fromCache); 
         }
     }

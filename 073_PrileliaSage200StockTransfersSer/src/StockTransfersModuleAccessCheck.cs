@@ -1,6 +1,4 @@
-using Prilelia.API.Types.Security;
 using Prilelia.Sage200.Server.Core;
-using Prilelia.Sage200.Server.Security;
 using Prilelia.Sage200.Server.Types.Interfaces;
 
 namespace Prilelia.Sage200.StockTransfers.Server

@@ -12,7 +12,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
 	/// Populates up to five alternative items by position. Phantom items cannot keep alternatives
 	/// once the warning is accepted.
 	/// </summary>
-	public class AlternativeValidator : DTOWarningValidator<StockDto>
+	public class AlternativeValidator : Sage200.Server.Validation.DTOWarningValidator<StockDto>
 	{
 		private readonly IStockSDAO _stockSDAO;
 
@@ -141,7 +141,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
 					StockItem.StockItem potential = _stockSDAO.GetStockItem(alternative.AlternativeStockItemCode);
 					if (potential == null)
 					{
-						AddMessage("InvalidAlternativeCode", index.ToString(), alternative.AlternativeStockItemCode);
+						AddMessage("InvalidAlternativeCode", new[] { index.ToString(), alternative.AlternativeStockItemCode });
 						return false;
 					}
 					alternativeItem.Item = stockItem;

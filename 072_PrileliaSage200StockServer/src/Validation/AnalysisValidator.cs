@@ -514,8 +514,8 @@ namespace Prilelia.Sage200.Stock.Server.Validation
                 // if too many categories passed in compared to target then report an error
                 if (categoriesPassed.Count() > allowedCategories.Count)
                 {
-                    AddMessage("AnalysisValidator.TooManySearchCategories", allowedCategories.Count.ToString(),
-                        categoriesPassed.Count().ToString());
+                    AddMessage("AnalysisValidator.TooManySearchCategories", new[] { allowedCategories.Count.ToString(),
+                        categoriesPassed.Count().ToString() });
                     return false;
                 }
 
@@ -620,8 +620,8 @@ namespace Prilelia.Sage200.Stock.Server.Validation
                     }
                     else
                     {
-                        AddMessage("AnalysisValidator.CannotFindSearchCategory", searchCategory.Value,
-                            searchCategory.Category);
+                        AddMessage("AnalysisValidator.CannotFindSearchCategory", new[] { searchCategory.Value,
+                            searchCategory.Category });
                         return false;
                     }
                 }
@@ -776,8 +776,8 @@ namespace Prilelia.Sage200.Stock.Server.Validation
 
             if (nominalCode == null)
             {
-                AddMessage("AnalysisValidator.InvalidNominalAccount", nominalAccountDTO.AccountReference,
-                    nominalAccountDTO.CostCentre, nominalAccountDTO.Department);
+                AddMessage("AnalysisValidator.InvalidNominalAccount", new[] { nominalAccountDTO.AccountReference,
+                    nominalAccountDTO.CostCentre, nominalAccountDTO.Department });
 
                 return false;
             }

@@ -5,7 +5,6 @@ using System.Linq;
 using Prilelia.API.Common.Validation;
 using Prilelia.DTO.Base;
 using Prilelia.Sage200.Finance.Server.Types;
-using Prilelia.Sage200.Server.Server;
 using Prilelia.Sage200.Server.Types;
 
 namespace Prilelia.Sage200.Stock.Server.Validation
@@ -151,9 +150,9 @@ namespace Prilelia.Sage200.Stock.Server.Validation
                             // request are left untouched instead of being queued for deletion.
                             if (stockDTO.IgnoreMissingLocations == false)
                             {
-                                // defaultResult false makes the deletion warning block the save
-                                // unless the caller has explicitly accepted it.
-                                if (!IgnoreWarning(stockDTO, "LocationValidator.DeleteWarehouseWarning", new[] { wh.Warehouse.Name }, defaultResult: false))
+                                // The deletion warning blocks the save unless the caller has
+                                // explicitly accepted it.
+                                if (!IgnoreWarning(stockDTO, "LocationValidator.DeleteWarehouseWarning", new[] { wh.Warehouse.Name }))
                                     return false;
                                 stockDTO.LocationsToDelete.Add(wh);
                                 stockDTO.IsDirty = true;
@@ -198,7 +197,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
                                         {
                                             if (stockDTO.IgnoreMissingLocations == false)
                                             {
-                                                if (!IgnoreWarning(stockDTO, "LocationValidator.DeleteBinWarning", new[] { binItem.BinName, wh.Warehouse.Name }, defaultResult: false))
+                                                if (!IgnoreWarning(stockDTO, "LocationValidator.DeleteBinWarning", new[] { binItem.BinName, wh.Warehouse.Name }))
                                                     return false;
                                                 warehouseDtos.ElementAtOrDefault(0).BinsToDelete.Add(binItem);
                                                 stockDTO.IsDirty = true;

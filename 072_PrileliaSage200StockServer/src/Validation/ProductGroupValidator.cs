@@ -111,7 +111,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
                     // The server can't ask the user, so the Sage warning text goes back as the
                     // message parameter. The change is retried only once the caller has ignored
                     // this warning.
-                    if (!IgnoreWarning(copyFrom, "Generic", e.Message))
+                    if (!IgnoreWarning(copyFrom, "Generic", new[] { e.Message }))
                     {
                         return false;
                     }
@@ -121,7 +121,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
                 {
                     // This checks if the warning has been ignored:
                     MessageParameters = e.Message.Yield().ToList();
-                    if (!IgnoreWarning(copyFrom, "Generic", e.Message))
+                    if (!IgnoreWarning(copyFrom, "Generic", new[] { e.Message }))
                     {
                         return false;
                     }

@@ -8,12 +8,10 @@ using Prilelia.Sage200.Finance.Server;
 using Prilelia.Sage200.Finance.Server.Stock;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Server.Types;
-using Prilelia.Sage200.Types.Constants;
 using Sage.Accounting;
 using Sage.Accounting.Exceptions;
 using Sage.Accounting.Stock;
 using Sage.ObjectStore;
-using Stock.Server.DAL;
 using StringExtensions = Prilelia.DTO.Base.StringExtensions;
 using Unit = Sage.Accounting.Stock.Unit;
 
@@ -96,7 +94,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
             }
             catch (SageAccountingException e)
             {
-                AddMessage(e.Message, null);
+                AddMessage(e.Message);
                 return false;
             }
         }
@@ -175,7 +173,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
                                             "The '" + copyFrom.Code +
                                             "' cannot be marked as a built Phantom as there is currently stock held for the item."
                                         };
-                                        AddMessage("Generic", null);
+                                        AddMessage("Generic");
                                         return false;
                                     }
                                     break;
@@ -190,7 +188,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
                                             "A BOM exists for the '" + copyFrom.Code +
                                             "'. The BOM must be removed before the item can be marked as a component."
                                         };
-                                        AddMessage("Generic", null);
+                                        AddMessage("Generic");
                                         return false;
                                     }
                                     break;
@@ -220,7 +218,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
             {
                 if (!SetStockUnits(ref stockItem, copyFrom))
                 {
-                    AddMessage("StockValidator.InvalidStockUnitException", null);
+                    AddMessage("StockValidator.InvalidStockUnitException");
                     result = false;
                 }
             }
@@ -234,7 +232,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
                     var tc = _taxSdao.GetTaxCode(copyFrom, CacheManager);
                     if (tc == null)
                     {
-                        AddMessage("StockValidator.InvalidTaxCodeException", null);
+                        AddMessage("StockValidator.InvalidTaxCodeException");
                         result = false;
                     }
                     else
@@ -262,7 +260,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
                         copyFrom.TaxCodeShort.ToString(),
                         copyFrom.TaxCode,
                     };
-                    AddMessage("MissMatchDetailTaxNameAndCode", null);
+                    AddMessage("MissMatchDetailTaxNameAndCode");
                     result = false;
                 }
             }
@@ -354,7 +352,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
                 var landedCostRate = Sage.Common.Helper.NumberHelper.Round(double.Parse(copyFrom.LandedCost.Trim().Replace("%", string.Empty)), 2);
                 if (landedCostRate > 999.99)
                 {
-                    AddMessage("StockItemValidator.LandedCostPercentageOverLimit", null);
+                    AddMessage("StockItemValidator.LandedCostPercentageOverLimit");
                     return false;
                 }
                 // The type and rate are set only when the rate differs. A matching rate with a
@@ -370,7 +368,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
                 var landedCostValue = Sage.Common.Helper.NumberHelper.Round(double.Parse(copyFrom.LandedCost.Trim()), 2);
                 if (landedCostValue > 999999999999.99)
                 {
-                    AddMessage("StockItemValidator.LandedValueOverLimit", null);
+                    AddMessage("StockItemValidator.LandedValueOverLimit");
                     return false;
                 }
                 if (landedCostValue != (double)stockItem.LandedCostsPerItem)
@@ -394,7 +392,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
             // value leaves the setting unchanged.
             if (copyFrom.AllowSalesOrders.ToUpper().Trim() != "Y" && copyFrom.AllowSalesOrders.ToUpper().Trim() != "N")
             {
-                AddMessage("StockValidator.InvalidSalesOrders", null);
+                AddMessage("StockValidator.InvalidSalesOrders");
                 return false;
             }
             var sourceSO = stockItem.AllowSalesOrder ? "Y" : "N";
@@ -425,7 +423,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
                 }
                 return true;
             }
-            AddMessage("StockValidator.InvalidLabelPrintingOptions", null);
+            AddMessage("StockValidator.InvalidLabelPrintingOptions");
             return false;
         }
 
@@ -453,7 +451,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
                     {
                         if (stockItem.AverageBuyingPrice != (decimal)copyFrom.AverageBuyingPrice.Value)
                         {
-                            AddMessage("CannotAmendAverageBuyingPrice", null);
+                            AddMessage("CannotAmendAverageBuyingPrice");
                             return false;
                         }
                     }
@@ -481,7 +479,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
             // set and the description is blank.
             if (stockItem.UseDescriptionOnDocs && string.IsNullOrWhiteSpace(stockItem.Description))
             {
-                AddMessage("Item description is required to use description on documents.", null);
+                AddMessage("Item description is required to use description on documents.");
                 return false;
             }
 
@@ -497,7 +495,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
                 var unit = _stockSDAO.GetSageStockUnit(stkDTO.StockUnit, CacheManager);
                 if (unit == null)
                 {
-                    AddMessage("StockItemValidator.InvalidUOM", null);
+                    AddMessage("StockItemValidator.InvalidUOM");
                     return false;
                 }
 

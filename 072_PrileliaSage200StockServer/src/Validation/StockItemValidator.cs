@@ -1,10 +1,8 @@
 using System;
 using Prilelia.DTO.Base;
 using Prilelia.Sage200.Finance.Server;
-using Prilelia.Sage200.Finance.Server.Settings;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Server.Types.Stock;
-using Prilelia.Sage200.Server.Types.Settings;
 using Prilelia.Sage200.Server.Validation;
 using Sage.Accounting.Exceptions;
 using Sage.Accounting.Stock;

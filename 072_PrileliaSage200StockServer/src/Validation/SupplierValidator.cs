@@ -62,7 +62,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
 		protected override bool InternalValidate(StockDto stockDto)
 		{
 
-            StockItem stockItem = stockDto.SageObject;
+            StockItem stockItem = (StockItem)stockDto.SageObject;
             
             // Non-short-circuit & means AreSuppliers always runs, so a DTO with a null SupplierN
             // throws here even on non-phantom items.
@@ -254,7 +254,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
 
             if (!SetLeadTimeUnit(stockItemSupplierNL, supplierDTO))
             {
-                AddMessage(ObjBeingValidated, "SupplierValidator.InvalidLeadTimeUnit", new List<String> { supplierDTO.LeadTimeUnit });
+                AddMessage((StockDto)ObjBeingValidated, "SupplierValidator.InvalidLeadTimeUnit", new List<String> { supplierDTO.LeadTimeUnit });
                 isValid = false;
             }
 
@@ -281,7 +281,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
                 {
                     // An unknown price source or lead-time unit marks the slot invalid but keeps
                     // applying the other fields.
-                    AddMessage(ObjBeingValidated, "SupplierValidator.InvalidPriceSource", new List<String> { supplierDTO.PriceSource });
+                    AddMessage((StockDto)ObjBeingValidated, "SupplierValidator.InvalidPriceSource", new List<String> { supplierDTO.PriceSource });
                     isValid = false;
                     break;
                 }

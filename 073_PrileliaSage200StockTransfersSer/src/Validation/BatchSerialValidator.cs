@@ -59,7 +59,7 @@ namespace Prilelia.Sage200.StockTransfers.Server.Validation
                     // Parameters are set before each message so every message names its own
                     // number, item, warehouse and bin.
                     MessageParameters = new List<string>() { batchSerialMore, invalidBatchSerial, objectToValidate.StockCode, objectToValidate.StockLocation.Warehouse, objectToValidate.StockLocation.BinDTO.Bin };
-                    AddMessage("InvalidBatchSerial", x => null);
+                    AddMessage("InvalidBatchSerial");
                     isValid = false;
                 }
             }

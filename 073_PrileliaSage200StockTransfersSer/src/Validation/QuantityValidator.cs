@@ -38,12 +38,12 @@ namespace Prilelia.Sage200.StockTransfers.Server.Validation
                 if (details.Count > 1)
                 {
                     MessageParameters = new[] { transfer.StockCode }.ToList();
-                    AddMessage("TooManyQuantities", x=> null);
+                    AddMessage("TooManyQuantities");
                     valid = false;
                 }
                 else if (details.Count == 0 || !details.First().Quantity.HasValue)
                 {
-                    AddMessage("NoQuantity", x => null);
+                    AddMessage("NoQuantity");
                     valid = false;
                 }
 
@@ -51,7 +51,7 @@ namespace Prilelia.Sage200.StockTransfers.Server.Validation
             }
             catch (Sage.Accounting.Exceptions.SageAccountingException sageException)
             {
-                AddMessage(sageException.Message, x => null);
+                AddMessage(sageException.Message);
 
                 return false;
             }

@@ -5,7 +5,7 @@ using Prilelia.Sage200.Finance.Server.StockTransfer;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Server.Types;
 using Prilelia.Sage200.Server.Validation;
-using Sage.Accounting.Application;
+using static Sage.Accounting.Application;
 using Sage.Accounting.Exceptions;
 using Sage.Accounting.Stock;
 using Sage.ObjectStore;
@@ -18,7 +18,7 @@ namespace Prilelia.Sage200.StockTransfers.Server.Validation
 	/// Runs Sage's own transfer validation. Stock-level warnings can be accepted by the user, and
 	/// the transfer is then rebuilt and checked again.
 	/// </summary>
-	public class SageValidator : DTOWarningValidator<StockTransferDTO>
+	public class SageValidator : Sage200.Server.Validation.DTOWarningValidator<StockTransferDTO>
 	{
 		#region Declarations
 		private IStockTransferDAO _stockTransferDAO;

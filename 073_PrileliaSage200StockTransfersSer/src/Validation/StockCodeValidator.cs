@@ -14,7 +14,7 @@ namespace Prilelia.Sage200.StockTransfers.Server.Validation
 	/// Checks that a stock code is given and exists. On success the found item is left in
 	/// StockItem.
 	/// </summary>
-	public class StockCodeValidator : DTOWarningValidator<StockTransferDTO>
+	public class StockCodeValidator : Sage200.Server.Validation.DTOWarningValidator<StockTransferDTO>
 	{
 		#region Constructors
 		public StockCodeValidator(IValidatorServiceAggregate validatorServiceAggregate) : base(validatorServiceAggregate)

@@ -271,7 +271,7 @@ namespace Prilelia.Sage200.StockTransfers.Server.Validation
     /// Traceable are checked. A detail line is rejected unless its quantity is exactly 0 or 1, so a
     /// line of 2 fails and a line of 0 passes. One message is added for each failing line.
     /// </summary>
-    public class TraceableSerialQuantityValidator : DTOValidatorBase<StockTransferDTO>
+    public class TraceableSerialQuantityValidator : Sage200.Server.Validation.DTOValidatorBase<StockTransferDTO>
     {
         public StockItem StockItem { get; set; }
 

@@ -15,7 +15,7 @@ namespace Prilelia.Sage200.StockTransfers.Server.Validation
 	/// Checks that a warehouse and a bin are named for the location given by GetLocation. The bin
 	/// is not matched against the warehouse here.
 	/// </summary>
-	public abstract class WarehouseBinValidator : DTOWarningValidator<StockTransferDTO>
+	public abstract class WarehouseBinValidator : Sage200.Server.Validation.DTOWarningValidator<StockTransferDTO>
 	{
 		#region Declarations
 		private IWarehouseSDAO _warehouseSDAO;

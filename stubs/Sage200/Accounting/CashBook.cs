@@ -120,12 +120,19 @@ namespace Sage.Accounting.CashBook
             var total = 0m;
             foreach (var i in NominalSettlementJournalInstrumentItems)
             {
-                PostedNominalAccountEntry.Post(urn, i.NominalSpecification, -BankSign * i.GrossAmount, InstrumentNo, i.Narrative ?? InstrumentItemNarrative, InstrumentDate, "CB", 0, i.TransactionAnalysisCode);
+                // An item posts its goods (its gross less its tax) to its account.
+                PostedNominalAccountEntry.Post(urn, i.NominalSpecification, -BankSign * (i.GrossAmount - i.TaxAmount), InstrumentNo, i.Narrative ?? InstrumentItemNarrative, InstrumentDate, "CB", 0, i.TransactionAnalysisCode);
                 total += i.GrossAmount;
             }
-            if (ChequeTaxValue != 0)
+            foreach (var i in ((ProjectCosting.Integration.IProjectAnalysed)this).ProjectCoordinators.SelectMany(c => c.ProjectAnalysisItems).Where(i => i.NominalSpecification != null))
             {
-                PostedNominalAccountEntry.Post(urn, NominalSpecification.ForSetting("TaxControlAccount"), -BankSign * ChequeTaxValue, InstrumentNo, "Tax", InstrumentDate, "CB", (int)TaxTypeEnum.Tax, null);
+                PostedNominalAccountEntry.Post(urn, i.NominalSpecification, -BankSign * i.GoodsValue, InstrumentNo, i.Narrative ?? InstrumentItemNarrative, InstrumentDate, "CB", 0, null);
+                total += i.GoodsValue;
+            }
+            var tax = ChequeTaxValue + NominalSettlementJournalInstrumentItems.Sum(i => i.TaxAmount);
+            if (tax != 0)
+            {
+                PostedNominalAccountEntry.Post(urn, NominalSpecification.ForSetting("TaxControlAccount"), -BankSign * tax, InstrumentNo, "Tax", InstrumentDate, "CB", (int)TaxTypeEnum.Tax, null);
                 total += ChequeTaxValue;
             }
             foreach (var c in _charges)

@@ -1,5 +1,5 @@
 // Stand-in for the Sage 200 SDK (not the real SDK): additions to Sage.Accounting.NominalLedger for
-// the NL journals and nominal reconciliation server parts.
+// the NL journals, nominal reconciliation and cash book server parts.
 using System.Linq;
 using Sage.Accounting.TaxModule;
 using Sage.ObjectStore;
@@ -33,5 +33,12 @@ namespace Sage.Accounting.NominalLedger
         {
             TaxCodeDbKey = Key(new TaxCodes().OrderBy(c => c.Code).FirstOrDefault());
         }
+    }
+
+    public partial class NominalSettlementJournalInstrumentItem
+    {
+        /// <summary>The line's tax code and the tax its gross amount holds.</summary>
+        public virtual TaxCode TaxCode { get; set; }
+        public virtual decimal TaxAmount { get; set; }
     }
 }

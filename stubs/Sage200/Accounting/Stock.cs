@@ -52,7 +52,7 @@ namespace Sage.Accounting.Stock
     public enum AutoGenerateOptionTypeEnum { None = 0, Off = 0, Batch = 1, Serial = 2 }
     public enum BOMItemTypeEnum
     {
-        NormalStockItem = 0, EnumBOMItemTypeNormal = 0, Manufactured = 1, StockBOM = 2, Component = 4,
+        NormalStockItem = 0, EnumBOMItemTypeNormal = 0, Manufactured = 1, StockBOM = 2, EnumBOMItemTypeStocked = 2, Component = 4,
         Phantom = 3, BomItemTypePhantom = 3, EnumBOMItemTypePhantom = 3, EnumBOMItemTypeBuiltPhantom = 5,
     }
     public enum CostHeadingType { Stock = 0, Manual = 1 }

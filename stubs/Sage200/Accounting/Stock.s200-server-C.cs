@@ -1,10 +1,12 @@
 // Stand-in for the Sage 200 SDK (not the real SDK): the stock members that the stock, stock
 // transfer, manufacturing and price band server parts (072, 073, 061, 065) call and the shared
 // stand-in lacks.
+using System;
 using System.Linq;
 using Sage.Accounting.TaxModule;
 using Sage.Common.Data;
 using Sage.ObjectStore;
+using Sage.ObjectStore.Builder;
 
 namespace Sage.Accounting.Stock
 {
@@ -21,12 +23,16 @@ namespace Sage.Accounting.Stock
 
     public partial class StockItem
     {
+        /// <summary>When the item was last saved.</summary>
+        public virtual DateTime DateTimeUpdated { get; set; }
+
         /// <summary>A new item saved without a tax code takes the standard rate (code 1), as Sage
-        /// fills in the default tax code of a new item.</summary>
+        /// fills in the default tax code of a new item; every save stamps the time.</summary>
         protected internal override void OnSaving()
         {
             if (TaxCodeDbKey == null || TaxCodeDbKey.IsNull)
                 TaxCodeDbKey = Key(new TaxCodes().FirstOrDefault(t => t.Code == 1));
+            DateTimeUpdated = DateTime.Now;
             base.OnSaving();
         }
 
@@ -112,6 +118,11 @@ namespace Sage.Manufacturing.BusinessObjects.Stock
 
 namespace Sage.Accounting.Stock.Views
 {
+    public partial class WarehouseStockItemView
+    {
+        public virtual string Code => StockItem?.Code;
+    }
+
     public partial class StockItemTypeView
     {
         private ProductGroup Group => ObjectStoreEngine.Get<StockItem>(Item)?.ProductGroup;
@@ -133,5 +144,32 @@ namespace Sage.Accounting.PriceBook
             if (IsStored) PrimaryKey.ValueRaw = null;
             base.AddNew();
         }
+    }
+}
+
+namespace Sage.MMS.View.Data.Stock
+{
+    public partial class StockItemsView
+    {
+        private Sage.Accounting.Stock.ProductGroup Group => ObjectStoreEngine.Get<Sage.Accounting.Stock.ProductGroup>(ProductGroupDbKey);
+
+        /// <summary>The costing method of the item's product group, as the stock list names it.</summary>
+        [MetaDataField(IsTransient = true)]
+        public virtual string CostingMethodName
+        {
+            get
+            {
+                switch (Group?.CostingMethod)
+                {
+                    case Sage.Accounting.Stock.CostingMethodTypeEnum.Standard: return "Standard";
+                    case Sage.Accounting.Stock.CostingMethodTypeEnum.Weighted: return "Average";
+                    case null: return null;
+                    default: return Group.CostingMethod.ToString();
+                }
+            }
+        }
+
+        [MetaDataField(IsTransient = true)]
+        public virtual string StockItemStatusName => ((Sage.Accounting.Stock.StockItemStatusEnum)StockItemStatus).ToString();
     }
 }

@@ -764,8 +764,11 @@ namespace Sage.Accounting.TradeLedger
     /// <summary>A receipt or payment.</summary>
     public abstract partial class TradingBankInstrument : TradingInstrument
     {
+        private FinancialCurrency _chequeCurrency;
+
         public virtual Sage.Accounting.CashBook.Bank Bank { get; set; }
-        public virtual FinancialCurrency ChequeCurrency { get; set; }
+        /// <summary>The currency of the cheque: the bank's until another is set.</summary>
+        public virtual FinancialCurrency ChequeCurrency { get => _chequeCurrency ?? Bank?.Currency; set => _chequeCurrency = value; }
         public virtual decimal TraderChequeValue { get; set; }
         public virtual bool NoTransactionsWarningProcessed { get; set; }
         public virtual FinancialCurrency TraderCurrency => Trader?.Currency;

@@ -36,7 +36,7 @@ namespace Prilelia.Sage200.PriceBands.Server.Validation.Detail
             if (_stockItemsFound.Contains(pbDetailDTO.StockItemCode))
             {
                 var pbDTO = (PriceBandsDTO)pbDetailDTO.PriceBandsDTO;
-                this.AddMessage("PriceBandStockItemPriceValidator.DuplicateStockItem", pbDTO.Name, pbDetailDTO.StockItemCode);
+                this.AddMessage("PriceBandStockItemPriceValidator.DuplicateStockItem", new[] { pbDTO.Name, pbDetailDTO.StockItemCode });
                 return false;
             }
             _stockItemsFound.Add(pbDetailDTO.StockItemCode);

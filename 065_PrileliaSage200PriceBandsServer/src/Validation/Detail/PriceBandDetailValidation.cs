@@ -20,7 +20,7 @@ using Sage.ObjectStore;
 #pragma warning disable S3897
 namespace Prilelia.Sage200.PriceBands.Server.Validation.Detail
 {
-    public class PriceBandDetailPriceValidator : DTOWarningValidator<PriceBandsDetailDTO>
+    public class PriceBandDetailPriceValidator : Sage200.Server.Validation.DTOWarningValidator<PriceBandsDetailDTO>
     {
         public PriceBandDetailPriceValidator(IValidatorServiceAggregate validatorServiceAggregate) : base(validatorServiceAggregate)
         {
@@ -67,7 +67,7 @@ namespace Prilelia.Sage200.PriceBands.Server.Validation.Detail
         }
     }
 
-    public class PriceBandDetailStockExistsValidator : DTOWarningValidator<PriceBandsDetailDTO>
+    public class PriceBandDetailStockExistsValidator : Sage200.Server.Validation.DTOWarningValidator<PriceBandsDetailDTO>
     {
         private readonly ExistingStockItemCache _existingStockItemCache;
 
@@ -81,11 +81,11 @@ namespace Prilelia.Sage200.PriceBands.Server.Validation.Detail
         protected override bool InternalValidate(PriceBandsDetailDTO pbDetailDTO)
         {
             var priceBandsDTO = pbDetailDTO.PriceBandsDTO;
-            var priceBand = (PriceBand)priceBandsDTO.SageObject;
+            var priceBand = (Sage.Accounting.PriceBook.PriceBand)priceBandsDTO.SageObject;
 
-            // Gross bands are checked for stock existence even when they already exist; other
+            // Universal bands are checked for stock existence even when they already exist; other
             // bands are checked only while new.
-            bool isGross = priceBand.PriceBandType == Sage.Accounting.PriceBook.PriceBandTypeEnum.GrossPriceBandType;
+            bool isGross = priceBand.PriceBandType == Sage.Accounting.PriceBook.PriceBandTypeEnum.Universal;
 
             // Copies the band's new state onto the line so later steps can read it without the
             // Sage object.
@@ -110,7 +110,7 @@ namespace Prilelia.Sage200.PriceBands.Server.Validation.Detail
         }
     }
 
-    public class PriceBandDetailUseStandardValidator : DTOWarningValidator<PriceBandsDetailDTO>
+    public class PriceBandDetailUseStandardValidator : Sage200.Server.Validation.DTOWarningValidator<PriceBandsDetailDTO>
     {
         public PriceBandDetailUseStandardValidator(IValidatorServiceAggregate validatorServiceAggregate) : base(validatorServiceAggregate)
         {
@@ -118,7 +118,7 @@ namespace Prilelia.Sage200.PriceBands.Server.Validation.Detail
 
         protected override bool InternalValidate(PriceBandsDetailDTO pbDetailDTO)
         {
-            var priceBand = (PriceBand)pbDetailDTO.PriceBandsDTO.SageObject;
+            var priceBand = (Sage.Accounting.PriceBook.PriceBand)pbDetailDTO.PriceBandsDTO.SageObject;
 
             // The standard band cannot refer to itself for its price.
             if (priceBand.ThisIsTheStandardBand && pbDetailDTO.UseStandardPrice.HasValue && pbDetailDTO.UseStandardPrice.Value)
@@ -140,7 +140,7 @@ namespace Prilelia.Sage200.PriceBands.Server.Validation.Detail
         }
     }
 
-    public class PriceBandDetailUseStdWithPriceValidator : DTOWarningValidator<PriceBandsDetailDTO>
+    public class PriceBandDetailUseStdWithPriceValidator : Sage200.Server.Validation.DTOWarningValidator<PriceBandsDetailDTO>
     {
         public PriceBandDetailUseStdWithPriceValidator(IValidatorServiceAggregate validatorServiceAggregate) : base(validatorServiceAggregate)
         {
@@ -149,7 +149,7 @@ namespace Prilelia.Sage200.PriceBands.Server.Validation.Detail
         protected override bool InternalValidate(PriceBandsDetailDTO pbDetailDTO)
         {
             var priceBandsDTO = pbDetailDTO.PriceBandsDTO;
-            var priceBand = (PriceBand)priceBandsDTO.SageObject;
+            var priceBand = (Sage.Accounting.PriceBook.PriceBand)priceBandsDTO.SageObject;
 
             // Run this if use standard is turned on
             if (pbDetailDTO.UseStandardPrice.HasValue && pbDetailDTO.UseStandardPrice.Value)

@@ -56,7 +56,7 @@ namespace Prilelia.Sage200.PriceBands.Server.Validation.PriceBand
                 currency = _currencySDAO.GetFinancialCurrency(priceBandDTO.Currency);
                 if (currency == null)
                 {
-                    this.AddMessage("PriceBandValidator.InvalidCurrency", priceBandDTO.Name, priceBandDTO.Currency);
+                    this.AddMessage("PriceBandValidator.InvalidCurrency", new[] { priceBandDTO.Name, priceBandDTO.Currency });
                     return false;
                 }
             }

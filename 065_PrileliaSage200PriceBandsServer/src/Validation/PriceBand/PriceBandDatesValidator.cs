@@ -32,8 +32,8 @@ namespace Prilelia.Sage200.PriceBands.Server.Validation.PriceBand
                 if (!priceBandDTO.IsNew && sagePriceBand.PriceBandType == PriceBandTypeEnum.Universal)
                 {
                     //If the price band type is changed from Universal to Limited, return validation error
-                    this.AddMessage("PriceBandValidator.CannotChangePriceBandType", priceBandDTO.Name,
-                        priceBandDTO.PriceBandType);
+                    this.AddMessage("PriceBandValidator.CannotChangePriceBandType", new[] { priceBandDTO.Name,
+                        priceBandDTO.PriceBandType });
                     return false;
                 }
 
@@ -41,8 +41,8 @@ namespace Prilelia.Sage200.PriceBands.Server.Validation.PriceBand
                 // moment, even today, is rejected.
                 if (priceBandDTO.StartDate.Value < DateTime.Now)
                 {
-                    this.AddMessage("PriceBandValidator.InvalidStartDate", priceBandDTO.Name,
-                        priceBandDTO.StartDate.ToString());
+                    this.AddMessage("PriceBandValidator.InvalidStartDate", new[] { priceBandDTO.Name,
+                        priceBandDTO.StartDate.ToString() });
                     return false;
                 }
 

@@ -24,7 +24,7 @@ namespace Prilelia.Sage200.PriceBands.Server.Validation.PriceBand
                 if ((priceBandDTO.PriceBandType ?? "") != (PriceBandTypeEnum.Limited.ToString() ?? "")
                     &&
                     !IgnoreWarning(priceBandDTO,
-                        "PriceBandIsActiveValidator.IsActiveUsedOnUniversal", priceBandDTO.Name))
+                        "PriceBandIsActiveValidator.IsActiveUsedOnUniversal", new[] { priceBandDTO.Name }))
                     return false;
 
             }

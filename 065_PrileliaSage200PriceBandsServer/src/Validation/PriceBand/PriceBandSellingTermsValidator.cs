@@ -7,7 +7,7 @@ namespace Prilelia.Sage200.PriceBands.Server.Validation.PriceBand
     /// <summary>
     /// Declares no checks of its own and is not part of PriceBandValidatorGroup.
     /// </summary>
-    public class PriceBandSellingTermsValidator : DTOWarningValidator<PriceBandsDTO>
+    public abstract class PriceBandSellingTermsValidator : DTOWarningValidator<PriceBandsDTO>
     {
         public PriceBandSellingTermsValidator(IValidatorServiceAggregate validatorServiceAggregate) : base(validatorServiceAggregate)
         {

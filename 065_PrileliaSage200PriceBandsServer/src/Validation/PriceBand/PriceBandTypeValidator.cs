@@ -38,8 +38,8 @@ namespace Prilelia.Sage200.PriceBands.Server.Validation.PriceBand
                 // the returned integer is cast to PriceBandTypeEnum.
                 if (!_priceBandsSDAO.GetPriceBandType(priceBandDTO.PriceBandType, ref iPriceBandType))
                 {
-                    this.AddMessage("PriceBandExistsValidator.InvalidPriceBandType", priceBandDTO.Name,
-                        priceBandDTO.PriceBandType);
+                    this.AddMessage("PriceBandExistsValidator.InvalidPriceBandType", new[] { priceBandDTO.Name,
+                        priceBandDTO.PriceBandType });
                     return false;
                 }
 
@@ -71,8 +71,8 @@ namespace Prilelia.Sage200.PriceBands.Server.Validation.PriceBand
                 if (sagePriceBand.PriceBandType != bandType)
                 {
                     //If the price band type is changed, return validation error
-                    this.AddMessage("PriceBandExistsValidator.CannotChangePriceBandType", priceBandDTO.Name,
-                        priceBandDTO.PriceBandType);
+                    this.AddMessage("PriceBandExistsValidator.CannotChangePriceBandType", new[] { priceBandDTO.Name,
+                        priceBandDTO.PriceBandType });
                     return false;
                 }
             }

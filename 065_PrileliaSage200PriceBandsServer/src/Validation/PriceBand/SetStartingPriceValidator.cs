@@ -60,16 +60,16 @@ namespace Prilelia.Sage200.PriceBands.Server.Validation.PriceBand
                 {
                     // Selling terms should not be provided if the price band is Limited. 
                     // Still, the DTO can still provide a price band source to copy the prices.
-                    AddMessage("PriceBandValidator.CannotUseSellingTermsWithLimited", priceBandDTO.Name, 
-                        priceBandDTO.SetStartingPrices);
+                    AddMessage("PriceBandValidator.CannotUseSellingTermsWithLimited", new[] { priceBandDTO.Name, 
+                        priceBandDTO.SetStartingPrices });
                     return false;
                 }
                 
                 // Validation for Universal selling terms
                 if (!_priceBandsSDAO.GetSellingPriceTerm(priceBandDTO.SetStartingPrices, ref iSellingTerm))
                 {
-                    AddMessage("PriceBandValidator.InvalidPricesTerms",
-                        priceBandDTO.Name, priceBandDTO.SetStartingPrices);
+                    AddMessage("PriceBandValidator.InvalidPricesTerms", new[] {
+                        priceBandDTO.Name, priceBandDTO.SetStartingPrices });
                     return false;
                 }
 
@@ -88,8 +88,8 @@ namespace Prilelia.Sage200.PriceBands.Server.Validation.PriceBand
 
                     if (sourcePriceBand == null)
                     {
-                        AddMessage("PriceBandValidator.InvalidSellingTermSourcePriceBand",
-                            priceBandDTO.Name, priceBandDTO.PricesFromPriceBand);
+                        AddMessage("PriceBandValidator.InvalidSellingTermSourcePriceBand", new[] {
+                            priceBandDTO.Name, priceBandDTO.PricesFromPriceBand });
                         return false;
                     }
 
@@ -98,8 +98,8 @@ namespace Prilelia.Sage200.PriceBands.Server.Validation.PriceBand
                 }
                 else if (iSellingTerm != CopyPricesSellingTerm && !string.IsNullOrWhiteSpace(priceBandDTO.PricesFromPriceBand))
                 {
-                    AddMessage("PriceBandValidator.SourcePriceBandNotCopying", priceBandDTO.Name, 
-                        priceBandDTO.PricesFromPriceBand);
+                    AddMessage("PriceBandValidator.SourcePriceBandNotCopying", new[] { priceBandDTO.Name, 
+                        priceBandDTO.PricesFromPriceBand });
                     return false;
                 }
             }

@@ -5,7 +5,7 @@ using Prilelia.Sage200.Finance.Server;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Server;
 using Prilelia.Sage200.Server.Types;
-using Sage.Accounting.Application;
+using static Sage.Accounting.Application;
 using Sage.Accounting.Exceptions;
 using Sage.Accounting.PersistentObjects;
 using Sage.Accounting.Stock;

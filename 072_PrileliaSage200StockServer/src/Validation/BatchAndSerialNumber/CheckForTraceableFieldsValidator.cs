@@ -23,7 +23,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation.BatchAndSerialNumber
         protected override bool InternalValidate(StockDto objectToValidate)
         {
             // The product group decides here, not the item's own traceable type.
-            if (!objectToValidate.SageObject.ProductGroup.ItemsAreTraceable)
+            if (!((Sage.Accounting.Stock.StockItem)objectToValidate.SageObject).ProductGroup.ItemsAreTraceable)
             {
                 // Null means the field was not sent. Any sent value, even false, zero or empty, is
                 // rejected.

@@ -23,7 +23,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation.BatchAndSerialNumber
         }
         protected override bool InternalValidate(StockDto objectToValidate)
         {
-            var stockItem = objectToValidate.SageObject;
+            var stockItem = (StockItem)objectToValidate.SageObject;
             if (!stockItem.IsNew || !stockItem.IsItemTraceable)
                 return true;
 

@@ -22,7 +22,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation.BatchAndSerialNumber
         }
         protected override bool InternalValidate(StockDto objectToValidate)
         {
-            var stockItem = objectToValidate.SageObject;
+            var stockItem = (StockItem)objectToValidate.SageObject;
             if (!stockItem.IsItemTraceable)
                 return true;
 

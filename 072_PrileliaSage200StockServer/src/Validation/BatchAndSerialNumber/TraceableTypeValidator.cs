@@ -25,7 +25,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation.BatchAndSerialNumber
         }
         protected override bool InternalValidate(StockDto objectToValidate)
         {
-            var stockItem = objectToValidate.SageObject;
+            var stockItem = (StockItem)objectToValidate.SageObject;
             var pg = stockItem.ProductGroup;
 
             // With no type sent, a new item takes the group's type and an existing one keeps its
