@@ -1,0 +1,156 @@
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using Prilelia.API.Types.Licence;
+using Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Detail;
+using Prilelia.Sage200.Finance.Server.Types.SalesOrder;
+using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Detail;
+using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header;
+using Prilelia.Sage200.Finance.Types.Browse;
+using Prilelia.Sage200.Finance.Types.SalesOrder;
+using Prilelia.Sage200.SalesOrder.Server;
+using Sage.Accounting.POP;
+using Sage.Accounting.Reporting;
+using Xunit;
+using static Prilelia.Tests.OrderServers.OrderModule;
+
+namespace Prilelia.Tests.OrderServers
+{
+    // The sales order module's server API as 035's factory joins it (SalesOrderStandardObjectBindings).
+    [Collection(Company)]
+    public class SalesOrderTests
+    {
+        private static SalesOrderBaseDTO Orders(params SalesOrderDTO[] orders) => Batch(new SalesOrderBaseDTO(), orders);
+
+        private static SalesOrderDTO Order(string account, params OrderDetailBaseDTO[] lines) =>
+            Document(new SalesOrderDTO { AccountDocumentNo = Unique("PO") }, account, lines);
+
+        private static SalesOrderDTO ReadBack(ISalesOrderAPI api, string number) =>
+            (SalesOrderDTO)api.GetSalesOrdersByDocumentNumbers(new OrderDataServiceArgs(new List<string> { number }, false)).Single();
+
+        private static string Post(ISalesOrderAPI api, SalesOrderDTO order)
+        {
+            var saved = (SalesOrderBaseDTO)api.Save(Orders(order));
+            Assert.True(saved.ErrorList.Count == 0, Errors(saved));
+            return saved.SalesOrderList.Single().DocumentNo;
+        }
+
+        [Fact]
+        public void SavedOrderWithAnAdditionalChargeTakesANumberAndIsReadBack()
+        {
+            using (var container = Build(new SalesOrderStandardObjectBindings()))
+            {
+                var api = Api<ISalesOrderAPI>(container);
+                Assert.Contains("CARR", api.GetAdditionalCharges().Select(c => c.Code));
+                var order = Order("ABB001", Item<SalesOrderItemDTO>("WIDGET", 3, 12.5m), new SalesOrderItemDTO { Code = "CARR", UnitPrice = 7m });
+
+                var number = Post(api, order);
+
+                var read = ReadBack(api, number);
+                Assert.Equal("ABB001", read.Account);
+                Assert.Equal(order.AccountDocumentNo, read.AccountDocumentNo);
+                Assert.Equal(new[] { "WIDGET:37.5", "CARR:7" }, read.SalesOrderItemList.Select(l => l.Code + ":" + l.LineNet));
+            }
+        }
+
+        [Fact]
+        public void CalculatedPricesComeBackAndNothingIsSaved()
+        {
+            using (var container = Build(new SalesOrderStandardObjectBindings()))
+            {
+                var api = Api<ISalesOrderAPI>(container);
+                var order = Order("ABB001", Item<SalesOrderItemDTO>("GADGET", 2, 20m));
+
+                var priced = (SalesOrderBaseDTO)api.CalculatePrices(Orders(order));
+
+                Assert.True(priced.ErrorList.Count == 0, Errors(priced));
+                var line = priced.SalesOrderList.Single().SalesOrderItemList.Single();
+                Assert.Equal(new decimal?[] { 40m, 8m, 48m }, new[] { line.LineNet, line.LineTaxValue, line.LineGross });
+                Assert.DoesNotContain(new Sage.Accounting.SOP.SOPOrders(), o => o.CustomerDocumentNo == order.AccountDocumentNo);
+            }
+        }
+
+        [Fact]
+        public void DeletedLineIsTakenOffTheSavedOrder()
+        {
+            using (var container = Build(new SalesOrderStandardObjectBindings()))
+            {
+                var api = Api<ISalesOrderAPI>(container);
+                var number = Post(api, Order("ABB001", Item<SalesOrderItemDTO>("WIDGET", 1), Item<SalesOrderItemDTO>("GADGET", 1)));
+
+                var delete = new SalesOrderDTO { DocumentNo = number };
+                delete.Children.AddChild(new SalesOrderItemDTO { LineNumber = 1, IsDeleted = true });
+                api.DeleteOrderItems(delete);
+
+                Assert.Equal(new[] { "GADGET" }, ReadBack(api, number).SalesOrderItemList.Select(l => l.Code));
+            }
+        }
+
+        [Fact]
+        public void SaveAndGeneratePORaisesAPurchaseOrderForTheBackToBackLine()
+        {
+            using (var container = Build(new SalesOrderStandardObjectBindings()))
+            {
+                var api = Api<ISalesOrderAPI>(container);
+                var line = Item<SalesOrderItemDTO>("WIDGET", 4);
+                line.Fulfilment = "BackToBack";
+                var order = Order("ABB001", line);
+                var before = new POPOrders().Count;
+
+                Assert.True(api.SaveAndGeneratorPO(Orders(order)));
+
+                var raised = new POPOrders().Skip(before).Single();
+                Assert.Equal("SUP001", raised.Supplier.Reference);
+                Assert.Equal(4m, raised.Lines.Cast<POPOrderReturnLine>().Single().LineQuantity);
+            }
+        }
+
+        [Fact]
+        public void PrintedOrderIsWrittenAsAReport()
+        {
+            using (var container = Build(new SalesOrderStandardObjectBindings()))
+            {
+                var api = Api<ISalesOrderAPI>(container);
+                var number = Post(api, Order("BRO001", Item<SalesOrderItemDTO>("BOLT", 10)));
+
+                Assert.True(api.PrintItems(new List<string> { number }, "SOP Order.report"));
+
+                var report = File.ReadAllText(Report.LastFile);
+                Assert.Contains("Report: SOP Order.report", report);
+                Assert.Contains("DocumentNo=" + number, report);
+            }
+        }
+
+        [Fact]
+        public void RowsWithoutAnAccountOrWithAnUnknownAccountOrItemFailAndNothingIsSaved()
+        {
+            using (var container = Build(new SalesOrderStandardObjectBindings()))
+            {
+                var api = Api<ISalesOrderAPI>(container);
+                var noAccount = Order(null, Item<SalesOrderItemDTO>("WIDGET", 1));
+                var unknownAccount = Order("NOSUCH", Item<SalesOrderItemDTO>("WIDGET", 1));
+                var unknownItem = Order("ABB001", Item<SalesOrderItemDTO>("NOSUCH", 1));
+
+                var saved = (SalesOrderBaseDTO)api.Save(Orders(noAccount, unknownAccount, unknownItem));
+
+                Assert.Equal(new[] { "CustomerRequired:1", "InvalidCustomer:3", "InvalidCode:6" },
+                    saved.ErrorList.Select(e => e.MessageId + ":" + e.SourceId));
+                Assert.All(saved.SalesOrderList, o => Assert.True(string.IsNullOrEmpty(o.DocumentNo)));
+            }
+        }
+
+        [Fact]
+        public void UnlicensedSaveIsRefused()
+        {
+            var licence = new OrderLicence { Summary = new LicenceDataDTO { IsLicenced = false } };
+            using (var container = Build(new SalesOrderStandardObjectBindings(), licence))
+            {
+                var api = Api<ISalesOrderAPI>(container);
+
+                var ex = Assert.Throws<LicenceException>(() => api.Save(Orders(Order("ABB001", Item<SalesOrderItemDTO>("WIDGET", 1)))));
+
+                Assert.Equal("ES200SORSTPR Error: Product not licenced", ex.Message);
+            }
+        }
+    }
+}
