@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 using Prilelia.Sage200.Finance.Server;
-using Prilelia.Sage200.Common.API;
 using Prilelia.API.Common.Licence;
 using Prilelia.Sage200.Server;
 using Sage.Accounting;

@@ -5,7 +5,7 @@ using Prilelia.API.Types;
 using Prilelia.Sage200.CBReceipts.Server.Validation.Detail;
 using Prilelia.Sage200.Finance.Server.PurchaseLedger;
 using Prilelia.Sage200.Finance.Server.Types.CashBook.CBReceipts;
-using Sage.Accounting.Application;
+using static Sage.Accounting.Application;
 
 namespace Prilelia.Sage200.CBReceipts.Server
 {

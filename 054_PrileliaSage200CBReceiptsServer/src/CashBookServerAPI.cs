@@ -11,7 +11,7 @@ using Prilelia.Sage200.Server.Core;
 using Prilelia.Sage200.Server.Types;
 using Prilelia.Sage200.Types;
 using Sage.Accounting;
-using Sage.Accounting.Application;
+using static Sage.Accounting.Application;
 using Sage.Accounting.NominalLedger;
 using Sage.Accounting.Reporting;
 
@@ -136,7 +136,7 @@ namespace Prilelia.Sage200.CBReceipts.Server
                 // unchanged.
                 return _printingService.PrintReport(CurrentModule, criteria, "");
             }
-            var report = ReportingService.CreateReport();
+            var report = Application.ReportingService.CreateReport();
             var criterias = new Criteria();
             var criterion = criterias.Add();
             criterion.Name = "ACCOUNT_CODE";

@@ -26,6 +26,7 @@ namespace Prilelia.Sage200.Finance.Server.Types
         public virtual String CostCentre { get; set; }
 
         String _Description;
+        [DTOField("Description")]
         public String Description { get; set; }
 
         String _Name;

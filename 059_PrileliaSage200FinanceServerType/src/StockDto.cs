@@ -961,8 +961,11 @@ namespace Prilelia.Sage200.Finance.Server.Types
         /// TaxCode, TaxRate and TaxCodeShort satisfy ITaxCode. They have no DataMember attribute,
         /// so they are not serialized and are lost when the object crosses a service boundary.
         /// </summary>
+        [DTOField("Tax Code")]
         public string TaxCode { get; set; }
+        [DTOField("Tax Rate")]
         public string TaxRate { get; set; }
+        [DTOField("Tax Code Number")]
         public short? TaxCodeShort { get; set; }
 
         /// <summary>

@@ -2,23 +2,18 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using Prilelia.API.Common;
-using Prilelia.API.Common.DependencyInjection;
-using Prilelia.API.Common.Linq;
 using Prilelia.API.Types;
 using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Models;
 using Prilelia.Sage200.Finance.Server;
 using Prilelia.Sage200.Finance.Server.NominalLedger;
-using Prilelia.Sage200.Finance.Server.Query;
 using Prilelia.Sage200.Finance.Server.Stock;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Header;
 using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Detail;
 using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header;
 using Prilelia.Sage200.Finance.Types;
-using Prilelia.Sage200.Finance.Server.Legacy;
 using Prilelia.Sage200.Finance.Server.SOP;
-using Prilelia.Sage200.Finance.Server.SOP.Interfaces;
 using Prilelia.Sage200.Types.DAO;
 using Sage.Accounting.Financials;
 using Sage.Accounting.OrderProcessing;
@@ -28,12 +23,9 @@ using Sage.Common.Data;
 using Sage.Common.Instrumentation;
 using Sage.MMS.View.Data.Invoicing;
 using Sage.ObjectStore;
-using Prilelia.API.Common.Extensions;
-using Prilelia.Sage200.Common.Extensions;
 using Prilelia.Sage200.Finance.Types.Browse;
 using Prilelia.Sage200.Types;
 using Sage.Accounting.Exceptions.Commercials;
-using Prilelia.DTO.Base.Models.DataOptions;
 using FilterOperator = Sage.Common.Data.FilterOperator;
 using InOperator = Sage.Common.Expressions.InOperator;
 using LogicalOperator = Sage.Common.Data.LogicalOperator;
@@ -205,14 +197,14 @@ namespace Prilelia.Sage200.Invoicing.Server
             items.Query.Sorts.Add(new Sort("DocumentNo", false));
             switch (orderStatusFetchEnum)
             {
-                case OrderStatusFetchEnum.Closed:
+                case OrderStatusFetchEnum.Completed:
                     items.Query.Filters.Add(new Filter(sageStatus, FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusComplete));
                     break;
-                case OrderStatusFetchEnum.OpenAndOnHold:
+                case OrderStatusFetchEnum.NotCompleted:
                     items.Query.Filters.Add(new Filter(sageStatus, DocumentStatusEnum.EnumDocumentStatusComplete));
                     items.Query.Filters.Add(new Filter(sageStatus, FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusOnHold));
                     break;
-                case OrderStatusFetchEnum.Open:
+                case OrderStatusFetchEnum.Live:
                     items.Query.Filters.Add(new Filter(sageStatus, DocumentStatusEnum.EnumDocumentStatusLive));
                     items.Query.Filters.Add(new Filter(sageStatus, FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusOnHold));
                     break;

@@ -213,6 +213,14 @@ namespace Prilelia.Sage200.Invoicing.Server
                 return true;
         }
 
+        /// <summary>
+        /// Prints the invoices with these numbers through PrintDocument.
+        /// </summary>
+        public override bool PrintItems(List<string> documentNos, string useLayout)
+        {
+            return PrintDocument(new PrintDocumentsDTO(useLayout, useLayout, false, documentNos.ConvertAll(no => new Finance.Server.Types.InvoiceFetchDTO(no, "Invoice"))));
+        }
+
         private Report PopulateLayoutAndReport(Criteria criteria, SOPInvCredPreparedItem preparedItem)
         {
             SYSDocumentLayoutVersions layouts = new SYSDocumentLayoutVersions();
@@ -251,13 +259,13 @@ namespace Prilelia.Sage200.Invoicing.Server
         public List<string> GetInvoicePrintLayouts()
         {
             RegisterInstancesAndReset();
-            return GetPrintLayouts(Finance.Server.Types.DocumentTypeEnum.Invoice);
+            return GetPrintLayouts(Finance.Types.DocumentTypeEnum.SalesInvoice);
         }
 
         public List<string> GetCreditNotePrintLayouts()
         {
             RegisterInstancesAndReset();
-            return GetPrintLayouts(Finance.Server.Types.DocumentTypeEnum.Credit);
+            return GetPrintLayouts(Finance.Types.DocumentTypeEnum.SalesCreditNotes);
         }
 
         public List<OrderDTO> GetInvoices(BrowseGetDataArgs dataArgs)

@@ -8,6 +8,8 @@ namespace Prilelia.Sage200.Invoicing.Server
     {
         protected override void Load(ContainerBuilder builder)
         {
+            base.Load(builder);
+
             // Pulls in all invoicing registrations before adding the metadata source.
             builder.RegisterModule(new InvoicingObjectBindings());
 

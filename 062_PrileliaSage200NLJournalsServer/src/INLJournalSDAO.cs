@@ -4,7 +4,6 @@ using Sage.ObjectStore;
 
 using Sage.Accounting.NominalLedger;
 using Sage.Accounting.SystemManager;
-using Sage.Accounting.Company;
 using Sage.Common.Logging;
 using log4net;
 using Prilelia.Sage200.Finance.Server.Types.NominalLedger;

@@ -52,7 +52,7 @@ namespace Prilelia.Sage200.NLJournals.Server
 
         protected override ModuleTypeEnum CurrentModule
         {
-            get => ModuleTypeEnum.NominalLedger;
+            get => ModuleTypeEnum.NLJournal;
         }
 
         protected override LicenceService LicenceServiceFactory() =>
@@ -179,10 +179,10 @@ namespace Prilelia.Sage200.NLJournals.Server
         /// </summary>
         protected virtual void CreateExceptionError(NLJournalDTO journalDTO, SageAccountingException sageEx)
         {
-            String sourceId = journalDTO.SourceID == null ? "Not known" : ((object)journalDTO.SourceID).ToString();
+            String sourceId = journalDTO.SourceId == null ? "Not known" : ((object)journalDTO.SourceId).ToString();
             string jnlRef = string.IsNullOrWhiteSpace(journalDTO.Reference) ? "<Not entered>" : journalDTO.Reference;
-            new FailureValidator<NLJournalDTO>("JournalDetails", jnlRef, journalDTO.Narrative, sourceId)
-                .AddValidationFailure(journalDTO, "Generic", sageEx.Message);
+            new FailureValidator<NLJournalDTO>("JournalDetails", new[] { jnlRef, journalDTO.Narrative, sourceId })
+                .AddValidationFailure(journalDTO, "Generic", new[] { sageEx.Message });
         }
 
         protected override MainBusinessDTO InternalValidate(MainBusinessDTO batchDTO, ValidationMode validationMode)

@@ -63,7 +63,7 @@ namespace Prilelia.Sage200.PLInvoice.Server
         {
             get
             {
-                return ModuleTypeEnum.ModulePL;
+                return ModuleTypeEnum.PLInvoice;
             }
         }
 

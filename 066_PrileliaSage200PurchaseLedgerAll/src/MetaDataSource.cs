@@ -16,7 +16,7 @@ namespace Prilelia.Sage200.PurchaseLedgerAllocation.Server
         {
             // Metadata is built from the base allocation DTO type, so fields added to derived DTOs
             // are not described to clients by this call.
-            return DTOUtils.GetDTOInformation(typeof(PurchaseAllocationBaseDTO), null);
+            return DTOUtils.GetDTOInformation(typeof(PurchaseAllocationBaseDTO));
         }
     }
 }

@@ -42,7 +42,7 @@ namespace Prilelia.Sage200.PurchaseLedgerAllocation.Server
  
         protected override ModuleTypeEnum CurrentModule
         {
-            get { return ModuleTypeEnum.PurchaseLedger; }
+            get { return ModuleTypeEnum.PurchaseLedgerAllocation; }
         }
 
         /// <summary>

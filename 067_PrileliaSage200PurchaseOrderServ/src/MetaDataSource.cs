@@ -18,7 +18,7 @@ namespace Prilelia.Sage200.PurchaseOrder.Server
 		{
             // Metadata is built from the shared PurchaseOrderBaseDTO, not from a concrete order or
             // return DTO, so clients see the common field set.
-            var metaData = DTOUtils.GetDTOInformation(typeof(PurchaseOrderBaseDTO), null);
+            var metaData = DTOUtils.GetDTOInformation(typeof(PurchaseOrderBaseDTO), (System.Action<MetaDataDefinition>)null);
             return metaData;
         }
     }

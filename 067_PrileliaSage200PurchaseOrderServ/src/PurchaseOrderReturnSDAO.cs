@@ -14,7 +14,6 @@ using Sage.Accounting.POP;
 using Sage.Accounting.POP.Views;
 using Prilelia.Sage200.Finance.Server.POP;
 using Sage.ObjectStore;
-using Prilelia.Sage200.Finance.Server.Helpers;
 
 namespace Prilelia.Sage200.PurchaseOrder.Server
 {

@@ -66,7 +66,7 @@ namespace Prilelia.Sage200.PurchaseOrder.Server
             get
             {
                 // Tells the shared base logic which module this API serves.
-                return ModuleTypeEnum.PurchaseOrderModule;
+                return ModuleTypeEnum.PurchaseOrders;
             }
         }
 

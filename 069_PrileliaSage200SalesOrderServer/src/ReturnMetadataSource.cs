@@ -11,7 +11,7 @@ namespace Prilelia.Sage200.SalesOrder.Server
         public virtual MetaDataDefinition GetMetaData()
         {
             // Passing null means no custom fields are added.
-            var ret = DTOUtils.GetDTOInformation(typeof(ReturnBaseDTO), null);
+            var ret = DTOUtils.GetDTOInformation(typeof(ReturnBaseDTO), (System.Action<MetaDataDefinition>)null);
             // First throws InvalidOperationException if no field is named AccountDocumentNo.
             ret.First(x => x.Name == "AccountDocumentNo").IsMandatory = false;
             return ret;

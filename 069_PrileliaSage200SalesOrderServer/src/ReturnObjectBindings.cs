@@ -1,4 +1,5 @@
 using Autofac;
+using Autofac.Extras.DynamicProxy;
 using Prilelia.API.Common;
 using Prilelia.API.Common.Validation;
 using Prilelia.API.Types.Interfaces;

@@ -10,6 +10,7 @@ using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header;
 using Prilelia.Sage200.Finance.Types.Browse;
 using Prilelia.Sage200.Types.DAO;
 using Sage.Accounting.SOP;
+using Sage.Accounting.SOP.Views;
 using Sage.ObjectStore;
 
 

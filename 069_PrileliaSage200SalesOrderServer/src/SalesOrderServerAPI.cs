@@ -3,7 +3,6 @@ using Autofac;
 using Prilelia.API.Common.Validation;
 using Prilelia.API.Types;
 using Prilelia.DTO.Base;
-using Prilelia.Sage200.Finance.Server.Messaging;
 using Prilelia.Sage200.Finance.Server.Quotation;
 using Prilelia.Sage200.Finance.Server.SOP;
 using Prilelia.Sage200.Finance.Server.Validation.SOP.Groups;
@@ -11,29 +10,19 @@ using Prilelia.Sage200.Finance.Server.Validation.SOP.Order;
 using Prilelia.Sage200.Server.Core;
 using Prilelia.Sage200.Server.Types.Interfaces;
 using Prilelia.Sage200.Types;
-using Prilelia.Sage200.Finance.Server.SOP.Common;
-using Prilelia.Sage200.Finance.Server.Common;
 using Prilelia.Sage200.Finance.Server;
-using Prilelia.Sage200.Finance.Server.Types.Eventing;
 using Prilelia.Sage200.Finance.Server.OrderProcessing;
 using Prilelia.Sage200.Finance.Server.Stock;
-using Prilelia.Sage200.Finance.Server.ItemManagement;
-using Prilelia.Sage200.Finance.Server.Settings;
 using Prilelia.Sage200.Finance.Server.Types.SalesOrder;
-using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Banding;
 using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Detail;
 using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header;
 using Prilelia.Sage200.Finance.Server.Validation;
 using Prilelia.Sage200.Finance.Server.Validation.SOP;
-using Prilelia.Sage200.Finance.Server.Validation.SOP.Common;
-using Prilelia.Sage200.Finance.Server.Validation.SOP.Return;
 using Prilelia.Sage200.Finance.Types;
-using Prilelia.Sage200.Finance.Types.ApplicationDefaults;
+using Prilelia.Sage200.Finance.Types.SalesOrder;
 using Prilelia.Sage200.Finance.Types.Browse;
-using Prilelia.Sage200.Server.CurrencyExchange;
 using Prilelia.Sage200.Server.Types;
 using Prilelia.Sage200.Types.DAO;
-using Prilelia.Sage200.Utils;
 using Sage.Accounting.Reporting;
 using Sage.Accounting.SOP;
 using ISalesOrderSDAO = Prilelia.Sage200.Finance.Server.SOP.ISalesOrderSDAO;
@@ -41,14 +30,12 @@ using Microsoft.VisualBasic;
 using System;
 using System.Linq;
 using Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Header;
-using Prilelia.Sage200.Finance.Types.OrderProcessing.SOP;
 using Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Detail;
 using SOPOrder = Sage.Accounting.SOP.SOPOrder;
 using Sage.Accounting.Common;
 using Sage.Accounting.SOP.Views;
 using Sage.ObjectStore;
 using Prilelia.Sage200.Types.Interfaces;
-using Prilelia.Sage200.TransactionLimiting;
 
 namespace Prilelia.Sage200.SalesOrder.Server
 {
@@ -98,7 +85,7 @@ namespace Prilelia.Sage200.SalesOrder.Server
         /// </summary>
         protected override ModuleTypeEnum CurrentModule
         {
-            get { return ModuleTypeEnum.SalesOrderModule; }
+            get { return ModuleTypeEnum.SalesOrder; }
         }
 
         /// <summary>

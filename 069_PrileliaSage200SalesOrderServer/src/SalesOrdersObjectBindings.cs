@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using Autofac;
+using Autofac.Extras.DynamicProxy;
 using Prilelia.API.Common;
 using Prilelia.API.Common.Validation;
 using Prilelia.API.Types.Interfaces;

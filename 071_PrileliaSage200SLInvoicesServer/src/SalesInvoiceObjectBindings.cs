@@ -3,7 +3,6 @@ using Autofac.Extras.DynamicProxy;
 using Prilelia.API.Common;
 using Prilelia.API.Common.Licence;
 using Prilelia.API.Common.Validation;
-using Prilelia.Sage200.Finance.Interception;
 using Prilelia.Sage200.Finance.Server;
 using Prilelia.Sage200.Finance.Server.LedgerInvoice;
 using Prilelia.Sage200.Finance.Server.SalesLedger;

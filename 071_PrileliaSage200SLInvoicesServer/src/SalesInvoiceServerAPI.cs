@@ -53,7 +53,7 @@ namespace Prilelia.Sage200.SLInvoices.Server
             _customersDao = customersDao;
         }
 
-        protected override ModuleTypeEnum CurrentModule => ModuleTypeEnum.SalesInvoicing;
+        protected override ModuleTypeEnum CurrentModule => ModuleTypeEnum.SLInvoice;
 
         /// <summary>
         /// Picks one of the two licence types through the base helper.

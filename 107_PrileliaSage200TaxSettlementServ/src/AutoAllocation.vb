@@ -16,7 +16,7 @@ Imports Sage.ObjectStore
 ''' exceptions, so this always returns True when it completes.
 ''' </summary>
 Public Class AutoAllocation
-    Inherits DTOValidatorBase(Of Prilelia.Sage200.Finance.Server.Types.SalesLedger.TaxSettlementCreditNote.TaxSettlementCreditNoteBaseDTO)
+    Inherits Prilelia.Sage200.Server.Validation.DTOValidatorBase(Of Prilelia.Sage200.Finance.Server.Types.SalesLedger.TaxSettlementCreditNote.TaxSettlementCreditNoteBaseDTO)
 
     Private _customerDAO As Sage200.Finance.Server.SalesLedger.ICustomerDAO
 

@@ -1,17 +1,14 @@
-Imports Prilelia.Sage200.Finance.Server.Types.SalesLedger.TaxSettlementCreditNote
-Imports Prilelia.Sage200.Server.Types
-Imports Prilelia.Sage200.Server.Validation
+Imports Prilelia.Sage200.Finance.Server.LedgerInvoice
+Imports Prilelia.Sage200.Finance.Server.Validation.Ledger.Allocation
 
+''' <summary>
+''' Sets each detail's amount to allocate on the outstanding invoice it names, on the trader's
+''' allocation that TaxSettlementAllocationValidator made.
+''' </summary>
 Public Class LedgerAllocationDetailsValidator
-    Inherits DTOValidatorBase(Of TaxSettlementCreditNoteBaseDTO)
+    Inherits AllocationDetailValidator
 
-    Public Sub New()
+    Public Sub New(ledgerInvoiceSDAO As LedgerInvoiceSDAO)
+        MyBase.New(ledgerInvoiceSDAO)
     End Sub
-
-    ''' <summary>
-    ''' Always returns True and adds no message.
-    ''' </summary>
-    Protected Overrides Function InternalValidate(objectToValidate As TaxSettlementCreditNoteBaseDTO) As Boolean
-        Return True
-    End Function
 End Class

@@ -23,6 +23,7 @@ Public Class OrderPaymentAllocationObjectBindings
         builder.Register(Of IDTOValidatorGroup)(Function(c, p) S200ObjectBindings.CreateValidatorGroup({GetType(RequiredValidator), GetType(ExternalIDValidator), GetType(PaymentMethodValidator),
                                                                                            GetType(AllocateToOrderValidator), GetType(AllocateToInvoiceValidator)}, c))
         builder.RegisterType(Of SopOrderPayAllocHistoryAPI)()
+        builder.RegisterType(Of Finance.Server.SOP.SalesOrdersDAO)().As(Of Finance.Server.SOP.ISalesOrderSDAO, Finance.Server.SOP.ISOPDAOBase)()
         ' Registered under both interfaces so it can be resolved as either one.
         builder.RegisterType(Of OrderPaymentAllocationServerAPI)().As(Of IOrderPaymentAllocationAPI, Types.Interfaces.IS200BusinessAPI)()
         ' Registered as four service types. PropertiesAutowired lets the container fill its

@@ -181,7 +181,7 @@ Public Class OrderPaymentAllocationServerAPI
     End Sub
 
     Protected Overrides Function LicenceServiceFactory() As LicenceService
-        Throw New NotImplementedException()
+        Return InternalLicenceServiceFactory(Of OrderPaymentAllocationExLicence, OrderPaymentAllocationLicence)()
     End Function
 
     Public Overrides Function InternalSave(businessDto As MainBusinessDTO) As MainBusinessDTO

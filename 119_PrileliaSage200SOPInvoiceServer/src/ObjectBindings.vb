@@ -17,10 +17,12 @@ Public Class ObjectBindings
     Protected Overrides Sub Load(builder As ContainerBuilder)
         builder.RegisterType(Of SopInvoiceGenerator).As(Of ISopReport)
         builder.RegisterType(Of SalesInvoiceSDAO).As(Of ILedgerInvoiceSDAO)
+        builder.RegisterType(Of Finance.Server.SOP.SalesOrdersDAO).As(Of Finance.Server.SOP.ISalesOrderSDAO)
+        builder.RegisterType(Of SOPInvoiceServerAPI).As(Of Finance.Types.SOPInvoice.ISOPInvoiceAPI)
 
         builder.RegisterType(Of MessageSource)() _
             .As(Of IMessageSource) _
-            .WithProperty("Resources", New List(Of Type) From {GetType(messageMapUK)})
+            .WithProperty("Resources", New List(Of Type) From {GetType(Global.Prilelia.Sage200.SalesOrder.Server.messageMapUK)})
 
         ' Registered through a factory lambda, so each resolve of IModuleAccessCheck builds a new
         ' instance.

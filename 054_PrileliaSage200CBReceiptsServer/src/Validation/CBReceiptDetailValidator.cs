@@ -115,7 +115,7 @@ namespace Prilelia.Sage200.CBReceipts.Server.Validation
 
             if (String.IsNullOrWhiteSpace(financialNominalAccountDto.AccountReference))
             {
-                AddMessage("AccountReferenceRequired", expression: null);
+                AddMessage("AccountReferenceRequired", source: null);
                 return null;
             }
             // Null cost centre or department become empty strings before the lookup, and the DTO
@@ -131,8 +131,8 @@ namespace Prilelia.Sage200.CBReceipts.Server.Validation
             if (nominalSpecification == null)
             {
                 AddMessage("InvalidAccountReference",
-                    financialNominalAccountDto.AccountReference, financialNominalAccountDto.CostCentre,
-                    financialNominalAccountDto.Department);
+                    new[] { financialNominalAccountDto.AccountReference, financialNominalAccountDto.CostCentre,
+                    financialNominalAccountDto.Department });
                 return null;
             }
 
@@ -157,7 +157,7 @@ namespace Prilelia.Sage200.CBReceipts.Server.Validation
             {
                 if (!copyFrom.GrossAmount.HasValue)
                 {
-                    AddMessage("GrossAmountShouldNotBeBlank", expression: null);
+                    AddMessage("GrossAmountShouldNotBeBlank", source: null);
                     isValid = false;
                 }
             }
@@ -170,7 +170,7 @@ namespace Prilelia.Sage200.CBReceipts.Server.Validation
                 {
                     if (copyFrom.GrossAmount.HasValue)
                     {
-                        AddMessage("CannotUseGrossAndGoodsAmountTogether", expression: null);
+                        AddMessage("CannotUseGrossAndGoodsAmountTogether", source: null);
                         isValid = false;
                     }
                 }
@@ -180,7 +180,7 @@ namespace Prilelia.Sage200.CBReceipts.Server.Validation
             {
                 if (copyFrom.GoodsAmount.HasValue)
                 {
-                    AddMessage("GoodAmountEnteredInNonVatable", expression: null);
+                    AddMessage("GoodAmountEnteredInNonVatable", source: null);
                     isValid = false;
                 }
             }
@@ -245,7 +245,7 @@ namespace Prilelia.Sage200.CBReceipts.Server.Validation
 
             if (nominalTransactionAnalysis == null)
             {
-                AddMessage("InvalidTransactionCode", expression: null);
+                AddMessage("InvalidTransactionCode", source: null);
                 return false;
             }
 

@@ -23,7 +23,7 @@ namespace Prilelia.Sage200.CBReceipts.Server.Validation
                     // example, lines of 60 and 40 need a cheque of 100.
                     if (cb.NominalItemsTotal != cbDTO.ChequeAmount)
                     {
-                        this.AddMessage("NominalTotalDoesNotMatch", cb.NominalItemsTotal.ToString(), cbDTO.ChequeAmount.Value.ToString());
+                        this.AddMessage("NominalTotalDoesNotMatch", new[] { cb.NominalItemsTotal.ToString(), cbDTO.ChequeAmount.Value.ToString() });
                         return false;
                     }
                 }
@@ -47,7 +47,7 @@ namespace Prilelia.Sage200.CBReceipts.Server.Validation
                         // of 120.
                         if (cbDTO.ChequeAmount.Value != (cbDTO.GoodsAmount.GetValueOrDefault() + cbDTO.TaxAmount.GetValueOrDefault()))
                         {
-                            this.AddMessage("ChequeAmountDoesNotMatchGoodsTaxAmounts", (cbDTO.GoodsAmount.GetValueOrDefault() + cbDTO.TaxAmount.GetValueOrDefault()).ToString(), cbDTO.ChequeAmount.Value.ToString());
+                            this.AddMessage("ChequeAmountDoesNotMatchGoodsTaxAmounts", new[] { (cbDTO.GoodsAmount.GetValueOrDefault() + cbDTO.TaxAmount.GetValueOrDefault()).ToString(), cbDTO.ChequeAmount.Value.ToString() });
                             return false;
                         }
                     }
@@ -60,14 +60,14 @@ namespace Prilelia.Sage200.CBReceipts.Server.Validation
                     {
                         // The check compares goods with the nominal total alone, but the message
                         // reports the nominal total plus tax.
-                        this.AddMessage("NominalLinesDoesNotMatchGoodsValue", cbDTO.GoodsAmount.Value.ToString(), (cb.NominalItemsTotal + cb.ChequeTaxValue).ToString());
+                        this.AddMessage("NominalLinesDoesNotMatchGoodsValue", new[] { cbDTO.GoodsAmount.Value.ToString(), (cb.NominalItemsTotal + cb.ChequeTaxValue).ToString() });
                         return false;
                     }
 
                     //cb standard
                     if (cb.ChequeGoodsValue != cbDTO.GoodsAmount)
                     {
-                        this.AddMessage("GoodsValueDoesNotMatch", cbDTO.GoodsAmount.Value.ToString(), cb.ChequeGoodsValue.ToString());
+                        this.AddMessage("GoodsValueDoesNotMatch", new[] { cbDTO.GoodsAmount.Value.ToString(), cb.ChequeGoodsValue.ToString() });
                         return false;
                     }
                 }

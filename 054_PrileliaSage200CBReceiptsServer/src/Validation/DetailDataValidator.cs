@@ -17,7 +17,7 @@ namespace Prilelia.Sage200.CBReceipts.Server.Validation
             {
                 if (!string.IsNullOrWhiteSpace(objectToValidate.TaxCode) || (objectToValidate.TaxAmount != null && objectToValidate.TaxAmount.Value != 0) || objectToValidate.TaxCodeShort != null)
                 {
-                    AddMessage("CannotUseTaxDetailsInNonVatable", expression: null);
+                    AddMessage("CannotUseTaxDetailsInNonVatable", source: null);
                     isValid = false;
                 }
             }

@@ -418,7 +418,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
           if (first == null)
             throw new Exception("Invalid order number:" + child.DocumentNo);
           SOPBackToBackCoordinator backToBackCoordinator = new SOPBackToBackCoordinator();
-          ((Sage.ObjectStore.PersistentObject) (SOPOrder) child.SageObject).Read();
+          ((Sage.ObjectStore.PersistentObject) first).Read();
           backToBackCoordinator.SOPOrdersForGeneration.Add(first);
           backToBackCoordinator.GenerateOrders();
         }

@@ -19,6 +19,13 @@ namespace Prilelia.Sage200.Finance.Server.Types.OrderPaymentAllocation
         InvoicePrintedAndNotPosted,
         [EnumMember]
         Posted,
+
+        // The same states under the names that the order payment allocation server uses.
+        PartlyDispatchedInComplete = NotDespatched,
+        ReadyForInvoicing = DespatchedAndInvoiceNotPrinted,
+        AwaitingProcessing = DespatchedAndInvoicePrinted,
+        DispatchedInComplete = InvoicePrintedAndNotPosted,
+        PartiallyInvoiced = Posted,
     }
 
     /// <summary>
@@ -28,6 +35,13 @@ namespace Prilelia.Sage200.Finance.Server.Types.OrderPaymentAllocation
     {
         PaymentNotAllocated,
         Order,
-        Allocation
+        Allocation,
+
+        // The same methods under the names that the order payment allocation server uses.
+        NoMethod = PaymentNotAllocated,
+        OrderPayment = Order,
+        AllocateToOverpayments = Order,
+        Invoice = Allocation,
+        AllocateToInvoice = Allocation,
     }
 }

@@ -1,4 +1,3 @@
-using Prilelia.Sage200.Finance.Server.Legacy;
 using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Detail;
 using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header;
 using Prilelia.Sage200.Finance.Server.Validation.SOP.Order;

@@ -9,7 +9,6 @@ using Prilelia.Sage200.Server.Types;
 using Prilelia.Sage200.Server.Validation;
 using Sage.Accounting.OrderProcessing;
 using Sage.Accounting.SOP;
-using Prilelia.Sage200.Finance.Server.Legacy;
 
 namespace Prilelia.Sage200.Invoicing.Server.Validation
 {

@@ -21,7 +21,7 @@ namespace Prilelia.Sage200.Invoicing.Server.Validation
                 var isAny = objectToValidate.InvoiceItemList.Any(x => !x.IsIgnored);
                 if (!isAny)
                 {
-                    AddMessage("NoDetailLinesFoundException", null);
+                    AddMessage("NoDetailLinesFoundException", (string)null);
                     return false;
                 }
             }
@@ -31,7 +31,7 @@ namespace Prilelia.Sage200.Invoicing.Server.Validation
             var isAnyValid = objectToValidate.InvoiceItemList.Any(x => !x.IsIgnored && x.LineType != LineType.Comment);
             if (!isAnyValid)
             {
-                AddMessage("NoItemNeedsInvoicing", null);
+                AddMessage("NoItemNeedsInvoicing", (string)null);
                 return false;
             }
 

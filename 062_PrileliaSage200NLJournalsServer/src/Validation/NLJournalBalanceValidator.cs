@@ -58,8 +58,8 @@ namespace Prilelia.Sage200.NLJournals.Server.Validation
                             {
                                 AddMessage(
                                     "NLJournalBalanceValidator.ToleranceIsLessThanDifference",
-                                    objectToValidate.RoundingTolerance.Value.ToString(),
-                                    difference.ToString());
+                                    new[] { objectToValidate.RoundingTolerance.Value.ToString(),
+                                    difference.ToString() });
                                 return false;
                             }
                             else
@@ -90,9 +90,9 @@ namespace Prilelia.Sage200.NLJournals.Server.Validation
                 }
                 AddMessage(
                     "JournalDoesNotBalance",
-                    objectToValidate.Narrative,
+                    new[] { objectToValidate.Narrative,
                     totalCreditAmount.ToString(), 
-                    totalDebitAmount.ToString());
+                    totalDebitAmount.ToString() });
                 return false;
             }
 

@@ -1,8 +1,6 @@
 using System.Linq;
-using Prilelia.API.Common.Validation;
 using Prilelia.DTO.Base;
 using Prilelia.Sage200.Finance.Server.Types.NominalLedger;
-using Prilelia.Sage200.Server.Objects;
 using Prilelia.Sage200.Server.Types;
 using Prilelia.Sage200.Server.Validation;
 using Sage.Accounting.NominalLedger;

@@ -13,7 +13,7 @@ namespace Prilelia.Sage200.NLJournals.Server.Validation
     {
         public NLJournalValidator(IValidatorServiceAggregate validatorServiceAggregate) : base(validatorServiceAggregate)
         {
-            ModuleType = ModuleTypeEnum.NominalLedger;
+            ModuleType = ModuleTypeEnum.Nominal;
         }
 
         /// <summary>
@@ -53,7 +53,7 @@ namespace Prilelia.Sage200.NLJournals.Server.Validation
                     {
                         objectToValidate.Reference
                     },
-                    null))
+                    source: null))
                 {
                     return false;
                 }

@@ -105,7 +105,7 @@ namespace Prilelia.Sage200.NLJournals.Server.Validation
                     // journal's reference, narrative and source ID; a blank reference shows as
                     // "<Not entered>" and a null source ID as "Not known".
                     _nlJournalItemValidatorGroup.GroupMessageID = "JournalDetails";
-                    String sourceID = nlJournalDTO.SourceID == null ? "Not known" : nlJournalDTO.SourceID.ToString(); ;
+                    String sourceID = nlJournalDTO.SourceId == null ? "Not known" : nlJournalDTO.SourceId.ToString(); ;
                     String journalReference = string.IsNullOrWhiteSpace(nlJournalDTO.Reference) ? "<Not entered>" : nlJournalDTO.Reference;
 
                     _nlJournalItemValidatorGroup.GroupBaseParameters = new[] { journalReference, nlJournalDTO.Narrative, sourceID };
@@ -245,8 +245,8 @@ namespace Prilelia.Sage200.NLJournals.Server.Validation
             if (nominalCodeObject == null)
             {
                 AddMessage("InvalidNominalCode",
-                    objectToValidate.NominalAccountDTO.AccountReference, objectToValidate.NominalAccountDTO.CostCentre,
-                    objectToValidate.NominalAccountDTO.Department);
+                    new[] { objectToValidate.NominalAccountDTO.AccountReference, objectToValidate.NominalAccountDTO.CostCentre,
+                    objectToValidate.NominalAccountDTO.Department });
                 return false;
             }
 
@@ -270,14 +270,14 @@ namespace Prilelia.Sage200.NLJournals.Server.Validation
             // stays unset.
             if (nominalCodeObject.NominalAccountType == NominalAccountTypeEnum.Group)
             {
-                AddMessage("CannotAllowGroup", objectToValidate.NominalAccountDTO.AccountReference, objectToValidate.NominalAccountDTO.CostCentre,
-                           objectToValidate.NominalAccountDTO.Department);
+                AddMessage("CannotAllowGroup", new[] { objectToValidate.NominalAccountDTO.AccountReference, objectToValidate.NominalAccountDTO.CostCentre,
+                           objectToValidate.NominalAccountDTO.Department });
                 return false;
             }
             else if (!nominalCodeObject.JournalsAllowed)
             {
-                AddMessage("DoesntAllowJournalEntry", objectToValidate.NominalAccountDTO.AccountReference, objectToValidate.NominalAccountDTO.CostCentre,
-                           objectToValidate.NominalAccountDTO.Department);
+                AddMessage("DoesntAllowJournalEntry", new[] { objectToValidate.NominalAccountDTO.AccountReference, objectToValidate.NominalAccountDTO.CostCentre,
+                           objectToValidate.NominalAccountDTO.Department });
                 return false;
             }
 
@@ -362,7 +362,7 @@ namespace Prilelia.Sage200.NLJournals.Server.Validation
 
                     if (nta == null)
                     {
-                        AddMessage<NLJournalDetailDTO>("InvalidTransactionAnalysis");            
+                        AddMessage("InvalidTransactionAnalysis");            
                         return false;
                     }
 
@@ -411,7 +411,7 @@ namespace Prilelia.Sage200.NLJournals.Server.Validation
             {
                 if (!_taxAndTypeSDAO.IsTaxTypeExist(journalDetailDTO.TaxType.Value))
                 {
-                    AddMessage<NLJournalDetailDTO>("InvalidTaxType");
+                    AddMessage("InvalidTaxType");
                     taxValid = false;
                 }
                 else
@@ -428,7 +428,7 @@ namespace Prilelia.Sage200.NLJournals.Server.Validation
                     var taxType = _taxAndTypeSDAO.GetTaxTypes().FirstOrDefault(x => (x.Name.Trim() ?? "") == (journalDetailDTO.TaxTypeDescription.Trim() ?? ""));
                     if (taxType == null)
                     {
-                        AddMessage<NLJournalDetailDTO>("InvalidTaxType");
+                        AddMessage("InvalidTaxType");
                         taxValid = false;
                     }
                     else
@@ -450,7 +450,7 @@ namespace Prilelia.Sage200.NLJournals.Server.Validation
                     var taxCode = _taxAndTypeSDAO.GetTaxCode(journalDetailDTO);
                     if (taxCode == null)
                     {
-                        AddMessage<NLJournalDetailDTO>("InvalidTaxCode");
+                        AddMessage("InvalidTaxCode");
                         taxValid = false;
                     }
                     else
@@ -470,7 +470,7 @@ namespace Prilelia.Sage200.NLJournals.Server.Validation
             journalDetailDTO.TaxCodeShort.ToString(),
             journalDetailDTO.TaxCodeDescription
           }.ToList();
-                    AddMessage<NLJournalDetailDTO>("MissMatchDetailTaxNameAndCode");
+                    AddMessage("MissMatchDetailTaxNameAndCode");
                     taxValid = false;
                 }
             }
@@ -481,7 +481,7 @@ namespace Prilelia.Sage200.NLJournals.Server.Validation
             {
                 if (journalDetailDTO.TaxCodeShort != null && journalDetailDTO.TaxCodeShort != 0)
                 {
-                    AddMessage<NLJournalDetailDTO>("TaxNotAllowed");
+                    AddMessage("TaxNotAllowed");
                     return false;
                 }
             }

@@ -17,7 +17,7 @@ namespace Prilelia.Sage200.PLInvoice.Server.Validation
         public PLInvoiceValidator(
             IValidatorServiceAggregate validatorServiceAggregate,
             PLInvoiceSDAO plinvoiceDAO)
-            : base(validatorServiceAggregate, DTO.Base.ModuleTypeEnum.ModulePL)
+            : base(validatorServiceAggregate, DTO.Base.ModuleTypeEnum.Purchasing)
         {
             _plinvoiceDAO = plinvoiceDAO ?? throw new ArgumentNullException(nameof(plinvoiceDAO));
         }
@@ -101,11 +101,11 @@ namespace Prilelia.Sage200.PLInvoice.Server.Validation
         }
 
         /// <summary>
-        /// Every document type other than PurchaseCreditNote produces an invoice instrument.
+        /// Every document type other than CreditNote produces an invoice instrument.
         /// </summary>
         protected override TradingNotificationInstrument CreateInstrument(InvoiceDocumentTypeEnum documentType)
         {
-            if (documentType == InvoiceDocumentTypeEnum.PurchaseCreditNote)
+            if (documentType == InvoiceDocumentTypeEnum.CreditNote)
             {
                 return PurchaseCreditNoteInstrumentFactory.Factory.CreateNew();
             }

@@ -9,7 +9,6 @@ using Sage.Accounting.ProjectCosting;
 using Sage.Accounting.ProjectCosting.Integration;
 using Sage.Accounting.PurchaseLedger;
 using Sage.Accounting.TradeLedger;
-using ProjectAnalysisItem = Prilelia.Sage200.Finance.Server.Types.ProjectAnalysisItem;
 using TradingNotificationInstrument = Sage.Accounting.TradeLedger.TradingNotificationInstrument;
 
 namespace Prilelia.Sage200.PLInvoice.Server.Validation

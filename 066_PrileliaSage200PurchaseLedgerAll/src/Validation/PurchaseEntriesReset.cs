@@ -1,4 +1,3 @@
-using Prilelia.API.Common.Validation.Exceptions;
 using Prilelia.Sage200.Finance.Server.Validation.Ledger.Allocation;
 using Sage.Accounting.PurchaseLedger;
 using Sage.Accounting.TradeLedger;

@@ -1,5 +1,4 @@
 using Prilelia.API.Types;
-using Prilelia.DTO.Base.ValidatorDefinitions;
 using Prilelia.Sage200.Finance.Server.Types.PurchaseLedger.Allocation;
 using Prilelia.Sage200.Finance.Server.Validation.Ledger.Allocation;
 using Prilelia.Sage200.Server.Types;

@@ -49,7 +49,7 @@ namespace Prilelia.Sage200.PurchaseOrder.Server.Returns
             this._purchaseOrderReturnDAO = purchaseOrderReturnDAO;
         }
 
-        protected override ModuleTypeEnum CurrentModule { get { return ModuleTypeEnum.MODULE_PR; } }
+        protected override ModuleTypeEnum CurrentModule { get { return ModuleTypeEnum.PurchaseReturns; } }
 
         protected override string OrderTypeDesc { get { return "Purchase Return"; } }
 

@@ -116,10 +116,10 @@ namespace Prilelia.Sage200.SalesOrder.Server.Quotation
             // does not leak into this conversion.
             RegisterInstancesAndReset();
 
-            // Save works on a batch, so the single incoming order is wrapped in a one-item batch;
-            // the cast throws if the caller passes anything other than a SalesOrderDTO.
-            var batch = new SalesOrderBaseDTO();
-            batch.SalesOrderList.Add((SalesOrderDTO)batchDTO);
+            // Save works on a batch, so the single incoming quotation is wrapped in a one-item
+            // batch; the cast throws if the caller passes anything other than a QuotationDTO.
+            var batch = new QuotationBaseDTO();
+            batch.QuotationsList.Add((QuotationDTO)batchDTO);
 
             // Conversion only runs when the save left no errors and no cancelled warnings, so a
             // quote that failed to save is never turned into an order.

@@ -15,7 +15,7 @@ namespace Prilelia.Sage200.SLInvoices.Server.Validation
         private readonly ICustomerDAO _customerDAO;
 
         public SalesInvoiceValidator(IValidatorServiceAggregate validatorServiceAggregate, ICustomerDAO customerDAO)
-            : base(validatorServiceAggregate, ModuleTypeEnum.SalesInvoicing)
+            : base(validatorServiceAggregate, ModuleTypeEnum.Sales)
         {
             _customerDAO = customerDAO ?? throw new ArgumentNullException(nameof(customerDAO));
         }

@@ -13,5 +13,10 @@ Namespace Enums
         ReportWarningsNonCritical = 6
         ' 058's patch of existing order lines.
         Patch = 7
+        ' 062's journal validation in which an entered journal number is applied.
+        Transaction = 8
+        ' 109's order payment validation: stop at the first failing item, or go through them all.
+        FailFirst = SaveOnCriticalFail
+        [Continue] = Full
     End Enum
 End Namespace

@@ -1,7 +1,6 @@
 Imports Prilelia.Sage200.Finance.Server
 Imports Prilelia.Sage200.Finance.Server.SOP
 Imports Prilelia.Sage200.Finance.Server.Types.OrderPaymentAllocation
-Imports Prilelia.Sage200.Finance.Server.Types.SalesOrder
 Imports Prilelia.Sage200.Server.Validation
 Imports Prilelia.Sage200.Server.Types
 Imports Sage.Accounting.SOP

@@ -25,8 +25,10 @@ namespace Sage.Accounting
 
     public enum TradingAccountEntryTypeEnum
     {
-        None = 0, Invoice = 1, TradingAccountEntryTypeInvoice = 1, CreditNote = 2, Payment = 3, EntryTypeCashReceived = 3,
+        // One name a value, as the code lists the members by value.
+        None = 0, Invoice = 1, CreditNote = 2, Payment = 3,
         JournalDebit = 4, JournalCredit = 5, FinanceCharge = 6, Adjustment = 7, AccountEntryTran = 8, Notification = 9, PostedSettlement = 10,
+        EntryTypeCashReceived = 11,
     }
 }
 

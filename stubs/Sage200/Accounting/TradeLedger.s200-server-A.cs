@@ -43,4 +43,57 @@ namespace Sage.Accounting.TradeLedger
         {
         }
     }
+
+    public partial class TradingAllocationAdjustment
+    {
+        /// <summary>Gives the adjustment the fields its ledger's entry lists are set through, for
+        /// example "SalesCreditEntries" and "SalesDebitEntries".</summary>
+        internal void AddEntryFields(string ledger)
+        {
+            Fields.Add(new EntriesField(ledger + "CreditEntries", () => CreditEntries, v => _credits = v));
+            Fields.Add(new EntriesField(ledger + "DebitEntries", () => DebitEntries, v => _debits = v));
+        }
+
+        /// <summary>A field that reads and sets one of the adjustment's entry lists.</summary>
+        private sealed class EntriesField : Sage.ObjectStore.Field
+        {
+            private readonly System.Func<TradingAllocationEntryViews> _get;
+            private readonly System.Action<TradingAllocationEntryViews> _set;
+
+            public EntriesField(string name, System.Func<TradingAllocationEntryViews> get, System.Action<TradingAllocationEntryViews> set)
+            {
+                Name = name;
+                _get = get;
+                _set = set;
+            }
+
+            public override object Value
+            {
+                get => _get();
+                set => _set((TradingAllocationEntryViews)value);
+            }
+        }
+    }
+}
+
+namespace Sage.Accounting.SalesLedger
+{
+    public partial class SalesAllocationAdjustment
+    {
+        public SalesAllocationAdjustment()
+        {
+            AddEntryFields("Sales");
+        }
+    }
+}
+
+namespace Sage.Accounting.PurchaseLedger
+{
+    public partial class PurchaseAllocationAdjustment
+    {
+        public PurchaseAllocationAdjustment()
+        {
+            AddEntryFields("Purchase");
+        }
+    }
 }

@@ -1,5 +1,4 @@
 using Autofac;
-using Prilelia.Sage200.API.Common.Validation;
 using Prilelia.Sage200.Finance.Server;
 using Prilelia.Sage200.Finance.Server.NominalLedger;
 using Prilelia.Sage200.Finance.Server.ProjectAccounting;

@@ -1,9 +1,7 @@
 using System.Collections.Generic;
 using Prilelia.API.Common.Validation;
-using Prilelia.API.Common.Validation.Exceptions;
 using Prilelia.API.Types;
 using Prilelia.Sage200.Finance.Server;
-using Prilelia.Sage200.Finance.Server.Validation.DTO;
 using Prilelia.Sage200.Finance.Server.Validation.Ledger.Allocation;
 using Prilelia.Sage200.Server.Validation;
 

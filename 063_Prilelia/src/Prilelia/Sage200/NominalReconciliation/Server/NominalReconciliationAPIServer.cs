@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Runtime.Serialization;
 using Prilelia.API.Common.Licence;
 using Prilelia.API.Common.Validation;
@@ -7,6 +8,7 @@ using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Enums;
 using Prilelia.DTO.Base.Interfaces;
 using Prilelia.DTO.Base.Models;
+using Prilelia.Sage200.Finance.Server.Helper;
 using Prilelia.Sage200.Finance.Server.NominalLedger;
 using Prilelia.Sage200.Finance.Server.NominalReconciliation;
 using Prilelia.Sage200.Finance.Server.Types;
@@ -163,6 +165,20 @@ namespace Prilelia.Sage200.NominalReconciliation.Server
         {
             RegisterInstancesAndReset();
             return _nominalReconciliationSDAO.FetchAllocatedAmount(transactionID, excludeSessionID);
+        }
+
+        /// <summary>
+        ///     Prints the transactions of the given nominal accounts with the layout given.
+        /// </summary>
+        public bool PrintItems(List<string> items, string useLayout)
+        {
+            RegisterInstancesAndReset();
+            return new ReportHelper().PrintItems(items.Cast<object>().ToList(), useLayout, (criteria, accounts) =>
+            {
+                var criterion = criteria.Add();
+                criterion.Name = "ACCOUNT_NUMBER";
+                criterion.Values = items.ToArray();
+            });
         }
 
         /// <summary>

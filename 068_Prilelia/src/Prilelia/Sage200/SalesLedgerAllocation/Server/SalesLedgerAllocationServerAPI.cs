@@ -37,7 +37,7 @@ namespace Prilelia.Sage200.SalesLedgerAllocation.Server
 
         protected override ModuleTypeEnum CurrentModule
         {
-            get { return ModuleTypeEnum.SalesLedger; }
+            get { return ModuleTypeEnum.SalesLedgerAllocation; }
         }
 
         /// <summary>

@@ -1,11 +1,8 @@
 using System;
 using System.Collections.Generic;
 using Prilelia.Sage200.Finance.Server.NominalLedger;
-using Prilelia.Sage200.Finance.Server.Types.NominalAccount;
 using Prilelia.Sage200.Finance.Server.Types.NominalReconciliation;
-using Prilelia.Sage200.Finance.Server.Types.NominalTransaction;
 using Prilelia.Sage200.Server.Validation;
-using Prilelia.API.Common.Validation;
 using System.Linq;
 using Prilelia.Sage200.Finance.Server.NominalReconciliation;
 using Sage.Accounting.NominalLedger;

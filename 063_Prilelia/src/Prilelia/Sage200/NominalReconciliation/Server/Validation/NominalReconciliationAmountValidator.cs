@@ -4,11 +4,6 @@ namespace Prilelia.Sage200.NominalReconciliation.Server.Validation
     using Prilelia.Sage200.Server.Validation;
     using System;
     using System.Collections.Generic;
-    using Prilelia.Sage200.Finance.Server.Base;
-    using Prilelia.Sage200.Finance.Server.Constants;
-    using Prilelia.Sage200.Finance.Server.Financial;
-    using Prilelia.Sage200.Finance.Server.Types.Bank;
-    using Prilelia.Sage200.Finance.Server.Types.Common;
     using Prilelia.Sage200.Finance.Types.Browse;
 
     /// <summary>
