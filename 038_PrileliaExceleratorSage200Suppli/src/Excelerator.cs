@@ -117,7 +117,7 @@ namespace Prilelia.Excelerator.Sage200.SupplierPriceList
             // A nonzero SourceID moves the write to that row, so a supplier read back from the
             // sheet lands on its own row; zero keeps the running row. Example: rowIndex 3 with
             // SourceID 7 writes to row 7 and the next item goes to row 8.
-            rowIndex = (Conversions.ToInteger(supplierStockItemList.SourceID) == 0) ? rowIndex : Conversions.ToInteger(supplierStockItemList.SourceID);
+            rowIndex = (Conversions.ToInteger(supplierStockItemList.SourceId) == 0) ? rowIndex : Conversions.ToInteger(supplierStockItemList.SourceId);
             SpreadsheetIOAPI.PutValue<SupplierPriceListDTO>(rowIndex, x => x.AccountReference, supplierStockItemList.AccountReference);
             SpreadsheetIOAPI.PutValue<SupplierPriceListDTO>(rowIndex, x => x.ShortName, supplierStockItemList.ShortName);
             SpreadsheetIOAPI.PutValue<SupplierPriceListDTO>(rowIndex, x => x.Name, supplierStockItemList.Name);
@@ -140,7 +140,7 @@ namespace Prilelia.Excelerator.Sage200.SupplierPriceList
                     // Each stock item can jump to its own SourceID row; when SourceID is zero it
                     // takes the row after the previous item, so items fetched fresh are written
                     // one per row in order.
-                    rowIndex = (Conversions.ToInteger(stockItem.SourceID) == 0) ? rowIndex : Conversions.ToInteger(stockItem.SourceID);
+                    rowIndex = (Conversions.ToInteger(stockItem.SourceId) == 0) ? rowIndex : Conversions.ToInteger(stockItem.SourceId);
                     SpreadsheetIOAPI.PutValue<StockItemSupplierDTO>(rowIndex, x => x.StockItemCode, stockItem.StockItemCode);
                     SpreadsheetIOAPI.PutValue<StockItemSupplierDTO>(rowIndex, x => x.StockName, stockItem.StockName);
                     SpreadsheetIOAPI.PutValue<StockItemSupplierDTO>(rowIndex, x => x.SupplierStockCode, stockItem.SupplierStockCode);
@@ -228,11 +228,11 @@ namespace Prilelia.Excelerator.Sage200.SupplierPriceList
                     new SupplierStockItemsFetchDTO
                     {
                         AccountReference = item.AccountReference,
-                        SourceId = Conversions.ToInteger(item.SourceID),
+                        SourceId = Conversions.ToInteger(item.SourceId),
                         StockOrSupplierStockCodes = item.StockItemSupplierList.Select(f => new StockItemFetchDTO
                         {
                             StockCode = string.IsNullOrWhiteSpace(f.StockItemCode) ? f.SupplierStockCode : f.StockItemCode,
-                            SourceId = Conversions.ToInteger(f.SourceID)
+                            SourceId = Conversions.ToInteger(f.SourceId)
                         }).ToList()
                     }).ToList();
 

@@ -5,10 +5,8 @@ using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Core;
 using Prilelia.Excelerator.Core;
 using Prilelia.Excelerator.Sage200.Finance;
-using Prilelia.Excelerator.Sage200.Finance.Services;
 using Prilelia.Excelerator.Sage200.Services.Trader;
 using Prilelia.Excelerator.Types.Events;
-using Prilelia.Excelerator.Types.Extensions;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Server.Types.PurchaseLedger;
@@ -27,7 +25,7 @@ namespace Prilelia.Excelerator.Sage200.Suppliers
         {
         }
 
-        protected override ModuleTypeEnum CurrentModule => ModuleTypeEnum.PL;
+        protected override ModuleTypeEnum CurrentModule => ModuleTypeEnum.Suppliers;
         protected override string DeletionHelpPage => "https://help.vendor.example/articles/#!sage-200-excelerator-online-help-publication/suppliers-delete";
         protected override string OptionsHelpPage => "https://help.vendor.example/articles/#!sage-200-excelerator-online-help-publication/suppliers-options";
         protected override string HelpFileName => "https://help.vendor.example";

@@ -1,4 +1,3 @@
-using Prilelia.API.Types.BaseServices;
 using Prilelia.Excelerator.Sage200.Finance;
 
 namespace Prilelia.Excelerator.Sage200.Suppliers

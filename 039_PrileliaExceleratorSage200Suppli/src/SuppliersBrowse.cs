@@ -1,13 +1,17 @@
+using System;
 using System.Collections.Generic;
 using System.Linq;
 using Prilelia.Excelerator.Sage200.Browses;
+using Prilelia.Excelerator.Sage200.Types.Browse;
 using Prilelia.Excelerator.Sage200.Types.Interfaces;
-using Prilelia.Excelerator.Types.Services.GetData;
+using Prilelia.Excelerator.UI.ViewModels;
 using Prilelia.Sage200.Types.Browse;
 using Prilelia.Sage200.Types.Interfaces;
 using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Models;
 using Prilelia.Sage200.Finance.Server.Types.PurchaseLedger;
+using Prilelia.Sage200.Finance.Server.Types.BrowseSchema;
+using Prilelia.Excelerator.Types.MetaData;
 
 namespace Prilelia.Excelerator.Sage200.Suppliers
 {
@@ -15,8 +19,21 @@ namespace Prilelia.Excelerator.Sage200.Suppliers
     /// Supplier browse that allows several suppliers to be picked at once and builds download
     /// arguments that ask only for the supplier detail groups the workbook's ranges use.
     /// </summary>
-    public class SuppliersBrowse : Excelerator.Sage200.Browses.SuppliersBrowse, IMasterDownloadBrowse
+    public class SuppliersBrowse : Prilelia.Excelerator.Sage200.Browses.SuppliersBrowse, IMasterDownloadBrowse
     {
+        /// <summary>
+        /// The browse lists the suppliers; the suppliers picked are downloaded in full through the
+        /// master API and handed to onSelected with the row to start at.
+        /// </summary>
+        public SuppliersBrowse(IPLBrowseServiceParams plBrowseServiceParams, IMasterAPI<SupplierDTO> masterAPI,
+            Action<BasicBrowseViewModel, int> onSelected, string settingsFileName)
+            : base(plBrowseServiceParams.PLBrowseServices.SuppliersByFieldsAsObjects, plBrowseServiceParams.PLBrowseServices.GetSupplierMetadata,
+                plBrowseServiceParams.PLBrowseServices.SuppliersByFieldsAsObjects, args => GetSupplierForAccountRef((MasterDataServiceArgs)args, masterAPI),
+                onSelected, plBrowseServiceParams, settingsFileName)
+        {
+            AreAllRangesMappedFunc = AreAllRangesMapped;
+        }
+
         /// <summary>
         /// Returns true only when every range in the status cache has a key in the mapping; a
         /// single unmapped range gives false. An empty status list gives true.
@@ -70,7 +87,12 @@ namespace Prilelia.Excelerator.Sage200.Suppliers
         {
             get
             {
-                return new SuppliersRangeToFieldMappings().GetSupplierViewMappings<SupplierDTO>(); 
+                return new Dictionary<string, string>
+                {
+                    { ExUtils.GetFullPropertyName<SupplierDTO>(x => x.AccountReference), SupplierSchema.Reference },
+                    { ExUtils.GetFullPropertyName<SupplierDTO>(x => x.Name), SupplierSchema.Name },
+                    { ExUtils.GetFullPropertyName<SupplierDTO>(x => x.ShortName), SupplierSchema.ShortName }
+                };
             }
         }
 

@@ -28,7 +28,11 @@ namespace Prilelia.Excelerator.Sage200.Suppliers
             builder.RegisterModule(new TraderExceleratorObjectBindings<SupplierDTO>());
             builder.RegisterType<SupplierLayoutBrowse>().As<IDocumentLayoutBrowse>();
             builder.RegisterType<SupplierExceleratorService>().As<ExceleratorServicesBase>().PropertiesAutowired();
-            builder.Register(_ => new PrintItemSelection());
+            builder.Register((c, _) =>
+            {
+                var p = c.Resolve<IPLBrowseServiceParams>();
+                return new PrintItemSelection(p.PLBrowseServices.SuppliersByFieldsAsObjects, p.PLBrowseServices.GetSupplierMetadata, p, "SupplierPrint", null);
+            });
             // One Excelerator per lifetime scope, so every service resolved in that scope shares
             // the same instance.
             builder.RegisterType<Excelerator>().Named<Excelerator>("Excelerator").As<ExceleratorBase>().InstancePerLifetimeScope();
@@ -99,7 +103,11 @@ namespace Prilelia.Excelerator.Sage200.Suppliers
             // Tax code lookup limited to purchase codes.
             builder.Register((c, _) => new TaxCodesBrowseBase(c.Resolve<IBrowseServiceParams>(), TaxCodeFilter.Purchases));
             builder.RegisterAggregateService<ISupplierAddBrowseObjectParams>();
-            builder.Register((c, _) => new AnalysisCodesBrowse(c.Resolve<IBrowseServiceParams>(), AnalysisCodeTypesEnum.Supplier));
+            builder.Register((c, _) =>
+            {
+                var p = c.Resolve<IPLBrowseServiceParams>();
+                return new AnalysisCodesBrowse(p.PLBrowseServices.GetAnalysisCodes, p);
+            });
             // Range status checks use the trader validator for supplier rows.
             builder.Register<RangeStatusValidator>((c, _) =>
                 new TraderRangeStatusValidator<SupplierDTO>(

@@ -22,4 +22,9 @@ Public Interface ICustomerDeliveryAddressAPI
     <OperationContract>
     Function GetCustomerDeliveryAddressDetails(accountReference As String) As CustomerDeliveryAddressDTO
 
+    ''' <summary>Prints the delivery addresses of the customers given, with the layout named.</summary>
+    <CompanyPermissionRequired()>
+    <OperationContract>
+    Function PrintItems(items As List(Of String), useLayout As String) As Boolean
+
 End Interface

@@ -14,7 +14,7 @@ Imports WCFExtrasPlus.Wsdl.Documentation
 ''' </summary>
 <XmlComments, ServiceContract(Namespace:="http://www.erpservices.example/IxleVo"), ServiceKnownType(GetType(StockBaseDto)), ServiceKnownType(GetType(StockDto))>
 Public Interface IStockAPI
-    Inherits IMasterAPI(Of StockDto)
+    Inherits IMasterAPI(Of StockDto), IS200BusinessAPI
 
     ''' <summary>
     ''' Only members tagged OperationContract are service operations. This lookup and the other

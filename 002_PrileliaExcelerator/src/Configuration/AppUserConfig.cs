@@ -66,7 +66,7 @@ namespace Prilelia.Excelerator.Configuration
             section.CopyFrom(settings);
 
             //Cleanup section type string to be version independant
-            Type type = Type.GetType(section.SectionInformation.Type);
+            Type type = section.GetType();
             section.SectionInformation.Type = type.FullName + "," + type.Assembly.GetName().Name;
             config.Save();
 

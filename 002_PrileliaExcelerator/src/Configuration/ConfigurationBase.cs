@@ -284,7 +284,7 @@ namespace Prilelia.Excelerator.Configuration
             setValues(section);
             // Rewrites the type to drop version, culture and key, so an upgraded assembly can
             // still load this file.
-            var type = Type.GetType(section.SectionInformation.Type);
+            var type = section.GetType();
             section.SectionInformation.Type = type.FullName + "," + type.Assembly.GetName().Name;
 
             try

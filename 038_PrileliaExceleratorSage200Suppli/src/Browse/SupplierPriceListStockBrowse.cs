@@ -3,6 +3,7 @@
 using System.Collections.Generic;
 
 using Prilelia.Excelerator.Sage200.Browses;
+using Prilelia.Excelerator.Sage200.Types.Browse;
 using Prilelia.Excelerator.Types.MetaData;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Server.Types.BrowseSchema;
@@ -16,6 +17,15 @@ namespace Prilelia.Excelerator.Sage200.SupplierPriceList.Browse
     /// </summary>
     public class SupplierPriceListStockBrowse : NewStockBrowse
     {
+        /// <summary>
+        /// Lists the stock items; the same call fetches the rows picked.
+        /// </summary>
+        public SupplierPriceListStockBrowse(ISTBrowseServiceParams stBrowseServiceParams, string settingsFileName)
+            : base(stBrowseServiceParams.STBrowseServices.StockByFieldsAsObjects, stBrowseServiceParams.STBrowseServices.GetStockMetadata,
+                stBrowseServiceParams.STBrowseServices.StockByFieldsAsObjects, stBrowseServiceParams, settingsFileName)
+        {
+        }
+
         #region Read-only Properties
 
         /// <summary>

@@ -3,6 +3,7 @@
 using System.Collections.Generic;
 
 using Prilelia.Excelerator.Sage200.Browses;
+using Prilelia.Excelerator.Sage200.Types.Browse;
 using Prilelia.Excelerator.Types.MetaData;
 using Prilelia.Sage200.Finance.Server.Types.BrowseSchema;
 using Prilelia.Sage200.Finance.Server.Types.PriceList;
@@ -18,6 +19,15 @@ namespace Prilelia.Excelerator.Sage200.SupplierPriceList.Browse
     public class SuppliersPriceListBrowse : SuppliersBrowse
     {
         #region Attributes & Constructors
+
+        /// <summary>
+        /// Lists the purchase ledger's suppliers; the same call fetches the rows picked.
+        /// </summary>
+        public SuppliersPriceListBrowse(IPLBrowseServiceParams plBrowseServiceParams, string settingsFileName)
+            : base(plBrowseServiceParams.PLBrowseServices.SuppliersByFieldsAsObjects, plBrowseServiceParams.PLBrowseServices.GetSupplierMetadata,
+                plBrowseServiceParams.PLBrowseServices.SuppliersByFieldsAsObjects, plBrowseServiceParams, settingsFileName)
+        {
+        }
 
         #region Protected Functions
 

@@ -22,7 +22,7 @@ namespace Prilelia.Excelerator.Sage200.CustomerDeliveryAddress
         private readonly TaxCodesBrowseBase _taxCodesBrowse;
         private readonly CountryBrowse _countryBrowse;
         private readonly VATCountryCodeBrowse _vatCountryCodeBrowse;
-        private readonly CustomersBrowse _customersBrowse;
+        private readonly Prilelia.Excelerator.Sage200.Browses.CustomersBrowse _customersBrowse;
         public CustomerDeliveryAddressAddBrowseObjects(ICustomerDeliveryAddressAddBrowseObjectsParams customerDeliveryAddBrowseObjectsParams)
             : base(customerDeliveryAddBrowseObjectsParams)
            
@@ -38,7 +38,7 @@ namespace Prilelia.Excelerator.Sage200.CustomerDeliveryAddress
             _taxCodesBrowse = customerDeliveryAddBrowseObjectsParams.TaxCodesBrowse ?? throw new ArgumentNullException(nameof(customerDeliveryAddBrowseObjectsParams.TaxCodesBrowse));
             _countryBrowse = customerDeliveryAddBrowseObjectsParams.CountryBrowse ?? throw new ArgumentNullException(nameof(CountryBrowse));
             _vatCountryCodeBrowse = customerDeliveryAddBrowseObjectsParams.VatCountryCodeBrowse ?? throw new ArgumentNullException(nameof(customerDeliveryAddBrowseObjectsParams.VatCountryCodeBrowse));
-            _customersBrowse = customerDeliveryAddBrowseObjectsParams.CustomersBrowse ?? throw new ArgumentNullException(nameof(CustomersBrowse));
+            _customersBrowse = customerDeliveryAddBrowseObjectsParams.CustomersBrowse ?? throw new ArgumentNullException(nameof(customerDeliveryAddBrowseObjectsParams.CustomersBrowse));
         }
 
         /// <summary>

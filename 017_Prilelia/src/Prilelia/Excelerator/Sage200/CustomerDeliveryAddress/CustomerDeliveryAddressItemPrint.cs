@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Linq.Expressions;
 using Autofac.Extras.AggregateService;
 using Prilelia.Excelerator.Sage200.Finance.Printing;
@@ -34,5 +35,10 @@ namespace Prilelia.Excelerator.Sage200.CustomerDeliveryAddress
         protected override bool IsReport => true;
 
         protected override string BrowseSelectionCaption => "NL Accounts";
+
+        protected override bool PrintItems(List<string> selectedItems, string useLayoutName)
+        {
+            return _customerDeliveryAddressAPI.PrintItems(selectedItems, useLayoutName);
+        }
     }
 }

@@ -78,19 +78,20 @@ namespace Prilelia.Excelerator.Sage200.CustomerDeliveryAddress
 
             builder.Register((c, p) =>
             {
-                var serviceParams = c.Resolve<IBrowseServiceParams>();
-                return new CustomersBrowse(serviceParams);
+                var serviceParams = c.Resolve<ISLBrowseServiceParams>();
+                return new Prilelia.Excelerator.Sage200.Browses.CustomersBrowse(serviceParams.SLBrowseServices.CustomersByFieldsAsObjects,
+                    serviceParams.SLBrowseServices.GetCustomerMetadata, serviceParams, "CustomerDeliveryAddressCustomersBrowse");
             });
 
             builder.RegisterType<CustomerDeliveryAddressItemPrint>().As<IItemPrint>();
 
 			builder.Register((c, p) =>
 			{
-			  var browseSpecBase = c.Resolve<BrowseExceleratorBaseParams>();
-			  var browseParams = c.Resolve<IBrowseServiceParams>();
+			  var browseSpecBase = c.Resolve<Prilelia.Excelerator.Types.Browse.IBrowseExceleratorBaseParams>();
+			  var browseParams = c.Resolve<ISLBrowseServiceParams>();
 			  return new Prilelia.Excelerator.UI.Printing.PrintItemSelection(browseParams.SLBrowseServices.CustomersByFieldsAsObjects,
 														   browseParams.SLBrowseServices.GetCustomerMetadata,
-														   browseSpecBase, "CustomerPrint");
+														   browseSpecBase, "CustomerPrint", null);
 			});
 
 			builder.RegisterType<CustomerDeliveryAddressDocumentLayoutBrowse>().As<IDocumentLayoutBrowse>();

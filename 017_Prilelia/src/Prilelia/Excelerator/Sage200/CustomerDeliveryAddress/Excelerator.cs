@@ -235,6 +235,7 @@ namespace Prilelia.Excelerator.Sage200.CustomerDeliveryAddress
                                                         browseSpecBase, "CustomerPrint", null,
                                                         "https://help.vendor.example/articles/#!sage-200-excelerator-online-help-publication/printing");
 
+            InternalPrintItems();
         }
 
         /// <summary>

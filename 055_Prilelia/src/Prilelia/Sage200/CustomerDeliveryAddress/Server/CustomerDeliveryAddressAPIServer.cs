@@ -69,6 +69,44 @@ namespace Prilelia.Sage200.CustomerDeliveryAddress.Server
         }
 
         /// <summary>
+        /// Prints the delivery addresses of the customers given in one report over their accounts,
+        /// with the layout named (a leading '#' marks a layout picked from the list); false when
+        /// none of the references names a customer.
+        /// </summary>
+        public bool PrintItems(System.Collections.Generic.List<string> items, string useLayout)
+        {
+            if (items == null || items.Count == 0)
+                return true;
+
+            if (string.IsNullOrWhiteSpace(useLayout))
+                throw new System.ArgumentNullException(nameof(useLayout));
+
+            var keys = new System.Collections.Generic.List<object>();
+            foreach (var reference in items)
+            {
+                using (var customer = CustomerFactory.Factory.Fetch(reference))
+                {
+                    if (customer != null)
+                        keys.Add(customer.PrimaryKey.Value);
+                }
+            }
+
+            if (keys.Count == 0)
+                return false;
+
+            var criteria = new Sage.Accounting.Reporting.Criteria();
+            var criterion = criteria.Add();
+            criterion.Name = "Key_SLCustomerAccounts_SLCustomerAccountID";
+            criterion.Values = keys.ToArray();
+            var report = ReportingService.CreateReport();
+            report.FileName = useLayout.TrimStart('#');
+            report.OutputMode = Sage.Accounting.Reporting.OutputModeEnum.Print;
+            report.Criteria = criteria;
+            report.Run();
+            return true;
+        }
+
+        /// <summary>
         /// Returns the DTO even when validation fails; callers must read its error list to tell a
         /// rejected save from a successful one.
         /// </summary>

@@ -48,6 +48,9 @@ namespace Prilelia.Excelerator.Sage200.CustomerDeliveryAddress.Browses
 			SpreadsheetIOAPI.PutValue<CustomerDeliveryAddressItemDTO>(lineIndex, x => x.Country, item.Code);
 		}
 
+		protected override Task<List<BrowseMetadata>> InternalGetAvailableFields(BrowseServiceArgs serviceArgs) =>
+			Task.Run(InternalGetAvailableFieldsDTO<CodeAndNameDTO>);
+
 		#endregion
 
 		#region Protected Properties

@@ -10,6 +10,7 @@ using Prilelia.Excelerator.Types.Browse;
 using Prilelia.Excelerator.Types.MetaData;
 using Prilelia.Sage200.Finance.Server.Types.BrowseSchema;
 using Prilelia.Sage200.Types.Browse;
+using Prilelia.Sage200.Finance.Types.Browse;
 
 namespace Prilelia.Excelerator.Sage200.CustomerDeliveryAddress.Browses
 {

@@ -8,6 +8,11 @@ namespace Prilelia.Excelerator.Sage200.CustomerDeliveryAddress.Browses
 	/// </summary>
 	public class VATCountryCodeBrowse : ServiceCodeAndNameBrowse
 	{
+		public VATCountryCodeBrowse(IBrowseServiceParams browseServiceParams)
+			: base(browseServiceParams.BrowseServicesServer.GetCountries, browseServiceParams, "CustomerDeliveryAddressVATCountryCodeBrowseSettings")
+		{
+		}
+
 		#region Protected Properties
 
 		/// <summary>

@@ -1,0 +1,152 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using Autofac;
+using Autofac.Extras.AggregateService;
+using Prilelia.Excelerator.Core;
+using Prilelia.Excelerator.Sage200.CustomerDeliveryAddress;
+using Prilelia.Excelerator.Sage200.Finance;
+using Prilelia.Excelerator.Sage200.Services.CustomerDeliveryAddress;
+using Prilelia.Excelerator.Sage200.Types.Browse;
+using Prilelia.Excelerator.Sage200.Types.Interfaces;
+using Prilelia.Excelerator.Types.Interfaces;
+using Prilelia.Sage200.Finance.Types;
+using Prilelia.Tests.Sage200Traders;
+using Sage.Accounting.SalesLedger;
+using Xunit;
+using DeliveryAddresses = Prilelia.Excelerator.Sage200.CustomerDeliveryAddress.Excelerator;
+
+namespace Prilelia.Tests.Sage200Clients
+{
+    // The delivery addresses module (017) as CustomerDeliveryAddressObjectBindings joins it, over
+    // its server (055).
+    [Collection("Sage 200 company")]
+    public class DeliveryAddressModuleTests
+    {
+        private readonly NoWindow _window = new NoWindow();
+
+        private void DeliveryAddressObjects(ContainerBuilder builder)
+        {
+            builder.RegisterAggregateService<IS200ExceleratorBaseServiceAggregate>();
+            builder.RegisterAggregateService<ISLBrowseServiceParams>();
+            builder.RegisterType<CustomerDeliveryAddressOptionsService>().As<IOptionsConfigurationService>().InstancePerLifetimeScope();
+            builder.RegisterType<DeliveryAddresses>().AsSelf().InstancePerLifetimeScope();
+            builder.RegisterType<CustomerDeliveryAddressExceleratorService>().As<ExceleratorServicesBase>().PropertiesAutowired();
+            builder.Register(c =>
+            {
+                var sageApp = c.Resolve<Prilelia.API.Types.Interfaces.ISageApplication>();
+                return new DeliveryAddressesExcelMetadataSource(c.Resolve<IOptionsConfigurationService>(), () => sageApp.SageVersion);
+            }).As<IExcelMetaDataSource>();
+            builder.RegisterInstance(_window).As<IItemPrint>();
+        }
+
+        private ModuleSheet Sheet()
+        {
+            var sheet = new ModuleSheet(DeliveryAddressObjects, new Prilelia.Sage200.CustomerDeliveryAddress.Server.StandardObjectBindings());
+            sheet.AddRange("CustomerDeliveryAddressDTO.AccountReference", "$A$2:$A$5");
+            sheet.AddRange("CustomerDeliveryAddressItemDTO.Description", "$B$2:$B$5");
+            sheet.AddRange("CustomerDeliveryAddressItemDTO.AddressLine1", "$C$2:$C$5");
+            sheet.AddRange("CustomerDeliveryAddressItemDTO.DeliveryPostcode", "$D$2:$D$5");
+            sheet.AddRange("CustomerDeliveryAddressItemDTO.IsDefault", "$E$2:$E$5");
+            return sheet;
+        }
+
+        // A customer of its own for each test, so that runs repeat.
+        private static string NewCustomer()
+        {
+            var customer = CustomerFactory.Factory.CreateNew();
+            customer.Reference = TraderModule.NewReference('A');
+            customer.Name = "Addressed Ltd";
+            customer.Update();
+            return customer.Reference;
+        }
+
+        private static string Addresses(ModuleSheet f, string account) =>
+            string.Join(",", f.Module<ICustomerDeliveryAddressAPI>().GetCustomerDeliveryAddressDetails(account)
+                .CustomerDeliveryAddressItemList.Select(a => a.Description + ":" + a.AddressLine1 + ":" + a.IsDefault));
+
+        [Fact]
+        public void SaveBatch_SavesTheCustomersAddressesWithTheDefault()
+        {
+            using (var f = Sheet())
+            {
+                var account = NewCustomer();
+                f.Set("A2", account); f.Set("B2", "Warehouse"); f.Set("C2", "1 Dock Road"); f.Set("D2", "NE2 2DD"); f.Set("E2", "N");
+                f.Set("B3", "Shop"); f.Set("C3", "5 Market Place"); f.Set("D3", "NE3 3MP"); f.Set("E3", "Y");
+
+                f.Module<DeliveryAddresses>().SaveBatch();
+
+                Assert.Empty(f.User.Failures);
+                Assert.Equal("Warehouse:1 Dock Road:N,Shop:5 Market Place:Y", Addresses(f, account));
+            }
+        }
+
+        [Fact]
+        public void Download_PutsTheAddressesOfTheCustomersOnTheSheet()
+        {
+            using (var f = Sheet())
+            {
+                var account = NewCustomer();
+                f.Set("A2", account); f.Set("B2", "Depot"); f.Set("C2", "7 Yard Lane"); f.Set("E2", "Y");
+                f.Set("B3", "Office"); f.Set("C3", "9 High Street");
+                var module = f.Module<DeliveryAddresses>();
+                module.SaveBatch();
+                f.Set("B2", "typed over"); f.Set("B3", null); f.Set("C3", null);
+
+                module.Download();
+
+                Assert.Empty(f.User.Failures);
+                Assert.Equal(new object[] { account, "Depot", "7 Yard Lane", "Y" }, new[] { f.Get("A2"), f.Get("B2"), f.Get("C2"), f.Get("E2") });
+                Assert.Equal(new object[] { "Office", "9 High Street" }, new[] { f.Get("B3"), f.Get("C3") });
+            }
+        }
+
+        [Fact]
+        public void Download_WithNoCustomerOnTheSheet_SaysSo()
+        {
+            using (var f = Sheet())
+            {
+                f.Module<DeliveryAddresses>().Download();
+
+                Assert.Equal("No customer found. Please provide customer code for Download.", f.User.Failures.Single().Message);
+            }
+        }
+
+        // The item print hands the customers picked and the layout chosen to the module's API.
+        [Fact]
+        public void Print_WritesTheReportForTheCustomersPicked()
+        {
+            using (var f = Sheet())
+            {
+                var account = NewCustomer();
+
+                Assert.True(f.Module<ICustomerDeliveryAddressAPI>().PrintItems(new[] { account }.ToList(), "#Delivery Addresses.report"));
+
+                var report = File.ReadAllText(Directory.GetFiles(Sage.Accounting.Reporting.Report.Folder, "*-Delivery Addresses.report.txt").Max());
+                var key = CustomerFactory.Factory.Fetch(account).PrimaryKey.Value;
+                Assert.Contains("Key_SLCustomerAccounts_SLCustomerAccountID = " + key, report);
+            }
+        }
+
+        // A harmless mistake comes back against its row, and nothing is saved.
+        [Fact]
+        public void SaveBatch_AnUnknownCustomerOrASecondDefault_IsReportedAgainstItsRow()
+        {
+            using (var f = Sheet())
+            {
+                var account = NewCustomer();
+                f.Set("A2", "NOSUCH01"); f.Set("B2", "Depot");
+                var module = f.Module<DeliveryAddresses>();
+                module.SaveBatch();
+                f.Set("A2", account); f.Set("E2", "Y");
+                f.Set("B3", "Shop"); f.Set("E3", "Y");
+                module.SaveBatch();
+
+                Assert.Equal(new[] { "CustomerDataValidator.InvalidAccount", "DuplicateCheckValidator.DuplicateDefault" }, f.User.Errors.Select(e => e.MessageId));
+                Assert.Equal(1, Convert.ToInt32(f.User.Errors[0].SourceId));
+                Assert.Equal("", Addresses(f, account));
+            }
+        }
+    }
+}
