@@ -19,7 +19,7 @@ namespace Prilelia.Excelerator.Sage200.Customers
         private readonly FinanceCharges _financeChargesBrowse;
        
         private readonly HeadOfficeStatuses _headOfficeStatusesBrowse;
-        private readonly PriceBands _priceBandsBrowse;
+        private readonly Browses.PriceBands _priceBandsBrowse;
         private readonly HeadOfficeAccounts _headOfficeAccountsBrowse;
         private readonly OrderValueDiscounts _orderValueDiscountsBrowse;
         private readonly StatementLayouts _statementLayoutsBrowse;

@@ -20,6 +20,7 @@ using Prilelia.Sage200.Finance.Types.Browse;
 using Prilelia.Sage200.Types.Interfaces;
 using System;
 using System.Linq;
+using CustomersBrowse = Prilelia.Excelerator.Sage200.Customers.Browses.CustomersBrowse;
 
 namespace Prilelia.Excelerator.Sage200.Customers
 {
@@ -79,7 +80,7 @@ namespace Prilelia.Excelerator.Sage200.Customers
             builder.RegisterType<DiscountGroups>();
             builder.RegisterType<FinanceCharges>();
             builder.RegisterType<HeadOfficeStatuses>();
-            builder.RegisterType<PriceBands>();
+            builder.RegisterType<Browses.PriceBands>();
             builder.RegisterType<HeadOfficeAccounts>();
             builder.RegisterType<OrderValueDiscounts>();
             builder.RegisterType<StatementLayouts>();
@@ -97,9 +98,9 @@ namespace Prilelia.Excelerator.Sage200.Customers
                 var legacyParams = c.Resolve<IBrowseServiceBaseParams>();
                 var exceleratorParasms = legacyParams as IBrowseExceleratorBaseParams;
                 var browseService = c.Resolve<ISLBrowseServices>();
-                return new PrintItemSelection(browseService.CustomersByFieldsAsObjects, browseService.GetCustomerMetadata, exceleratorParasms, "CustomerToPrint", helpPageLocation: "https://help.vendor.example/articles/#!sage-200-excelerator-online-help-publication/printing");
+                return new PrintItemSelection(browseService.CustomersByFieldsAsObjects, browseService.GetCustomerMetadata, exceleratorParasms, "CustomerToPrint", null, "https://help.vendor.example/articles/#!sage-200-excelerator-online-help-publication/printing");
             });
-            builder.Register((c, _) => new AnalysisCodesBrowse(c.Resolve<IBrowseExceleratorBaseParams>(), AnalysisCategory.TraderOther));
+            builder.Register((c, _) => new AnalysisCodesBrowse(c.Resolve<ISLBrowseServices>().GetAnalysisCodes, c.Resolve<IBrowseExceleratorBaseParams>()));
             // A trader range validator typed for customers stands in for the general
             // RangeStatusValidator.
             builder.Register<RangeStatusValidator>((c, _) => new TraderRangeStatusValidator<CustomerDTO>(c.Resolve<ISpreadsheetIO>(),

@@ -94,7 +94,7 @@ namespace Prilelia.Excelerator.Sage200.Customers
                 return;
             }
 
-            Delete(LoadSheet());
+            Delete((CustomerBaseDTO)ExceleratorServicesBase.LoadSheet());
         }       
 
         public void Print()

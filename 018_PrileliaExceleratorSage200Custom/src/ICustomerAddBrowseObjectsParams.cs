@@ -17,7 +17,7 @@ namespace Prilelia.Excelerator.Sage200.Customers
 
 		HeadOfficeStatuses HeadOfficeStatusesBrowse { get; set; }
 
-		PriceBands PriceBandsBrowse { get; set; }
+		Browses.PriceBands PriceBandsBrowse { get; set; }
 		HeadOfficeAccounts HeadOfficeAccountsBrowse { get; set; }
 		OrderValueDiscounts OrderValueDiscountsBrowse { get; set; }
 		StatementLayouts StatementLayoutsBrowse { get; set; }

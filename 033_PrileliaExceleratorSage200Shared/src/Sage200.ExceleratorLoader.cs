@@ -42,7 +42,7 @@ namespace Prilelia.Excelerator.Sage200.Shared
         /// Static, so every loader instance in the process shares one Sage application and one
         /// session context.
         /// </summary>
-        private static ISageApplication _sageApplication;
+        private static Prilelia.API.Types.Interfaces.ISageApplication _sageApplication;
         private static ISessionContext _sessionContext;
         private readonly IProductState _productState;
         private bool _defaultGroupVisibility;
@@ -165,6 +165,9 @@ namespace Prilelia.Excelerator.Sage200.Shared
             _productState.Settings["MenuSelectedCompany"] = companyToLoad;
 
             _menuSelectedCompany = companyToLoad.Name;
+
+            // What was cached for the company before goes.
+            EventPublisher.Publish(new Prilelia.Sage200.Types.CompanyChangedEvent());
 
             var ass = new AuthenticationSettingsService();
             // Settings are read on a background task; the continuation then writes the company

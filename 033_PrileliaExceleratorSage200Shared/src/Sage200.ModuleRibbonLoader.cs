@@ -60,9 +60,29 @@ namespace Prilelia.Excelerator.Sage200.Shared
             //Since the id is [product]_License_[selectedgroup], we can take third index
             SelectedGroup = Conversions.ToInteger(idParts[2]);
 
-            // The string overload calls itself with the group number, e.g. "3", which has no
-            // underscore, so idParts[2] is out of range on that call.
-            EnterLicence(this.SelectedGroup.ToString());
+            EnterLicence(SelectedGroup);
+        }
+
+        /// <summary>
+        /// Shows the licence of the module in this group: licensed, demo or why not, and its
+        /// expiry.
+        /// </summary>
+        public void EnterLicence(int group)
+        {
+            var exBase = AssemblyLoader.CreateObject(group);
+            new Prilelia.Excelerator.Standard.frmLic(exBase.BusinessAPI.LicenceService, (Prilelia.Excelerator.Configuration.IExConfiguration)ExConfiguration).Display();
+        }
+
+        /// <summary>
+        /// Each module's group ends with its License button.
+        /// </summary>
+        public override void LoadRibbonGroups(ADXRibbonTab ribbonTab, ModuleDefinitionList modules, string tagPrefix)
+        {
+            base.LoadRibbonGroups(ribbonTab, modules, tagPrefix);
+            for (int group = 0; group < modules.Count; group++)
+            {
+                AddLicenseRibbonButton(modules[group].RibbonGroup, group);
+            }
         }
 
         /// <summary>

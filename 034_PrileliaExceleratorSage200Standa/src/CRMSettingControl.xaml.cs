@@ -11,6 +11,7 @@ namespace Prilelia.Excelerator.Sage200.Standard
         /// </summary>
         public CRMSettingControl()
         {
+            InitializeComponent();
         }
     }
 }

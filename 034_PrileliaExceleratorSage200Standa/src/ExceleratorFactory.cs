@@ -1,5 +1,4 @@
 using Autofac;
-using Prilelia.Excelerator.Sage.Data;
 using Prilelia.Excelerator.Sage200.Standard.Core;
 using Prilelia.Excelerator.Sage200.Standard.CRM;
 using Prilelia.Excelerator.Sage200.Standard.My;
@@ -8,7 +7,6 @@ using Prilelia.Excelerator.Sage200.Types;
 using Prilelia.Excelerator.Types.Exceptions;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.UI;
-using Prilelia.Excelerator.UI.Controls;
 using Prilelia.Licence;
 using Prilelia.DTO.Base;
 

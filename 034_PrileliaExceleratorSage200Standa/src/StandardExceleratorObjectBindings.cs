@@ -52,7 +52,7 @@ namespace Prilelia.Excelerator.Sage200.Standard
                 {
                     var ctx = c.Resolve<IComponentContext>();
                     return new CompanyNameProvider(ctx.Resolve<IReadonlyExcelMetaDataCache>(), ctx.Resolve<ISpreadsheetIOAPI>(),
-                        ctx.Resolve<IReadonlyRangeGroupStatusCache>(), ctx.Resolve<IProductState>(), ctx.Resolve<ISageApplication>());
+                        ctx.Resolve<IReadonlyRangeGroupStatusCache>(), ctx.Resolve<IProductState>(), ctx.Resolve<Prilelia.API.Types.Interfaces.ISageApplication>());
                 }).InstancePerLifetimeScope().As<Autofac.Events.IHandleEvent<Prilelia.Excelerator.Types.Events.PreloadCompanyEvent>>().As<Prilelia.Excelerator.Types.Interfaces.ICompanyNameProvider>();
 
             builder.Register((c, p) =>
@@ -66,7 +66,7 @@ namespace Prilelia.Excelerator.Sage200.Standard
                 return new FileSaveProvider(compNames.GetCurrentCompanyName, spreadsheetApi.ExportActiveSheet, eventPublisher, productState);
             }).As<IFileSaveProvider>();
 
-            builder.RegisterType<CrmSettings>();
+            builder.RegisterType<CrmSettings>().AsSelf().As<Prilelia.Sage200.Server.Types.Interfaces.ICRMSettings>();
             builder.RegisterType<BrowseSettingsService>().As<IBrowseSettingsService>();
             builder.RegisterType<PluginsPath>().As<IPluginsPath>();
 

@@ -50,6 +50,6 @@ namespace Prilelia.Excelerator.Sage200.Standard
 			licence.WriteLicenseFile(FullPath());
 		}
 
-		public LicenceStoreType LicenceStoreType => LicenceStoreType.FileBased;
+		public LicenceStoreType LicenceStoreType => LicenceStoreType.Standard;
 	}
 }

@@ -20,7 +20,8 @@ Public MustInherit Class StockCodeBase
     ''' Only the starting value. ConfigureBrowse below turns multi-selection on, so after
     ''' configuration this browse always allows several rows.
     ''' </summary>
-    Public Sub New()
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
         IsMultiSelectionAllowed = False
     End Sub
     ''' <summary>
@@ -84,8 +85,8 @@ Public Class StockGLCategories
     <Base.Dependency>
     Public Property DistributionBrowseAPI As IDistributionBrowseAPI
 
-    Public Sub New()
-        MyBase.New
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
         IsMultiSelectionAllowed = False
     End Sub
 
@@ -140,8 +141,8 @@ Public Class StockUnits
     <Base.Dependency>
     Public Property DistributionBrowseAPI As IDistributionBrowseAPI
 
-    Public Sub New()
-        MyBase.New
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
         IsMultiSelectionAllowed = False
     End Sub
 
@@ -186,8 +187,8 @@ Public Class Suppliers
     <Base.Dependency>
     Public Property DistributionBrowseAPI As IDistributionBrowseAPI
 
-    Public Sub New()
-        MyBase.New
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
         IsMultiSelectionAllowed = True
     End Sub
 
@@ -233,8 +234,8 @@ Public Class VATTypes
     <Base.Dependency>
     Public Property DistributionBrowseAPI As IDistributionBrowseAPI
 
-    Public Sub New()
-        MyBase.New
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
         IsMultiSelectionAllowed = False
     End Sub
     Protected Sub AddColumns(propertyList As List(Of ColumnDetails))
@@ -276,8 +277,8 @@ Public MustInherit Class ProductGroupsBase
     <Base.Dependency>
     Public Property DistributionBrowseAPI As IDistributionBrowseAPI
 
-    Public Sub New()
-        MyBase.New
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
 
         IsMultiSelectionAllowed = False
     End Sub

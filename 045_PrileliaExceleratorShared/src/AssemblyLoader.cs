@@ -32,7 +32,7 @@ namespace Prilelia.Excelerator.Shared
         /// Returns null instead of throwing. The error is published to the user only when
         /// displayException is set.
         /// </summary>
-        public ExceleratorBase CreateObjectLogException(ExceleratorModuleDef exModuleDef, bool displayException)
+        public ExceleratorBase CreateObjectLogException(ExceleratorModuleDef exModuleDef, bool displayException = true)
         {
             try
             {

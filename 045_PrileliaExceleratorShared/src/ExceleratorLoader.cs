@@ -11,7 +11,7 @@ namespace Prilelia.Excelerator.Shared
     /// on Excel's menus and runs their methods. This part serves the cell's right-click menu:
     /// the modules' context menus, their items for the cell, and the item chosen.
     /// </summary>
-    public abstract class ExceleratorLoader
+    public abstract partial class ExceleratorLoader
     {
         public static readonly ILog Logger = LogManager.GetLogger("Logger");
 

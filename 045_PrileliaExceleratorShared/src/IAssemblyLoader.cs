@@ -13,7 +13,7 @@ namespace Prilelia.Excelerator.Shared
         event BeforeCreateFactoryEventHandler BeforeCreateFactory;
         event AfterCreateObjectEventHandler AfterCreateObject;
 
-        ExceleratorBase CreateObjectLogException(ExceleratorModuleDef exModuleDef, bool displayException);
+        ExceleratorBase CreateObjectLogException(ExceleratorModuleDef exModuleDef, bool displayException = true);
         ExceleratorBase CreateObject(string idString);
         ExceleratorBase CreateObject(int group);
         ExceleratorBase GetExceleratorBase(int group);

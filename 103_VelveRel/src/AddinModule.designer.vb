@@ -6,7 +6,7 @@ Partial Class AddinModule
     Protected components As System.ComponentModel.IContainer
 
     Protected Function CreateProductContainerObject() As Castle.Windsor.IWindsorContainer
-        Return Prilelia.Excelerator.Enterprise.ContainerProvider.GetContainer()
+        Return GetExternalContainer(My.Settings.ContainerAssembly, My.Settings.ContainerType)
     End Function
 
     ''' <summary>

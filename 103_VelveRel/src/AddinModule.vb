@@ -282,7 +282,7 @@ Public Class AddinModule
     Private Sub AdxKeyboardShortcut1_Action(sender As Object) Handles AdxKeyboardShortcut1.Action
         ' InvokeBrowse returns False when the active cell has no browse, and the user is told
         ' so.
-        If Not CreateExceleratorLoader.InvokeBrowse Then
+        If Not CreateExceleratorLoader.InvokeBrowse.Item1 Then
             AppErrorHandler("No browse available for this cell")
         End If
     End Sub
@@ -342,13 +342,12 @@ Public Class AddinModule
 
 
     ''' <summary>
-    ''' The application is assigned to both SpreadsheetIO and SpreadsheetAPI, but only when the
-    ''' API has none yet. An application already set on the object is left alone.
+    ''' The application is assigned to the SpreadsheetAPI, but only when the API has none yet. An
+    ''' application already set on the object is left alone.
     ''' </summary>
     Protected Sub WireInExBaseHandler(exBase As ExceleratorBase)
-        If CType(exBase.SpreadsheetAPI, ExcelSpreadsheetAPI).CurrentApplication Is Nothing Then
-            CType(exBase.SpreadsheetIO, ExcelSpreadsheetIO).CurrentApplication = ExcelApp
-            CType(exBase.SpreadsheetAPI, ExcelSpreadsheetAPI).CurrentApplication = ExcelApp
+        If CType(exBase.SpreadsheetAPI, Prilelia.Excelerator.Excel.ExcelSpreadsheetAPI).CurrentApplication Is Nothing Then
+            CType(exBase.SpreadsheetAPI, Prilelia.Excelerator.Excel.ExcelSpreadsheetAPI).CurrentApplication = ExcelApp
         End If
 
         _checkFastEntry = True

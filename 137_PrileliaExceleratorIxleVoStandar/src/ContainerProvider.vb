@@ -23,12 +23,23 @@ Public Class ContainerProvider
     Public Shared Function GetContainer() As IWindsorContainer
         If _container Is Nothing Then
             _container = New WindsorContainer
+            'The module factories make each module in a scope of this container, which sends the
+            'module's events to the add-in's dialogs.
+            Dim modules As New Autofac.ContainerBuilder
+            Autofac.Events.RegistrationExtensions.RegisterEventing(modules)
+            Autofac.RegistrationExtensions.Register(modules, Function(c) _container.Resolve(Of Prilelia.API.Types.Interfaces.IPluginsPath)()).As(Of Prilelia.API.Types.Interfaces.IPluginsPath)()
+            Autofac.RegistrationExtensions.RegisterType(Of ExceleratorFactoryBase.GlobalEventHandler)(modules).As(Of ExceleratorFactoryBase.GlobalEventHandler, Autofac.Events.IHandleEvent(Of Prilelia.Excelerator.Types.Events.IGlobalEvent))().InstancePerLifetimeScope()
+            Autofac.RegistrationExtensions.Register(modules, Function(c) CType(AddinExpress.MSO.ADXAddinModule.CurrentInstance.HostApplication, Microsoft.Office.Interop.Excel.Application)).SingleInstance()
+            Autofac.RegistrationExtensions.Register(modules, Function(c) New ExcelUIBroker(Function() AddinExpress.MSO.ADXAddinModule.CurrentInstance.HostApplication.Version, _container.Resolve(Of IPaneProvider)(),
+                                                           _container.Resolve(Of IExConfiguration)(), Nothing)).As(Of Autofac.Events.IHandleEvent(Of Prilelia.Excelerator.Types.Events.IClientUIEvent))().SingleInstance()
+            Dim modulesScope = modules.Build()
             'Register core shared assembly here:
             With _container
                 .Register(Component.For(Of ISpreadsheetAPI)().ImplementedBy(Of ExcelSpreadsheetAPI).LifestyleSingleton)
                 .Register(Component.For(Of IModuleOrderProvider)().ImplementedBy(Of ModuleOrderListProvider).LifestyleSingleton.DependsOn(Dependency.OnValue("FileName", "StandardModuleList")))
                 .Register(Component.For(Of IAssemblyDefinitionsDAO)().ImplementedBy(Of AssemblyDefinitionsDAO).LifestyleSingleton)
-                .Register(Component.For(Of IAssemblyLoader)().ImplementedBy(Of AssemblyLoader).LifestyleSingleton)
+                .Register(Component.For(Of IAssemblyLoader)().ImplementedBy(Of AssemblyLoader).LifestyleSingleton.DependsOn(
+                          Dependency.OnValue(Of Autofac.ILifetimeScope)(modulesScope), Dependency.OnValue(Of Autofac.Events.IEventPublisher)(Autofac.ResolutionExtensions.Resolve(Of Autofac.Events.IEventPublisher)(modulesScope))))
                 'Resolve the Loader object with the standard loader
                 .Register(Component.For(Of ExceleratorLoader)().ImplementedBy(Of StandardExceleratorLoader).LifestyleSingleton)
                 'Here we specify the abstract Config as being specifically of type StandardExConfig, this instance will have additional Standard specific props and functions:

@@ -18,7 +18,40 @@ Public MustInherit Class ExceleratorFactory : Inherits ExceleratorFactoryBase
     Protected Sub New()
     End Sub
 
-    Public Overrides Function CreateExcelerator() As ExceleratorBase
+    ''' <summary>
+    ''' Where the module's object definitions are, e.g. "assembly://Asm/Ns/ModuleObjects.xml".
+    ''' </summary>
+    Protected MustOverride ReadOnly Property AssemblyPath As String
+
+    Private _applicationContext As Spring.Context.IApplicationContext
+
+    ''' <summary>
+    ''' The module's objects, made from its definitions on first use.
+    ''' </summary>
+    Protected ReadOnly Property ApplicationContext As Spring.Context.IApplicationContext
+        Get
+            If _applicationContext Is Nothing Then
+                BeforeCreateContext()
+                _applicationContext = New Spring.Context.Support.XmlApplicationContext(AssemblyPath)
+            End If
+            Return _applicationContext
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The module comes from its object definitions, not from the add-in's container.
+    ''' </summary>
+    Protected Overrides Function InternalCreateExcelerator(parentScope As Autofac.ILifetimeScope) As ExceleratorBase
+        Return CreateExcelerator()
+    End Function
+
+    Protected Overrides ReadOnly Property ObjectConfiguration As Autofac.Module
+        Get
+            Return Nothing
+        End Get
+    End Property
+
+    Public Overridable Function CreateExcelerator() As ExceleratorBase
         Dim excelerator As ExceleratorBase = ApplicationContext.GetObject("Excelerator")
         Dim configProvider As IConfigurationProvider = ApplicationContext.GetObject("ConfigurationProvider")
         Dim companyNameProvider As ICompanyNameProvider = ApplicationContext.GetObject("CompanyNameProvider")

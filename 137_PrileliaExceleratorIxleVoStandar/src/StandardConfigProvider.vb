@@ -31,7 +31,7 @@ Public Class StandardConfigProvider
             If Not useMaster Then
                 Throw New ApplicationException("The sage_company range should not be used unless the central Excel Companies option is selected")
             End If
-            Dim masterConnectionConfig As MasterConnectionConfigurationElement = connectionSection.MasterConnectionConfig
+            Dim masterConnectionConfig As Prilelia.IxleVo.Common.SageConfiguration.DBConnectionDetails = connectionSection.MasterConnectionConfig
             Dim config As Configuration.SageConnectionConfig = Me.ConnectionServices.GetConnectionFromMaster(companyName, masterConnectionConfig)
             Dim des As New clsDES
             des.Key = ServiceEncryptKey
@@ -59,6 +59,6 @@ Public Class StandardConfigProvider
     End Sub
 
     Public Function GetConfiguration() As ISageConfiguration Implements IConfigurationProvider.GetConfiguration
-        Return New StandardConfiguration
+        Return New Prilelia.IxleVo.Common.SageConfiguration.SageConfig
     End Function
 End Class

@@ -201,31 +201,21 @@ Public Class StandardExceleratorServices
 		End Function
 
 		Private Async Function OpenConnection(dbConnectionParametersArgs As DBConnectionParametersArgs _
-			) As Task(Of SqlClient.SqlConnection)
-			Dim dbConnParams = dbConnectionParametersArgs.ConnectionParams
-			Dim builder As New System.Data.SqlClient.SqlConnectionStringBuilder() _
-				With {.DataSource = dbConnParams.Server,
-					  .IntegratedSecurity = dbConnParams.IntegratedSecurity,
-					  .MultiSubnetFailover = dbConnParams.MultiSubnetFailover,
-					  .InitialCatalog = dbConnParams.Database}
-
-			Dim dbConn As New System.Data.SqlClient.SqlConnection(builder.ConnectionString)
-			' The password goes in through SqlCredential rather than the connection string.
-			' SqlClient rejects a credential combined with Integrated Security, so it is set only
-			' when that is off.
-			If Not builder.IntegratedSecurity Then
-				dbConn.Credential = New System.Data.SqlClient.SqlCredential(dbConnParams.UserName,
-																			dbConnParams.Password)
-			End If
+			) As Task(Of System.Data.Common.DbConnection)
+			' The connection is opened as the company's connections are: through the provider of the
+			' connection details.
+			Dim details As New DBConnectionDetails
+			CopyModelToSection(details, dbConnectionParametersArgs.ConnectionParams)
+			Dim provider = Spring.Data.Common.DbProviderFactory.GetDbProvider(details.Provider)
+			provider.ConnectionString = details.GetConnectionString()
+			Dim dbConn = CType(provider.CreateConnection(), System.Data.Common.DbConnection)
 
 			Try
 				Await dbConn.OpenAsync(dbConnectionParametersArgs.Token)
 				Return dbConn
-			Catch ex As System.Data.SqlClient.SqlException
-				For Each currError As SqlClient.SqlError In ex.Errors
-					dbConnectionParametersArgs.ValidationResults.Add(
-						New ErrorMessageDTO() With {.Description = currError.Message})
-				Next
+			Catch ex As System.Data.Common.DbException
+				dbConnectionParametersArgs.ValidationResults.Add(
+					New ErrorMessageDTO() With {.Description = ex.Message})
 
 				Return Nothing
 			End Try
@@ -240,19 +230,17 @@ Public Class StandardExceleratorServices
 				Try
 					' Expects an ExcelCompanies table whose first two columns are strings;
 					' GetString throws on a NULL value.
-					Using cmd = New SqlClient.SqlCommand("SELECT Company, Description FROM ExcelCompanies",
-														 dbConn)
-						Dim dr As SqlClient.SqlDataReader
+					Using cmd = dbConn.CreateCommand()
+						cmd.CommandText = "SELECT Company, Description FROM ExcelCompanies"
+						Dim dr As System.Data.Common.DbDataReader
 						dr = Await cmd.ExecuteReaderAsync(serviceArgs.Token)
 						While dr.Read
 							results.Add(New IDDescriptionViewModel(dr.GetString(0), dr.GetString(1)))
 						End While
 					End Using
-				Catch ex As System.Data.SqlClient.SqlException
-					For Each currError As SqlClient.SqlError In ex.Errors
-						serviceArgs.ValidationResults.Add(
-							New ErrorMessageDTO() With {.Description = currError.Message})
-					Next
+				Catch ex As System.Data.Common.DbException
+					serviceArgs.ValidationResults.Add(
+						New ErrorMessageDTO() With {.Description = ex.Message})
 				End Try
 
 				dbConn.Close()

@@ -56,7 +56,7 @@ Friend Module Program
         ' Excel: the application, then its COM add-in, the class registered under the ProgId in the
         ' add-in's assembly (a class without ProgId is registered under its full name).
         Dim excelType = GetType(Excel.Application)
-        ExcelApp = CType(Interaction.CreateObject("Excel.Application"), Excel.Application)
+        ExcelApp = CType(Activator.CreateInstance(excelType), Excel.Application)
         Dim addinType = Assembly.LoadFrom(args(0)).GetTypes().FirstOrDefault(
             Function(t) String.Equals(If(CType(Attribute.GetCustomAttribute(t, GetType(Runtime.InteropServices.ProgIdAttribute)), Runtime.InteropServices.ProgIdAttribute)?.Value, t.FullName), args(1), StringComparison.OrdinalIgnoreCase))
         If addinType Is Nothing Then

@@ -995,6 +995,20 @@ namespace Prilelia.Excelerator.Core
 
 		public string BrowseComponentName { get; set; }
 
+		/// <summary>
+		/// The sheet reader and writer under SpreadsheetIOAPI, whose events tell when the module
+		/// puts values on the sheet or clears ranges.
+		/// </summary>
+		public Prilelia.Excelerator.Types.Interfaces.ISpreadsheetIO SpreadsheetIO => (SpreadsheetIOAPI as Prilelia.Excelerator.Core.SpreadsheetIOAPI)?.SpreadsheetIO;
+
+		/// <summary>
+		/// The company entered on the sheet, for the providers that ask which company to use.
+		/// </summary>
+		public virtual void GetEnteredCompany(ref string company)
+		{
+			SpreadsheetAPI.GetEnteredCompany(ref company);
+		}
+
 		public bool BrowseRanges()
 		{
 			object value = SpreadsheetIOAPI.GetActiveRangeValue() ?? string.Empty;

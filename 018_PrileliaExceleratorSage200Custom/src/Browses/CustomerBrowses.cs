@@ -4,7 +4,7 @@ using System.Windows.Forms;
 using Prilelia.DTO.Base;
 using Prilelia.Excelerator.Sage200.Browses;
 using Prilelia.Excelerator.Sage200.Customers.Browses;
-using Prilelia.Excelerator.Types.Browse.ColumnDetails;
+using static Prilelia.Excelerator.Types.Browse.ColumnDetails;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.UI.BrowseCore;
 using Prilelia.Sage200.Finance.Server.Types;
@@ -51,7 +51,7 @@ namespace Prilelia.Excelerator.Sage200.Customers.Browses
 			// caption are set on it.
 			if( ItemSource == null)
 			{
-				ItemSource = new Excelerator.Types.Browse.ItemSource<CustomerBrowseDTO>();
+				ItemSource = new Prilelia.Excelerator.Types.Browse.ItemSource<CustomerBrowseDTO>();
 			}
 
 			// Width and height are fractions of the primary screen's working area, so a 1920x1040
@@ -61,13 +61,13 @@ namespace Prilelia.Excelerator.Sage200.Customers.Browses
 			BrowseForm.OverrideHeight = (int)(System.Math.Round( Screen.PrimaryScreen.WorkingArea.Height * 0.5));
 
 			ItemSource.PropertiesToDisplay.Add( 
-				ColumnFactoryT1.Create( "Name", x => x.AccountReference).SetColumnWidthType( DataGridUnitType.SizeToHeader));
+				ColumnFactoryT1.Create( "Name", x => x.AccountReference).SetColumnWidthType( DataGridUnitType.Auto));
 
 			ItemSource.PropertiesToDisplay.Add( 
-				ColumnFactoryT1.Create( "Description", x => x.AccountName).SetColumnWidthType( DataGridUnitType.SizeToAllCells));
+				ColumnFactoryT1.Create( "Description", x => x.AccountName).SetColumnWidthType( DataGridUnitType.Auto));
 
 			ItemSource.PropertiesToDisplay.Add( 
-				ColumnFactoryT1.Create( "Currency", x => x.ShortName).SetColumnWidthType( DataGridUnitType.SizeToAllCells));
+				ColumnFactoryT1.Create( "Currency", x => x.ShortName).SetColumnWidthType( DataGridUnitType.Auto));
 
 			ItemSource.Caption = "Head office accounts";
 
@@ -99,7 +99,7 @@ namespace Prilelia.Excelerator.Sage200.Customers.Browses
 		private ICustomerAPI _traderAPI;
 
 		public OrderValueDiscounts( ICustomerAPI traderAPI, 
-			Excelerator.Sage200.Types.Browse.IBrowseServiceParams browseServiceParams)
+			Prilelia.Excelerator.Sage200.Types.Browse.IBrowseServiceParams browseServiceParams)
 			:base( browseServiceParams)
 		{
 			_traderAPI = traderAPI ?? throw new System.ArgumentNullException( nameof( traderAPI));
@@ -132,7 +132,7 @@ namespace Prilelia.Excelerator.Sage200.Customers.Browses
 	{
 		private readonly ICustomerAPI _traderAPI;
 
-		public CreditNoteLayouts( ICustomerAPI traderAPI, Excelerator.Sage200.Types.Browse.IBrowseServiceParams browseServiceParams) 
+		public CreditNoteLayouts( ICustomerAPI traderAPI, Prilelia.Excelerator.Sage200.Types.Browse.IBrowseServiceParams browseServiceParams) 
 			: base( browseServiceParams)
 		{
 			_traderAPI = traderAPI ?? throw new System.ArgumentNullException(nameof(traderAPI));
@@ -150,7 +150,7 @@ namespace Prilelia.Excelerator.Sage200.Customers.Browses
 	{
 		private readonly ICustomerAPI _traderAPI;
 
-		public SalesInvoiceLayouts( ICustomerAPI traderAPI, Excelerator.Sage200.Types.Browse.IBrowseServiceParams browseServiceParams) : base( browseServiceParams)
+		public SalesInvoiceLayouts( ICustomerAPI traderAPI, Prilelia.Excelerator.Sage200.Types.Browse.IBrowseServiceParams browseServiceParams) : base( browseServiceParams)
 		{
 			_traderAPI = traderAPI ?? throw new System.ArgumentNullException(nameof(traderAPI));
 		}
@@ -171,7 +171,7 @@ namespace Prilelia.Excelerator.Sage200.Customers.Browses
 	{
 		private readonly ICustomerAPI _traderAPI;
 
-		public HeadOfficeStatuses( ICustomerAPI traderAPI, Excelerator.Sage200.Types.Browse.IBrowseServiceParams browseServiceParams) : base( browseServiceParams)
+		public HeadOfficeStatuses( ICustomerAPI traderAPI, Prilelia.Excelerator.Sage200.Types.Browse.IBrowseServiceParams browseServiceParams) : base( browseServiceParams)
 		{
 			_traderAPI = traderAPI ?? throw new System.ArgumentNullException(nameof(traderAPI));
 		}
@@ -188,7 +188,7 @@ namespace Prilelia.Excelerator.Sage200.Customers.Browses
 	{
 		private readonly ICustomerAPI _traderAPI;
 
-		public DiscountGroups( ICustomerAPI traderAPI, Excelerator.Sage200.Types.Browse.IBrowseServiceParams browseServiceParams) : base( browseServiceParams)
+		public DiscountGroups( ICustomerAPI traderAPI, Prilelia.Excelerator.Sage200.Types.Browse.IBrowseServiceParams browseServiceParams) : base( browseServiceParams)
 		{
 			_traderAPI = traderAPI ?? throw new System.ArgumentNullException(nameof(traderAPI));
 		}
@@ -205,7 +205,7 @@ namespace Prilelia.Excelerator.Sage200.Customers.Browses
 	{
 		private ICustomerAPI _traderAPI;
 
-		public PriceBands( ICustomerAPI traderAPI, Excelerator.Sage200.Types.Browse.IBrowseServiceParams browseServiceParams) 
+		public PriceBands( ICustomerAPI traderAPI, Prilelia.Excelerator.Sage200.Types.Browse.IBrowseServiceParams browseServiceParams) 
 			: base( browseServiceParams)
 		{
 			_traderAPI = traderAPI ?? throw new System.ArgumentNullException( nameof( traderAPI));
@@ -241,7 +241,7 @@ namespace Prilelia.Excelerator.Sage200.Customers.Browses
 	{
 		private readonly ICustomerAPI _traderAPI;
 
-		public StatementLayouts( ICustomerAPI traderAPI, Excelerator.Sage200.Types.Browse.IBrowseServiceParams browseServiceParams) : base( browseServiceParams)
+		public StatementLayouts( ICustomerAPI traderAPI, Prilelia.Excelerator.Sage200.Types.Browse.IBrowseServiceParams browseServiceParams) : base( browseServiceParams)
 		{
 			_traderAPI = traderAPI ?? throw new System.ArgumentNullException(nameof(traderAPI));
 		}
@@ -258,7 +258,7 @@ namespace Prilelia.Excelerator.Sage200.Customers.Browses
 	{
 		private readonly ICustomerAPI _traderAPI;
 
-		public FinanceCharges( ICustomerAPI traderAPI, Excelerator.Sage200.Types.Browse.IBrowseServiceParams browseServiceParams) : base( browseServiceParams)
+		public FinanceCharges( ICustomerAPI traderAPI, Prilelia.Excelerator.Sage200.Types.Browse.IBrowseServiceParams browseServiceParams) : base( browseServiceParams)
 		{
 			_traderAPI = traderAPI ?? throw new System.ArgumentNullException(nameof(traderAPI));
 		}

@@ -2,7 +2,6 @@ using Prilelia.DTO.Base.Models;
 using Prilelia.Excelerator.Sage200.Browses.BaseBrowses;
 using Prilelia.Excelerator.Types;
 using Prilelia.Excelerator.Types.Ranges;
-using Prilelia.Sage200.Finance.Server.Types.Sales.SalesOrder;
 using Prilelia.Sage200.Finance.Types;
 
 namespace Prilelia.Excelerator.Sage200.Customers.Browses

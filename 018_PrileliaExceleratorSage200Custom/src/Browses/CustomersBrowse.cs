@@ -6,7 +6,6 @@ using Prilelia.Excelerator.Types.Ranges;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Server.Types.SalesLedger;
 using Prilelia.Sage200.Finance.Types;
-using Prilelia.Sage200.Finance.Types.Enums;
 using Prilelia.Sage200.Types.Interfaces;
 using System;
 using System.Collections.Generic;
@@ -14,11 +13,26 @@ using System.Linq;
 using System.Windows.Forms;
 using Autofac;
 using Prilelia.Excelerator.Sage200.Types.Interfaces;
+using Prilelia.Excelerator.Sage200.Types.Browse;
+using Prilelia.Excelerator.UI.ViewModels;
 
 namespace Prilelia.Excelerator.Sage200.Customers.Browses
 {
     public class CustomersBrowse : Sage200.Browses.CustomersBrowse, IMasterDownloadBrowse
     {
+        /// <summary>
+        /// The browse lists the customers; the customers picked are downloaded in full through
+        /// the master API and handed to onSelected with the row to start at.
+        /// </summary>
+        public CustomersBrowse(ISLBrowseServiceParams slBrowseServiceParams, IMasterAPI<CustomerDTO> masterAPI,
+            Action<BasicBrowseViewModel, int> onSelected, string settingsFileName)
+            : base(slBrowseServiceParams.SLBrowseServices.CustomersByFieldsAsObjects, slBrowseServiceParams.SLBrowseServices.GetCustomerMetadata,
+                slBrowseServiceParams.SLBrowseServices.CustomersByFieldsAsObjects, args => GetCustomerForAccountRef((Prilelia.Sage200.Types.Browse.MasterDataServiceArgs)args, masterAPI),
+                onSelected, slBrowseServiceParams, settingsFileName)
+        {
+            AreAllRangesMappedFunc = AreAllRangesMapped;
+        }
+
         protected override void InitialiseViewModel()
         {
             base.InitialiseViewModel();

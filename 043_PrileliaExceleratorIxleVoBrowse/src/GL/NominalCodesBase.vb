@@ -13,12 +13,16 @@ Namespace GL
 
         Inherits SimpleBrowseBase(Of PostingCodeDownloadDTO)
 
+        Protected Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
+
         Protected Overrides Sub ConfigureBrowse()
-            Dim Propertylist As New List(Of Forms.ColumnDetails)
-            Dim proprs As New List(Of Forms.ColumnDetails)
+            Dim Propertylist As New List(Of ColumnDetails)
+            Dim proprs As New List(Of ColumnDetails)
             ' NameOf keeps the bound property name in step with a rename of the property.
-            Propertylist.Add(New Forms.ColumnDetails("Nominal Code", NameOf(AccountCodeCommonDownloadDTO.Code)))
-            Propertylist.Add(New Forms.ColumnDetails("Description", NameOf(AccountCodeCommonDownloadDTO.Description)))
+            Propertylist.Add(New ColumnDetails("Nominal Code", NameOf(AccountCodeCommonDownloadDTO.Code)))
+            Propertylist.Add(New ColumnDetails("Description", NameOf(AccountCodeCommonDownloadDTO.Description)))
             ItemSource.PropertiesToDisplay = Propertylist
             ItemSource.Caption = "G /L Codes"
             ' Clearing first means a repeated ConfigureBrowse call does not add the same source a
@@ -32,6 +36,10 @@ Namespace GL
     Public MustInherit Class SimpleNominalCodesToRange
 
         Inherits SimpleNominalCodesBase
+
+        Protected Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
 
         ''' <summary>
         ''' Only the code is written, not the description, into line lineIndex of CurrentRange.

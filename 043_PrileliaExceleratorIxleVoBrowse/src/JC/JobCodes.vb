@@ -12,6 +12,10 @@ Namespace JC
 
         Inherits SimpleBrowseBase(Of JobCostingDTO)
 
+        Protected Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
+
         Protected Overrides Sub ConfigureBrowse()
 
             Dim propList As New List(Of ColumnDetails)
@@ -32,6 +36,10 @@ Namespace JC
     Public MustInherit Class JobExpenseCode
 
         Inherits SimpleBrowseBase(Of JobCostingDTO)
+
+        Protected Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
 
         Protected Overrides Sub ConfigureBrowse()
 

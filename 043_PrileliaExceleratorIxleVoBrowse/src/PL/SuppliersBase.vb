@@ -18,7 +18,7 @@ Namespace PL
         ''' not appear in this list.
         ''' </summary>
         Protected Overrides Sub ConfigureBrowse()
-            Dim propertyList As New List(Of Forms.ColumnDetails)
+            Dim propertyList As New List(Of ColumnDetails)
 
             propertyList.Add(ColumnFactory.Create("Alpha", Function(x As Account.AccountDownloadDTO) x.Alpha))
             ' The Supplier header shows AccountCode.
@@ -37,8 +37,8 @@ Namespace PL
             ItemSource.Caption = "Suppliers"
         End Sub
 
-        Public Sub New()
-
+        Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
         End Sub
 
 

@@ -12,6 +12,10 @@ Namespace PR
 
         Inherits SimpleBrowseBase(Of PRProjectDTO)
 
+        Protected Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
+
         Protected Overrides Sub ConfigureBrowse()
 
             Dim propList As New List(Of ColumnDetails)

@@ -14,9 +14,9 @@ Namespace SL
         ''' Protected so that derived browses can fill their own list with this same column set and
         ''' then add more. Columns appear in the order they are added.
         ''' </summary>
-        Protected Sub AddColumns(propertyList As List(Of Forms.ColumnDetails))
+        Protected Sub AddColumns(propertyList As List(Of ColumnDetails))
             ' The typed factory fixes the row type to AccountDownloadDTO for every column below.
-            Dim CF = New Forms.ColumnFactory(Of AccountDownloadDTO)
+            Dim CF = New ColumnFactory(Of AccountDownloadDTO)
             propertyList.Add(CF.Create("Alpha", Function(x As Account.AccountDownloadDTO) x.Alpha))
             ' The Customer header shows AccountCode.
             propertyList.Add(CF.Create("Customer", Function(x As Account.AccountDownloadDTO) x.AccountCode))
@@ -33,15 +33,15 @@ Namespace SL
         Protected Overrides Sub ConfigureBrowse()
             ' A new list on every call, so calling again replaces the columns rather than
             ' extending them.
-            Dim propertyList As New List(Of Forms.ColumnDetails)
+            Dim propertyList As New List(Of ColumnDetails)
             AddColumns(propertyList)
             ItemSource.PropertiesToDisplay = propertyList
             ' IsMultiSelectionAllowed is not set here, so the inherited setting applies.
             ItemSource.Caption = "Customers"
         End Sub
 
-        Public Sub New()
-
+        Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
         End Sub
 
 

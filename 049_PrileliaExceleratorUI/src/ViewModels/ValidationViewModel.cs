@@ -64,6 +64,11 @@ namespace Prilelia.Excelerator.UI.ViewModels
         /// </summary>
         public ObservableCollection<StatusItemViewModel> StatusList { get; } = new ObservableCollection<StatusItemViewModel>();
 
+        /// <summary>
+        /// The failed results of each property.
+        /// </summary>
+        protected readonly Dictionary<string, List<ValidationResult>> _validationResults = new Dictionary<string, List<ValidationResult>>();
+
         public bool HasErrors => StatusList.Any(x => x.Status == StatusEnum.Invalid);
 
         /// <summary>
@@ -88,15 +93,24 @@ namespace Prilelia.Excelerator.UI.ViewModels
         /// Replaces the errors of one property with the failed results given; an empty list clears
         /// them. IsValid then follows whether any property still has errors.
         /// </summary>
-        protected void AdjustStatusList(string propertyName, List<ValidationResult> results)
+        protected virtual void AdjustStatusList(string propertyName, IEnumerable<ValidationResult> results)
         {
             foreach (var old in StatusList.Where(x => x.PropertyName == propertyName).ToList())
             {
                 StatusList.Remove(old);
             }
-            foreach (var failed in (results ?? new List<ValidationResult>()).Where(x => !x.IsValid))
+            var shown = (results ?? Enumerable.Empty<ValidationResult>()).Where(x => !x.IsValid || x.ErrorContent != null).ToList();
+            foreach (var result in shown)
             {
-                StatusList.Add(new StatusItemViewModel(failed.ErrorContent?.ToString(), StatusEnum.Invalid) { PropertyName = propertyName });
+                StatusList.Add(new StatusItemViewModel(result.ErrorContent?.ToString(), result.IsValid ? StatusEnum.Valid : StatusEnum.Invalid) { PropertyName = propertyName });
+            }
+            if (shown.Any(x => !x.IsValid))
+            {
+                _validationResults[propertyName] = shown.Where(x => !x.IsValid).ToList();
+            }
+            else
+            {
+                _validationResults.Remove(propertyName);
             }
             IsValid = !HasErrors;
             ErrorsChanged?.Invoke(this, new DataErrorsChangedEventArgs(propertyName));
@@ -150,7 +164,7 @@ namespace Prilelia.Excelerator.UI.ViewModels
             var results = new List<ValidationResult>();
             if (string.IsNullOrWhiteSpace(value))
             {
-                results.Add(new ValidationResult(false, message));
+                results.Add(new MandatoryFieldValidationResult(false, message));
             }
             AdjustStatusList(propertyName, results);
         }

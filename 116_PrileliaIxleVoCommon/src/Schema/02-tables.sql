@@ -9,7 +9,7 @@ CREATE TABLE sysdirm (
   spare VARCHAR(10) NOT NULL DEFAULT ''
 );
 
-CREATE TABLE excelcompanies (
+CREATE TABLE ExcelCompanies (
   Company VARCHAR(20) NOT NULL PRIMARY KEY,
   Description VARCHAR(50) NOT NULL DEFAULT '',
   Server VARCHAR(128) NOT NULL DEFAULT '',

@@ -27,7 +27,7 @@ INSERT INTO sysdirm (system_key, key_value, description) VALUES
   ('SLLASTINV', '0041', 'Last sales invoice batch'),
   ('PLLASTINV', '0007', 'Last purchase invoice batch');
 
-INSERT INTO excelcompanies (Company, Description, Server, DBName) VALUES
+INSERT INTO ExcelCompanies (Company, Description, Server, DBName) VALUES
   ('DEMO', 'Demo company', 'localhost', 'ixlevo');
 
 INSERT INTO cecaldrm (calendar, calendar_year, calendar_period, period_date, calendar_description) VALUES

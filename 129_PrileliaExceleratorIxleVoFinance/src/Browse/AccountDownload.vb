@@ -14,6 +14,10 @@ Namespace Browse
 ''' </summary>
 Public MustInherit Class AccountDownload
     Inherits DownloadBrowseBase(Of AccountDownloadDTO)
+
+    Protected Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
     Private _FinanceBrowseAPI As IFinanceBrowseAPI
 #Region "Api to Client Methods"
     Public Property FinanceBrowseAPI As IFinanceBrowseAPI

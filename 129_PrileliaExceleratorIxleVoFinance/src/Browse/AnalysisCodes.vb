@@ -10,6 +10,10 @@ Namespace Browse
 Public MustInherit Class AnalysisCodes
     Inherits Prilelia.Excelerator.IxleVo.Browse.Finance.AnalysisCodesBase
 
+    Protected Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
+
     Private _FinanceBrowseAPI As IFinanceBrowseAPI
 
 #Region "Api to Client Methods"

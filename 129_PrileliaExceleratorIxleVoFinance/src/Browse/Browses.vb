@@ -40,14 +40,14 @@ Namespace Browse
 
         End Sub
 
-        Protected Overrides Function GetData() As List(Of Forms.IItemSource)
+        Protected Overrides Function GetData() As List(Of IItemSource)
 
             ' "E" selects expense codes and "R" selects revenue codes. The two sources are
             ' returned in that order.
             ExpensesItemSource.Items = FinanceBrowseAPI.GetExpRevCodes("E")
             RevenuesItemSource.Items = FinanceBrowseAPI.GetExpRevCodes("R")
 
-            Return New List(Of Forms.IItemSource) From {ExpensesItemSource, RevenuesItemSource}
+            Return New List(Of IItemSource) From {ExpensesItemSource, RevenuesItemSource}
 
         End Function
 
@@ -68,6 +68,10 @@ Namespace Browse
     ''' </summary>
     Public Class JCExpenseCode(Of TDetail As InvoiceDetailBaseDTO)
         Inherits JobExpenseCode
+
+        Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
 
         Public Property FinanceBrowseAPI As IFinanceBrowseAPI
 
@@ -95,6 +99,10 @@ Namespace Browse
     ''' </summary>
     Public Class JobCodes(Of TDetail As InvoiceDetailBaseDTO)
         Inherits JobCodeBase
+
+        Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
 
         Public Property FinanceBrowseAPI As IFinanceBrowseAPI
 
@@ -129,7 +137,7 @@ Namespace Browse
             ' The description is cut to the column's DataLength so it fits the target cell. With a
             ' 40-character description and a DataLength of 30, only the first 30 characters are
             ' written. Shorter text is written unchanged.
-            SpreadsheetIOAPI.PutValue(Of TDetail)(useIndex, Function(x) x.Description, Mid([resultSet].Description, 1, SpreadsheetIOAPI.ExcelMetaData.Item(Of TDetail)(Function(x) x.Description).DataLength))
+            SpreadsheetIOAPI.PutValue(Of TDetail)(useIndex, Function(x) x.Description, Mid([resultSet].Description, 1, ExcelMetaData().Item(Of TDetail)(Function(x) x.Description).DataLength))
         End Sub
 
         Public Overrides Sub CopyResult(useIndex As Integer, resultSet As NLShortCodeDTO)
@@ -140,11 +148,11 @@ Namespace Browse
 
         End Sub
 
-        Protected Overrides Function GetData() As List(Of Forms.IItemSource)
+        Protected Overrides Function GetData() As List(Of IItemSource)
 
             NlitemSource.Items = FinanceBrowseAPI.GetNominalCodes()
             ShortcodeItemSource.Items = FinanceBrowseAPI.GetShortCodes()
-            Return New List(Of Forms.IItemSource) From {NlitemSource, ShortcodeItemSource}
+            Return New List(Of IItemSource) From {NlitemSource, ShortcodeItemSource}
 
         End Function
 
@@ -172,6 +180,10 @@ Namespace Browse
     Public Class PLAnalysisCodes
         Inherits AnalysisCodes
 
+        Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
+
         Protected Overrides Function GetData() As IList(Of CECenacodeDTO)
             ' This runs before the fetch that reads AnalysisCodeType, so keep this order.
             SetAnalysisCode()
@@ -185,6 +197,10 @@ Namespace Browse
     ''' </summary>
     Public Class Projects(Of TDetail As FinancialTransDetailDTO)
         Inherits ProjectsBase
+
+        Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
 
         Public Property FinanceBrowseAPI As IFinanceBrowseAPI
 
@@ -206,6 +222,10 @@ Namespace Browse
 
     Public Class SupplierBrowseCurrentCellOnly
         Inherits SuppliersBase
+
+        Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
 
         Public Property FinanceBrowseAPI As IFinanceBrowseAPI
 

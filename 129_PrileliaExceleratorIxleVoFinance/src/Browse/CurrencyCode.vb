@@ -11,6 +11,10 @@ Namespace Browse
 Public Class CurrencyCode
     Inherits Prilelia.Excelerator.IxleVo.Browse.CE.CurrencyCodeToRange
 
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
+
     Private _FinanceBrowseAPI As IFinanceBrowseAPI
 #Region "Api to Client Methods"
     Public Property FinanceBrowseAPI As IFinanceBrowseAPI

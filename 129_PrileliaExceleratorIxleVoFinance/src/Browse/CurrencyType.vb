@@ -8,6 +8,10 @@ Namespace Browse
 Public Class CurrencyType
     Inherits Prilelia.Excelerator.IxleVo.Browse.CE.CurrencyTypeToRange
 
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
+
     Private _FinanceBrowseAPI As IFinanceBrowseAPI
 #Region "Api to Client Methods"
     Public Property FinanceBrowseAPI As IFinanceBrowseAPI

@@ -16,6 +16,10 @@ Namespace Browse
 Public Class Customers(Of TItem As FinancialTransItemDTO)
     Inherits Prilelia.Excelerator.IxleVo.Browse.SL.CustomersBase
 
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
+
     Private _FinanceBrowseAPI As IFinanceBrowseAPI
     ''' <summary>
     ''' True by default, so the four address lines are written unless a caller clears it.

@@ -33,7 +33,7 @@ Public MustInherit Class CustomersSuppliers(Of TItem As FinancialTransItemDTO)
         cols.Add(factory.Create("Address 1", Function(x) x.Address1))
         cols.Add(factory.Create("Address 2", Function(x) x.Address2))
         cols.Add(factory.Create("Address 3", Function(x) x.Address3))
-        cols.Add(factory.Create("Address 4", Function(x) x.Address4))
+        cols.Add(factory.Create("Address 4", Function(x) x.County))
         cols.Add(factory.Create("Telephone", Function(x) x.Telephone))
         Return cols
     End Function
@@ -50,7 +50,7 @@ Public MustInherit Class CustomersSuppliers(Of TItem As FinancialTransItemDTO)
         cols.Add(factory.Create("Address 1", Function(x) x.Address1))
         cols.Add(factory.Create("Address 2", Function(x) x.Address2))
         cols.Add(factory.Create("Address 3", Function(x) x.Address3))
-        cols.Add(factory.Create("Address 4", Function(x) x.Address4))
+        cols.Add(factory.Create("Address 4", Function(x) x.County))
         cols.Add(factory.Create("Telephone", Function(x) x.Telephone))
         Return cols
     End Function

@@ -14,6 +14,10 @@ Namespace Browse
 Public MustInherit Class DeliveryTermsBrowseBase
     Inherits SimpleCodeDescBrowsesBase
 
+    Protected Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
+
     Protected Overrides Function FilterRecord(ByVal value As String, ByVal checkValueInItems As System.Collections.Generic.IList(Of CECenacodeDTO)) As System.Collections.IList
         Return Nothing
     End Function
@@ -21,6 +25,10 @@ End Class 'DeliveryTermsBrowseBase
 
 Public Class DeliveryTermsBrowse
     Inherits DeliveryTermsBrowseBase
+
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
 
     Private _FinanceBrowseAPI As IFinanceBrowseAPI
 #Region "Api to Client Methods"

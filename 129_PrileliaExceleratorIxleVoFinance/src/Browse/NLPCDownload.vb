@@ -13,6 +13,10 @@ Namespace Browse
 ''' </summary>
 Public MustInherit Class NLPCDownload(Of TDownloadDTO As NLPCDownloadDTO)
     Inherits DownloadBrowseBase(Of TDownloadDTO)
+
+    Protected Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
     Private _FinanceBrowseAPI As IFinanceBrowseAPI
 
 #Region "Api to Client Methods"

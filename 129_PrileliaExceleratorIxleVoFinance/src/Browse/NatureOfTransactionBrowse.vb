@@ -15,6 +15,10 @@ Namespace Browse
 Public MustInherit Class NatureOfTransactionBrowseBase
     Inherits SimpleCodeDescBrowsesBase
 
+    Protected Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
+
     Protected Overrides Function FilterRecord(ByVal value As String, ByVal checkValueInItems As System.Collections.Generic.IList(Of CECenacodeDTO)) As System.Collections.IList
         Return Nothing
     End Function
@@ -23,6 +27,10 @@ End Class 'NatureOfTransactionBrowseBase
 
 Public Class NatureOfTransactionBrowse
     Inherits NatureOfTransactionBrowseBase
+
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
 
     Private _FinanceBrowseAPI As IFinanceBrowseAPI
 

@@ -16,6 +16,10 @@ Namespace Browse
 Public Class SLAnalysisCodes
     Inherits AnalysisCodes
 
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
+
     Protected Overrides Function GetData() As System.Collections.Generic.IList(Of CECenacodeDTO)
         ' Called before AnalysisCodeType is read on the next line, so keep this order.
         SetAnalysisCode()

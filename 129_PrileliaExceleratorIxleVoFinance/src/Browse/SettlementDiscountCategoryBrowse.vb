@@ -13,6 +13,10 @@ Namespace Browse
 ''' </summary>
 Public Class SettlementDiscountCategoryBrowse
     Inherits SimpleBrowseBase(Of CESettDTO)
+
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
     Private _FinanceBrowseAPI As IFinanceBrowseAPI
 #Region "Api to Client Methods"
     Public Property FinanceBrowseAPI As IFinanceBrowseAPI

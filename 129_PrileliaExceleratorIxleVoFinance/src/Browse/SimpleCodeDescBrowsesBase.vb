@@ -13,6 +13,10 @@ Namespace Browse
 ''' </summary>
 Public MustInherit Class SimpleCodeDescBrowsesBase
     Inherits SimpleBrowseBase(Of CECenacodeDTO)
+
+    Protected Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
     Protected Overrides Sub ConfigureBrowse()
         Dim columnDefinitions As New List(Of ColumnDetails)
         Dim columnFactory As New ColumnFactory(Of CECenacodeDTO)

@@ -7,6 +7,10 @@ Namespace Browse
 Public Class Suppliers(Of TItem As {FinancialTransItemDTO})
     Inherits SuppliersBase
 
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
+
     
     Public Property FinanceBrowseAPI As IFinanceBrowseAPI
 

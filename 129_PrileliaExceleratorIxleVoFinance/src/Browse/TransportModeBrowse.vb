@@ -7,6 +7,10 @@ Namespace Browse
 Public MustInherit Class TransportModeBrowseBase
     Inherits SimpleCodeDescBrowsesBase
 
+    Protected Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
+
 
     Protected Overrides Function FilterRecord(value As String, checkValueInItems As IList(Of CECenacodeDTO)) As IList
         Return Nothing
@@ -20,6 +24,10 @@ End Class
 ''' </summary>
 Public Class TransportModeBrowse
     Inherits TransportModeBrowseBase
+
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
 
     Public Property FinanceBrowseAPI As IFinanceBrowseAPI
 

@@ -7,6 +7,10 @@ Imports Prilelia.IxleVo.Finance.Types.Financial
 Namespace Browse
 Public Class VATCodes(Of TDetail As {FinancialTransDetailDTO})
     Inherits VATCodesBase
+
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
         
     Public Property FinanceBrowseAPI As IFinanceBrowseAPI
 

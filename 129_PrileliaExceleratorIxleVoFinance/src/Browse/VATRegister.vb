@@ -8,6 +8,10 @@ Namespace Browse
 Public Class VATRegister
     Inherits VATRegisterBase
 
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
+
     ''' <summary>
     ''' This must be assigned before data is requested, or GetData throws a NullReferenceException.
     ''' </summary>

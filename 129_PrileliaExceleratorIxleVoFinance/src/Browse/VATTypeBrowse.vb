@@ -7,6 +7,10 @@ Namespace Browse
 Public Class VATTypeBrowse
     Inherits VATTypeBrowseBase
 
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
+
 
     Public Property FinanceBrowseAPI As IFinanceBrowseAPI
 

@@ -10,6 +10,10 @@ Namespace Browse
 Public MustInherit Class VATTypeBrowseBase
     Inherits SimpleCodeDescBrowsesBase
 
+    Protected Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
+
 
     Protected Overrides Function FilterRecord(value As String, checkValueInItems As IList(Of CECenacodeDTO)) As IList
         Return Nothing

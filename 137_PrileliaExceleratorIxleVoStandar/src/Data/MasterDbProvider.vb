@@ -30,5 +30,9 @@ Namespace Data
             SetConnection()
             Return MyBase.CreateConnection
         End Function
+        Public Overrides Function CreateCommand() As IDbCommand
+            SetConnection()
+            Return MyBase.CreateCommand
+        End Function
     End Class
 End Namespace
