@@ -17,7 +17,6 @@ using Prilelia.Excelerator.Sage200.UI.Invoicing;
 using Prilelia.Excelerator.Sage200.Finance;
 using Prilelia.Excelerator.UI.ViewModels;
 using Prilelia.Sage200.Finance.Server.Types;
-using Prilelia.Excelerator.Sage200.SalesOrder;
 using Prilelia.Excelerator.Types.Interfaces;
 
 namespace Prilelia.Excelerator.Sage200.Invoicing
@@ -259,8 +258,8 @@ namespace Prilelia.Excelerator.Sage200.Invoicing
             HideProgress();
             foreach (InvoiceDTO item in ((InvoiceBaseDTO)batchDTO).InvoicesList)
             {
-                SpreadsheetIOAPI.PutValue(Conversions.ToInteger(item.SourceID), ExUtils.GetFullPropertyName((InvoiceDTO x) => x.DocumentNo), item.DocumentNo);
-                SpreadsheetIOAPI.PutValue(Conversions.ToInteger(item.SourceID), ExUtils.GetFullPropertyName((InvoiceDTO x) => x.DocumentType), item.DocumentType);
+                SpreadsheetIOAPI.PutValue(Conversions.ToInteger(item.SourceId), ExUtils.GetFullPropertyName((InvoiceDTO x) => x.DocumentNo), item.DocumentNo);
+                SpreadsheetIOAPI.PutValue(Conversions.ToInteger(item.SourceId), ExUtils.GetFullPropertyName((InvoiceDTO x) => x.DocumentType), item.DocumentType);
 
             }
         }
@@ -292,7 +291,7 @@ namespace Prilelia.Excelerator.Sage200.Invoicing
             var info = base.InternalGetDocumentNo();
             return
                 GetDocumentTypes(
-                    new List<(int Offset, string Value)>() { (info.lineNo, info.DocNo) }).First();
+                    new List<(int Offset, string Value)>() { (info.docNoRowintDoc, info.docNo) }).First();
         }
 
     }

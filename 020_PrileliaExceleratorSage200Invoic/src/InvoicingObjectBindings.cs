@@ -14,7 +14,6 @@ using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Detail;
 using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Excelerator.Sage200.Services.Invoicing;
-using Prilelia.Excelerator.Sage200.SalesOrder;
 using Prilelia.Excelerator.Sage200.Browses.SOP;
 
 namespace Prilelia.Excelerator.Sage200.Invoicing
@@ -105,7 +104,7 @@ namespace Prilelia.Excelerator.Sage200.Invoicing
             builder.RegisterType<InvoicingExceleratorService>()
                 .As<ExceleratorServicesBase>();
 
-            builder.RegisterType<InvoiceItemPrint>()
+            builder.RegisterType<InvoicingItemPrint>()
                 .As<Prilelia.Excelerator.Sage200.Types.Interfaces.IItemPrint>();
         }
     }

@@ -20,7 +20,7 @@ namespace Prilelia.Excelerator.Sage200.Invoicing
         public StockItemBrowse(
             Func<BrowseGetDataArgs, List<object>> getDataFunc,
             Func<List<DTO.Base.MetaData.BrowseMetadata>> metadataFunc,
-            Types.Browse.IBrowseExceleratorBaseParams exceleratorBaseParams,
+            Prilelia.Excelerator.Types.Browse.IBrowseExceleratorBaseParams exceleratorBaseParams,
             string settingsFileName) : base(getDataFunc, metadataFunc, getDataFunc, exceleratorBaseParams, settingsFileName)
         {
             IsRangeOnSheetFunc = InternalIsRangeOnSheetFunc;
@@ -30,7 +30,7 @@ namespace Prilelia.Excelerator.Sage200.Invoicing
             Func<BrowseGetDataArgs, List<object>> getDataFunc,
             Func<List<DTO.Base.MetaData.BrowseMetadata>> metadataFunc,
             Func<BrowseGetDataArgs, List<object>> getSelDataFunc,
-            Types.Browse.IBrowseExceleratorBaseParams exceleratorBaseParams,
+            Prilelia.Excelerator.Types.Browse.IBrowseExceleratorBaseParams exceleratorBaseParams,
             string settingsFileName) : base(getDataFunc, metadataFunc, getSelDataFunc, exceleratorBaseParams, settingsFileName)
         {
             IsRangeOnSheetFunc = InternalIsRangeOnSheetFunc;

@@ -9,7 +9,6 @@ using Prilelia.Excelerator.Sage200.Finance;
 using Prilelia.Excelerator.Sage200.Finance.Printing;
 using Prilelia.Excelerator.Sage200.NLJournals.TransactionEnquiry;
 using Prilelia.Excelerator.Sage200.UI.NL;
-using Prilelia.Excelerator.Sage200.UI.S200Params.ConfigurationManagement;
 using Prilelia.Excelerator.Types;
 using Prilelia.Excelerator.Types.Events;
 using Prilelia.Excelerator.Types.Interfaces;
@@ -76,12 +75,12 @@ namespace Prilelia.Excelerator.Sage200.NLJournals
             foreach (var dto in dtoList)
             {
 
-                if (string.IsNullOrWhiteSpace(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(SpreadsheetIOAPI.GetValue(Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(dto.SourceID), (NLJournalDTO x) => x.Reference))))
+                if (string.IsNullOrWhiteSpace(Microsoft.VisualBasic.CompilerServices.Conversions.ToString(SpreadsheetIOAPI.GetValue(Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(dto.SourceId), (NLJournalDTO x) => x.Reference))))
                 {
-                    SpreadsheetIOAPI.PutValue(Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(dto.SourceID), (NLJournalDTO x) => x.Reference, dto.Reference);
+                    SpreadsheetIOAPI.PutValue(Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(dto.SourceId), (NLJournalDTO x) => x.Reference, dto.Reference);
                 }
 
-                SpreadsheetIOAPI.PutValue(Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(dto.SourceID), (NLJournalDTO x) => x.JournalType, dto.JournalType);
+                SpreadsheetIOAPI.PutValue(Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(dto.SourceId), (NLJournalDTO x) => x.JournalType, dto.JournalType);
             }
         }
 
@@ -127,6 +126,7 @@ namespace Prilelia.Excelerator.Sage200.NLJournals
             LoadCompany();
 
             browse.UseMultiSelection = true;
+            browse.IsPosted = isPosted;
 
             var dataResult = browse.BrowseData();
 

@@ -3,8 +3,6 @@ using Prilelia.Excelerator.Sage200.Browses.NL;
 using Prilelia.Excelerator.Sage200.NLJournals.Browses;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.Types.MetaData;
-using Prilelia.Excelerator.UI.BrowseInterfaces;
-using Prilelia.Excelerator.UI.Interfaces;
 using Prilelia.Sage200.Finance.Server.Types.NominalLedger;
 using System.Collections.Generic;
 

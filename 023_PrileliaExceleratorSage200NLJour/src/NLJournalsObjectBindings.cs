@@ -9,7 +9,9 @@ using Prilelia.Excelerator.Sage200.Browses.NL;
 using Prilelia.Excelerator.Sage200.Finance;
 using Prilelia.Excelerator.Sage200.Finance.Printing;
 using Prilelia.Excelerator.Sage200.NLJournals.Browses;
+using Prilelia.Excelerator.Sage200.NLJournals.Printing;
 using Prilelia.Excelerator.Sage200.Services.NLJournals;
+using Prilelia.Excelerator.Sage200.Types.Browse;
 using Prilelia.Excelerator.Sage200.Types.Interfaces;
 using Prilelia.Excelerator.Sage200.UI.NL;
 using Prilelia.Excelerator.Types.Interfaces;
@@ -46,7 +48,7 @@ namespace Prilelia.Excelerator.Sage200.NLJournals
             // when this source is created.
             builder.Register<IExcelMetaDataSource>((ctx, _) =>
             {
-                var sageApp = ctx.Resolve<ISageApplication>();
+                var sageApp = ctx.Resolve<Prilelia.API.Types.Interfaces.ISageApplication>();
                 return new NLJournalsExcelMetaDataSource(ctx.Resolve<IOptionsConfigurationService>(), () => sageApp.SageVersion);
             });
 
@@ -68,8 +70,11 @@ namespace Prilelia.Excelerator.Sage200.NLJournals
             builder.RegisterType<JournalTypes>().PropertiesAutowired();
             builder.RegisterType<PostingOptions>().PropertiesAutowired();
 
-            // Both transaction browses are built the same way and differ only by registration
-            // name. Named registrations are only returned by ResolveNamed.
+            // Both transaction browses are built the same way and differ by registration name; the
+            // Excelerator tells each whether it lists posted or held journals. Named registrations
+            // are only returned by ResolveNamed.
+            builder.RegisterAggregateService<INLJournalServiceAggregate>();
+            builder.RegisterAggregateService<INLJournalSettingsAPI>();
             builder.Register((ctx, _) => new NLTransactionsBrowse(ctx.Resolve<INLJournalServiceAggregate>(),
                 ctx.Resolve<INLJournalSettingsAPI>(), ctx.Resolve<ISpreadsheetIO>())).Named<NLTransactionsBrowse>("UnPostedJournals");
 
@@ -85,14 +90,12 @@ namespace Prilelia.Excelerator.Sage200.NLJournals
 
             builder.RegisterType<NLItemPrint>().As<IItemPrint>();
 
-            builder.Register((c, p) => new PrintItemSelection(
-                "Item Selection",
-                "Select the item(s) to print and set the number of copies to print",
-                () => new NominalAccountsDataServiceArgs(null, false), Resources.Resources.Print, 25, false,
-                c.Resolve<IMessageBoxExService>(),
-                c.Resolve<IBrowseControlTemplateService>(),
-                c.Resolve<ISpreadsheetIO>().ExceleratorExcelApp,
-                c.Resolve<IReadonlyRangeGroupStatusCache>()));
+            builder.Register((c, p) =>
+            {
+                var nlParams = c.Resolve<INLBrowseServiceParams>();
+                return new PrintItemSelection(nlParams.NLBrowseServices.NominalAccountsByFieldsAsObjects, nlParams.NLBrowseServices.GetNominalAccountMetadata,
+                    nlParams, "NLJournalsPrint", () => new NominalAccountsDataServiceArgs(null, false));
+            });
 
             // Registered as the base RangeStatusValidator, so consumers of that type get the
             // journal-specific validator.

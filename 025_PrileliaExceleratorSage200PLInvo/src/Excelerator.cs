@@ -4,6 +4,7 @@ using Prilelia.Excelerator.Sage200.UI.Trader;
 using Prilelia.Excelerator.Types.Events;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Types;
+using System.Collections.Generic;
 
 namespace Prilelia.Excelerator.Sage200.PLInvoice
 {
@@ -128,6 +129,17 @@ namespace Prilelia.Excelerator.Sage200.PLInvoice
         public void PrintReport()
         {
             InternalPrintItems();
+        }
+
+        /// <summary>
+        /// One row a saved or validated invoice: its URN (given when it posts), account, reference
+        /// and document type.
+        /// </summary>
+        protected override ResultsEvent CreateResultsListViewModelHelper(IMainBusinessObject result, bool isSaved)
+        {
+            return CreateResultsListViewModelHelper<PLInvoiceDTO>(result,
+                dto => new List<string> { dto.URN == null ? "<Generate>" : dto.URN.ToString(), dto.AccountReference, dto.Reference, dto.DocumentType },
+                new List<string> { "URN", "Account", "Reference", "Type" }, "PL Invoice", isSaved);
         }
     }
 }

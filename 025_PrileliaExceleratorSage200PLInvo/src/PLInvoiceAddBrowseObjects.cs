@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using Prilelia.Excelerator.Sage200.Browses.Ledger;
 using Prilelia.Excelerator.Sage200.Browses;
-using Prilelia.Excelerator.Sage200.Types.Constants;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.Types.MetaData;
 using Prilelia.Sage200.Finance.Server.Types;

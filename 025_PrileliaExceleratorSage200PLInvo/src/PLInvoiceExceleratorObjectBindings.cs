@@ -66,7 +66,11 @@ namespace Prilelia.Excelerator.Sage200.PLInvoice
             builder.RegisterType<PurchaseInvoiceItemPrint>().As<IItemPrint>();
 
             // Registered with no lifetime setting, so each resolve gets a new selection.
-            builder.Register((c, _) => new PrintItemSelection());
+            builder.Register((c, _) =>
+            {
+                var p = c.Resolve<IPLBrowseServiceParams>();
+                return new PrintItemSelection(p.PLBrowseServices.SuppliersByFieldsAsObjects, p.PLBrowseServices.GetSupplierMetadata, p, "PLInvoicePrint", null);
+            });
         }
     }
 }

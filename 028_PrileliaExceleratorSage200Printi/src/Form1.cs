@@ -79,9 +79,10 @@ namespace Prilelia.Excelerator.Sage200.Printing
 
 
         /// <summary>
-        /// Serves only the first connection accepted, then reads length-prefixed JSON requests from
-        /// it until one asks to close. Each request gets a one-byte reply: 1 for success, 0 for
-        /// failure. Any exception ends the loop and is logged; the method still returns true.
+        /// Serves one connection at a time, reading length-prefixed JSON requests from it until the
+        /// client goes away (then the next one is accepted) or one asks to close. Each request gets
+        /// a text reply: True or False, or the message of the error the print threw. Any other
+        /// exception ends the loop and is logged; the method still returns true.
         /// </summary>
         private async Task<bool> SocketServer(int port)
         {
@@ -107,150 +108,156 @@ namespace Prilelia.Excelerator.Sage200.Printing
                     logger.Info("Printing Process Started on Port " + port);
                     handler.Bind(iPEndPoint);
                     handler.Listen(100);
-                    // Accepted once: later clients are never served, even after this one goes
-                    // away.
-                    var client = await handler.AcceptAsync();
-
-                    if (client == null)
-                    {
-                        logger.Info("Printing process, but no client connected");
-                        return false;
-                    }
-
-                    // Jobs are awaited one at a time, so prints never overlap and the per-module
-                    // container cache needs no locking.
+                    // The printing service connects anew for each print.
                     while (true)
                     {
-                        var messageBytes = await ReceiveMessage(client);
+                        var client = await handler.AcceptAsync();
 
-                        // The payload is decoded as ASCII, so the sender must keep the JSON to
-                        // 7-bit characters.
-                        var message = Encoding.ASCII.GetString(messageBytes);
-                        var printingProcessParameter = Newtonsoft.Json.JsonConvert.DeserializeObject<PrintingProcessParameter>(message);
-
-                        // A close request gets no reply. Both sockets are released and the
-                        // application is told to exit.
-                        if (printingProcessParameter != null && printingProcessParameter.CloseProcess == true)
+                        if (client == null)
                         {
+                            logger.Info("Printing process, but no client connected");
+                            return false;
+                        }
+
+                        // Jobs are awaited one at a time, so prints never overlap and the per-module
+                        // container cache needs no locking.
+                        while (true)
+                        {
+                            var messageBytes = await ReceiveMessage(client);
+                            if (messageBytes == null)
+                            {
+                                client.Dispose();
+                                break;
+                            }
+
+                            // The payload is decoded as ASCII, so the sender must keep the JSON to
+                            // 7-bit characters.
+                            var message = Encoding.ASCII.GetString(messageBytes);
+                            var printingProcessParameter = Newtonsoft.Json.JsonConvert.DeserializeObject<PrintingProcessParameter>(message);
+
+                            // A close request gets no reply. Both sockets are released and the
+                            // application is told to exit.
+                            if (printingProcessParameter != null && printingProcessParameter.CloseProcess == true)
+                            {
+                                try
+                                {
+                                    client.Disconnect(true);
+                                    client.Dispose();
+                                    handler.Disconnect(true);
+                                    handler.Dispose();
+                                }
+                                catch
+                                {
+                                    //do nothing
+                                }
+
+                                // The program ends even when closing the sockets threw.
+                                Application.Exit();
+                                return true;
+                            }
+
+
+                            // Stays false for a null request or an unrecognised type, so both reply
+                            // with failure.
+                            var result = false;
+                            string error = null;
+
+                            if (printingProcessParameter != null)
                             try
                             {
-                                client.Disconnect(true);
-                                client.Dispose();
-                                handler.Disconnect(true);
-                                handler.Dispose();
-
-                                Application.Exit();
+                                // Message is itself a JSON string nested inside the outer request and
+                                // is deserialized a second time. A null result counts as success, and
+                                // nothing is printed.
+                                var commonPrintObject =
+                                    Newtonsoft.Json.JsonConvert.DeserializeObject<CommonPrintObject>(
+                                        printingProcessParameter.Message);
+                                if (commonPrintObject != null)
+                                    switch (commonPrintObject.Type ?? printingProcessParameter.Operation)
+                                    {
+                                        case "PrintCBPayments":
+                                            result = await RunOnUIThread(() => PrintCBPayments(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
+                                            break;
+                                        case "PrintCBReceipts":
+                                            result = await RunOnUIThread(() => PrintCBReceipts(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
+                                            break;
+                                        case "PrintCustomers":
+                                            result = await RunOnUIThread(() => PrintCustomers(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
+                                            break;
+                                        case "PrintNLJournals":
+                                            result = await RunOnUIThread(() => PrintNLJournals(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
+                                            break;
+                                        case "PrintPLInvoice":
+                                            result = await RunOnUIThread(() => PrintPLInvoice(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
+                                            break;
+                                        case "PrintPriceBands":
+                                            result = await RunOnUIThread(() => PrintPriceBands(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
+                                            break;
+                                        case "PrintPurchaseLedgerAllocation":
+                                            result = await RunOnUIThread(() => PrintPurchaseLedgerAllocation(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
+                                            break;
+                                        case "PrintPurchaseOrder":
+                                            result = await RunOnUIThread(() => PrintPurchaseOrder(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
+                                            break;
+                                        case "PrintPurchaseReturn":
+                                            result = await RunOnUIThread(() => PrintPurchaseReturn(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
+                                            break;
+                                        case "PrintSalesLedgerAllocation":
+                                            result = await RunOnUIThread(() => PrintSalesLedgerAllocation(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
+                                            break;
+                                        case "PrintSalesOrder":
+                                            result = await RunOnUIThread(() => PrintSalesOrder(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
+                                            break;
+                                        case "PrintSalesQuotation":
+                                            result = await RunOnUIThread(() => PrintSalesQuotation(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
+                                            break;
+                                        case "PrintSalesReturn":
+                                            result = await RunOnUIThread(() => PrintSalesReturn(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
+                                            break;
+                                        case "PrintSLInvoice":
+                                            result = await RunOnUIThread(() => PrintSLInvoice(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
+                                            break;
+                                        case "PrintStocks":
+                                            result = await RunOnUIThread(() => PrintStocks(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
+                                            break;
+                                        case "PrintSuppliers":
+                                            result = await RunOnUIThread(() => PrintSuppliers(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
+                                            break;
+                                        case "PrintInvoicing":
+                                            {
+                                                // Invoicing reads the same nested Message again as a
+                                                // PrintDocumentsDTO rather than using the document
+                                                // list.
+                                                var printDocumentDTO =
+                                                    Newtonsoft.Json.JsonConvert.DeserializeObject<PrintDocumentsDTO>(printingProcessParameter.Message);
+                                                result = await RunOnUIThread(() => PrintInvoicing(printingProcessParameter.Company, printDocumentDTO));
+                                                break;
+                                            }
+                                        case "PrintStockTransfer":
+                                            {
+                                                var stockTransferPrintingCriteria =
+                                                    Newtonsoft.Json.JsonConvert.DeserializeObject<StockTransferPrintingCriteria>(printingProcessParameter.Message);
+                                                // Stock transfers take the layout from the outer
+                                                // request, not from the nested message.
+                                                result = await RunOnUIThread(() => PrintStockTransfers(printingProcessParameter.Company, stockTransferPrintingCriteria, printingProcessParameter.Layout));
+                                                break;
+                                            }
+                                    }
+                                else result = true;
                             }
-                            catch
+                            catch (Exception ex)
                             {
-                                //do nothing
+                                // Invoke hands back the print's own exception under .NET, wrapped
+                                // under Mono.
+                                logger.Error(ex.Message, ex);
+                                error = ex.GetBaseException().Message;
                             }
 
-                            // The loop ends even when closing the sockets threw.
-                            break;
+                            // A reply goes back for every job, failed or not, so the client can always
+                            // wait for exactly one reply.
+                            await SendMessage(client, Encoding.UTF8.GetBytes(error ?? result.ToString()));
+
+                            logger.Info("Print job completed");
                         }
-
-
-                        // Stays false for a null request or an unrecognised type, so both reply
-                        // with failure.
-                        var result = false;
-
-                        if (printingProcessParameter != null)
-                        {
-                            // Message is itself a JSON string nested inside the outer request and
-                            // is deserialized a second time. A null result counts as success, and
-                            // nothing is printed.
-                            var commonPrintObject =
-                                Newtonsoft.Json.JsonConvert.DeserializeObject<CommonPrintObject>(
-                                    printingProcessParameter.Message);
-                            if (commonPrintObject != null)
-                                switch (commonPrintObject.Type ?? printingProcessParameter.Operation)
-                                {
-                                    case "PrintCBPayments":
-                                        result = await RunOnUIThread(() => PrintCBPayments(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
-                                        break;
-                                    case "PrintCBReceipts":
-                                        result = await RunOnUIThread(() => PrintCBReceipts(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
-                                        break;
-                                    case "PrintCustomers":
-                                        result = await RunOnUIThread(() => PrintCustomers(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
-                                        break;
-                                    case "PrintNLJournals":
-                                        result = await RunOnUIThread(() => PrintNLJournals(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
-                                        break;
-                                    case "PrintPLInvoice":
-                                        result = await RunOnUIThread(() => PrintPLInvoice(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
-                                        break;
-                                    case "PrintPriceBands":
-                                        result = await RunOnUIThread(() => PrintPriceBands(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
-                                        break;
-                                    case "PrintPurchaseLedgerAllocation":
-                                        result = await RunOnUIThread(() => PrintPurchaseLedgerAllocation(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
-                                        break;
-                                    case "PrintPurchaseOrder":
-                                        result = await RunOnUIThread(() => PrintPurchaseOrder(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
-                                        break;
-                                    case "PrintPurchaseReturn":
-                                        result = await RunOnUIThread(() => PrintPurchaseReturn(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
-                                        break;
-                                    case "PrintSalesLedgerAllocation":
-                                        result = await RunOnUIThread(() => PrintSalesLedgerAllocation(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
-                                        break;
-                                    case "PrintSalesOrder":
-                                        result = await RunOnUIThread(() => PrintSalesOrder(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
-                                        break;
-                                    case "PrintSalesQuotation":
-                                        result = await RunOnUIThread(() => PrintSalesQuotation(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
-                                        break;
-                                    case "PrintSalesReturn":
-                                        result = await RunOnUIThread(() => PrintSalesReturn(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
-                                        break;
-                                    case "PrintSLInvoice":
-                                        result = await RunOnUIThread(() => PrintSLInvoice(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
-                                        break;
-                                    case "PrintStocks":
-                                        result = await RunOnUIThread(() => PrintStocks(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
-                                        break;
-                                    case "PrintSuppliers":
-                                        result = await RunOnUIThread(() => PrintSuppliers(printingProcessParameter.Company, commonPrintObject.DocumentNos, commonPrintObject.Layout));
-                                        break;
-                                    case "PrintInvoicing":
-                                        {
-                                            // Invoicing reads the same nested Message again as a
-                                            // PrintDocumentsDTO rather than using the document
-                                            // list.
-                                            var printDocumentDTO =
-                                                Newtonsoft.Json.JsonConvert.DeserializeObject<PrintDocumentsDTO>(printingProcessParameter.Message);
-                                            result = await RunOnUIThread(() => PrintInvoicing(printingProcessParameter.Company, printDocumentDTO));
-                                            break;
-                                        }
-                                    case "PrintStockTransfer":
-                                        {
-                                            var stockTransferPrintingCriteria =
-                                                Newtonsoft.Json.JsonConvert.DeserializeObject<StockTransferPrintingCriteria>(printingProcessParameter.Message);
-                                            // Stock transfers take the layout from the outer
-                                            // request, not from the nested message.
-                                            result = await RunOnUIThread(() => PrintStockTransfers(printingProcessParameter.Company, stockTransferPrintingCriteria, printingProcessParameter.Layout));
-                                            break;
-                                        }
-                                }
-                            else result = true;
-                        }
-
-                        // A reply goes back for every job, failed or not, so the client can always
-                        // wait for exactly one byte.
-                        if (result)
-                        {
-                            var success = new byte[] { 1 };
-                            await SendMessage(client, success);
-                        }
-                        else
-                        {
-                            var failure = new byte[] { 0 };
-                            await SendMessage(client, failure);
-                        }
-
-                        logger.Info("Print job completed");
                     }
                 }
                 else
@@ -271,11 +278,13 @@ namespace Prilelia.Excelerator.Sage200.Printing
         /// <summary>
         /// Frame format: four bytes of decimal text giving the body length, then the body. A
         /// 250-byte body arrives as the characters "250" plus one more byte, then the 250 bytes.
-        /// Four digits cap a body at 9999 bytes.
+        /// Four digits cap a body at 9999 bytes. Null when the client has gone away.
         /// </summary>
         private static async Task<byte[]> ReceiveMessage(Socket client)
         {
             var messageBytes = await ReceiveBytes(client, 4);
+            if (messageBytes == null)
+                return null;
 
             // The header is read as text, not as a binary integer.
             var messageLength = Convert.ToInt32(Encoding.UTF8.GetString(messageBytes));
@@ -287,7 +296,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
 
         /// <summary>
         /// Writes the length as decimal text, zero-padded on the right to four bytes, then the
-        /// body. A one-byte reply goes out as '1',0,0,0 followed by the byte.
+        /// body. A four-byte reply goes out as '4',0,0,0 followed by the four bytes.
         /// </summary>
         private static async Task SendMessage(Socket client, byte[] message)
         {
@@ -305,7 +314,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
 
         /// <summary>
         /// Keeps receiving until exactly receiveBytes bytes have arrived, since one receive may
-        /// return only part of the data.
+        /// return only part of the data; null when the client closes the connection first.
         /// </summary>
         private static async Task<byte[]> ReceiveBytes(Socket handler, int receiveBytes)
         {
@@ -321,6 +330,8 @@ namespace Prilelia.Excelerator.Sage200.Printing
 
                 var beforerCount = i;
                 var afterCount = await handler.ReceiveAsync(new ArraySegment<byte>(buffer), SocketFlags.None);
+                if (afterCount == 0)
+                    return null;
 
                 i = beforerCount + afterCount;
 
@@ -412,7 +423,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
         /// </summary>
         private bool PrintPurchaseOrder(string companyName, List<string> documentNos, string useLayout)
         {
-            ModuleTypeEnum currentModuleType = ModuleTypeEnum.PURCHASE_ORDER_MODULE;
+            ModuleTypeEnum currentModuleType = ModuleTypeEnum.PurchaseOrders;
             IContainer container;
             // One container per module type is built on first use and kept for the life of the
             // process.
@@ -438,7 +449,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
         /// </summary>
         private bool PrintCBReceipts(string companyName, List<string> banks, string useLayout)
         {
-            ModuleTypeEnum currentModuleType = ModuleTypeEnum.CBRECEIPTS_MODULE;
+            ModuleTypeEnum currentModuleType = ModuleTypeEnum.CBReceipts;
             IContainer container;
             if (!_containers.TryGetValue(currentModuleType, out container))
             {
@@ -461,7 +472,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
         /// </summary>
         private bool PrintCBPayments(string companyName, List<string> banks, string useLayout)
         {
-            ModuleTypeEnum currentModuleType = ModuleTypeEnum.CBPAYMENTS_MODULE;
+            ModuleTypeEnum currentModuleType = ModuleTypeEnum.CBPayments;
             IContainer container;
             if (!_containers.TryGetValue(currentModuleType, out container))
             {
@@ -482,7 +493,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
 
         private bool PrintCustomers(string companyName, List<string> items, string useLayout)
         {
-            ModuleTypeEnum currentModuleType = ModuleTypeEnum.CUSTOMER_MODULE;
+            ModuleTypeEnum currentModuleType = ModuleTypeEnum.Customers;
             IContainer container;
             if (!_containers.TryGetValue(currentModuleType, out container))
             {
@@ -501,7 +512,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
 
         private bool PrintNLJournals(string companyName, List<string> accountNos, string useLayout)
         {
-            ModuleTypeEnum currentModuleType = ModuleTypeEnum.NOMINAL_LEDGER_MODULE;
+            ModuleTypeEnum currentModuleType = ModuleTypeEnum.NLJournal;
             IContainer container;
             if (!_containers.TryGetValue(currentModuleType, out container))
             {
@@ -520,7 +531,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
 
         private bool PrintInvoicing(string companyName, PrintDocumentsDTO documents)
         {
-            ModuleTypeEnum currentModuleType = ModuleTypeEnum.INVOICING_MODULE;
+            ModuleTypeEnum currentModuleType = ModuleTypeEnum.Invoicing;
             IContainer container;
             if (!_containers.TryGetValue(currentModuleType, out container))
             {
@@ -539,7 +550,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
 
         private bool PrintPLInvoice(string companyName, List<string> items, string useLayout)
         {
-            ModuleTypeEnum currentModuleType = ModuleTypeEnum.PURCHASE_LEDGER_INVOICE_MODULE;
+            ModuleTypeEnum currentModuleType = ModuleTypeEnum.PLInvoice;
             IContainer container;
             if (!_containers.TryGetValue(currentModuleType, out container))
             {
@@ -558,7 +569,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
 
         private bool PrintSLInvoice(string companyName, List<string> items, string useLayout)
         {
-            ModuleTypeEnum currentModuleType = ModuleTypeEnum.SALES_LEDGER_INVOICE_MODULE;
+            ModuleTypeEnum currentModuleType = ModuleTypeEnum.SLInvoice;
             IContainer container;
             if (!_containers.TryGetValue(currentModuleType, out container))
             {
@@ -577,7 +588,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
 
         private bool PrintPriceBands(string companyName, List<string> bankCodes, string useLayout)
         {
-            ModuleTypeEnum currentModuleType = ModuleTypeEnum.PRICE_BANDS_MODULE;
+            ModuleTypeEnum currentModuleType = ModuleTypeEnum.PriceBands;
             IContainer container;
             if (!_containers.TryGetValue(currentModuleType, out container))
             {
@@ -596,7 +607,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
 
         private bool PrintPurchaseLedgerAllocation(string companyName, List<string> bankCodes, string useLayout)
         {
-            ModuleTypeEnum currentModuleType = ModuleTypeEnum.PURCHASE_LEDGER_ALLOCATION_MODULE;
+            ModuleTypeEnum currentModuleType = ModuleTypeEnum.PurchaseLedgerAllocation;
             IContainer container;
             if (!_containers.TryGetValue(currentModuleType, out container))
             {
@@ -615,7 +626,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
 
         private bool PrintSalesLedgerAllocation(string companyName, List<string> bankCodes, string useLayout)
         {
-            ModuleTypeEnum currentModuleType = ModuleTypeEnum.SALES_LEDGER_ALLOCATION_MODULE;
+            ModuleTypeEnum currentModuleType = ModuleTypeEnum.SalesLedgerAllocation;
             IContainer container;
             if (!_containers.TryGetValue(currentModuleType, out container))
             {
@@ -634,7 +645,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
 
         private bool PrintPurchaseReturn(string companyName, List<string> documentNos, string useLayout)
         {
-            ModuleTypeEnum currentModuleType = ModuleTypeEnum.PURCHASE_RETURN_MODULE;
+            ModuleTypeEnum currentModuleType = ModuleTypeEnum.PurchaseReturns;
             IContainer container;
             if (!_containers.TryGetValue(currentModuleType, out container))
             {
@@ -653,7 +664,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
 
         private bool PrintSalesOrder(string companyName, List<string> documentNos, string useLayout)
         {
-            ModuleTypeEnum currentModuleType = ModuleTypeEnum.SALES_ORDER_MODULE;
+            ModuleTypeEnum currentModuleType = ModuleTypeEnum.SalesOrder;
             IContainer container;
             if (!_containers.TryGetValue(currentModuleType, out container))
             {
@@ -672,7 +683,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
 
         private bool PrintSalesQuotation(string companyName, List<string> documentNos, string useLayout)
         {
-            ModuleTypeEnum currentModuleType = ModuleTypeEnum.QUOTATION_MODULE;
+            ModuleTypeEnum currentModuleType = ModuleTypeEnum.SalesQuotation;
             IContainer container;
             if (!_containers.TryGetValue(currentModuleType, out container))
             {
@@ -691,7 +702,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
 
         private bool PrintSalesReturn(string companyName, List<string> documentNos, string useLayout)
         {
-            ModuleTypeEnum currentModuleType = ModuleTypeEnum.SALES_RETURN_MODULE;
+            ModuleTypeEnum currentModuleType = ModuleTypeEnum.SalesReturns;
 
             IContainer container;
             if (!_containers.TryGetValue(currentModuleType, out container))
@@ -713,7 +724,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
 
         private bool PrintStocks(string companyName, List<string> items, string useLayout)
         {
-            ModuleTypeEnum currentModuleType = ModuleTypeEnum.STOCK_MODULE;
+            ModuleTypeEnum currentModuleType = ModuleTypeEnum.Stocks;
             IContainer container;
             if (!_containers.TryGetValue(currentModuleType, out container))
             {
@@ -736,7 +747,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
         /// </summary>
         private bool PrintStockTransfers(string companyName, StockTransferPrintingCriteria printingCriteria, string useLayout)
         {
-            ModuleTypeEnum currentModuleType = ModuleTypeEnum.STOCK_TRANSFERS_MODULE;
+            ModuleTypeEnum currentModuleType = ModuleTypeEnum.StockTransfers;
             IContainer container;
             if (!_containers.TryGetValue(currentModuleType, out container))
             {
@@ -755,7 +766,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
 
         private bool PrintSuppliers(string companyName, List<string> items, string useLayout)
         {
-            ModuleTypeEnum currentModuleType = ModuleTypeEnum.SUPPLIER_MODULE;
+            ModuleTypeEnum currentModuleType = ModuleTypeEnum.Suppliers;
             IContainer container;
             if (!_containers.TryGetValue(currentModuleType, out container))
             {

@@ -5,8 +5,6 @@ using Prilelia.Sage200.Finance.Server.Types.PurchaseOrder.Detail;
 using Prilelia.Sage200.Finance.Server.Types.PurchaseOrder;
 using Prilelia.Excelerator.Sage200.Finance;
 using Prilelia.Excelerator.Types.Configuration;
-using Prilelia.Excelerator.Types.Browses;
-using Prilelia.Excelerator.UI.MetaData;
 using Prilelia.DTO.Base;
 using Prilelia.Excelerator.Types.MetaData;
 using Prilelia.Excelerator.Types.Interfaces;

@@ -1,6 +1,5 @@
 using Prilelia.Excelerator.Sage200.Finance;
 using Prilelia.Excelerator.Types.Configuration;
-using Prilelia.Excelerator.Types.Sage200.Finance;
 using Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Detail;
 using Prilelia.Sage200.Finance.Server.Types.PurchaseOrder;
 using Prilelia.Sage200.Finance.Server.Types.PurchaseOrder.Detail;
@@ -142,9 +141,9 @@ namespace Prilelia.Excelerator.Sage200.PurchaseOrder
                     {
                         // Net, tax and unit price are written back to the source row; other detail
                         // fields are left as typed.
-                        SpreadsheetIOAPI.PutValue<TDetail>(Conversions.ToInteger(detailItem.SourceID), x => x.LineNet, (double?)detailItem.LineNet);
-                        SpreadsheetIOAPI.PutValue<TDetail>(Conversions.ToInteger(detailItem.SourceID), x => x.LineTaxValue, (double?)detailItem.LineTaxValue);
-                        SpreadsheetIOAPI.PutValue<TDetail>(Conversions.ToInteger(detailItem.SourceID), x => x.UnitPrice, (double?)detailItem.UnitPrice);
+                        SpreadsheetIOAPI.PutValue<TDetail>(Conversions.ToInteger(detailItem.SourceId), x => x.LineNet, (double?)detailItem.LineNet);
+                        SpreadsheetIOAPI.PutValue<TDetail>(Conversions.ToInteger(detailItem.SourceId), x => x.LineTaxValue, (double?)detailItem.LineTaxValue);
+                        SpreadsheetIOAPI.PutValue<TDetail>(Conversions.ToInteger(detailItem.SourceId), x => x.UnitPrice, (double?)detailItem.UnitPrice);
                     }
                 }
             }

@@ -12,7 +12,6 @@ using Prilelia.Excelerator.Sage200.Finance.Printing;
 using Prilelia.Excelerator.Sage200.PurchaseOrder.Browses;
 using Prilelia.Excelerator.Sage200.Services.PurchaseOrder;
 using Prilelia.Excelerator.Sage200.Types.Browse;
-using Prilelia.Excelerator.Sage200.Types.Comparers;
 using Prilelia.Excelerator.Sage200.Types.Interfaces;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.UI.Printing;

@@ -15,7 +15,7 @@ namespace Prilelia.Excelerator.Sage200.PurchaseOrder
     /// </summary>
     public class PurchaseOrderAddBrowseObjects:PurchaseOrderAddBrowseObjectsBase<PurchaseOrderDTO, PurchaseOrderDetailDTO>
     {
-        private PurchaseOrderBrowse _poBrowse;
+        private PurchaseOrderBrowse<PurchaseOrderDTO, PurchaseOrderDetailDTO> _poBrowse;
 
         public PurchaseOrderAddBrowseObjects(IPurchaseOrderAddBrowseObjectsParams<PurchaseOrderDTO, PurchaseOrderDetailDTO> objectsParams) : base(objectsParams)
         {

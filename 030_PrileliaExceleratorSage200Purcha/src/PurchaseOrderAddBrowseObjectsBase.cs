@@ -4,7 +4,6 @@ using Prilelia.Excelerator.Sage200.PurchaseOrder.Browses;
 using Prilelia.Excelerator.Sage200.Browses.Order;
 using Prilelia.Excelerator.Sage200.Browses;
 using System.Linq.Expressions;
-using Prilelia.Excelerator.Sage200.Finance.Exceptions;
 using Prilelia.Excelerator.Types.MetaData;
 using Prilelia.Excelerator.Types.Exceptions;
 using Prilelia.Excelerator.Types.Interfaces;

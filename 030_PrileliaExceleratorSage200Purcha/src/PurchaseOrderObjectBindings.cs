@@ -8,6 +8,10 @@ using Prilelia.Excelerator.Sage200.Browses.SOP;
 using Prilelia.Sage200.Finance.Server.Types.PurchaseOrder.Detail;
 using Prilelia.Sage200.Finance.Server.Types.PurchaseOrder.Header;
 using Prilelia.Sage200.Finance.Types.Browse;
+using Prilelia.Sage200.Finance.Types;
+using Prilelia.Sage200.Finance.Types.PurchaseOrder;
+using Prilelia.Excelerator.Types.Browse;
+using System.Collections.Generic;
 using Prilelia.Excelerator.Core;
 using Prilelia.Excelerator.Sage200.Types;
 using Prilelia.Excelerator.Sage200.Types.Browse;
@@ -73,9 +77,11 @@ namespace Prilelia.Excelerator.Sage200.PurchaseOrder
 
             // One registration serves both IOrder and the concrete type, and each resolve still
             // gets a new instance.
-            builder.Register<PurchaseOrderBrowse>(ctx => new PurchaseOrderBrowse())
+            builder.Register<PurchaseOrderBrowse>(ctx => new PurchaseOrderBrowse(ctx.Resolve<IPOPBrowseServices>().PurchaseOrdersByFieldsAsObjects, ctx.Resolve<IPOPBrowseServices>().GetPurchaseOrderMetadata,
+                    ctx.Resolve<IPurchaseOrderAPI>().GetMainEntityByDocumentNumbers, ctx.Resolve<IBrowseServiceBaseParams>()))
                 .As<IOrder>()
-                .As<PurchaseOrderBrowse>();
+                .As<PurchaseOrderBrowse>()
+                .As<PurchaseOrderBrowse<PurchaseOrderDTO, PurchaseOrderDetailDTO>>();
             builder.RegisterType<PurchaseOrderAddBrowseObjects>().As<IAddExcelBrowseMetaData>();
             // Autofac builds a proxy for this interface, and each of its members is resolved from
             // the container when accessed.
@@ -83,8 +89,9 @@ namespace Prilelia.Excelerator.Sage200.PurchaseOrder
             builder.RegisterType<PODocumentLayoutBrowse>().As<IDocumentLayoutBrowse>();
 
             builder.RegisterType<PurchaseOrderItemPrint>().As<IItemPrint>();
-            builder.Register<PrintItemSelection>(c => new PrintItemSelection(PurchaseOrderBrowse.ItemPrintBrowseArgs(),
-                () => new Prilelia.Excelerator.Sage200.PurchaseOrder.Forms.PrintPurchaseOrderProgressForm()));
+            builder.Register<PrintItemSelection>(c => new PrintItemSelection(c.Resolve<IPOPBrowseServices>().PurchaseOrdersByFieldsAsObjects, c.Resolve<IPOPBrowseServices>().GetPurchaseOrderMetadata,
+                c.Resolve<IBrowseExceleratorBaseParams>(), "PurchaseOrdersToPrint",
+                () => new PurchaseOrderDataServiceArgs(new List<object>(), false) { PurchaseOrderTypeEnum = PurchaseOrderTypeEnum.PurchaseOrder }));
 
 
 

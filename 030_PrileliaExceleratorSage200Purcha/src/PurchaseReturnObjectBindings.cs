@@ -10,13 +10,15 @@ using Prilelia.Excelerator.Sage200.PurchaseOrder.Browses;
 using Prilelia.Excelerator.Sage200.PurchaseOrder.Browses.Browses;
 using Prilelia.Excelerator.Sage200.Services.PurchaseOrder;
 using Prilelia.Excelerator.Sage200.Types.Browse;
-using Prilelia.Excelerator.Sage200.Types.Comparers;
 using Prilelia.Excelerator.Sage200.Types.Interfaces;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.UI.Printing;
 using Prilelia.Sage200.Finance.Server.Types.PurchaseOrder.Detail;
 using Prilelia.Sage200.Finance.Server.Types.PurchaseOrder.Header;
+using Prilelia.Sage200.Finance.Types;
 using Prilelia.Sage200.Finance.Types.Browse;
+using Prilelia.Excelerator.Types.Browse;
+using System.Collections.Generic;
 
 namespace Prilelia.Excelerator.Sage200.PurchaseOrder
 {
@@ -46,16 +48,18 @@ namespace Prilelia.Excelerator.Sage200.PurchaseOrder
             builder.RegisterType<SellingUnitsBrowse<POReturnDetailDTO>>();
 
             builder.Register(c =>
-                 new ConfirmationsBrowse(c.Resolve<IBrowseServiceParams>(), c.Resolve<IFormatService>()));
+                 new ConfirmationsBrowse(c.Resolve<IPOPBrowseServices>().GetConfirmations, c.Resolve<IBrowseExceleratorBaseParams>()));
 
-            builder.Register(c => new OrderAnalysisCodesBrowse(c.Resolve<IBrowseServiceParams>()));
+            builder.Register(c => new OrderAnalysisCodesBrowse(c.Resolve<IPOPBrowseServices>().GetAnalysisCodes, c.Resolve<IBrowseExceleratorBaseParams>()));
 
             // Exposed as both IOrder and its concrete type, so consumers can resolve it either
             // way.
-            builder.Register(c => new PurchaseReturnsBrowse(c.Resolve<IOrderBrowseServiceParams>(), c.Resolve<IFormatService>(), c.Resolve<IPurchaseOrderTypeAName>()))
+            builder.Register(c => new PurchaseReturnsBrowse(c.Resolve<IPOPBrowseServices>().PurchaseOrdersByFieldsAsObjects, c.Resolve<IPOPBrowseServices>().GetPurchaseOrderMetadata,
+                    c.Resolve<IPurchaseReturnsAPI>().GetMainEntityByDocumentNumbers, c.Resolve<IBrowseServiceBaseParams>()))
                 .As<IOrder>().As<PurchaseReturnsBrowse>();
 
-            builder.Register(c => new ReturnsPurchaseOrderBrowse(c.Resolve<IOrderBrowseServiceParams>()))
+            builder.Register(c => new ReturnsPurchaseOrderBrowse(c.Resolve<IPOPBrowseServices>().PurchaseOrdersByFieldsAsObjects, c.Resolve<IPOPBrowseServices>().GetPurchaseOrderMetadata,
+                    c.Resolve<IPurchaseReturnsAPI>().GetPurchaseOrdersAsReturnsByDocumentNumbers, c.Resolve<IBrowseServiceBaseParams>()))
                 .As<ReturnsPurchaseOrderBrowse>();
 
             builder.RegisterType<PurchaseReturnsDocumentLayoutBrowse>();
@@ -92,10 +96,10 @@ namespace Prilelia.Excelerator.Sage200.PurchaseOrder
 
             builder.RegisterType<PurchaseReturnsItemPrint>().As<IItemPrint>();
 
-            // PurchaseReturnsItemPrint is registered only as IItemPrint, so resolving it by its
-            // concrete type here needs a registration made elsewhere.
-            builder.Register(c => new PrintItemSelection(c.Resolve<IStockFormConfiguration>(), c.Resolve<IStringComparerService>(),
-                new IFormPrintable[] { c.Resolve<PurchaseReturnsItemPrint>() }, "PrintItemOptions_PurchaseReturn"));
+            // The returns to print are picked from the purchase order list, narrowed to returns.
+            builder.Register(c => new PrintItemSelection(c.Resolve<IPOPBrowseServices>().PurchaseOrdersByFieldsAsObjects, c.Resolve<IPOPBrowseServices>().GetPurchaseOrderMetadata,
+                c.Resolve<IBrowseExceleratorBaseParams>(), "PrintItemOptions_PurchaseReturn",
+                () => new PurchaseOrderDataServiceArgs(new List<object>(), false) { PurchaseOrderTypeEnum = PurchaseOrderTypeEnum.PurchaseReturn }));
 
             builder.RegisterType<PurchaseReturnDetailsBrowse>().As<OrderDetailsBrowse>();
         }

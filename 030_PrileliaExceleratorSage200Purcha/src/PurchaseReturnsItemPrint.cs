@@ -1,5 +1,4 @@
 using Prilelia.Excelerator.Sage200.Finance.Printing;
-using Prilelia.Excelerator.Types.Sage200.Finance;
 using Prilelia.Sage200.Finance.Server.Types.PurchaseOrder.Header;
 using Prilelia.Sage200.Finance.Types;
 using Prilelia.Sage200.Finance.Types.PurchaseOrder;

@@ -1,5 +1,4 @@
 using Prilelia.Excelerator.Sage200.Browses;
-using Prilelia.Excelerator.Sage200.Browses.Schema;
 using Prilelia.Excelerator.Sage200.TaxSettlement.Browses;
 using Prilelia.Excelerator.Types.Browse;
 using Prilelia.Sage200.Finance.Server.Types.BrowseSchema;

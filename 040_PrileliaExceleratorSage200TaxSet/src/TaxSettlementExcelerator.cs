@@ -99,7 +99,7 @@ namespace Prilelia.Excelerator.Sage200.TaxSettlement
                         {
                             // SourceID is used as the sheet row of the detail line, so the
                             // allocated amount goes back onto the row it came from.
-                            SpreadsheetIOAPI.PutValue<TaxSettlementDetailDTO>(Conversions.ToInteger(dto.SourceID), x => x.AllocateAmount, (double?)dto.AllocateAmount);
+                            SpreadsheetIOAPI.PutValue<TaxSettlementDetailDTO>(Conversions.ToInteger(dto.SourceId), x => x.AllocateAmount, (double?)dto.AllocateAmount);
                         }
                     }
                     else

@@ -19,6 +19,7 @@ namespace Prilelia.Sage200.Finance.Server.Types
         Purchases = Purchase,
         UseDefinedSage200Rate = Empty,
         All = Empty,
-        AllInUse = Empty
+        AllInUse = Empty,
+        ExpenseOrTotalOrAdjust = Both
     }
 }

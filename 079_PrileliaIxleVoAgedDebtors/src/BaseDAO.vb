@@ -1,3 +1,4 @@
+Imports Data = System.Data
 Imports Prilelia.IxleVo.Common.Data
 Imports Prilelia.IxleVo.Common.Types
 Imports Prilelia.IxleVo.Finance.Types
@@ -152,7 +153,7 @@ Public MustInherit Class BaseDAO(Of TChild As {New, BaseCreditorsDebtorsDTO}, TL
         Else
 
           Dim periodIndex As Integer
-          For periodIndex = 1 To 3 Step -1
+          For periodIndex = 3 To 1 Step -1
             If GetDateValue(parameters.PeriodDates(periodIndex)).HasValue Then
               If item.AgedDate >= parameters.PeriodDates(periodIndex - 1) Then
                 Select Case periodIndex
@@ -270,6 +271,24 @@ Public MustInherit Class BaseDAO(Of TChild As {New, BaseCreditorsDebtorsDTO}, TL
       End With
     End If
   End Sub
+
+  ''' <summary>
+  ''' The account's items still outstanding, with the account's details, within the account range
+  ''' of the parameters (a blank bound leaves that side open), in account and item order.
+  ''' </summary>
+  Protected Function AccountInvoicesSql(accountColumn As String, itemColumn As String, parameters As AgedDebtorsParameters) As String
+    Dim sql = $"select a.*, i.* from {ItemTable} i join {AccountTable} a on a.{accountColumn} = i.{accountColumn} where i.unall_amount <> 0"
+    If Not String.IsNullOrWhiteSpace(parameters.StartAccount) Then sql &= $" and i.{accountColumn} >= @startAccount"
+    If Not String.IsNullOrWhiteSpace(parameters.EndAccount) Then sql &= $" and i.{accountColumn} <= @endAccount"
+    Return sql & $" order by i.{accountColumn}, i.{itemColumn}"
+  End Function
+
+  Protected Function AccountRange(parameters As AgedDebtorsParameters) As Spring.Data.Common.IDbParameters
+    Dim builder = CreateDbParametersBuilder()
+    If Not String.IsNullOrWhiteSpace(parameters.StartAccount) Then builder.Create().Name("startAccount").Type(Data.DbType.String).Value(parameters.StartAccount)
+    If Not String.IsNullOrWhiteSpace(parameters.EndAccount) Then builder.Create().Name("endAccount").Type(Data.DbType.String).Value(parameters.EndAccount)
+    Return builder.GetParameters()
+  End Function
 
   Public Sub New(moduleName As SageModules)
     MyBase.New(moduleName)

@@ -101,7 +101,7 @@ Public Class CBBatchDAO
         rse.ProjectConfig = Me.ProjectConfig
         rse.nlBaseCurr = Me.SageConfig.GetString("NLBASECURR")
 
-        Dim batch = Me.AdoTemplate.QueryWithResultSetExtractor(Of DTO.CBBatchDTO)(CommandType.Text, sql, rse)
+        Dim batch = Me.AdoTemplate.QueryWithResultSetExtractor(Of CBBatchDTO)(CommandType.Text, sql, rse)
 
         Return batch
 
@@ -279,9 +279,9 @@ Public Class CBBatchDAO
     End Function
 
 
-    Private Function BuildDTO(ByVal row As DataRow) As DTO.CBBatchDTO
+    Private Function BuildDTO(ByVal row As DataRow) As CBBatchDTO
 
-        Dim CBBatchOut As New DTO.CBBatchDTO
+        Dim CBBatchOut As New CBBatchDTO
 
         CBBatchOut.BatchNo = row("batch_no").ToString.TrimEnd
 
@@ -823,7 +823,7 @@ Public Class CBBatchDAO
     ''' </summary>
     Protected Overrides Sub SetBatchParameters(ByVal finBatch As IFinancialBatch)
 
-        Dim cbBatch As CBBatchDTO = CType(finBatch, DTO.CBBatchDTO)
+        Dim cbBatch As CBBatchDTO = CType(finBatch, CBBatchDTO)
 
         With cbBatch
             ParamsBat("@batch_no").Value = .BatchNo
@@ -887,7 +887,7 @@ Public Class CBBatchDAO
     ''' </summary>
     Protected Overrides Sub SetItemParameters(ByVal transItem As IFinancialTransItem, ByVal pageNo As Integer)
 
-        Dim cbItem As CBItemDTO = CType(transItem, DTO.CBItemDTO)
+        Dim cbItem As CBItemDTO = CType(transItem, CBItemDTO)
 
         'Batch params
         With cbItem
@@ -931,8 +931,8 @@ Public Class CBBatchDAO
             ParamsBat("@cbyear").Value = .TransYear.GetValueOrDefault
             '*************PAGE SET ABOVE 
             ParamsBat("@cheque_no").Value = cbItem.ItemNo.GetValueOrDefault
-            ParamsBat("@dated").Value = .Dated.ToString()
-            ParamsBat("@effective_date").Value = .EffectiveDate.ToString()
+            ParamsBat("@dated").Value = .Dated.Value
+            ParamsBat("@effective_date").Value = .EffectiveDate.Value
             ParamsBat("@name").Value = cbItem.Name.GetValueOrDefault
             ParamsBat("@period").Value = .TransPeriod.GetValueOrDefault
 
@@ -968,7 +968,7 @@ Public Class CBBatchDAO
 
     Protected Overrides Sub SetDetailParameters(ByVal finDetails As IFinancialTransDetail, ByVal pageNo As Integer, ByVal idx As Integer)
 
-        Dim cbDetails As CBDetailDTO = CType(finDetails, DTO.CBDetailDTO)
+        Dim cbDetails As CBDetailDTO = CType(finDetails, CBDetailDTO)
 
         Dim i As String = idx.ToString("00")
 
@@ -1006,7 +1006,7 @@ Public Class CBBatchDAO
     End Sub
 
     Protected Overrides Function CreateBlankDetail() As IFinancialTransDetail
-        Return New DTO.CBDetailDTO()
+        Return New CBDetailDTO()
     End Function
 
     Protected Overrides Function InsertPrSQL() As String
@@ -1145,7 +1145,7 @@ Public Class CBBatchDAO
 
     Protected Overrides Sub InsertAuditData(ByVal financialBatch As IFinancialBatch)
 
-        Dim cbBatch As CBBatchDTO = CType(financialBatch, DTO.CBBatchDTO)
+        Dim cbBatch As CBBatchDTO = CType(financialBatch, CBBatchDTO)
         Dim sqlInsertAud As String = "INSERT INTO " + FullTableName("cbbataudm") + " ( batchno, batchtype," & _
                                      " batchstat, spare)"
         Dim sqlValues As String = " VALUES ( @batchno, @batchtype," & _
@@ -1175,9 +1175,9 @@ Public Class CBBatchDAO
     End Sub
 
     Private Class CBBatchAudRowMapper
-        Implements IRowMapper(Of DTO.CBBatchAudDTO)
+        Implements IRowMapper(Of CBBatchAudDTO)
 
-        Public Function MapRow(reader As IDataReader, rowNum As Integer) As DTO.CBBatchAudDTO Implements IRowMapper(Of DTO.CBBatchAudDTO).MapRow
+        Public Function MapRow(reader As IDataReader, rowNum As Integer) As CBBatchAudDTO Implements IRowMapper(Of CBBatchAudDTO).MapRow
 
             ' The cast requires AdoTemplate to supply a NullMappingDataReader. Any other reader
             ' makes this mapping fail.

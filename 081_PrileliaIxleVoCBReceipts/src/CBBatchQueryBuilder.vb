@@ -1,4 +1,5 @@
 Imports Prilelia.API.Framework.QueryBuilder
+Imports Prilelia.API.Framework.QueryBuilder.Enums
 Imports Prilelia.IxleVo.Finance.Common
 Imports Prilelia.IxleVo.Finance.Common.Data
 Imports Prilelia.IxleVo.Common.Types.Interfaces

@@ -25,7 +25,7 @@ Public Class MetaDataSource
 	Public Function GetMetaData() As Prilelia.API.Types.MetaData.MetaDataDefinition Implements IMetaDataSource.GetMetaData
 		' A new attribute-based builder is created on each call. It reads the metadata from
 		' the attributes on NLJournalBaseDTO.
-		Dim metaDataBuilder As IMetaDataBuilder = New Prilelia.API.Types.MetaData.AttributeBasedMetadataBuilder
+		Dim metaDataBuilder As New Prilelia.API.Types.MetaData.AttributeBasedMetadataBuilder
 		Return metaDataBuilder.GetDTOInformation(GetType(NLJournalBaseDTO))
 	End Function
 

@@ -12,7 +12,7 @@ Imports Spring.Data.Common
 ''' the project, VAT register, extended-rate and goods/VAT tables. It reads unposted journals back
 ''' from those tables and posted journals from nltranm, and deletes a journal from all of them.
 ''' </summary>
-Public Class NominalJournalDAO
+Partial Public Class NominalJournalDAO
     Inherits FinanceBatchDAO
     Implements INominalJournalDAO
     Private _CegTextDAO As ICegtextDAO

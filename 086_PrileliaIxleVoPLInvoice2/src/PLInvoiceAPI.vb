@@ -84,6 +84,8 @@ Public Class PLInvoiceAPI
     End Function
 
     Protected Function InternalValidate(plInvoiceBaseDTO As Finance.Types.PL.PLInvoiceBaseDTO, validateOnly As Boolean) As Boolean
+        ' The licence is checked first, as FinanceAPI checks it; an unlicensed call throws.
+        CheckValidLicence(plInvoiceBaseDTO, 5, 5, 5)
         ' Clears errors from earlier calls so that messages do not pile up across calls.
         ResetValidationErrors()
         PLInvoiceValidatorsList.ValidationMode = validateOnly

@@ -41,6 +41,8 @@ Public Class SLInvoiceAPI
         Return batchDTO.ErrorList
     End Function
     Protected Function InternalValidate(ByVal slInvoiceBaseDTO As SLInvoiceBaseDTO, ByVal validateOnly As Boolean) As Boolean
+        ' The licence is checked first, as FinanceAPI checks it; an unlicensed call throws.
+        CheckValidLicence(slInvoiceBaseDTO, 5, 5, 5)
         ' Clears errors left by an earlier call so they don't mix into this DTO's list.
         ResetValidationErrors()
         SLInvoiceValidatorsList.ValidationMode = validateOnly

@@ -86,5 +86,16 @@ namespace Prilelia.Excelerator.Sage200.SalesInvoice
         {
             InternalPrintItems();
         }
+
+        /// <summary>
+        /// One row a saved or validated invoice: its URN (given when it posts), account, reference
+        /// and document type.
+        /// </summary>
+        protected override ResultsEvent CreateResultsListViewModelHelper(IMainBusinessObject result, bool isSaved)
+        {
+            return CreateResultsListViewModelHelper<SalesInvoiceDTO>(result,
+                dto => new List<string> { dto.URN == null ? "<Generate>" : dto.URN.ToString(), dto.AccountReference, dto.Reference, dto.DocumentType },
+                new List<string> { "URN", "Account", "Reference", "Type" }, "SL Invoice", isSaved);
+        }
     }
 }

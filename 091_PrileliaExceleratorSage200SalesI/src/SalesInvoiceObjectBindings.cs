@@ -7,10 +7,9 @@ using Prilelia.Excelerator.Sage200.Finance;
 using Prilelia.Excelerator.Sage200.Finance.Ledger;
 using Prilelia.Excelerator.Sage200.SalesInvoice.Browses;
 using Prilelia.Excelerator.Sage200.Services.SalesInvoice;
-using Prilelia.Excelerator.Sage200.Services.Strategies;
 using Prilelia.Excelerator.Sage200.Types;
+using Prilelia.Excelerator.Sage200.Types.Browse;
 using Prilelia.Excelerator.Sage200.Types.Interfaces;
-using Prilelia.Excelerator.Sage200.UI.Printing;
 using Prilelia.Excelerator.Sage200.UI.Trader;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.Types.MetaData;
@@ -26,7 +25,7 @@ namespace Prilelia.Excelerator.Sage200.SalesInvoice
         {
             builder.RegisterModule(new LedgerExceleratorObjectBindings<Prilelia.Sage200.Finance.Server.Types.SalesInvoice.SalesInvoiceDTO,
                     Prilelia.Sage200.Finance.Server.Types.SalesInvoice.SalesInvoiceDetailDTO>(
-                    ModuleTypeEnum.SalesInvoice));
+                    ModuleTypeEnum.SLInvoice));
             builder.RegisterModule(new FinanceObjectBindings());
 
             // Registered per lifetime scope so that every resolution of ExceleratorBase within one
@@ -69,7 +68,11 @@ namespace Prilelia.Excelerator.Sage200.SalesInvoice
 
             builder.RegisterType<SalesInvoiceLayoutBrowse>().As<IDocumentLayoutBrowse>();
             builder.RegisterType<SalesInvoiceItemPrint>().As<IItemPrint>();
-            builder.Register<PrintItemSelection>((c, _) => new PrintItemSelection()); // for GUI
+            builder.Register<PrintItemSelection>((c, _) =>
+            {
+                var p = c.Resolve<ISLBrowseServiceParams>();
+                return new PrintItemSelection(p.SLBrowseServices.CustomersByFieldsAsObjects, p.SLBrowseServices.GetCustomerMetadata, p, "SLInvoicePrint", null);
+            }); // for GUI
         }
     }
 }

@@ -20,3 +20,13 @@ Public Interface IBudgetsDAO
     Function GetBudgetCodes() As List(Of String)
 
 End Interface
+
+''' <summary>
+''' The posting codes with their actuals and the budgets asked for, by ranges or from a list.
+''' </summary>
+Public Interface IBudgetActualsDAO
+    Inherits IPostingCodeActualsDAO(Of BudgetActualsDTO)
+
+    Function DownloadFromList(params As BudgetActualsDownloadParams, codes As List(Of CodeListItem)) As List(Of BudgetActualsDTO)
+
+End Interface

@@ -66,7 +66,7 @@ Public Class PostingCodeWhereBuilder : Inherits NominalCodeQueryBuilder
     Protected Overrides Sub JoinMasterTables()
 
         ' This is an inner join, so nominal codes with no matching nlforcm row are dropped.
-        Dim tranJoin = New JoinClause(Enums.JoinType.Inner, FullTableNameFunc.Invoke("nlforcm"), "nominal_code", Enums.Comparison.Equals, Me.MainTableFullName(),
+        Dim tranJoin = New JoinClause(Enums.JoinType.InnerJoin, FullTableNameFunc.Invoke("nlforcm"), "nominal_code", Enums.Comparison.Equals, Me.MainTableFullName(),
                                         "nominal_code")
 
         tranJoin.ColumnList.Add(New JoinColumn(String.Format("{{fn length({0}.nominal_code)}}", MainTableName), "nominal_code"))

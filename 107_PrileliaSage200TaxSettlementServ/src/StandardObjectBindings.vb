@@ -22,6 +22,7 @@ Namespace Global.Prilelia.Sage200.TaxSettlement.Server
             ' The validators and their groups, each by its own type.
             builder.RegisterAssemblyTypes(GetType(TaxSettlementValidatorGroup).Assembly).Where(Function(t) t.Namespace = GetType(TaxSettlementValidatorGroup).Namespace)
             builder.RegisterType(Of MessageSource)().As(Of IMessageSource)().WithProperty("Resources", New List(Of Type) From {GetType(ledgerMessageMapUK), GetType(LedgerAllocationMessageMapUK)})
+            builder.RegisterType(Of TaxSettlementMetaDataSource)().As(Of Global.Prilelia.API.Types.Interfaces.IMetaDataSource)()
             builder.RegisterType(Of TaxSettlementCreditNoteServerAPI)() _
                 .As(Of ITaxSettlementCreditNoteAPI, Global.Prilelia.Sage200.Types.Interfaces.IS200BusinessAPI, Global.Prilelia.API.Types.Interfaces.IBusinessAPI)() _
                 .EnableInterfaceInterceptors() _

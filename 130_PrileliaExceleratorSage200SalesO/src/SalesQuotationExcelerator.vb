@@ -16,28 +16,26 @@ Namespace Prilelia.Excelerator.Sage200.SalesOrder
     ''' quotation types.
     ''' </summary>
     Public Class SalesQuotationExcelerator
-        Inherits Finance.SOP.Excelerator(Of QuotationDTO, QuotationItemDTO, QuotationBaseDTO)
+        Inherits Finance.SOPExceleratorBase(Of QuotationDTO, QuotationItemDTO, QuotationBaseDTO)
 
         Private ReadOnly _proxy As ISalesQuotationAPI
-        Public Sub New(proxy As ISalesQuotationAPI)
-            MyBase.New(proxy)
+        Public Sub New(serviceAggregate As Finance.IOrderExceleratorServiceAggregate)
+            MyBase.New(serviceAggregate)
             ' The proxy is kept with its quotation-specific type so that
             ' GetQuotationsByDocumentNumbers can be called.
-            _proxy = proxy
-            DocumentType = SalesOrderTypeEnum.Quotation
+            _proxy = CType(serviceAggregate.BusinessAPI, ISalesQuotationAPI)
         End Sub
 
-        Protected Overrides Function GetOrdersByDocumentNumbers(dataArgs As OrderDataServiceArgs) As IEnumerable(Of QuotationDTO)
+        Protected Function GetOrdersByDocumentNumbers(dataArgs As OrderDataServiceArgs) As IEnumerable(Of QuotationDTO)
             ' Cast is lazy, so an element that is not a QuotationDTO only fails when the result is
             ' enumerated.
             Return _proxy.GetQuotationsByDocumentNumbers(dataArgs).Cast(Of QuotationDTO)
         End Function
 
 
-        Protected Overrides Function CreateDataArgs(documentNumber As String, Optional header As Boolean = False) As OrderDataServiceArgs
-            ' A single document number is wrapped in a one-item list. The header argument defaults
-            ' to False.
-            Return New QuotationsDataServiceArgs(New List(Of Object) From {documentNumber}, header)
+        Protected Overrides Function CreateOrderDownloadDataArgs(documentNumbers As List(Of Object), header As Boolean) As OrderDataServiceArgs
+            ' The quotation server reads quotations only through quotation arguments.
+            Return New QuotationsDataServiceArgs(documentNumbers, header)
         End Function
 
         Protected Overrides ReadOnly Property SaveProgressMessageDescription As String
@@ -46,18 +44,44 @@ Namespace Prilelia.Excelerator.Sage200.SalesOrder
             End Get
         End Property
 
+        Protected Overrides ReadOnly Property ProgramName As String
+            Get
+                Return "Sage200SalesQuotationExcelerator"
+            End Get
+        End Property
+
+        Protected Overrides ReadOnly Property HelpFileName As String
+            Get
+                Return "Sage200SalesOrder.html"
+            End Get
+        End Property
+
+        Protected Overrides ReadOnly Property DeleteHelpPage As String
+            Get
+                Return HelpFileName
+            End Get
+        End Property
+
+        Protected Overrides ReadOnly Property TransactionTypeDesc As String
+            Get
+                Return "Quotation"
+            End Get
+        End Property
+
         Public Sub PrintSalesQuotation()
-            InternalOrderPrint(Of SalesQuoteDocumentLayoutBrowse)("SalesQuotationsQuotationsToPrint", "Quotation", "SOPQuotation")
+            ' The quotation layouts (SalesQuoteDocumentLayoutBrowse), the "SOPQuotation" default and
+            ' the "SalesQuotationsQuotationsToPrint" pick list come with the module's item print.
+            InternalPrintItems()
         End Sub
 
         Private _OrderReplacementString As String = "quotation"
-        Protected Overrides ReadOnly Property OrderReplacementString As String
+        Protected ReadOnly Property OrderReplacementString As String
             Get
                 Return _OrderReplacementString
             End Get
         End Property
         Private _keyRangeName As String
-        Public Overrides ReadOnly Property KeyRangeName As String
+        Public ReadOnly Property KeyRangeName As String
             Get
                 ' The name is built on the first read from the Code property path of
                 ' QuotationItemDTO, then cached.

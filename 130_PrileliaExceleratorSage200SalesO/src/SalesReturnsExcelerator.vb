@@ -10,7 +10,7 @@ Imports Prilelia.Sage200.Finance.Server.Types.OrderProcessing
 
 Namespace Prilelia.Excelerator.Sage200.SalesOrder
     Public Class SalesReturnsExcelerator
-        Inherits Excelerator(Of Global.Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header.ReturnDTO, Global.Prilelia.Sage200.Finance.Server.Types.SalesOrder.Detail.ReturnItemDTO, Global.Prilelia.Sage200.Finance.Server.Types.SalesOrder.ReturnBaseDTO)
+        Inherits Finance.SOPExceleratorBase(Of Global.Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header.ReturnDTO, Global.Prilelia.Sage200.Finance.Server.Types.SalesOrder.Detail.ReturnItemDTO, Global.Prilelia.Sage200.Finance.Server.Types.SalesOrder.ReturnBaseDTO)
 
         Protected Overrides ReadOnly Property ProgramName As String
             Get
@@ -19,11 +19,12 @@ Namespace Prilelia.Excelerator.Sage200.SalesOrder
         End Property
 
         Dim _keyRangeName As String
-        Public Overrides ReadOnly Property KeyRangeName As String
+        Public ReadOnly Property KeyRangeName As String
             Get
                 If _keyRangeName Is Nothing Then
-                    ' Built on the first read and reused on every later read.
-                    _keyRangeName = GetFullPropertyName(Of Global.Prilelia.Sage200.Finance.Server.Types.SalesOrder.Detail.SalesOrderItemDTO)(Function(x) x.AdditionalCharge.Code)
+                    ' Built on the first read and reused on every later read: the line code, as for
+                    ' the other SOP sheets.
+                    _keyRangeName = GetFullPropertyName(Of Global.Prilelia.Sage200.Finance.Server.Types.SalesOrder.Detail.SalesOrderItemDTO)(Function(x) x.Code)
                 End If
                 Return _keyRangeName
             End Get
@@ -41,38 +42,38 @@ Namespace Prilelia.Excelerator.Sage200.SalesOrder
 
         Public Sub DownloadSalesOrder()
 
-            ' SalesReturnsAPI is separate from the constructor's proxy and is never filled from
-            ' it, so it must be set before this runs; AddressOf reads it when the delegate is
-            ' built.
-            InternalDownloadSalesOrder(AddressOf SalesReturnsAPI.GetSalesOrderAsReturnsByDocumentNumbers)
+            ' The sales orders picked in the browse come back as returns through
+            ' SalesReturnsAPI.GetSalesOrderAsReturnsByDocumentNumbers (the bindings build the browse
+            ' on it).
+            InternalDownload(_salesOrderBrowse)
 
         End Sub
 
-        Protected Overrides Function GetOrdersByDocumentNumbers(dataArgs As Browse.OrderDataServiceArgs) As IEnumerable(Of Global.Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header.ReturnDTO)
+        Protected Function GetOrdersByDocumentNumbers(dataArgs As Browse.OrderDataServiceArgs) As IEnumerable(Of Global.Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header.ReturnDTO)
             ' Cast is deferred and throws InvalidCastException when an item that is not a
             ' ReturnDTO is read.
             Return _proxy.GetReturnsByDocumentNumbers(dataArgs).Cast(Of Global.Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header.ReturnDTO)()
         End Function
 
-        Protected Overrides Function CreateDataArgs(documentNumber As String, Optional header As Boolean = False) As Browse.OrderDataServiceArgs
-            ' The single document number becomes a one-item list for the lookup.
-            Return New Browse.ReturnsDataServiceArgs(New List(Of Object) From {documentNumber}, header)
+        Protected Overrides Function CreateOrderDownloadDataArgs(documentNumbers As List(Of Object), header As Boolean) As Browse.OrderDataServiceArgs
+            Return New Browse.ReturnsDataServiceArgs(documentNumbers, header)
         End Function
 
 
         Private _OrderReplacementString As String = "return"
-        Protected Overrides ReadOnly Property OrderReplacementString As String
+        Protected ReadOnly Property OrderReplacementString As String
             Get
                 Return _OrderReplacementString
             End Get
         End Property
 
         Dim _proxy As ISalesReturnsAPI
-        Public Sub New(proxy As ISalesReturnsAPI)
-            MyBase.New(proxy)
-            Me._proxy = proxy
-            ' Set after MyBase.New, so the base constructor runs with the default document type.
-            Me.DocumentType = Browse.SalesOrderTypeEnum.Returns
+        Private ReadOnly _salesOrderBrowse As Global.Prilelia.Excelerator.Sage200.Types.Interfaces.IOrder
+        Public Sub New(serviceAggregate As Finance.IOrderExceleratorServiceAggregate, salesOrderBrowse As Global.Prilelia.Excelerator.Sage200.Types.Interfaces.IOrder)
+            MyBase.New(serviceAggregate)
+            Me._proxy = CType(serviceAggregate.BusinessAPI, ISalesReturnsAPI)
+            Me.SalesReturnsAPI = Me._proxy
+            _salesOrderBrowse = salesOrderBrowse
         End Sub
 
         Protected Overrides ReadOnly Property SaveProgressMessageDescription As String
@@ -82,9 +83,28 @@ Namespace Prilelia.Excelerator.Sage200.SalesOrder
         End Property
 
         Public Sub PrintSalesReturns()
-            ' The layout browse type parameter picks the layouts offered for printing.
-            InternalOrderPrint(Of SalesReturnDocumentLayoutBrowse)("SalesReturnsToPrint", "Return", "SOPQuotation")
+            ' The return layouts (SalesReturnDocumentLayoutBrowse) and the "SalesReturnsToPrint" pick
+            ' list come with the module's item print.
+            InternalPrintItems()
         End Sub
+
+        Protected Overrides ReadOnly Property HelpFileName As String
+            Get
+                Return "Sage200SalesOrder.html"
+            End Get
+        End Property
+
+        Protected Overrides ReadOnly Property DeleteHelpPage As String
+            Get
+                Return HelpFileName
+            End Get
+        End Property
+
+        Protected Overrides ReadOnly Property TransactionTypeDesc As String
+            Get
+                Return "Return"
+            End Get
+        End Property
 
     End Class
 

@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using Autofac.Events;
 using Prilelia.DTO.Base.Interfaces;
 using Prilelia.Excelerator.Sage200.Browses.Order;
@@ -39,7 +40,7 @@ namespace Prilelia.Excelerator.Sage200.Invoicing.View
             // empty.
             if (SourceData?.Count == 0)
             {
-                AdjustStatusList("all_selected", new[] { new ValidationResult(false, "You cannot select all the lines to delete.")});
+                AdjustStatusList("all_selected", new List<ValidationResult> { new ValidationResult(false, "You cannot select all the lines to delete.")});
             }
             else
                 AdjustStatusList("all_selected", null);

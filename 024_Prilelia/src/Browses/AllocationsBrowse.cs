@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Threading.Tasks;
-using Prilelia.Excelerator.Core.Service;
 using Prilelia.Excelerator.UI.BrowseCore;
 using Prilelia.Excelerator.UI.ViewModels;
 using Prilelia.DTO.Base;

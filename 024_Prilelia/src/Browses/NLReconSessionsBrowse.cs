@@ -49,7 +49,7 @@ namespace Browses
             // Existing ranges are cleared before writing so nothing from a previous download
             // remains on the sheet.
             SpreadsheetIOAPI.ClearAllRanges();
-            int writeRow = GetStartingPoint( DownloadClearOptionEnum.Nothing );
+            int writeRow = GetStartingPoint( DownloadClearOptionEnum.ClearAll );
             // writeRow is passed by reference, so each DTO is written below the previous one.
             foreach( object item in selectedData.Cast<object>() )
             {

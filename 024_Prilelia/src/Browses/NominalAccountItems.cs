@@ -6,15 +6,12 @@ using Prilelia.Excelerator.Sage200.Browses;
 using Prilelia.Excelerator.Sage200.NominalReconciliation;
 using Prilelia.Excelerator.Sage200.Types.Browse;
 using Prilelia.Excelerator.Sage200.UI.NominalReconciliation;
-using Prilelia.Excelerator.Sage200.Utils;
 using Prilelia.Excelerator.Types.MetaData;
 using Prilelia.Excelerator.UI.BrowseCore;
-using Prilelia.Excelerator.UI.Events;
 using Prilelia.Excelerator.UI.ViewModels;
 using Prilelia.Excelerator.UI.Views;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Server.Types.NominalReconciliation;
-using Prilelia.Sage200.Finance.Server.Types.NomTran;
 using Prilelia.Sage200.Finance.Types;
 using Prilelia.Sage200.Finance.Types.Browse;
 using System.Collections;
@@ -49,7 +46,7 @@ namespace Browses
             // Clears every range first so rows from a previous, longer selection do not remain
             // below the new ones.
             SpreadsheetIOAPI.ClearAllRanges();
-            int lineIndex = GetStartingPoint(DownloadClearOptionEnum.Clear);
+            int lineIndex = GetStartingPoint(DownloadClearOptionEnum.ClearAll);
             // The header goes on the starting row and the first transaction is also written from
             // that row, as lineIndex is not advanced in between.
             SpreadsheetIOAPI.PutValue<NominalReconciliationDTO>(lineIndex, x => x.AccountReference, _nominalCodeDTO.AccountReference);

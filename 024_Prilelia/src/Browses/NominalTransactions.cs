@@ -7,10 +7,8 @@ using Prilelia.Excelerator.Sage200.Browses;
 using Prilelia.Excelerator.Sage200.NominalReconciliation;
 using Prilelia.Excelerator.Sage200.Types.Browse;
 using Prilelia.Excelerator.Sage200.UI.NominalReconciliation;
-using Prilelia.Excelerator.Sage200.Utils;
 using Prilelia.Excelerator.Types.MetaData;
 using Prilelia.Excelerator.UI.BrowseCore;
-using Prilelia.Excelerator.UI.Events;
 using Prilelia.Excelerator.UI.ViewModels;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Server.Types.NominalReconciliation;
@@ -162,8 +160,8 @@ namespace Browses
             SpreadsheetIOAPI.PutValue<NominalReconciliationDetailDTO>(rowIndex, x => x.TransNarrative, NominalReconciliationDTO.Narrative);
             SpreadsheetIOAPI.PutValue<NominalReconciliationDetailDTO>(rowIndex, x => x.Source, NominalReconciliationDTO.Source);
             SpreadsheetIOAPI.PutValue<NominalReconciliationDetailDTO>(rowIndex, x => x.TransDate, NominalReconciliationDTO.InstrumentDate);
-            SpreadsheetIOAPI.PutValue<NominalReconciliationDetailDTO>(rowIndex, x => x.Debit, NominalReconciliationDTO.Debit);
-            SpreadsheetIOAPI.PutValue<NominalReconciliationDetailDTO>(rowIndex, x => x.Credit, NominalReconciliationDTO.Credit);
+            SpreadsheetIOAPI.PutValue<NominalReconciliationDetailDTO>(rowIndex, x => x.Debit, (double?)NominalReconciliationDTO.Debit);
+            SpreadsheetIOAPI.PutValue<NominalReconciliationDetailDTO>(rowIndex, x => x.Credit, (double?)NominalReconciliationDTO.Credit);
             SpreadsheetIOAPI.PutValue<NominalReconciliationDetailDTO>(rowIndex, x => x.TransactionID, NominalReconciliationDTO.TransactionID);
             // OutstandingAmount is written as text, unlike Debit and Credit, which are passed as
             // values.

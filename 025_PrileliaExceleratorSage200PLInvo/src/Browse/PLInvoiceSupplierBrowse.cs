@@ -1,4 +1,5 @@
-using Prilelia.DTO.Base.Server.Types.MetaData;
+using Prilelia.Excelerator.Sage200.Types.Browse;
+using BrowseSchema = Prilelia.Sage200.Finance.Server.Types.BrowseSchema;
 using Prilelia.Excelerator.Sage200.Browses;
 using Prilelia.Excelerator.Sage200.Browses.Ledger;
 using Prilelia.Excelerator.Types.MetaData;
@@ -13,6 +14,12 @@ namespace Prilelia.Excelerator.Sage200.PLInvoice.Browse
     /// </summary>
     public class PLInvoiceSupplierBrowse : SuppliersBrowse
     {
+        public PLInvoiceSupplierBrowse(IPLBrowseServiceParams browseServiceParams, string settingsFileName)
+            : base(browseServiceParams.PLBrowseServices.SuppliersByFieldsAsObjects, browseServiceParams.PLBrowseServices.GetSupplierMetadata,
+                browseServiceParams, settingsFileName)
+        {
+        }
+
         /// <summary>
         /// Expression-bodied, so every read builds a new dictionary; changes to a returned copy are
         /// lost.

@@ -1,7 +1,6 @@
 using Prilelia.Excelerator.Sage200.Browses.BaseBrowses;
 using Prilelia.Excelerator.Sage200.Browses.Ledger;
 using Prilelia.Excelerator.Sage200.PLInvoice.Browse;
-using Prilelia.Excelerator.Types.DataModel;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Excelerator.Sage200.Types.Browse;
 

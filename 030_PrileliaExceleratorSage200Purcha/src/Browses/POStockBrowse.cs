@@ -3,6 +3,7 @@ using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Server.Types.PurchaseOrder.Detail;
 using System.Collections.Generic;
 using Prilelia.Excelerator.Types.MetaData;
+using BrowseSchema = Prilelia.Sage200.Finance.Server.Types.BrowseSchema;
 
 namespace Prilelia.Excelerator.Sage200.PurchaseOrder.Browses
 {
@@ -13,6 +14,11 @@ namespace Prilelia.Excelerator.Sage200.PurchaseOrder.Browses
     public class POStockBrowse<TDetail> : NewStockBrowse<TDetail>
         where TDetail : PurchaseOrderDetailDTO
 {
+        public POStockBrowse(Prilelia.Excelerator.Sage200.Types.Browse.ISTBrowseServiceParams stBrowseServiceParams, string settingsFileName)
+            : base(stBrowseServiceParams.STBrowseServices.StockByFieldsAsObjects, stBrowseServiceParams.STBrowseServices.GetPOPStockMetadata, stBrowseServiceParams, settingsFileName)
+        {
+        }
+
         protected override Dictionary<string, string> RangesAndFieldsToPopulate
         {
             get

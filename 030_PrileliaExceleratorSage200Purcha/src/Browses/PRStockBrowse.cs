@@ -7,6 +7,7 @@ using Prilelia.Sage200.Finance.Server.Types.PurchaseOrder.Detail;
 using System;
 using System.Collections.Generic;
 using Prilelia.Excelerator.Types.MetaData;
+using BrowseSchema = Prilelia.Sage200.Finance.Server.Types.BrowseSchema;
 
 namespace Prilelia.Excelerator.Sage200.PurchaseOrder.Browses
 {

@@ -1,6 +1,5 @@
 using Prilelia.DTO.Base.MetaData;
 using Prilelia.DTO.Base.Models;
-using Prilelia.Excelerator.Sage200.Finance.Core;
 using Prilelia.Excelerator.Sage200.Types.Browse;
 using Prilelia.Sage200.Finance.Server.Types.PurchaseOrder.Detail;
 using Prilelia.Sage200.Finance.Server.Types.PurchaseOrder.Header;
@@ -14,7 +13,7 @@ namespace Prilelia.Excelerator.Sage200.PurchaseOrder.Browses
     /// Closes the shared purchase order browse over the header and detail DTO types, so the base
     /// class works with purchase order headers and their lines; it adds no behaviour of its own.
     /// </summary>
-    public class PurchaseOrderBrowse : Finance.Core.Browse.PurchaseOrderBrowse<PurchaseOrderDTO, PurchaseOrderDetailDTO>
+    public class PurchaseOrderBrowse : PurchaseOrderBrowse<PurchaseOrderDTO, PurchaseOrderDetailDTO>
     {
         /// <summary>
         /// Every delegate and the aggregate go straight to the base constructor, so fetching data,

@@ -103,7 +103,7 @@ namespace Prilelia.Excelerator.Sage200.PurchaseOrder.Browses
 
                 // When the option is on, only undelivered orders are offered. When it is off,
                 // every order that is neither cancelled nor complete is offered.
-                OrderStatusFetchEnum = OptionsConfigurationService.GetBooleanValue("DownloadIgnoreCompletePOsInReturnsOrders") ? OrderStatusFetchEnum.UndeliveredOnly : OrderStatusFetchEnum.NotCancelledOrComplete;
+                OrderStatusFetchEnum = OptionsConfigurationService.GetBooleanValue("DownloadIgnoreCompletePOsInReturnsOrders") ? OrderStatusFetchEnum.Live : OrderStatusFetchEnum.NotCompleted;
                 return true;
             };
 

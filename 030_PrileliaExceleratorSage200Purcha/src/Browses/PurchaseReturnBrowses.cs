@@ -96,6 +96,11 @@ namespace Prilelia.Excelerator.Sage200.PurchaseOrder.Browses
     /// </summary>
     public class POSuppliersBrowse<T> : SuppliersBrowse where T : PurchaseOrderDTOBase
     {
+        public POSuppliersBrowse(IPLBrowseServiceParams plBrowseServiceParams, string settingsFileName)
+            : base(plBrowseServiceParams.PLBrowseServices.SuppliersByFieldsAsObjects, plBrowseServiceParams.PLBrowseServices.GetSupplierMetadata, plBrowseServiceParams, settingsFileName)
+        {
+        }
+
         protected override Dictionary<string, string> RangesAndFieldsToPopulate
         {
             get

@@ -6,11 +6,9 @@ using System.Threading.Tasks;
 using System.Windows;
 using Prilelia.DTO.Base.Models;
 using Prilelia.Excelerator.Sage200.Browses;
-using Prilelia.Excelerator.Sage200.Browses.Schema;
 using Prilelia.Excelerator.Types.Browse;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.UI.BrowseCore;
-using Prilelia.Excelerator.UI.BrowseCore.Columns;
 using Prilelia.Sage200.Finance.Server.Types.LedgerInvoice.Allocation;
 using Prilelia.Sage200.Finance.Server.Types.SalesLedger.TaxSettlementCreditNote;
 using Prilelia.Sage200.Finance.Types;
@@ -34,7 +32,7 @@ namespace Prilelia.Excelerator.Sage200.TaxSettlement.Browses
         /// <param name="allocAPI"></param>
         /// <param name="exceleratorBaseParams"></param>
         /// <param name="optionsConfigurationService"></param>
-        public TaxSettlementAllocationDetails(ITaxSettlementCreditNoteAPI allocAPI, IBrowseExceleratorBaseParams exceleratorBaseParams,IOptionsConfigurationService optionsConfigurationService) : base(exceleratorBaseParams:exceleratorBaseParams)
+        public TaxSettlementAllocationDetails(ITaxSettlementCreditNoteAPI allocAPI, IBrowseExceleratorBaseParams exceleratorBaseParams,IOptionsConfigurationService optionsConfigurationService) : base(null, null, exceleratorBaseParams)
         {
             this._allocAPI = allocAPI;
             this._optionsConfigurationService = optionsConfigurationService;
@@ -66,6 +64,6 @@ namespace Prilelia.Excelerator.Sage200.TaxSettlement.Browses
         /// The API call runs on a worker thread so the UI is not blocked, and each allocation
         /// detail is boxed to object as the grid expects.
         /// </summary>
-        protected override Func<BrowseGetDataArgs, Task<List<object>>> GetSourceData => (Prilelia.DTO.Base.Models.BrowseGetDataArgs getDataArgs) => Task.Run(() => (from d in (_allocAPI.GetOutStandingItems(getDataArgs)).AllocationDetails select d).Cast<object>().ToList());
+        protected override Func<BrowseGetDataArgs, Task<List<object>>> GetSourceData => (Prilelia.DTO.Base.Models.BrowseGetDataArgs getDataArgs) => Task.Run(() => (from object d in (_allocAPI.GetOutStandingItems(getDataArgs)).AllocationDetails select d).Cast<object>().ToList());
     }
 }

@@ -11,15 +11,20 @@ namespace Prilelia.Excelerator.Sage200.TaxSettlement.Browses
     /// </summary>
     public class TaxSettlementCustomersBrowse : Excelerator.Sage200.Browses.CustomersBrowse
     {
+        public TaxSettlementCustomersBrowse(Prilelia.Excelerator.Sage200.Types.Browse.ISLBrowseServiceParams browseServiceParams)
+            : base(browseServiceParams.SLBrowseServices.CustomersByFieldsAsObjects, browseServiceParams.SLBrowseServices.GetCustomerMetadata, browseServiceParams, "TaxSettlementCustomers")
+        {
+        }
+
         /// <summary>
         /// Key/value pairs of fields to populate - define here so that you can be certain they will be populated
         /// Format is Key: Excel range, Value: Property path as defined in CustomerSchema, use ExUtils.GetFullPropertyName
         /// </summary>
         protected override Dictionary<string, string> RangesAndFieldsToPopulate => new Dictionary<string, string>
         {
-            { _reference, Prilelia.Excelerator.Types.MetaData.ExUtils.GetFullPropertyName<TaxSettlementAccountDTO>(x=>x.Account) },
-            { _shortName, Prilelia.Excelerator.Types.MetaData.ExUtils.GetFullPropertyName<TaxSettlementAccountDTO>(x=>x.ShortName) },
-            { _name, Prilelia.Excelerator.Types.MetaData.ExUtils.GetFullPropertyName<TaxSettlementAccountDTO>(x=>x.Name) }
+            { Prilelia.Excelerator.Types.MetaData.ExUtils.GetFullPropertyName<TaxSettlementAccountDTO>(x=>x.Account), CustomerSchema.Reference },
+            { Prilelia.Excelerator.Types.MetaData.ExUtils.GetFullPropertyName<TaxSettlementAccountDTO>(x=>x.ShortName), CustomerSchema.ShortName },
+            { Prilelia.Excelerator.Types.MetaData.ExUtils.GetFullPropertyName<TaxSettlementAccountDTO>(x=>x.Name), CustomerSchema.Name }
         };
         
     }

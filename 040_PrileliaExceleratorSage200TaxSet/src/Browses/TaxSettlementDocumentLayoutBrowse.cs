@@ -4,10 +4,7 @@ using Prilelia.Excelerator.Sage200.Browses;
 using Prilelia.Excelerator.Sage200.Browses.BaseBrowses;
 using Prilelia.Excelerator.Sage200.Types.Browse;
 using Prilelia.Excelerator.Types.Browse;
-using Prilelia.Excelerator.Types.Workbooks;
-using Prilelia.Excelerator.UI.NestedBrowse;
 using Prilelia.Sage200.Finance.Types;
-using Prilelia.Sage200.Finance.Types.Browse.DocumentLayout;
 
 
 namespace Prilelia.Excelerator.Sage200.TaxSettlement.Browses

@@ -223,16 +223,16 @@ namespace Prilelia.Sage200.Finance.Server.LedgerInvoice
 
         /// <summary>
         /// Maps an invoice document type onto the stored entry type used in the duplicate checks.
-        /// Any other document type throws, so callers must pass only DebitNote or CreditNote.
+        /// Any other document type throws, so callers must pass only Invoice or CreditNote.
         /// </summary>
         private static int GetEntryType(InvoiceDocumentTypeEnum documentTypeAsEnum)
         {
             switch (documentTypeAsEnum)
             {
                 case InvoiceDocumentTypeEnum.Invoice:
-                    return (int)TradingAccountEntryTypeEnum.CreditNote;
+                    return (int)TradingAccountEntryTypeEnum.Invoice;
                 case InvoiceDocumentTypeEnum.CreditNote:
-                    return (int)TradingAccountEntryTypeEnum.FinanceCharge;
+                    return (int)TradingAccountEntryTypeEnum.CreditNote;
                 default:
                     throw new Exception($"Invalid InvoiceDocumentTypeEnum {documentTypeAsEnum}");
             }

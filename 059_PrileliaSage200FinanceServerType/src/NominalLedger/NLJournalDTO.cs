@@ -103,6 +103,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.NominalLedger
         /// <summary>
         /// The journal date under its own name; it is TransactionDate.
         /// </summary>
+        [DTOField("Journal date")]
         public DateTime? JournalDate
         {
             get { return TransactionDate; }
@@ -213,7 +214,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.NominalLedger
         /// List containing the reccuring dates to generate reccuring nominal journals.
         /// </summary>
         [DataMember]
-        [DTOField("Recurring date(s)", SpecialProperties.SecretField)]
+        [DTOField("Recurring date(s)", SpecialProperties.IsSubList)]
         public List<DateTime> RecurringDates
         {
             // Never returns null. An empty list means no recurring dates have been given.

@@ -18,6 +18,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.NominalLedger
         /// Hides the base member with new, so only callers using this type see this account; the
         /// getter creates an empty account on first read, so it never returns null.
         /// </summary>
+        [DTOField("Nominal Account", SpecialProperties.Internal)]
         public new FinancialNominalAccountDTO NominalAccountDTO 
         {
             get { if (_nominalAccountDTO == null) { _nominalAccountDTO = new FinancialNominalAccountDTO(); } return _nominalAccountDTO; }
@@ -62,6 +63,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.NominalLedger
         }
 
         string _TaxRate;
+        [DTOField("Tax Rate")]
         public string TaxRate
         {
             get { return _TaxRate; }
@@ -69,6 +71,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.NominalLedger
         }
 
         short? _TaxCodeShort;
+        [DTOField("Tax Code")]
         public short? TaxCodeShort
         {
             get { return _TaxCodeShort; }
@@ -96,6 +99,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.NominalLedger
         /// <summary>
         /// The tax code description under its own name; it is TaxCode.
         /// </summary>
+        [DTOField("Tax Code Description")]
         public string TaxCodeDescription
         {
             get { return TaxCode; }
@@ -154,7 +158,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.NominalLedger
             }
         }
 
-        [DTOField("Journal", SpecialProperties.Hidden)]
+        [DTOField("Journal", SpecialProperties.Hidden | SpecialProperties.IgnoreProperty)]
         public NLJournalDTO NLJournalDTO
         { 
             // Reads the journal through the parent list, so it needs ParentList to be set, and the

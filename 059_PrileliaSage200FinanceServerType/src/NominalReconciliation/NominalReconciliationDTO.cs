@@ -39,7 +39,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.NominalReconciliation
 
     #region Properties
     [DataMember()]
-    [DTOField("Nominal Account", 8, SpecialProperties.ReadOnly)]
+    [DTOField("Nominal Account", 8)]
     public string AccountReference
     {
       get { return _AccountReference; }
@@ -47,7 +47,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.NominalReconciliation
     }
 
     [DataMember()]
-    [DTOField("Nominal Department", 3, SpecialProperties.ReadOnly)]
+    [DTOField("Nominal Department", 3)]
     public string Department
     {
       get { return _Department; }
@@ -55,7 +55,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.NominalReconciliation
     }
 
     [DataMember()]
-    [DTOField("Nominal Cost Centre", 3, SpecialProperties.ReadOnly)]
+    [DTOField("Nominal Cost Centre", 3)]
     public string CostCentre
     {
       get { return _CostCentre; }

@@ -118,7 +118,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.NominalReconciliation
     }
 
     [DataMember()]
-    [DTOField("Allocated Amount", 2, SpecialProperties.ReadOnly)]
+    [DTOField("Allocated Amount", 2)]
     public decimal? AllocatedAmount
     {
       get { return _allocatedAmount; }

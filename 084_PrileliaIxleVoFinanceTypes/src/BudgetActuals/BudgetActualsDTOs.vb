@@ -169,7 +169,7 @@ Namespace BudgetActuals
         ''' </summary>
         Dim _transactionDto As TransactionDTO
         <DataMember()>
-        <DTOField("Original transaction data", specialproperties:=SpecialProperties.Transaction)>
+        <DTOField("Original transaction data", specialproperties:=SpecialProperties.Transaction Or SpecialProperties.ComplexType)>
         Public Property ActualTransactionDTO As TransactionDTO
             Get
                 ' Created on first read because the data contract serializer does not run
@@ -394,7 +394,7 @@ Namespace BudgetActuals
 
         Dim _currentYearActuals As BalancesDTO
         <DataMember()>
-        <DTOField("Current Year Actuals", SpecialProperties:=SpecialProperties.Balance)>
+        <DTOField("Current Year Actuals", SpecialProperties:=SpecialProperties.Balance Or SpecialProperties.ComplexType)>
         Public Property CurrentYearActuals As BalancesDTO
             Get
                 ' Each of the three actuals is created on first read, so a missing year reads as
@@ -409,7 +409,7 @@ Namespace BudgetActuals
 
         Dim _previousYearActuals As BalancesDTO
         <DataMember()>
-        <DTOField("Previous Year Actuals", SpecialProperties:=SpecialProperties.Balance)>
+        <DTOField("Previous Year Actuals", SpecialProperties:=SpecialProperties.Balance Or SpecialProperties.ComplexType)>
         Public Property PreviousYearActuals As BalancesDTO
             Get
                 If _previousYearActuals Is Nothing Then _previousYearActuals = New BalancesDTO
@@ -422,7 +422,7 @@ Namespace BudgetActuals
 
         Dim _futureYearActuals As BalancesDTO
         <DataMember()>
-        <DTOField("Future Year Actuals", SpecialProperties:=SpecialProperties.Balance)>
+        <DTOField("Future Year Actuals", SpecialProperties:=SpecialProperties.Balance Or SpecialProperties.ComplexType)>
         Public Property FutureYearActuals As BalancesDTO
             Get
                 If _futureYearActuals Is Nothing Then _futureYearActuals = New BalancesDTO

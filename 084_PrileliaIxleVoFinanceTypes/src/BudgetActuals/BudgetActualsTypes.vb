@@ -147,7 +147,7 @@ Namespace BudgetActuals
         ''' </summary>
         Private _budgetActualDTOList As BudgetActualsDTOList = Nothing
         <DataMember()> _
-        <DTOField("CB Detail", SpecialProperties.SubResultSectionDisplay)> _
+        <DTOField("CB Detail", SpecialProperties.SubResultSectionDisplay Or SpecialProperties.ChildList)> _
         Public ReadOnly Property BudgetActualsList As BudgetActualsDTOList
             Get
                 If _budgetActualDTOList Is Nothing Then
@@ -174,7 +174,7 @@ Namespace BudgetActuals
         ''' incoming message supplies it.
         ''' </summary>
         <DataMember()> _
-        <DTOField("Download params", SpecialProperties:=SpecialProperties.CustomSubResult)> _
+        <DTOField("Download params", SpecialProperties:=SpecialProperties.CustomSubResult Or SpecialProperties.ComplexType)> _
         Public Property DownloadParams As BudgetActualsDownloadParams
     End Class
 
@@ -286,7 +286,7 @@ Namespace BudgetActuals
         ''' new empty BalancesDTO.
         ''' </summary>
         <DataMember()> _
-        <DTOField("Budget Figures (foreign currency)", SpecialProperties:=SpecialProperties.CustomSubResult)> _
+        <DTOField("Budget Figures (foreign currency)", SpecialProperties:=SpecialProperties.CustomSubResult Or SpecialProperties.ComplexType)> _
         Public Property ForeignCurrencyAmounts As BalancesDTO
             Get
                 If _forAmounts Is Nothing Then

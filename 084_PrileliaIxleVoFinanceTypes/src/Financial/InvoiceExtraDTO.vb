@@ -30,21 +30,21 @@ Public Class InvoiceExtraDTO
     End Sub
 
     <DataMember>
-    <DTOFieldAttribute("Invoice Extra 1", SpecialProperties:=SpecialProperties.PromptOnNewRec)>
+    <DTOFieldAttribute("Invoice Extra 1", SpecialProperties:=SpecialProperties.PromptOnNewRec Or SpecialProperties.ComplexType)>
     Public Property InvoiceExtra1() As InvoiceExtraElementDTO
     <DataMember>
-    <DTOFieldAttribute("Invoice Extra 2", SpecialProperties:=SpecialProperties.PromptOnNewRec)>
+    <DTOFieldAttribute("Invoice Extra 2", SpecialProperties:=SpecialProperties.PromptOnNewRec Or SpecialProperties.ComplexType)>
     Public Property InvoiceExtra2() As InvoiceExtraElementDTO
 
     <DataMember>
-    <DTOFieldAttribute("Invoice Extra 3", SpecialProperties:=SpecialProperties.PromptOnNewRec)>
+    <DTOFieldAttribute("Invoice Extra 3", SpecialProperties:=SpecialProperties.PromptOnNewRec Or SpecialProperties.ComplexType)>
     Public Property InvoiceExtra3() As InvoiceExtraElementDTO
     <DataMember>
-    <DTOFieldAttribute("Invoice Extra 4", SpecialProperties:=SpecialProperties.PromptOnNewRec)>
+    <DTOFieldAttribute("Invoice Extra 4", SpecialProperties:=SpecialProperties.PromptOnNewRec Or SpecialProperties.ComplexType)>
     Public Property InvoiceExtra4() As InvoiceExtraElementDTO
 
     <DataMember>
-    <DTOFieldAttribute("Invoice Extra 5", SpecialProperties:=SpecialProperties.PromptOnNewRec)>
+    <DTOFieldAttribute("Invoice Extra 5", SpecialProperties:=SpecialProperties.PromptOnNewRec Or SpecialProperties.ComplexType)>
     Public Property InvoiceExtra5() As InvoiceExtraElementDTO
 
     <DataMember>

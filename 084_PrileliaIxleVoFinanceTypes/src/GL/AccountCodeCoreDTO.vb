@@ -16,10 +16,10 @@ Public Class AccountCodeCommonDTO
     ''' constructors, so after deserialisation this holds only what the message carried, possibly
     ''' Nothing.
     ''' </summary>
-    <DTOField("Previous Year Movement", SpecialProperties.ReadOnly)> _
+    <DTOField("Previous Year Movement", SpecialProperties.ReadOnlyDTO)> _
         <Runtime.Serialization.DataMember()> _
         Public Property PreviousYearMovement As New Data.GL.PeriodFigures
-    <DTOField("Previous Year Movement Reporting", SpecialProperties.ReadOnly)> _
+    <DTOField("Previous Year Movement Reporting", SpecialProperties.ReadOnlyDTO)> _
         <Runtime.Serialization.DataMember()> _
         Public Property PreviousYearMovementRep As New Data.GL.PeriodFigures
 

@@ -107,7 +107,7 @@ Public Class NLJournalDetailDTO
 
 #Region "Properties"
     <Runtime.Serialization.DataMember()> _
-              <DTO.Base.Attributes.DTOField("Journal HeaderDTO", DTO.Base.Attributes.SpecialProperties.IsParentReference)> _
+              <DTO.Base.Attributes.DTOField("Journal HeaderDTO", DTO.Base.Attributes.SpecialProperties.IsParentReference Or DTO.Base.Attributes.SpecialProperties.IgnoreProperty)> _
     Public Property NLJournalDTO As NLJournalDTO
 
     Public Overrides Property ItemDTO As Financial.IFinancialTransItem

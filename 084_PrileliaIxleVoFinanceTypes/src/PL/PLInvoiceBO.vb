@@ -231,7 +231,7 @@ Namespace PL
 			''' batch, so value must not be Nothing, because SetParent is called on it.
 			''' </summary>
 			<DataMember()> _
-			<DTOFieldAttribute("PL Invoices", SpecialProperties.InitialiseAllowNewItems)> _
+			<DTOFieldAttribute("PL Invoices", SpecialProperties.InitialiseAllowNewItems Or SpecialProperties.ChildList)> _
 			Public Property PLInvoiceList() As PLInvoiceList
 				Get
 					If _plInvoiceList Is Nothing Then

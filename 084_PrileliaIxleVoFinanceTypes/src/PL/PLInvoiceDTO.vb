@@ -85,7 +85,7 @@ Namespace PL
         ''' initializer does not run.
         ''' </summary>
         <DataMember>
-        <DTOFieldAttribute("DA1173", SpecialProperties.Details)>
+        <DTOFieldAttribute("DA1173", SpecialProperties.Details Or SpecialProperties.ComplexType)>
         Public Property DA1173Extension As New DA1173DTO
 
 

@@ -17,7 +17,6 @@ Imports Prilelia.IxleVo.Finance.Types.SL.DTO
 Imports Prilelia.IxleVo.SLInvoice2.DAO.SL
 Imports Prilelia.API.Common
 Imports Prilelia.API.Framework
-Imports Prilelia.DTO.Base
 Imports Prilelia.API.Types
 
 
@@ -394,7 +393,7 @@ Public Class SLInvoiceDAO
         End With
     End Sub
 
-    Protected Overrides Sub SetItemParameters(transItem As IFinancialTransItem, Optional ByVal pageNo As Integer = 0)
+    Protected Overrides Sub SetItemParameters(transItem As IFinancialTransItem, ByVal pageNo As Integer)
 
         Dim slInvoice = CType(transItem, SLInvoiceDTO)
         Dim transDated = CType((SqlDateTime.Null), DateTime)

@@ -15,6 +15,12 @@ namespace Prilelia.Excelerator.Sage200.SalesInvoice.Browses
     /// </summary>
     public class SlInvoiceCustomersBrowse : CustomersBrowse
     {
+        public SlInvoiceCustomersBrowse(ISLBrowseServiceParams browseServiceParams, string settingsFileName)
+            : base(browseServiceParams.SLBrowseServices.CustomersByFieldsAsObjects, browseServiceParams.SLBrowseServices.GetCustomerMetadata,
+                browseServiceParams, settingsFileName)
+        {
+        }
+
         /// <summary>
         /// A new dictionary is built on each read. Keys are invoice property paths and values are
         /// customer schema fields.

@@ -5,7 +5,7 @@ Namespace Validation
     ''' Base of validators of one DTO type. Messages added while validating carry the DTO's
     ''' SourceId, and the property names given become their parameters.
     ''' </summary>
-    Public MustInherit Class DTOValidator(Of T As IBusinessObjectWithSource)
+    Partial Public MustInherit Class DTOValidator(Of T As IBusinessObjectWithSource)
         Inherits BaseValidator(Of T)
 
         Private _objectBeingValidated As T

@@ -73,6 +73,10 @@ Public Class BudgetsDAO
             bindings.Add("OpeningYearBalance", "opening_bal")
             Return bindings
         End Function
+
+        Protected Overrides Function UpdateWhereCondition(tableName As String, masterTableDTO As ActualsBudgetDTO, paramsForChanges As MasterTablesUpdateResults) As String
+            Throw New NotSupportedException("Budgets are read only")
+        End Function
     End Class
 
     Private Class BudgetCodeQueryBuilder
@@ -83,6 +87,13 @@ Public Class BudgetsDAO
                 Return FullTableNameFunc.Invoke("nlforcm")
             End Get
         End Property
+
+        Public Overrides ReadOnly Property KeyColumn As String = "nominal_code"
+        Public Overrides ReadOnly Property KeyColumnLength As Integer = 0
+
+        Protected Overrides Sub AddColumns()
+            SelectColumns("budget_code")
+        End Sub
     End Class
 
 End Class

@@ -7,7 +7,7 @@ Imports Spring.Data.Generic
 
 Namespace DAO
 Public Class PostingCodeActualsDAO(Of TResult As {PostingCodeActualsDTO, New})
-    Inherits AccountCodeCommonDAO(Of TResult, PostingCodeDownloadDTO)
+    Inherits NominalCodeDAO(Of TResult)
     Implements IPostingCodeActualsDAO(Of TResult)
 
     Protected _parameters As PostingCodeActualsParams

@@ -46,10 +46,13 @@ namespace Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Detail
         [DTOField("Unit Discount")]
         public string UnitDiscount { get; set; }
 
+        [DTOField("Tax Code")]
         public string TaxCode { get; set; }
 
+        [DTOField("Tax Rate")]
         public string TaxRate { get; set; }
 
+        [DTOField("Tax Code Number")]
         public short? TaxCodeShort { get; set; }
 
         [DataMember]
@@ -76,6 +79,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Detail
         /// Never null on read: an empty account is created on first access.
         /// </summary>
         [DataMember]
+        [DTOField("Nominal Account", SpecialProperties.Internal)]
         public FinancialNominalAccountDTO NominalAccountDTO
         {
             get

@@ -582,10 +582,10 @@ namespace Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Header
         }
 
         /// <summary>
-        /// Marked HiddenProperty, so it keeps a label but is flagged apart from the visible fields.
+        /// The order sheets show it as a download-only range.
         /// </summary>
         [DataMember]
-        [DTOField("Currency", SpecialProperties.HiddenProperty)]
+        [DTOField("Currency")]
         public string Currency
         {
             get { return _Currency; }

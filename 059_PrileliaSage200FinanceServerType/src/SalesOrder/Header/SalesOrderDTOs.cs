@@ -310,6 +310,7 @@ public class SalesOrderDTOBase : OrderDTO {
     /// <summary>
     /// Not a DataMember, so this value does not survive web service exchange.
     /// </summary>
+    [DTOField("Generate POs")]
     public bool GeneratePO {
         get { return this._GeneratePO; }
         set { this._GeneratePO = value; }

@@ -1,5 +1,6 @@
 Imports Prilelia.IxleVo.Finance.Common.Data.CB
 Imports Prilelia.IxleVo.Finance.Common.Validation.FinancialTransaction.Item
+Imports Prilelia.IxleVo.Finance.Common.Validation.Item
 Imports Prilelia.IxleVo.Finance.Types
 Imports Prilelia.IxleVo.Finance.Types.CB.DTO
 Imports Prilelia.IxleVo.Finance.Types.Financial

@@ -79,6 +79,7 @@ Public Class CERateDBHelper
         dtoToDB.Add("ExchangeRate", "exchange_rate")
         dtoToDB.Add(New DTOBinding("Description", "currency_desc", DTOBindingMode.Static))
         dtoToDB.Add(New DTOBinding("Frequency", "frequency", DTOBindingMode.Static))
+        ExcludeSaveStatusFields(dtoToDB)
         Return dtoToDB
     End Function
 

@@ -84,7 +84,7 @@ Public Class SLInvoiceDTO
     ''' kept as given.
     ''' </summary>
     <DataMember()>
-    <DTOField("Customer's Name", 30, SpecialProperties:=SpecialProperties.RightPaddingOnly)>
+    <DTOField("Customer's Name", 30)>
     Public Overrides Property Name As String
         Get
             Return _Name
@@ -291,7 +291,7 @@ Public Class SLInvoiceDTO
     ''' list first.
     ''' </summary>
     <DataMember()>
-    <DTOField("SL Invoice Detail", SpecialProperties.AutoCreateOnLoad)>
+    <DTOField("SL Invoice Detail", SpecialProperties.AutoCreateOnLoad Or SpecialProperties.ChildList)>
     Public Property DetailList As SLInvoiceDetailList
         Get
             If _slInvoiceDetailList Is Nothing Then

@@ -8,7 +8,7 @@ Namespace Validation.Detail
     ''' CodeType, GetAnalysisCode and CopyCodeFromHeader.
     ''' </summary>
     Public MustInherit Class BaseJournalDetailAnalysisCodeValidator
-        Inherits Prilelia.IxleVo.NLJournals2.Validation.Base.BaseJournalAnalysisCodeValidator(Of Finance.Types.GL.NLJournalDetailDTO)
+        Inherits Prilelia.IxleVo.NLJournals2.Validation.BaseJournalAnalysisCodeValidator(Of Finance.Types.GL.NLJournalDetailDTO)
 
         Protected MustOverride Sub CopyCodeFromHeader(headerAnalysisCodes As AnalysisCodesDTO, detailAnalysisCodes As AnalysisCodesDTO)
 

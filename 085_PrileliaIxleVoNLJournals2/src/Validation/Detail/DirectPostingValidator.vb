@@ -25,13 +25,13 @@ Namespace Validation.Detail
                 End If
                 ' And evaluates both sides, so ItemDTO must be set even when DirectPosting is not
                 ' "G". With "G", GroupIndicator "N" and "Y" both fail.
-                If .ItemDTO.GroupIndicator = "N" And .PostingCodeData.DirectPosting = "G" Then
+                If .NLJournalDTO.GroupIndicator = "N" And .PostingCodeData.DirectPosting = "G" Then
                     'Detail posting is not allowed to Account
                     AddMessage("GroupError", .NominalCode)
                     Return False
                 End If
 
-                If .ItemDTO.GroupIndicator = "Y" And .PostingCodeData.DirectPosting = "G" Then
+                If .NLJournalDTO.GroupIndicator = "Y" And .PostingCodeData.DirectPosting = "G" Then
                     'header posting is not allowed to Account
                     AddMessage("NotGroupError", .NominalCode)
                     Return False

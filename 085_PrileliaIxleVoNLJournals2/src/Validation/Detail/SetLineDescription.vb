@@ -11,8 +11,8 @@ Public Class SetLineDescription
 		With nljournalDetail
 			' The header item description takes priority over the posting code's description. A
 			' non-blank line description is never replaced.
-			If String.IsNullOrWhiteSpace(.Description) AndAlso Not String.IsNullOrWhiteSpace(.ItemDTO.Description) Then
-				.Description = .ItemDTO.Description
+			If String.IsNullOrWhiteSpace(.Description) AndAlso Not String.IsNullOrWhiteSpace(.NLJournalDTO.Description) Then
+				.Description = .NLJournalDTO.Description
 			ElseIf String.IsNullOrWhiteSpace(.Description) AndAlso .PostingCodeData IsNot Nothing Then
 				' Left keeps at most 20 characters and returns shorter strings whole.
 				.Description = Left(.PostingCodeData.Description, 20)

@@ -16,8 +16,8 @@ Namespace Validation.Journal
 
         Protected Overrides Function InternalValidate(ByVal nlJournalDTO As NLJournalDTO) As Boolean
 
-            Dim transAC As ITransAnalCodeCollectionDTO = nlJournalDTO.AnalysisCodes
-            Dim analCodeSettings As NLTranCoDAO.TranCoDTO
+            Dim transAC As IAnalysisCodes = nlJournalDTO.AnalysisCodes
+            Dim analCodeSettings As DTO.NLAnalysisValidationSettingsDTO
             analCodeSettings = NLTranCoDAO.GetSettings(CodeType)
             ' No header check at all unless the settings for this code type ask for it.
             If analCodeSettings.ValidateHeader Then

@@ -25,7 +25,7 @@ Namespace Validation.PostDetails
 
                         nlJournalDTO.NLJournalDetailList.RemoveAt(detailIndex)
 
-                        For Each detail In nominalDetail.ExpandedShortCodeItems
+                        For Each detail As NLJournalDetailDTO In nominalDetail.ExpandedShortCodeItems
                             ' Inserted at the removed line's position, keeping their order.
                             nlJournalDTO.NLJournalDetailList.Insert(detailIndex, detail)
                             detailIndex += 1

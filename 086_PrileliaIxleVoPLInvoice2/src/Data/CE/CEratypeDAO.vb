@@ -14,7 +14,7 @@ Public Class CEratypeDAO
     Implements ICEratypeDAO
 
     Public Sub New()
-        MyBase.New(moduleType:=SageModules.GL)
+        MyBase.New(sageModule:=SageModules.GL)
     End Sub
 
 

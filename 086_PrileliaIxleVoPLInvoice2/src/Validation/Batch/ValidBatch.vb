@@ -46,9 +46,9 @@ Public Class ValidBatch
             End If
 
             ' Runs whether or not the checks above failed, as does the item linking below.
-            objectToValidate.ModuleLedger = Financial.ModuleLedgerEnum.SL
+            objectToValidate.ModuleLedger = Financial.ModuleLedgerEnum.PL
 
-            For Each item In objectToValidate.PLInvoiceList
+            For Each item As Finance.Types.PL.PLInvoiceDTO In objectToValidate.PLInvoiceList
                 item.Batch = objectToValidate
             Next
             Return returnValue

@@ -23,7 +23,7 @@ Namespace Validation.Detail
                         If Not String.IsNullOrWhiteSpace(objectToValidate.RetentionCode) Then
 
                             ' A code that the DAO cannot find fails the line.
-                            Dim banding As Finance.Types.CE.RACodeDTO = CERacodeDAO.GetData(objectToValidate.RetentionCode)
+                            Dim banding As Finance.Types.CE.CeracodeDTO = CERacodeDAO.GetData(objectToValidate.RetentionCode)
                             If banding Is Nothing Then
                                 AddMessage("DetailRetentionCodeValidatorException.InvalidRetentionCode")
                                 res = False

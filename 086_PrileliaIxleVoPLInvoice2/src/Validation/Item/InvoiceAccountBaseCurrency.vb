@@ -25,7 +25,7 @@ Namespace Validation.Item
                 ' The message key is the exception type name without "Exception". For example,
                 ' CurrencyConversionException gives "CurrencyConversion".
                 Dim ex2Key As String = Replace(ex.GetType.Name, "Exception", "")
-                AddMessage(ex2Key, {finItem.AccountCurrency, finItem.EffectiveDate, finItem.TransPeriod, finItem.TransYear})
+                AddMessage(ex2Key, {finItem.AccountCurrency, CStr(finItem.EffectiveDate), finItem.TransPeriod, finItem.TransYear})
                 Return False
             Catch
                 Throw

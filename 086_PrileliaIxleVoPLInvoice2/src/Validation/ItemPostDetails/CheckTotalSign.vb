@@ -2,7 +2,7 @@ Namespace Validation.ItemPostDetails
     Public Class CheckTotalSign
         Inherits PLInvoicePostDetailValidator
 
-        Protected Function Validate(slItem As Finance.Types.PL.PLInvoiceDTO) As Boolean
+        Protected Overrides Function Validate(slItem As Finance.Types.PL.PLInvoiceDTO) As Boolean
 
             With slItem
                 ' A negative total passes only on a Credit ledger batch. And does not

@@ -14,6 +14,8 @@ Namespace Validation.Batch
                 ' BatchNo is blank.
                 slInvoiceItem.Batch = objectToValidate
             Next
+            ' The ledger the customer checks expect, set as the PL batch check sets its own.
+            objectToValidate.ModuleLedger = ModuleLedgerEnum.SL
 
 
             ' A blank number passes here without being prefixed.

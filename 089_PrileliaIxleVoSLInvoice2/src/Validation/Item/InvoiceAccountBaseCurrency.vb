@@ -10,8 +10,8 @@ Namespace Validation.Item
 
             Dim slinvDTO As SL.DTO.SLInvoiceDTO = CType(transItem, SL.DTO.SLInvoiceDTO)
 
-            ' The exchange rate is copied only when the base Validate returns True.
-            If (Validate(transItem)) Then
+            ' The exchange rate is copied only when the base check returns True.
+            If MyBase.InternalValidate(transItem) Then
 
                 ' Only a positive rate is copied. A rate that is Nothing or zero leaves the
                 ' conversion rate unchanged.

@@ -17,5 +17,11 @@ Namespace QueryBuilder.Enums
         LessThan
         LessOrEquals
         [In]
+        EqualTo = [Equals]
+        GreaterThanEqualTo = GreaterOrEquals
+        LessThanEqualTo = LessOrEquals
+        ContainedInList = [In]
+        ' Compared with no value, NotEquals is written IS NOT NULL.
+        IsNotNull = NotEquals
     End Enum
 End Namespace

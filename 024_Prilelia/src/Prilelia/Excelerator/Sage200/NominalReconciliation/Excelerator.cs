@@ -101,7 +101,7 @@ namespace Prilelia.Excelerator.Sage200.NominalReconciliation
 
         }
 
-        protected override void AddCustomRightClickOptions(ref List<RightClickContextMenuItem> menuItems, List<(int offset, int rangeSize)> offsets, ExcelMetaDataField exMetaData, Types.Ranges.RangeStatus rngStatus)
+        protected override void AddCustomRightClickOptions(ref List<RightClickContextMenuItem> menuItems, List<(int, int)> offsets, ExcelMetaDataField exMetaData, Prilelia.Excelerator.Types.Ranges.RangeStatus rngStatus)
         {
             // Menu items are only added for detail rows (transaction level 2) with at least one
             // selected offset.
@@ -134,8 +134,8 @@ namespace Prilelia.Excelerator.Sage200.NominalReconciliation
                         // < 100.
                         if (offsets.Count == 1)
                         {
-                            double debit = GetAmountFromRange<NominalReconciliationDetailDTO>(offsets[0].offset, x => x.Debit);
-                            double credit = GetAmountFromRange<NominalReconciliationDetailDTO>(offsets[0].offset, x => x.Credit);
+                            double debit = GetAmountFromRange<NominalReconciliationDetailDTO>(offsets[0].Item1, x => x.Debit);
+                            double credit = GetAmountFromRange<NominalReconciliationDetailDTO>(offsets[0].Item1, x => x.Credit);
 
                             if (outstanding < (debit + credit))
                             {

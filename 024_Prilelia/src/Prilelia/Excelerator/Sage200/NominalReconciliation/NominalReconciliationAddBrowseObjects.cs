@@ -16,7 +16,7 @@ namespace Prilelia.Excelerator.Sage200.NominalReconciliation
             _nominalAccountItems = nominalAccountItems;
         }
 
-        public override void AddBrowseObjects(System.Collections.Generic.List<Types.MetaData.ExcelMetaDataField> exMetaDataList)
+        public override void AddBrowseObjects(System.Collections.Generic.List<Prilelia.Excelerator.Types.MetaData.ExcelMetaDataField> exMetaDataList)
         {
             // A derived class may have already assigned the account browse; in that case none of
             // the mappings below are applied.

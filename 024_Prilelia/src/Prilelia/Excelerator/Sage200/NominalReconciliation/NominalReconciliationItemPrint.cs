@@ -3,6 +3,7 @@ using Prilelia.Sage200.Finance.Server.Types.NominalReconciliation;
 using Prilelia.Sage200.Finance.Types;
 using System;
 using System.Collections.Generic;
+using System.Linq.Expressions;
 
 namespace Prilelia.Excelerator.Sage200.NominalReconciliation
 {
@@ -33,6 +34,11 @@ namespace Prilelia.Excelerator.Sage200.NominalReconciliation
         protected override string DefaultLayout => "nominal\\Nominal Ledger Day Book Report.report";
 
         protected override bool IsReport => true;
+
+        /// <summary>
+        /// The nominal account of each transaction line (its Reference) is the item printed.
+        /// </summary>
+        protected override Expression<Func<NominalReconciliationDetailDTO, object>> PrimaryRange => x => x.Reference;
 
         protected override string BrowseSelectionCaption => "NL Accounts";
     }

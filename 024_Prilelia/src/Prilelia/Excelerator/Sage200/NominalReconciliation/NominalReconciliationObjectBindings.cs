@@ -90,12 +90,24 @@ namespace Prilelia.Excelerator.Sage200.NominalReconciliation
             builder.RegisterType<NominalReconciliationItemPrint>().As<IItemPrint>();
 
             // Autofac supplies NLReconSessionsForNLCodeBrowse.Factory from this registration,
-            // filling nominalCode from the delegate argument and the rest from the container.
-            builder.RegisterType<NLReconSessionsForNLCodeBrowse>();
+            // filling nominalCode from the delegate argument, the settings file name from the
+            // parameter here and the rest from the container.
+            builder.RegisterType<NLReconSessionsForNLCodeBrowse>().WithParameter( new TypedParameter( typeof( string ), "NLReconSessionsForNLCodeBrowse" ) );
 
             // The false flag is fixed for every NominalAccounts resolved here.
-            builder.Register( ( c, p ) => new NominalAccounts( c.Resolve<IBrowseServiceParams>(), false ) );
-            builder.Register( ( c, p ) => new Prilelia.Excelerator.UI.Printing.PrintItemSelection( c.Resolve<IBrowseServiceParams>() ) );
+            builder.Register( ( c, p ) =>
+                              {
+                                  INLBrowseServiceParams nlParams = c.Resolve<INLBrowseServiceParams>();
+                                  return new NominalAccounts( nlParams.NLBrowseServices.NominalAccountsByFieldsAsObjects, nlParams.NLBrowseServices.GetNominalAccountMetadata,
+                                                              nlParams, "NLReconciliationNominalAccounts", c.Resolve<NLReconSessionsForNLCodeBrowse.Factory>() )
+                                         { ExcludeNotForJournals = false };
+                              } );
+            builder.Register( ( c, p ) =>
+                              {
+                                  INLBrowseServiceParams nlParams = c.Resolve<INLBrowseServiceParams>();
+                                  return new Prilelia.Excelerator.UI.Printing.PrintItemSelection( nlParams.NLBrowseServices.NominalAccountsByFieldsAsObjects,
+                                                                                               nlParams.NLBrowseServices.GetNominalAccountMetadata, nlParams, "NLReconciliationPrint", null );
+                              } );
         }
     }
 }

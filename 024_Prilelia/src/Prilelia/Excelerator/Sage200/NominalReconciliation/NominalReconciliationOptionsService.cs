@@ -6,7 +6,7 @@ namespace Prilelia.Excelerator.Sage200.NominalReconciliation
     /// Adds this module's two boolean options on top of the base transaction options, both off by
     /// default.
     /// </summary>
-    public class NominalReconciliationOptionsService : Finance.Core.Configuration.TransactionsExOptionsServiceBase
+    public class NominalReconciliationOptionsService : Prilelia.Excelerator.TransactionsExOptionsServiceBase
     {
         protected override OptionDefinitionList OptionDefinitions()
         {

@@ -1,0 +1,81 @@
+Imports Prilelia.DTO.Base
+Imports Prilelia.IxleVo.Finance.Types.GL
+Imports Prilelia.IxleVo.NLJournals2
+Imports Xunit
+
+Namespace IxleVoNLJournals
+
+    <Collection("IxleVo company")>
+    Public Class JournalTests
+        Implements IClassFixture(Of JournalCompany)
+
+        Private ReadOnly _company As JournalCompany
+        Private ReadOnly _api As NLJournalsAPI
+
+        Public Sub New(company As JournalCompany)
+            _company = company
+            _company.Licence.Summary.IsLicenced = True
+            _api = company.GetObject(Of NLJournalsAPI)("NLJournalsAPI")
+        End Sub
+
+        ''' <summary>One journal of the sheet's rows: the journal on row 1, its lines from row 2.</summary>
+        Private Shared Function Journal(dated As Date, ParamArray lines As (Code As String, Amount As Double)()) As NLJournalBaseDTO
+            Dim batch As New NLJournalBaseDTO()
+            Dim item As New NLJournalDTO() With {.Description = "Accrual", .Dated = dated, .EffectiveDate = dated, .SourceId = 1}
+            Dim row = 2
+            For Each line In lines
+                item.NLJournalDetailList.Add(New NLJournalDetailDTO() With {.NominalCode = line.Code, .TransactionValue = line.Amount, .SourceId = row})
+                row += 1
+            Next
+            batch.NLJournalsList.Add(item)
+            Return batch
+        End Function
+
+        <Fact>
+        Public Sub BalancedJournalIsSavedAndDownloadedAsUnposted()
+            Dim batch = Journal(New Date(2026, 3, 10), ("100-4000", 100), ("200-4000", -100))
+            Assert.Empty(_api.Save(batch).ErrorList)
+            Dim number = batch.NLJournalsList(0).ItemNo
+            Assert.Equal("00000121", number)
+
+            Assert.Contains(_api.GetUnpostedJournalsNo(), Function(j) j.Reference.Trim() = number AndAlso j.Description.Trim() = "Accrual")
+            Dim back = _api.GetUnpostedJournals(number)
+            Assert.Equal({"100-4000", "200-4000"}, back.NLJournalDetailList.Select(Function(d) d.NominalCode.Trim()))
+            Assert.Equal({100.0, -100.0}, back.NLJournalDetailList.Select(Function(d) d.TransactionValue.Value))
+        End Sub
+
+        <Fact>
+        Public Sub PostedJournalsAreListedAndDownloaded()
+            Dim posted = Assert.Single(_api.GetPostedJournalsNo(), Function(j) j.Reference.Trim() = "00000100")
+            Assert.Equal("Rent accrual", posted.Description.Trim())
+            Dim journal = _api.GetPostedJournal("00000100", False)
+            Assert.Equal({"100-5000", "100-4000"}, journal.NLJournalDetailList.Select(Function(d) d.NominalCode.Trim()))
+        End Sub
+
+        <Fact>
+        Public Sub BadLinesAndPeriodsComeBackPerRowAndNothingIsSaved()
+            Dim unknownCode = Journal(New Date(2026, 3, 10), ("100-4000", 100), ("100-9999", -100))
+            Dim errors = _api.Validate(unknownCode)
+            Dim failure = Assert.Single(errors)
+            Assert.Equal("GLCodeNotFound", failure.MessageId)
+            Assert.Equal(3, failure.SourceId)
+
+            Dim outsideCalendar = Journal(New Date(2027, 6, 1), ("100-4000", 100), ("200-4000", -100))
+            Assert.NotEmpty(_api.Save(outsideCalendar).ErrorList)
+            Assert.True(String.IsNullOrWhiteSpace(outsideCalendar.NLJournalsList(0).ItemNo))
+
+            Dim unbalanced = Journal(New Date(2026, 3, 10), ("100-4000", 100), ("200-4000", -90))
+            Dim warning = Assert.IsType(Of WarningMessageDTO)(Assert.Single(_api.Save(unbalanced).ErrorList))
+            Assert.Equal("JournalDoesNotBalanceOutsideTolerance", warning.MessageId)
+            Assert.DoesNotContain(_api.GetUnpostedJournalsNo(), Function(j) j.Reference.Trim() = "00000122")
+        End Sub
+
+        <Fact>
+        Public Sub UnlicensedSaveIsRefused()
+            _company.Licence.Summary.IsLicenced = False
+            Dim batch = Journal(New Date(2026, 3, 10), ("100-4000", 50), ("200-4000", -50))
+            Assert.ThrowsAny(Of Exception)(Sub() _api.Save(batch))
+            Assert.True(String.IsNullOrWhiteSpace(batch.NLJournalsList(0).ItemNo))
+        End Sub
+    End Class
+End Namespace
