@@ -9,8 +9,6 @@ using Prilelia.Excelerator.Sage200.Finance;
 using Prilelia.Excelerator.Sage200.Finance.Printing;
 using Prilelia.Excelerator.Sage200.Services.CB;
 using Prilelia.Excelerator.Sage200.Types.Browse;
-using Prilelia.Excelerator.Sage200.Types.CashBook;
-using Prilelia.Excelerator.Sage200.Types.Data;
 using Prilelia.Excelerator.Sage200.Types.Interfaces;
 using Prilelia.Excelerator.Types.Browse;
 using Prilelia.Excelerator.Types.Interfaces;
@@ -20,7 +18,6 @@ using Prilelia.Sage200.Finance.Server.Types.CashBook.CBReceipts;
 using Prilelia.Sage200.Finance.Types;
 using Prilelia.Sage200.Finance.Types.Browse;
 using Prilelia.Sage200.Finance.Types.CashBook;
-using Prilelia.Sage200.Query;
 using Prilelia.Sage200.Server.Types;
 using Prilelia.Excelerator.Types;
 
@@ -121,7 +118,7 @@ namespace Prilelia.Excelerator.Sage200.CBReceipts
                 c.Resolve<INLBrowseServices>().NominalAccountsByFieldsAsObjects
                 , c.Resolve<INLBrowseServices>().GetNominalAccountMetadata, 
                 c.Resolve<IBrowseServiceBaseParams>(),
-                "BanksForPrint", () => new NominalAccountsDataServiceArgs(null), "https://help.example/articles/#!sage-200-excelerator-online-help-publication/printing"));
+                "BanksForPrint", () => new NominalAccountsDataServiceArgs(null, false), "https://help.example/articles/#!sage-200-excelerator-online-help-publication/printing"));
         }
 
 

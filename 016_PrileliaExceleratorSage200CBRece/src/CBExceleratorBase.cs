@@ -13,7 +13,6 @@ using Prilelia.Excelerator.Types.Plugin;
 using Prilelia.Sage200.Finance.Server.Types.CashBook.CBReceipts;
 using Prilelia.Sage200.Finance.Types;
 using Prilelia.Sage200.Finance.Types.CashBook;
-using Prilelia.Excelerator.Sage200.Finance.Services;
 
 namespace Prilelia.Excelerator.Sage200.CBReceipts
 {
@@ -52,16 +51,16 @@ namespace Prilelia.Excelerator.Sage200.CBReceipts
                 {
                     // Each detail row is written back to the sheet row given by its SourceID, so
                     // SourceID must be the row number the value was loaded from.
-                    SpreadsheetIOAPI.PutValue<TDetail>((int)detail.SourceID, x => x.Reference, detail.Reference);
-                    SpreadsheetIOAPI.PutValue<TDetail>((int)detail.SourceID, x => x.Description, detail.Description);
+                    SpreadsheetIOAPI.PutValue<TDetail>((int)detail.SourceId, x => x.Reference, detail.Reference);
+                    SpreadsheetIOAPI.PutValue<TDetail>((int)detail.SourceId, x => x.Description, detail.Description);
                     // Tax columns are skipped for non-VAT headers, so whatever tax values the
                     // sheet already holds for those rows stay as they are.
                     if (child.IsNonVatable == false)
                     {
-                        SpreadsheetIOAPI.PutValue<TDetail>((int)detail.SourceID, x => (object)x.TaxAmount, (double) detail.TaxAmount);
-                        SpreadsheetIOAPI.PutValue<TDetail>((int)detail.SourceID, x => x.TaxCode, detail.TaxCode);
-                        SpreadsheetIOAPI.PutValue<TDetail>((int)detail.SourceID, x => (object)x.TaxCodeShort, detail.TaxCodeShort == null ? null : detail.TaxCodeShort.ToString());
-                        SpreadsheetIOAPI.PutValue<TDetail>((int)detail.SourceID, x => x.TaxRate, detail.TaxRate);
+                        SpreadsheetIOAPI.PutValue<TDetail>((int)detail.SourceId, x => (object)x.TaxAmount, (double) detail.TaxAmount);
+                        SpreadsheetIOAPI.PutValue<TDetail>((int)detail.SourceId, x => x.TaxCode, detail.TaxCode);
+                        SpreadsheetIOAPI.PutValue<TDetail>((int)detail.SourceId, x => (object)x.TaxCodeShort, detail.TaxCodeShort == null ? null : detail.TaxCodeShort.ToString());
+                        SpreadsheetIOAPI.PutValue<TDetail>((int)detail.SourceId, x => x.TaxRate, detail.TaxRate);
                     }
 
                     // A null or zero goods amount is never written, so a zero result leaves the
@@ -70,7 +69,7 @@ namespace Prilelia.Excelerator.Sage200.CBReceipts
                     {
                         if (detail.GoodsAmount != 0)
                         {
-                            SpreadsheetIOAPI.PutValue<TDetail>((int)detail.SourceID, x => (object)x.GoodsAmount, detail.GoodsAmount == null ? null : (double?)detail.GoodsAmount);
+                            SpreadsheetIOAPI.PutValue<TDetail>((int)detail.SourceId, x => (object)x.GoodsAmount, detail.GoodsAmount == null ? null : (double?)detail.GoodsAmount);
                         }
                     }
 
@@ -78,7 +77,7 @@ namespace Prilelia.Excelerator.Sage200.CBReceipts
                     {
                         if (detail.GrossAmount != 0)
                         {
-                            SpreadsheetIOAPI.PutValue<TDetail>((int)detail.SourceID, x => (object)x.GrossAmount, detail.GrossAmount == null ? null : (double?)detail.GrossAmount);
+                            SpreadsheetIOAPI.PutValue<TDetail>((int)detail.SourceId, x => (object)x.GrossAmount, detail.GrossAmount == null ? null : (double?)detail.GrossAmount);
                         }
                     }
                 }
@@ -89,7 +88,7 @@ namespace Prilelia.Excelerator.Sage200.CBReceipts
                     // written; only null is skipped.
                     if (child.TaxAmount != null)
                     {
-                        SpreadsheetIOAPI.PutValue<THeader>((int)child.SourceID, x => (object)x.TaxAmount, (double) child.TaxAmount);
+                        SpreadsheetIOAPI.PutValue<THeader>((int)child.SourceId, x => (object)x.TaxAmount, (double) child.TaxAmount);
                     }
                 }
 
@@ -97,7 +96,7 @@ namespace Prilelia.Excelerator.Sage200.CBReceipts
                 {
                     if (child.GoodsAmount != 0)
                     {
-                        SpreadsheetIOAPI.PutValue<THeader>((int)child.SourceID, x => (object)x.GoodsAmount, child.GoodsAmount == null ? null : (double?)child.GoodsAmount);
+                        SpreadsheetIOAPI.PutValue<THeader>((int)child.SourceId, x => (object)x.GoodsAmount, child.GoodsAmount == null ? null : (double?)child.GoodsAmount);
                     }
                 }
 
@@ -107,17 +106,17 @@ namespace Prilelia.Excelerator.Sage200.CBReceipts
                     {
                         // An entered cheque amount is kept; the calculated value only fills an
                         // empty cell.
-                        if (SpreadsheetIOAPI.GetValue<THeader>((int)child.SourceID, x => (object)x.ChequeAmount) == null) // Check to see if the cheque amount is already set. If so, don't overwrite it.
+                        if (SpreadsheetIOAPI.GetValue<THeader>((int)child.SourceId, x => (object)x.ChequeAmount) == null) // Check to see if the cheque amount is already set. If so, don't overwrite it.
                         {
-                            SpreadsheetIOAPI.PutValue<THeader>((int)child.SourceID, x => (object)x.ChequeAmount, child.ChequeAmount == null ? null : (double?)child.ChequeAmount);
+                            SpreadsheetIOAPI.PutValue<THeader>((int)child.SourceId, x => (object)x.ChequeAmount, child.ChequeAmount == null ? null : (double?)child.ChequeAmount);
                         }
                     }
                 }
-                SpreadsheetIOAPI.PutValue<THeader>((int)child.SourceID, x => x.ChequeCurrency, child.ChequeCurrency);
+                SpreadsheetIOAPI.PutValue<THeader>((int)child.SourceId, x => x.ChequeCurrency, child.ChequeCurrency);
                 // These casts throw if the DTO holds null, so the server must always return both
                 // exchange rates.
-                SpreadsheetIOAPI.PutValue<THeader>((int)child.SourceID, x => x.ExchangeRateBankToBaseCurrency, (double)child.ExchangeRateBankToBaseCurrency);
-                SpreadsheetIOAPI.PutValue<THeader>((int)child.SourceID, x => x.ExchangeRate, (double)child.ExchangeRate);
+                SpreadsheetIOAPI.PutValue<THeader>((int)child.SourceId, x => x.ExchangeRateBankToBaseCurrency, (double)child.ExchangeRateBankToBaseCurrency);
+                SpreadsheetIOAPI.PutValue<THeader>((int)child.SourceId, x => x.ExchangeRate, (double)child.ExchangeRate);
             }
         }
 

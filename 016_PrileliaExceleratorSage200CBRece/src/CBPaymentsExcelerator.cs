@@ -1,13 +1,10 @@
 using Prilelia.Excelerator.Sage200.Finance;
-using Prilelia.Excelerator.Sage200.Types.Data.Core;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Sage200.Finance.Server.Types.CashBook.CBPayments;
 using Prilelia.Sage200.Finance.Server.Types.CashBook.CBReceipts;
 using Prilelia.Sage200.Finance.Types.CashBook;
-using Prilelia.Sage200.System.Types.SystemManager;
 using Prilelia.Excelerator.Sage200.Services.CB;
 using Prilelia.Excelerator.Types.Browse;
-using Prilelia.Sage200.Finance.Types.Model;
 
 namespace Prilelia.Excelerator.Sage200.CBReceipts
 {
@@ -27,11 +24,10 @@ namespace Prilelia.Excelerator.Sage200.CBReceipts
         protected override string CalculateValuesHelpPage => "https://help.example/articles/#!sage-200-excelerator-online-help-publication/cashbook-payments-calculate-values";
 
         /// <summary>
-        /// The reference shown is the cheque number of the first entry in CBReceiptList. This needs
-        /// dto to be a CBReceiptBaseDTO with at least one entry. Otherwise an invalid cast or an
-        /// out-of-range index is thrown.
+        /// The reference shown is the cheque number of the first payment, so the saved batch needs
+        /// at least one.
         /// </summary>
         protected override string GetReference(Prilelia.DTO.Base.Core.IMainBusinessObject dto) => 
-            ((CBCommonDTO)(((CBReceiptBaseDTO)dto).CBReceiptList)[0]).ChequeNo;
+            ((CBCommonDTO)(((CBPaymentBaseDTO)dto).CBPaymentList)[0]).ChequeNo;
     }
 }

@@ -4,8 +4,6 @@ using System.Linq;
 using System.Linq.Expressions;
 using Prilelia.Excelerator.Sage200.CBReceipts.Browses;
 using Prilelia.Excelerator.Sage200.Finance.Printing;
-using Prilelia.Excelerator.Sage200.Types.CashBook;
-using Prilelia.Excelerator.Sage200.Types.PreBuilt.CashBook;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Server.Types.CashBook.CBReceipts;
 using Prilelia.Sage200.Finance.Types;
@@ -44,7 +42,7 @@ namespace Prilelia.Excelerator.Sage200.CBReceipts
         /// A null browse result means the user cancelled, which is reported as (false, null).
         /// Otherwise the selected bank rows are turned into their Ids.
         /// </summary>
-        protected override (bool isSuccesfull, List<string> sheetValues) BrowseSelection(List<string> sheetValues, bool isSelectedOnSheet)
+        protected override (bool browseItems, List<string> selectedItems) BrowseSelection(List<string> sheetValues, bool isSelectedOnSheet)
         {
             var ans = _banksBrowseNewFactory(sheetValues).BrowseData();
             return ans == null ? (false, null) : (true ,ans.DataRows.Cast<BankDTO>().Select(x => x.Id).ToList());

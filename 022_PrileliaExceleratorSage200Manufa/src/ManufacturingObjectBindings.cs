@@ -32,7 +32,7 @@ namespace Prilelia.Excelerator.Sage200.Manufacturing
             builder.RegisterAggregateService<IExceleratorServicesBaseParams>();
             builder.RegisterAggregateService<IDocumentLayoutItemPrintParams>();
 
-            builder.Register((c, p) => new PrintItemSelection(p));
+            builder.Register<PrintItemSelection>((c, p) => new StockPrintItemSelection(c.Resolve<ISTBrowseServiceParams>()));
 
             // Shared factory for both stock browse registrations; isDown is passed through to
             // PutStockToSheet, true for the master download browse and false for the plain stock

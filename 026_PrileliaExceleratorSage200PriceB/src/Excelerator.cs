@@ -5,7 +5,6 @@ using Prilelia.DTO.Base.Models;
 using Prilelia.Excelerator.Core;
 using Prilelia.Excelerator.Sage200.Browses;
 using Prilelia.Excelerator.Sage200.Finance;
-using Prilelia.Excelerator.Sage200.PriceBands.Browse;
 using Prilelia.Excelerator.Sage200.Services.PriceBands;
 using Prilelia.Excelerator.Sage200.Types.Events;
 using Prilelia.Excelerator.Types;
@@ -16,7 +15,6 @@ using Prilelia.Excelerator.Types.Ranges;
 using Prilelia.Sage200.Finance.Server.Types.PriceBook;
 using Prilelia.Sage200.Finance.Types;
 using Prilelia.Sage200.Finance.Types.Browse;
-using Prilelia.Sage200.Finance.Types.Events;
 using Prilelia.Sage200.Finance.Types.PriceBands;
 using Prilelia.Sage200.Types.Interfaces;
 using System;
@@ -189,14 +187,14 @@ namespace Prilelia.Excelerator.Sage200.PriceBands
                     {
                         // Each band is written at the position given by its SourceID.
                         // Convert.ToInt32 throws if SourceID can't be read as an int.
-                        priceBandsToSheet.PutPriceBandsOnTheSheet(Convert.ToInt32(mainPriceBand.SourceID), mainPriceBand);
+                        priceBandsToSheet.PutPriceBandsOnTheSheet(Convert.ToInt32(mainPriceBand.SourceId), mainPriceBand);
                     }
                 }
                 else
                 {
                     foreach (var detail in _priceBandBaseDto.PriceBandDetailList)
                     {
-                        var sourceId = Convert.ToInt32(detail.SourceID);
+                        var sourceId = Convert.ToInt32(detail.SourceId);
                         // sourceId is passed by ref, so the sheet call may move it. Only this
                         // local copy changes, and the next detail takes its position from its own
                         // SourceID.
@@ -281,7 +279,7 @@ namespace Prilelia.Excelerator.Sage200.PriceBands
                 }
                 // The sheet is cleared only when the user picks ClearEntireSheet. Otherwise the
                 // rows are written from the chosen start position, and existing data stays.
-                if (itemDownload.DownloadStartPosition == DownloadClearOptionEnum.ClearEntireSheet)
+                if (itemDownload.DownloadStartPosition == DownloadClearOptionEnum.ClearAll)
                 {
                     SpreadsheetIOAPI.ClearAllRanges();
                 }

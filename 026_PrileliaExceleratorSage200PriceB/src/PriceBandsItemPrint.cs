@@ -71,13 +71,13 @@ namespace Prilelia.Excelerator.Sage200.PriceBands
                 // become keys.
                 keys.AddRange(from priceBandsDTO in dto.MainPriceBand.PriceBands
                               where !String.IsNullOrWhiteSpace(priceBandsDTO.Name)
-                              select (priceBandsDTO.Name, (object)priceBandsDTO.SourceID));
+                              select (priceBandsDTO.Name, (object)priceBandsDTO.SourceId));
             }
             else
             {
                 keys.AddRange(from priceBandsDTO in dto.PriceBandDetailList
                               where !String.IsNullOrWhiteSpace(priceBandsDTO.Name)
-                              select (priceBandsDTO.Name, (object)priceBandsDTO.SourceID));
+                              select (priceBandsDTO.Name, (object)priceBandsDTO.SourceId));
             }
 
             // Only the names are returned; the source IDs collected alongside are not used by the
@@ -115,7 +115,7 @@ namespace Prilelia.Excelerator.Sage200.PriceBands
             get { return x => x.Name; }
         }
 
-        protected override (bool ranBrowse, List<string> sheetValues) BrowseSelection(List<string> sheetValues,
+        protected override (bool browseItems, List<string> selectedItems) BrowseSelection(List<string> sheetValues,
             bool isSelectedOnSheet)
         {
             // The browse list starts from the values already found on the sheet.

@@ -24,7 +24,7 @@ namespace Prilelia.Excelerator.Sage200.PriceBands.UI
             builder.RegisterType<SetStartingPricesBrowse>().As<ISetStartingPricesBrowse>();
             // The string parameter is supplied to any constructor argument of type string, so the
             // browse is keyed as "CopyFromPriceBands".
-            builder.RegisterType<CopyFromPriceBandsBrowse>().As<ICopyFromPriceBandsBrowse>().WithParameter(typeof(string), "CopyFromPriceBands");
+            builder.RegisterType<CopyFromPriceBandsBrowse>().As<ICopyFromPriceBandsBrowse>().WithParameter(new TypedParameter(typeof(string), "CopyFromPriceBands"));
             builder.RegisterType<UI.Browses.Currencies>().As<ICurrenciesBrowse>();
 
             builder.RegisterType<StockCodeBrowseList>().As<IStockCodeBrowseList>();

@@ -163,7 +163,7 @@ namespace Prilelia.Excelerator.Sage200.PriceBands.UI
             SetCurrentOwnerHwnd(wizard, ProductState);
             wizard.ShowDialog(pw);
 			if (pw.WizardFinished)
-				sideBySideSaveSelectionEvent.Result = new PriceBandsDownloadSelectionResult(true, selectedPriceBands);
+				sideBySideSaveSelectionEvent.Result = new PriceBandsDownloadSelectionResult(true, selectedPriceBands, settingsVM.DownloadStartPosition);
 			else
 				sideBySideSaveSelectionEvent.Result = new PriceBandsDownloadSelectionResult();
 		}

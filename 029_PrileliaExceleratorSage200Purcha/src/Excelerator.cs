@@ -16,6 +16,7 @@ using Prilelia.Excelerator.Sage200.PurchaseLedgerAllocation.Browses;
 using Prilelia.Excelerator.Sage200.Services.LedgerAllocation;
 using Prilelia.Excelerator.Sage200.Services.PurchaseLedgerAllocation;
 using Prilelia.Excelerator.Sage200.Types.Interfaces;
+using Prilelia.Excelerator.Types.Browse;
 using Prilelia.Excelerator.Types.Events;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.Types.MetaData;
@@ -153,7 +154,7 @@ namespace Prilelia.Excelerator.Sage200.PurchaseLedgerAllocation
                 return new PurchaseLedgerAllocationExcelMetadataSource(ctx.Resolve<IOptionsConfigurationService>(), () => sageApp.SageVersion);
             });
 
-            builder.RegisterType<NominalAccounts<PurchaseAllocationDTO>>();
+            builder.RegisterType<Sage200.Browses.LedgerAllocation.NominalAccounts<PurchaseAllocationDTO>>();
             // The string parameter fills the constructor's string argument; each lookup gets its
             // own name, such as "PLACostCentres".
             builder.RegisterType<CostCentres<PurchaseAllocationDTO>>().WithParameter(new TypedParameter(typeof(string), "PLACostCentres"));
@@ -164,16 +165,35 @@ namespace Prilelia.Excelerator.Sage200.PurchaseLedgerAllocation
             // The download browse below resolves this same service, so both go through one
             // registration.
             builder.Register<ILedgerAllocationDownload>((c, _) => new PurchaseLedgerAllocationDownload(c.Resolve<IExceleratorServicesBaseParams>(), c.Resolve<ExceleratorServicesBase>(),c.Resolve<IPLBrowseServices>(), c.Resolve<IProductState>()));
-            builder.Register<PLAllocationDownloadBrowse>((c, _) => new PLAllocationDownloadBrowse(c.Resolve<IExceleratorServicesBaseParams>(), c.Resolve<IAddExcelBrowseMetaData>(), c.Resolve<IBrowseDataCollatorWithServices>(), c.Resolve<IPLBrowseServices>(), c.Resolve<ILedgerAllocationDownload>(), c.Resolve<ILedgerSharedData>(),
-                 c.Resolve<IBrowseQuerySettings>()));
-            builder.Register<PLAllocationSuppliersBrowse>((c, _) => new PLAllocationSuppliersBrowse(c.Resolve<IExceleratorServicesBaseParams>(), c.Resolve<IAddExcelBrowseMetaData>(), c.Resolve<IBrowseDataCollatorWithServices>()));
-            builder.Register<AllocationDetails<PurchaseAllocationDTO, PurchaseAllocationDetailDTO>>((c, _) => new AllocationDetails<PurchaseAllocationDTO, PurchaseAllocationDetailDTO>(c.Resolve<IExceleratorServicesBaseParams>(), c.Resolve<IAddExcelBrowseMetaData>(), c.Resolve<IBrowseDataCollatorWithServices>(), c.Resolve<IS200ExceleratorCommon>()));
+            // The supplier browses read the suppliers and their columns through the purchase ledger
+            // browse services.
+            builder.Register<PLAllocationDownloadBrowse>((c, _) => new PLAllocationDownloadBrowse(c.Resolve<IPLBrowseServices>().SuppliersByFieldsAsObjects, c.Resolve<IPLBrowseServices>().GetSupplierMetadata,
+                 c.Resolve<IBrowseExceleratorBaseParams>()));
+            builder.Register<PLAllocationSuppliersBrowse>((c, _) =>
+            {
+                var ledgerAllocationDownload = c.Resolve<ILedgerAllocationDownload>();
+                return new PLAllocationSuppliersBrowse(c.Resolve<IPLBrowseServices>().SuppliersByFieldsAsObjects, c.Resolve<IPLBrowseServices>().GetSupplierMetadata,
+                    (vm, idx) => ledgerAllocationDownload.InternalDownloadTradersAllocation(vm.IsDownload, vm.SelectedData.ToList(), vm.CurrentVisibleFields.ToList(), idx, ""),
+                    c.Resolve<IBrowseExceleratorBaseParams>());
+            });
+            // The outstanding items come from the supplier's credit and debit entries; the columns
+            // are the detail DTO's own (AllocationDetails reads them).
+            builder.Register<AllocationDetails<PurchaseAllocationDTO, PurchaseAllocationDetailDTO>>((c, _) =>
+            {
+                var plBrowseServices = c.Resolve<IPLBrowseServices>();
+                return new AllocationDetails<PurchaseAllocationDTO, PurchaseAllocationDetailDTO>(args =>
+                {
+                    var entries = plBrowseServices.GetSuppliersCreditDebitEntries(args);
+                    return entries.CreditEntries.Concat(entries.DebitEntries).Cast<object>().ToList();
+                }, () => new List<Prilelia.DTO.Base.MetaData.BrowseMetadata>(), c.Resolve<IBrowseExceleratorBaseParams>());
+            });
 
             builder.RegisterAggregateService<IDocumentLayoutItemPrintParams>();
             builder.RegisterType<PLPaymentDocumentLayoutBrowse>().As<IDocumentLayoutBrowse>();
             builder.RegisterType<PurchaseLedgerAllocationItemPrint>().As<IItemPrint>();
             builder.RegisterType<BankBrowseForPrint>().As<IBrowse>();
-            builder.Register<PrintItemSelection>((c, _) => new PrintItemSelection(c.Resolve<IDocumentLayoutBrowse>(), c.Resolve<IItemPrint>(), c.Resolve<IPrintPreview>()));
+            builder.Register<PrintItemSelection>((c, _) => new PrintItemSelection(c.Resolve<IPLBrowseServices>().SuppliersByFieldsAsObjects, c.Resolve<IPLBrowseServices>().GetSupplierMetadata,
+                c.Resolve<IBrowseExceleratorBaseParams>(), "SupplierToPrint", null));
         }
     }
 

@@ -34,7 +34,7 @@ namespace Prilelia.Excelerator.Sage200.PurchaseLedgerAllocation
         /// Each value is taken from the trader row at the position of its field name; a field that
         /// is not in the list leaves that value as an empty string.
         /// </summary>
-        protected override (string accountRef, string shortName, string name, string accountBalance, string currencySymbol) GetTraderValues(List<object> trader, List<string> fields)
+        protected override (string code, string shortName, string name, string balance, string currency) GetTraderValues(List<object> trader, List<string> fields)
         {
             var accountRef = string.Empty;
             var shortName = string.Empty;

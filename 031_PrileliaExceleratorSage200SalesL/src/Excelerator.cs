@@ -1,16 +1,13 @@
 using Autofac;
 using Autofac.Events;
 using Autofac.Extras.AggregateService;
-using Prilelia.API.Types.Query;
 using Prilelia.Excelerator.Core;
 using Prilelia.Excelerator.Sage200.Browses;
 using Prilelia.Excelerator.Sage200.Finance;
 using Prilelia.Excelerator.Sage200.Services;
 using Prilelia.Excelerator.Sage200.SalesLedgerAllocation.Browses;
 using Prilelia.Excelerator.Sage200.Types;
-using Prilelia.Excelerator.Types.AutofacModule;
 using Prilelia.Excelerator.UI.BrowseCore;
-using Prilelia.Sage200.Finance.Server.Types.Common;
 using Prilelia.Sage200.Finance.Server.Types.SalesLedger.Allocation;
 using Prilelia.Sage200.Types.Interfaces;
 using System.Linq;
@@ -85,7 +82,7 @@ namespace Prilelia.Excelerator.Sage200.SalesLedgerAllocation
             // Only the first line of the first trader allocation is written back, to the row given
             // by its SourceID, so each list needs at least one entry.
             SpreadsheetIOAPI.PutValue<SalesAllocationDTO>(
-                (int) batch.TraderAllocationList[0].TraderAllocationList[0].SourceID,
+                (int) batch.TraderAllocationList[0].TraderAllocationList[0].SourceId,
                 x => x.AllocateThisTime,
                 batch.TraderAllocationList[0].TraderAllocationList[0].AllocateThisTime);
 

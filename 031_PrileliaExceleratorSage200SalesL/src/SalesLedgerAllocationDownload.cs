@@ -12,6 +12,7 @@ using Prilelia.Sage200.Finance.Types.Browse;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.DTO.Base;
 using Prilelia.DTO.Base.Models;
+using BrowseSchema = Prilelia.Sage200.Finance.Server.Types.BrowseSchema;
 
 namespace Prilelia.Excelerator.Sage200.SalesLedgerAllocation
 {
@@ -45,14 +46,14 @@ namespace Prilelia.Excelerator.Sage200.SalesLedgerAllocation
         /// by that field's position in the row; an absent field leaves its value as an empty
         /// string.
         /// </summary>
-        protected override (string traders, string tradersShort, string tradersFullName, string balance, string lastActivityDate)
+        protected override (string code, string shortName, string name, string balance, string currency)
             GetTraderValues(List<object> trader, List<string> fields)
         {
             var traders = string.Empty;
             var tradersShort = string.Empty;
             var balance = string.Empty;
             var tradersFullName = string.Empty;
-            var lastActivityDate = string.Empty;
+            var currency = string.Empty;
 
             // trader is indexed by the position of the field name in fields, so both lists must be
             // in the same order.
@@ -78,10 +79,10 @@ namespace Prilelia.Excelerator.Sage200.SalesLedgerAllocation
 
             if (fields.Contains("CurrencySymbol"))
             {
-                balance = trader[fields.IndexOf("CurrencySymbol")].ToString();
+                currency = trader[fields.IndexOf("CurrencySymbol")].ToString();
             }
 
-            return (traders, tradersShort, tradersFullName, balance, lastActivityDate);
+            return (traders, tradersShort, tradersFullName, balance, currency);
         }
 
         /// <summary>

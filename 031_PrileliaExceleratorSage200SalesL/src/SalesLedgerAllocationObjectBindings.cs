@@ -93,7 +93,7 @@ namespace Prilelia.Excelerator.Sage200.SalesLedgerAllocation
 
             builder.RegisterType<Banks<SalesBankAllocationDTO>>();
 
-            builder.RegisterType<NominalAccounts<SalesAllocationDTO>>();
+            builder.RegisterType<Sage200.Browses.LedgerAllocation.NominalAccounts<SalesAllocationDTO>>();
 
             // The string parameter fills the constructor's only string argument; keep it distinct
             // per list.
@@ -120,9 +120,9 @@ namespace Prilelia.Excelerator.Sage200.SalesLedgerAllocation
                         vm.IsDownload, vm.SelectedData.ToList(), vm.CurrentVisibleFields.ToList(), idx, "");
                 }
 
-                // No data or metadata delegates are supplied, so the base browse must supply its
-                // own.
-                return new SLAllocationCustomerBrowse(null, null, afterBrowsePass, p.Resolve<IBrowseExceleratorBaseParams>());
+                // The customers and their columns come from the sales ledger browse services.
+                var slBrowseServices = p.Resolve<ISLBrowseServiceParams>().SLBrowseServices;
+                return new SLAllocationCustomerBrowse(slBrowseServices.CustomersByFieldsAsObjects, slBrowseServices.GetCustomerMetadata, afterBrowsePass, p.Resolve<IBrowseExceleratorBaseParams>());
             }
             );
 
@@ -130,7 +130,8 @@ namespace Prilelia.Excelerator.Sage200.SalesLedgerAllocation
             {
                 var ledgerAllocDown = p.Resolve<ILedgerAllocationDownload>();
 
-                return new SLAllocationDownloadBrowse(null, null, p.Resolve<IBrowseExceleratorBaseParams>());
+                var slBrowseServices = p.Resolve<ISLBrowseServiceParams>().SLBrowseServices;
+                return new SLAllocationDownloadBrowse(slBrowseServices.CustomersByFieldsAsObjects, slBrowseServices.GetCustomerMetadata, p.Resolve<IBrowseExceleratorBaseParams>());
             }
             );
 
@@ -138,7 +139,14 @@ namespace Prilelia.Excelerator.Sage200.SalesLedgerAllocation
             {
                 var ledgerAllocDown = p.Resolve<ILedgerAllocationDownload>();
 
-                return new AllocationDetails<SalesAllocationDTO, SalesAllocationDetailDTO>(null, null, p.Resolve<IBrowseExceleratorBaseParams>());
+                // The outstanding items come from the customer's credit and debit entries; the
+                // columns are the detail DTO's own (AllocationDetails reads them).
+                var slBrowseServices = p.Resolve<ISLBrowseServiceParams>().SLBrowseServices;
+                return new AllocationDetails<SalesAllocationDTO, SalesAllocationDetailDTO>(args =>
+                {
+                    var entries = slBrowseServices.GetCustomersCreditDebitEntries(args);
+                    return entries.CreditEntries.Concat(entries.DebitEntries).Cast<object>().ToList();
+                }, () => new System.Collections.Generic.List<Prilelia.DTO.Base.MetaData.BrowseMetadata>(), p.Resolve<IBrowseExceleratorBaseParams>());
             }
             );
 
@@ -159,7 +167,9 @@ namespace Prilelia.Excelerator.Sage200.SalesLedgerAllocation
 
             builder.Register(p =>
             {
-                return new PrintItemSelection(p.Resolve<IPrintParams>());
+                var browseParams = p.Resolve<ISLBrowseServiceParams>();
+                return new PrintItemSelection(browseParams.SLBrowseServices.CustomersByFieldsAsObjects, browseParams.SLBrowseServices.GetCustomerMetadata,
+                    browseParams, "CustomerToPrint", null);
             }
             );
         }

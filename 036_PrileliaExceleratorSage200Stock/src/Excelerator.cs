@@ -13,7 +13,6 @@ using Prilelia.Sage200.Finance.Server.Types.Stock;
 using Prilelia.Sage200.Finance.Types;
 using Prilelia.Sage200.Types.Browse;
 using Autofac.Features.Metadata;
-using BrowseConfigurationKeys = Prilelia.Excelerator.Sage200.Browses.BrowseConfigurationKeys;
 
 #pragma warning disable 1591
 namespace Prilelia.Excelerator.Sage200.Stock
@@ -60,9 +59,9 @@ namespace Prilelia.Excelerator.Sage200.Stock
                 
                 var test = new DisplayConfirmationEvent(displayMessage,
                     "Confirmation...",
-                    iconToDisplay: ConfirmationIcons.Warning,
-                    optionsAllowed: ConfirmationOptions.No | ConfirmationOptions.Yes,
-                    defaultResult: ConfirmationOptions.Yes);
+                    messageIcon: ConfirmationIcons.Warning,
+                    messageBoxButtons: ConfirmationOptions.No | ConfirmationOptions.Yes,
+                    expectedResult: ConfirmationOptions.Yes);
 
                 RaiseConfirmationEvent(test);
                 // Declining ends the operation here: save does not go ahead, and ValidateBatch
@@ -145,8 +144,10 @@ namespace Prilelia.Excelerator.Sage200.Stock
             if (errors.Any())
                 return;
 
-            Delete(ExceleratorServicesBase.LoadSheet());
+            Delete((StockBaseDto)ExceleratorServicesBase.LoadSheet());
         }
+        protected override List<StockDto> GetDownloadData(List<Dictionary<string, object>> codeList) => new List<StockDto>();
+
         protected override List<StockDto> GetDownloadDataForCodes(MasterDataServiceArgs masterDataServiceArgs) => Proxy.Downloads(masterDataServiceArgs).ToList();
 
         /// <summary>

@@ -11,7 +11,6 @@ using System.Linq.Expressions;
 using System.Reflection;
 using Prilelia.API.Types;
 using Prilelia.DTO.Base.Attributes;
-using Prilelia.Sage200.Finance.Types.Enums;
 using Prilelia.Excelerator.Sage200.Services;
 
 namespace Prilelia.Excelerator.Sage200.Stock

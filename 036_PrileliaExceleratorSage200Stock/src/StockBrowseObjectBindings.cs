@@ -31,7 +31,7 @@ namespace Prilelia.Excelerator.Sage200.Stock
             builder.RegisterType<SearchCategories>();
             builder.RegisterType<SearchCategoryValues>();
             builder.RegisterType<LeadTimeUnits>();
-            builder.Register((ex, _) => new AnalysisCodesBrowse(ex));
+            builder.Register((ex, _) => new AnalysisCodesBrowse(ex.Resolve<Prilelia.Sage200.Finance.Types.ISTBrowseServices>().GetAnalysisCodes, ex.Resolve<Prilelia.Excelerator.Types.Browse.IBrowseExceleratorBaseParams>()));
             builder.RegisterType<PriceSourceBrowse>();
             builder.RegisterType<BOMOptions>();
             builder.RegisterType<CostHeadings>();

@@ -6,6 +6,7 @@ using Prilelia.Excelerator.Sage200.Browses;
 using Prilelia.Excelerator.Sage200.Browses.NL;
 using Prilelia.Excelerator.Sage200.Browses.Trader;
 using Prilelia.Excelerator.Sage200.Finance;
+using Prilelia.Excelerator.Sage200.Finance.Printing;
 using Prilelia.Excelerator.Sage200.Services.Stock;
 using Prilelia.Excelerator.Sage200.Stock.Browses;
 using Prilelia.Excelerator.Sage200.Types.Browse;
@@ -79,7 +80,7 @@ namespace Prilelia.Excelerator.Sage200.Stock
                 .As<Types.Interfaces.IItemPrint>();
 
             builder.Register((c, _) => new StockPrintItemSelection(c.Resolve<ISTBrowseServiceParams>()))
-            .As<UI.Printing.PrintItemSelection>();
+            .As<Prilelia.Excelerator.UI.Printing.PrintItemSelection>();
             // Built by hand with its three dependencies resolved from the container.
             builder.Register((c, _) => new StockRangeStatusValidator(c.Resolve<ISpreadsheetIO>(), c.Resolve<IReadonlyRangeGroupStatusCache>(), c.Resolve<IExcelMetaDataCache>())).As<Core.RangeStatusValidator>();
         }

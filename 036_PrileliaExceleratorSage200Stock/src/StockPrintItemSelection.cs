@@ -1,4 +1,5 @@
 using Prilelia.DTO.Base.MetaData;
+using Prilelia.Excelerator.Sage200.Types.Browse;
 using Prilelia.Excelerator.UI.BrowseCore;
 using Prilelia.Excelerator.UI.Printing;
 using Prilelia.Sage200.Finance.Server.Types.BrowseSchema;
@@ -9,6 +10,11 @@ namespace Prilelia.Excelerator.Sage200.Stock
     public class StockPrintItemSelection
         : PrintItemSelection
     {
+        public StockPrintItemSelection(ISTBrowseServiceParams stParams)
+            : base(stParams.STBrowseServices.StockByFieldsAsObjects, stParams.STBrowseServices.GetStockMetadata, stParams, "StockPrint", null)
+        {
+        }
+
         protected override List<string> MandatoryFields
         {
             get

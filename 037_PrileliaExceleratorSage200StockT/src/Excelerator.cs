@@ -2,8 +2,6 @@ using System.Collections.Generic;
 using Prilelia.DTO.Base.Core;
 using Prilelia.Excelerator.Core;
 using Prilelia.Excelerator.Sage200.Finance;
-using Prilelia.Excelerator.Sage200.Finance.Server.Validation;
-using Prilelia.Excelerator.Sage200.Finance.Types;
 using Prilelia.Excelerator.Types.Events;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Types;

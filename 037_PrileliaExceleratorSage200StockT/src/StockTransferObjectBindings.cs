@@ -13,7 +13,6 @@ using Prilelia.Excelerator.Sage200.StockTransfers.Browses.Location;
 using Prilelia.Excelerator.Sage200.StockTransfers.Browses.TransferredTo;
 using Prilelia.Excelerator.Sage200.Types.Interfaces;
 using Prilelia.Excelerator.Types;
-using Prilelia.Excelerator.Types.Browser;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.UI.Printing;
 using Prilelia.Sage200.Finance.Types;
@@ -74,7 +73,7 @@ public class StockTransferObjectBindings : Module
         // registration.
         builder.Register((ctx, _) =>
         {
-            var sageApp = ctx.Resolve<ISageApplication>();
+            var sageApp = ctx.Resolve<Prilelia.API.Types.Interfaces.ISageApplication>();
             return new StockTransfersExcelMetadataSource(
                 ctx.Resolve<IOptionsConfigurationService>(),
                 () => sageApp.SageVersion);
@@ -84,6 +83,7 @@ public class StockTransferObjectBindings : Module
             .As<IItemPrint>();
 
         builder.RegisterAggregateService<IItemPrintParams>();
-        builder.Register((_, _) => new PrintItemSelection());
+        builder.Register((c, _) => new PrintItemSelection(c.Resolve<ISTBrowseServices>().StockByFieldsAsObjects, c.Resolve<ISTBrowseServices>().GetStockMetadata,
+            c.Resolve<Prilelia.Excelerator.Types.Browse.IBrowseExceleratorBaseParams>(), "StockTransfersPrint", null));
     }
 }

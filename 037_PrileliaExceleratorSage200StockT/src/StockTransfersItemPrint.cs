@@ -33,14 +33,14 @@ public class StockTransfersItemPrint : ItemPrint
     /// <summary>
     /// Always succeeds with the fixed layout, so the user is never offered a layout choice.
     /// </summary>
-    protected override (bool success, string layoutName) LayoutBrowse() => (true, "stock\\Stock Transaction History.report");
+    protected override (bool displayBrowse, string selectedLayout) LayoutBrowse() => (true, "stock\\Stock Transaction History.report");
     
     protected override List<string> GetItemsSelectedOnSheet() =>
-        _spreadsheetIOAPI.GetRangeValuesForActiveCells<StockTransferDTO>(f => f.StockCode, 1)?.Select(x => x.selectedValue).ToList();
+        _spreadsheetIOAPI.GetRangeValuesForActiveCells<StockTransferDTO>(f => f.StockCode, 1)?.Select(x => x.stringValue).ToList();
 
     /// <summary>
-    /// Fills the printing criteria as a side effect and returns an empty list, so no sheet values
-    /// are offered for selection.
+    /// Fills the printing criteria as a side effect and returns the sheet's stock codes for
+    /// selection.
     /// </summary>
     protected override List<string> GetAllValuesOnSheet()
     {
@@ -52,10 +52,10 @@ public class StockTransfersItemPrint : ItemPrint
             _printingCriteria.Warehouses = stockTransferBaseDTO.StockTransferList.Where(x => x != null).Select(x => x.StockLocation.Warehouse).Distinct().ToList();
             _printingCriteria.Bins = stockTransferBaseDTO.StockTransferList.Where(x => x != null).Select(x => x.StockLocation.BinDTO.Bin).Distinct().ToList();
         }
-        return new List<string>();
+        return _printingCriteria.Codes ?? new List<string>();
     }
 
-    protected override (bool success, List<string> selectedItems) BrowseSelection(List<string> sheetValues, bool isSelectedOnSheet)
+    protected override (bool browseItems, List<string> selectedItems) BrowseSelection(List<string> sheetValues, bool isSelectedOnSheet)
     {
         // Caption and preselection switch depending on whether the items came from the sheet
         // selection.
@@ -65,18 +65,20 @@ public class StockTransfersItemPrint : ItemPrint
         _printItemSelection.DisplayBrowse();
 
         // Cancel or close returns failure with no items, so nothing prints.
-        if (_printItemSelection.Result != Prilelia.Wpf.Enums.MessageBoxWindowResult.Ok)
+        if (_printItemSelection.Result != Prilelia.Wpf.Enums.MessageBoxWindowResult.OK)
             return (false, null);
 
         return (true, _printItemSelection.SelectedItems);
     }
 
     /// <summary>
-    /// Only the criteria gathered from the sheet drive the print; the selected items are not passed
-    /// on.
+    /// Prints the chosen stock codes, within the warehouses and bins gathered from the sheet.
     /// </summary>
-    protected override bool PrintItems(List<string> selectedItems, string useLayoutName) =>
-        _stockTransfersApi.PrintItems(_printingCriteria, useLayoutName);
+    protected override bool PrintItems(List<string> selectedItems, string useLayoutName)
+    {
+        _printingCriteria.Codes = selectedItems;
+        return _stockTransfersApi.PrintItems(_printingCriteria, useLayoutName);
+    }
 
     protected override string DefaultLayout => "stock\\Stock Transaction History.report";
 }

@@ -19,9 +19,9 @@ namespace Prilelia.Sage200.CBReceipts.Server
 {
     /// <summary>
     /// Cash book receipts. Each entry of a batch becomes a bank receipt, built by the validators;
-    /// a save posts them all in one transaction and reads back their cheque numbers and URNs, and
-    /// a calculation returns the values the receipts work out without posting them. Payments
-    /// derive from this class.
+    /// a save posts them all in one transaction and reads back their cheque numbers, URNs and the
+    /// values they work out, and a calculation returns those values without posting them.
+    /// Payments derive from this class.
     /// </summary>
     public class CBReceiptsServerAPI : CashBookServerAPI, ICBReceiptsAPI
     {
@@ -78,6 +78,7 @@ namespace Prilelia.Sage200.CBReceipts.Server
                         instrument.Update();
                         entry.ChequeNo = instrument.InstrumentNo;
                         entry.URN = instrument.PostingReference.URN;
+                        CopyCalculatedValues(entry, instrument);
                         Logger.Info(LogMessage($"{CashBookType} {entry.ChequeNo} for bank {entry.BankReference} URN:{entry.URN} saved."));
                     }
 

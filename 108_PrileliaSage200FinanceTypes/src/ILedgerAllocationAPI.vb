@@ -38,4 +38,7 @@ Public Interface ILedgerAllocationAPI
     <CompanyPermissionRequired()>
     Function Print(bankCodes As List(Of String), useLayout As String) As Boolean
 
+    ''' <summary>Raised while the API works, with the text of the step it has reached.</summary>
+    Event Progress As EventHandler(Of Prilelia.API.Types.Interfaces.ProgressEventArgs)
+
 End Interface

@@ -26,27 +26,27 @@ Public Class ThisCompanyCacheProvider
 	''' </summary>
 	Public Shared CompanyCacheProviders As New List(Of BasicCompanyCacheProvider)
 
-	Public Sub Add(key As String, item As Object)
-		_companyCacheProvider.Cache(CompanyNameProvider.GetCurrentCompanyName).Add(key, item)
+	Public Sub Add(key As String, item As Object) Implements ICacheProvider.Add
+		_companyCacheProvider(CompanyNameProvider.GetCurrentCompanyName).Add(key, item)
 	End Sub
 
-	Public Function Contains(key As String) As Boolean
-		Return _companyCacheProvider.Cache(CompanyNameProvider.GetCurrentCompanyName).Contains(key)
+	Public Function Contains(key As String) As Boolean Implements ICacheProvider.Contains
+		Return _companyCacheProvider(CompanyNameProvider.GetCurrentCompanyName).Contains(key)
 	End Function
 
-	Public Function GetIfExists(key As String) As Object
-		Return _companyCacheProvider.Cache(CompanyNameProvider.GetCurrentCompanyName).GetIfExists(key)
+	Public Function GetIfExists(key As String) As Object Implements ICacheProvider.GetIfExists
+		Return _companyCacheProvider(CompanyNameProvider.GetCurrentCompanyName).GetIfExists(key)
 	End Function
 
 	''' <summary>
 	''' Empties only the current company's cache.
 	''' </summary>
-	Public Sub Clear()
-		_companyCacheProvider.Cache(CompanyNameProvider.GetCurrentCompanyName).Clear()
+	Public Sub Clear() Implements ICacheProvider.Clear
+		_companyCacheProvider(CompanyNameProvider.GetCurrentCompanyName).Clear()
 	End Sub
 
-	Public Function Fetch(Of T)(key As String, retrieveData As [Func](Of T)) As T
-		Dim result As T = _companyCacheProvider.Cache(CompanyNameProvider.GetCurrentCompanyName).Fetch(Of T)(key, retrieveData)
+	Public Function Fetch(Of T)(key As String, retrieveData As [Func](Of T)) As T Implements ICacheProvider.Fetch
+		Dim result As T = _companyCacheProvider(CompanyNameProvider.GetCurrentCompanyName).Fetch(Of T)(key, retrieveData)
 		Return result
 	End Function
 

@@ -6,6 +6,7 @@ Public Class EnterpriseAssemblyDefinitionsDAO : Inherits AssemblyDefinitionsDAOB
 
     Sub New()
         MyBase.New()
+        Logger = log4net.LogManager.GetLogger("Logger")
     End Sub
 
     Protected Overrides Function DeserializeExceleratorModule(defPath As String) As ExceleratorModuleDef

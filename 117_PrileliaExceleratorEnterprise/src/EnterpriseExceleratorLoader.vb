@@ -226,21 +226,21 @@ Public Class EnterpriseExceleratorLoader
 				If applicationModuleDef.ExObject IsNot Nothing Then
 					' Any other provider type is replaced, so the check below always succeeds
 					' when ExObject is set.
-					If Not TypeOf applicationModuleDef.ExObject.OptionsConfigurationProvider Is ExtendedOptionsConfigurationProvider Then
-						applicationModuleDef.ExObject.OptionsConfigurationProvider = New ExtendedOptionsConfigurationProvider(applicationModuleDef.ExObject)
+					If Not TypeOf CObj(applicationModuleDef.ExObject).OptionsConfigurationProvider Is ExtendedOptionsConfigurationProvider Then
+						CObj(applicationModuleDef.ExObject).OptionsConfigurationProvider = New ExtendedOptionsConfigurationProvider(applicationModuleDef.ExObject)
 					End If
-					If TypeOf applicationModuleDef.ExObject.OptionsConfigurationProvider Is ExtendedOptionsConfigurationProvider Then
-						Dim optionsConfigurationProvider = CType(applicationModuleDef.ExObject.OptionsConfigurationProvider,
+					If TypeOf CObj(applicationModuleDef.ExObject).OptionsConfigurationProvider Is ExtendedOptionsConfigurationProvider Then
+						Dim optionsConfigurationProvider = CType(CObj(applicationModuleDef.ExObject).OptionsConfigurationProvider,
 							ExtendedOptionsConfigurationProvider)
 						optionsConfigurationProvider.ApplicationDetails = application
-						applicationModuleDef.ExObject.OptionsConfigurationProvider.ApplicationName = application.Name
+						CObj(applicationModuleDef.ExObject).OptionsConfigurationProvider.ApplicationName = application.Name
 						applicationModuleDef.IsAuthenticated = True
 					End If
 					' The option list is rebuilt from the module's own option keys and
 					' descriptions on every login. It does not carry over values from a
 					' previous session.
 					application.ApplicationOptions = New ApplicationOptions()
-					For Each option1 In applicationModuleDef.ExObject.GetOptions()
+					For Each option1 In CObj(applicationModuleDef.ExObject).GetOptions()
 						application.ApplicationOptions.Add(New ApplicationOption() With {.Key = option1.Key, .Description = option1.Description})
 					Next
 				End If
@@ -333,7 +333,7 @@ Public Class EnterpriseExceleratorLoader
 				For Each company As PrileliaCompanyInterface In CType(AuthenticationProvider, ICompanyListProvider).AllowedCompanies
 					' Each cache is keyed by company, so every cache provider is cleared for
 					' every allowed company.
-					Dim cache = cacheProvider.Cache(company.Company)
+					Dim cache = cacheProvider(company.Company)
 					cache.Clear()
 				Next
 			Next
@@ -346,9 +346,9 @@ Public Class EnterpriseExceleratorLoader
 		If AuthenticationProvider.IsAuthenticated Then
 			optionsProviders =
 				ModuleDefinitionList.Cast(Of ExtendedExceleratorModuleDef)().Where(
-				Function(item) item.ExObject IsNot Nothing AndAlso item.ExObject.OptionsConfigurationProvider IsNot Nothing).Where(
-					Function(item) TypeOf item.ExObject.OptionsConfigurationProvider Is ExtendedOptionsConfigurationProvider).Select(
-						Function(item) item.ExObject.OptionsConfigurationProvider).ToList()
+				Function(item) item.ExObject IsNot Nothing AndAlso CObj(item.ExObject).OptionsConfigurationProvider IsNot Nothing).Where(
+					Function(item) TypeOf CObj(item.ExObject).OptionsConfigurationProvider Is ExtendedOptionsConfigurationProvider).Select(
+						Function(item) CType(CObj(item.ExObject).OptionsConfigurationProvider, IOptionsConfigurationProvider)).ToList()
 		End If
 		Dim userOptionsForm = New UserOptionsForm()
 		' Providers with no application name are dropped. The authentication options always

@@ -17,7 +17,7 @@ namespace Prilelia.Excelerator.Sage200.Finance
         where TDetail : AllocationDetailDTO
 
     {
-        NominalAccounts<THeader> NominalAccountsBrowse { get; set; }
+        Browses.LedgerAllocation.NominalAccounts<THeader> NominalAccountsBrowse { get; set; }
 
         Departments<THeader> DepartmentsBrowse { get; set; }
 

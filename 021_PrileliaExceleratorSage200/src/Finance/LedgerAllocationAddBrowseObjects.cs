@@ -26,7 +26,7 @@ public abstract class LedgerAllocationAddBrowseObjects<TBank, THeader, TDetail> 
         FindItem<TBank>(x => x.BankCode, exMetaDataList).BrowseObjectFunc = () => BanksBrowse;
         FindItem<THeader>(x => x.CashDate, exMetaDataList).BrowseObjectFunc = () => DateBrowse;
         FindItem<THeader>(x => x.ChequeCurrency, exMetaDataList).BrowseObjectFunc = () => CurrenciesBrowse;
-        FindItem<THeader>(x => x.AllocationDate, exMetaDataList).BrowseObjectFunc = () => DateBrowse;
+        FindItem<THeader>(x => x.TransactionDate, exMetaDataList).BrowseObjectFunc = () => DateBrowse;
         // Reference, URN and SecondReference all point at the subclass factory, so each request
         // may build a new detail browse.
         FindItem<TDetail>(x => x.Reference, exMetaDataList).BrowseObjectFunc = CreateDetailBrowseObject;

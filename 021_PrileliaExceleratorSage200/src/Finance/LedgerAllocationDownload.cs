@@ -325,7 +325,7 @@ namespace Prilelia.Excelerator.Sage200.Finance
             var viewModelEntries = new List<LedgerAllocationDetailViewModel>();
             var vm = new CashAllocationViewModel<LedgerAllocationDetailViewModel>
             {
-                CashAllocation = LedgerAllocationFunctions.ValidateRanges<TBank, THeader, TDetail>(RangeGroupStatusCache).isCashAllocationEnabled != AllocationMode.Normal
+                CashAllocation = LedgerAllocationFunctions.ValidateRanges<TBank, THeader, TDetail>(RangeGroupStatusCache).mode != Services.LedgerAllocation.CashAllocationMode.AllocationOnly
             };
             
             EventPublisher.Publish(new ShowProgressEvent());
@@ -359,7 +359,7 @@ namespace Prilelia.Excelerator.Sage200.Finance
             vm.IsMandatoryFieldsValid = true;
 
             EventPublisher.Publish(new ShowProgressEvent());
-            var form = new CashAllocationForm<LedgerAllocationDetailViewModel>();
+            var form = new Prilelia.Excelerator.Sage200.LedgerAllocation.Views.CashAllocationForm<LedgerAllocationDetailViewModel>();
             vm.Caption = "Allocation Entry for account reference: " + vm.Trader + "(" + vm.TraderName + ")";
             vm.HelpPage = allocateHelpPage;
 

@@ -5,8 +5,7 @@ using System.Windows.Forms;
 using Prilelia.API.Types.Interfaces;
 using Prilelia.API.Types.MetaData;
 using Prilelia.DTO.Base;
-using Prilelia.Excelerator.Configuration;
-using Prilelia.Excelerator.MetaData;
+using Prilelia.Excelerator.Types.MetaData;
 using Prilelia.Sage200.Finance.Types;
 using Prilelia.Sage200.Finance.Types.Browse;
 using Prilelia.Wpf;
@@ -18,7 +17,7 @@ namespace Prilelia.Excelerator.Sage200.Finance
     /// definitions, and this class adds progress reporting, demo text, a clear-sheet prompt and two
     /// options.
     /// </summary>
-    public abstract class LedgerAllocationExcelerator : TransactionsExceleratorBase
+    public abstract class LedgerAllocationExcelerator : S200TransactionsExceleratorBase
     {
         public const string DownloadOnAccountSelection = "DownloadOnAccountSelection";
         public const string BankChargesArraySize = "BankChargesArraySize";
@@ -28,8 +27,9 @@ namespace Prilelia.Excelerator.Sage200.Finance
 
         #region Construction
 
-        public LedgerAllocationExcelerator(ILedgerAllocationAPI proxy) : base(proxy)
+        public LedgerAllocationExcelerator(IS200ExceleratorBaseServiceAggregate serviceAggregate) : base(serviceAggregate)
         {
+            var proxy = (ILedgerAllocationAPI)serviceAggregate.BusinessAPI;
             _proxy = proxy;
             // The handler is attached for the object's lifetime and never detached, so the proxy
             // keeps this instance reachable while it lives.
@@ -45,7 +45,7 @@ namespace Prilelia.Excelerator.Sage200.Finance
         #endregion
 
         #region Message Handling
-        protected override object DemoMessage
+        protected override string DemoMessage
         {
             get
             {
@@ -59,24 +59,7 @@ namespace Prilelia.Excelerator.Sage200.Finance
 
         #endregion
 
-        #region Metta Data Definition
-
-        protected override void AddExcelMetaData(MetaDataDefinition apiMetadata)
-        {
-            var count = SpreadsheetIOAPI.ExcelMetaData.Count;
-        }
-
-        #endregion
-
         #region legacy Button handling
-
-        //Button Region
-        protected void InternalDefineRanges()
-        {
-            DefineRanges();
-            ValidateRanges();
-        }
-
 
         //End of Button Handling section
         private bool ClearRangeMessage()
@@ -101,30 +84,6 @@ namespace Prilelia.Excelerator.Sage200.Finance
 
         #region Transaction Methods
 
-        public override List<ApplicationElement> GetOptions()
-        {
-
-            // The base options come first and the two options here are appended after them, keyed
-            // by the public constants so callers can look the values up.
-            var apiOptions = base.GetOptions();
-            apiOptions.Add(new ApplicationElement()
-            {
-                Description = "Download outstanding items on account selection?",
-                Key = DownloadOnAccountSelection,
-                ValueType = Configuration.ValueType.Boolean
-            });
-
-            apiOptions.Add(new ApplicationElement()
-            {
-                Description = "Bank charges array size",
-                Key = BankChargesArraySize,
-                ValueType = Configuration.ValueType.Int
-            });
-
-            return apiOptions;
-        }
-
-
         protected void CopyBrowseResultsToSheet()
         {
 
@@ -135,7 +94,7 @@ namespace Prilelia.Excelerator.Sage200.Finance
         #region Error Checking
         private ErrorMessageDTO CreateError<T>(Expression<Func<T, object>> expression, string description)
         {
-            return new ErrorMessageDTO(Utils.GetFullPropertyName(expression), description);
+            return new ErrorMessageDTO(ExUtils.GetFullPropertyName(expression), description);
         }
 
         /// <summary>
@@ -146,17 +105,8 @@ namespace Prilelia.Excelerator.Sage200.Finance
         {
             // True only when the status list is empty, so any entry, not just an error, suppresses
             // the confirmation.
-            return RangeGroupStatus.StatusList.Count == 0;
+            return RangeGroupStatusCache.GetData().StatusList.Count == 0;
         }
-
-        public override void ValidateRanges()
-        {
-            // Ranges are defined again before each validation so the check runs against the
-            // current sheet layout.
-            DefineRanges();
-            SpreadsheetAPI.ValidateRanges();
-        }
-       
 
         #endregion
 

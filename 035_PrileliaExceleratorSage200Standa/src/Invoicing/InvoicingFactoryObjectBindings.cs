@@ -17,7 +17,7 @@ namespace Prilelia.Excelerator.Sage200.Standard.Invoicing
             builder.RegisterModule(new InvoicingStandardObjectBindings());
             // Registered last, so for any service that the earlier modules also register, these
             // bindings take precedence.
-            builder.RegisterModule(new InvoicingObjectBindings());
+            builder.RegisterModule(new Prilelia.Excelerator.Sage200.Invoicing.InvoicingObjectBindings());
         }
     }
 }

@@ -13,7 +13,7 @@ namespace Prilelia.Excelerator.Sage200.Standard.SLInvoices
         protected override void Load(ContainerBuilder builder)
         {
             builder.RegisterModule(new StandardClientObjectBindings());
-            builder.RegisterModule(new SalesInvoiceObjectBindings());
+            builder.RegisterModule(new Prilelia.Excelerator.Sage200.SalesInvoice.SalesInvoiceObjectBindings());
             // Registered last, so the server module's services override the invoice module's
             // services for any service they share.
             builder.RegisterModule(new StandardObjectBindings());

@@ -17,7 +17,7 @@ namespace Prilelia.Excelerator.Sage200.Standard.SalesAllocations
             builder.RegisterModule(new SalesLedgerAllocationStandardObjectBindings());
             // Registered last, so for any service registered more than once, these allocation
             // bindings are the default.
-            builder.RegisterModule(new SalesLedgerAllocationObjectBindings());
+            builder.RegisterModule(new Prilelia.Excelerator.Sage200.SalesLedgerAllocation.SalesLedgerAllocationObjectBindings());
 
         }
     }

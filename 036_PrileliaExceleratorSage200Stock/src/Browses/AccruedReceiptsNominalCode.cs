@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using Prilelia.Excelerator.Sage200.Browses.NL;
 using Prilelia.Excelerator.Types.Browse;
-using Prilelia.Excelerator.UI.Types.Services;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Types.Browse;
 

@@ -1,4 +1,5 @@
 using Prilelia.Excelerator.Sage200.Browses;
+using Prilelia.Excelerator.Types.Browse;
 using Prilelia.Sage200.Finance.Types;
 
 namespace Prilelia.Excelerator.Sage200.Stock.Browses;
@@ -9,6 +10,12 @@ namespace Prilelia.Excelerator.Sage200.Stock.Browses;
 public class ProductGroups : ServiceCodeAndNameBrowse
 {
     private IStockAPI _stockAPI;
+
+    public ProductGroups(IStockAPI stockAPI, IBrowseExceleratorBaseParams browseExceleratorBaseParams)
+        : base(stockAPI.GetProductCodes, browseExceleratorBaseParams, "StockProductGroups")
+    {
+        _stockAPI = stockAPI;
+    }
 
     protected override string FormCaption => "Product Groups";
 }

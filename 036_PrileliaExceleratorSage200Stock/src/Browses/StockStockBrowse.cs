@@ -8,6 +8,7 @@ using Prilelia.Excelerator.Types.Ranges;
 using Prilelia.Excelerator.UI.ViewModels;
 using Prilelia.Sage200.Finance.Server.Types;
 using Prilelia.Sage200.Finance.Types;
+using Prilelia.Sage200.Finance.Types.Browse;
 using Prilelia.Sage200.Types.Browse;
 using Prilelia.Sage200.Types.Interfaces;
 using System;
@@ -23,6 +24,18 @@ namespace Prilelia.Excelerator.Sage200.Stock.Browses
   public class StockStockBrowse : NewStockBrowse, IMasterDownloadBrowse
   {
     #region ConstructorRelated
+
+    /// <summary>
+    /// Lists stock items through the stock browse services; a selection that spans ranges the
+    /// view does not map downloads whole stock records for the chosen codes.
+    /// </summary>
+    public StockStockBrowse(ISTBrowseServiceParams stParams, IMasterAPI<StockDto> masterAPI, Action<BasicBrowseViewModel, int> ifAllMethodToInvoke, string settingsFileName)
+      : base(stParams.STBrowseServices.StockByFieldsAsObjects, stParams.STBrowseServices.GetStockMetadata, stParams.STBrowseServices.StockByFieldsAsObjects,
+             dataArgs => GetStockForCodes((MasterDataServiceArgs)dataArgs, masterAPI), ifAllMethodToInvoke, stParams, settingsFileName)
+    {
+      _stParams = stParams;
+      AreAllRangesMappedFunc = AreAllRangesMapped;
+    }
 
     protected override void InitialiseViewModel()
     {

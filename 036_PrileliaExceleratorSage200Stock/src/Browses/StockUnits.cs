@@ -1,5 +1,6 @@
 using Prilelia.Excelerator.Sage200.Browses;
 using Prilelia.Sage200.Finance.Server.Types.Stock;
+using Prilelia.Excelerator.Types.Browse;
 using Prilelia.Sage200.Finance.Types;
 
 namespace Prilelia.Excelerator.Sage200.Stock.Browses;
@@ -9,5 +10,10 @@ namespace Prilelia.Excelerator.Sage200.Stock.Browses;
 /// </summary>
 public class StockUnits : ServiceCodeAndNameBrowse
 {
+    public StockUnits(IStockAPI stockAPI, IBrowseExceleratorBaseParams browseExceleratorBaseParams)
+        : base(stockAPI.GetStockUnits, browseExceleratorBaseParams, "StockUnits")
+    {
+    }
+
     protected override string FormCaption => "Stock Units";
 }

@@ -8,6 +8,7 @@ using System.Threading.Tasks;
 using Prilelia.DTO.Base.MetaData;
 using Prilelia.Excelerator.Types.MetaData;
 using Prilelia.Sage200.Finance.Server.Types;
+using Prilelia.Sage200.Finance.Types;
 
 namespace Prilelia.Excelerator.Sage200.StockTransfers.Browses
 {
@@ -26,6 +27,16 @@ namespace Prilelia.Excelerator.Sage200.StockTransfers.Browses
         public string ToLocation { get; set; }
         public string ToBin { get; set; }
         #endregion
+
+        /// <summary>
+        /// Lists the stock items through the stock browse services; before the browse opens the
+        /// row's locations are read (BeforeSearch).
+        /// </summary>
+        public StockItemBrowse(ISTBrowseServices stBrowseServices, Prilelia.Excelerator.Types.Browse.IBrowseExceleratorBaseParams browseExceleratorBaseParams, string settingsFileName)
+            : base(stBrowseServices.StockByFieldsAsObjects, stBrowseServices.GetStockMetadata, browseExceleratorBaseParams, settingsFileName)
+        {
+            BeforeDisplay = BeforeSearch;
+        }
 
         protected override bool DefaultMultiSelection => true;
 

@@ -10,6 +10,7 @@ using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Excelerator.UI.BrowseCore;
 using Prilelia.Excelerator.UI.Converters;
 using static Prilelia.Excelerator.Types.Browse.ColumnDetails;
+using HorizontalAlignment = System.Windows.HorizontalAlignment;
 
 namespace Prilelia.Excelerator.Sage200.StockTransfers.Browses
 {

@@ -3,7 +3,8 @@ namespace Prilelia.Excelerator.Types.Browse
     public class ColumnDetails
     {
         /// <summary>
-        /// Percentage50 names Star: columns that each take a share of the width left over.
+        /// Percentage50 and Proportional name Star: columns that each take a share of the width
+        /// left over.
         /// </summary>
         public enum DataGridUnitType
         {
@@ -11,7 +12,8 @@ namespace Prilelia.Excelerator.Types.Browse
             Auto,
             Star,
             Pixel,
-            Percentage50 = Star
+            Percentage50 = Star,
+            Proportional = Star
         }
 
 

@@ -6,9 +6,10 @@ Imports Prilelia.Excelerator.Core
 Namespace Configuration
     Public Class ExtendedOptionsConfigurationProvider
         Inherits OptionsConfigurationProvider
+        Implements Prilelia.Excelerator.Interfaces.IOptionsConfigurationProvider
 
         Public Sub New(excelerator As ExceleratorBase)
-            MyBase.New(excelerator)
+            MyBase.New(Function() CObj(excelerator).GetOptions(), False)
 
         End Sub
 
@@ -20,6 +21,7 @@ Namespace Configuration
             End Get
             Set(value As ApplicationDetail)
                 _applicationDetails = value
+                MyBase.ApplicationName = ApplicationName
             End Set
         End Property
 
@@ -27,7 +29,7 @@ Namespace Configuration
         ''' The setter ignores its value. The name always comes from ApplicationDetails and is
         ''' Nothing while that is unset.
         ''' </summary>
-        Public Overrides Property ApplicationName As String
+        Public Shadows Property ApplicationName As String Implements Prilelia.Excelerator.Interfaces.IOptionsConfigurationProvider.ApplicationName
             Get
                 Return If(ApplicationDetails Is Nothing, Nothing, ApplicationDetails.Name)
             End Get
@@ -40,7 +42,7 @@ Namespace Configuration
         ''' ApplicationDetails must be set before this is read. The result is false when there is no
         ''' template, and the setter is ignored.
         ''' </summary>
-        Public Overrides Property UseServerTemplate() As Boolean
+        Public Shadows Property UseServerTemplate() As Boolean Implements Prilelia.Excelerator.Interfaces.IOptionsConfigurationProvider.UseServerTemplate
             Get
                 Return ApplicationDetails.ApplicationTemplate IsNot Nothing AndAlso ApplicationDetails.ApplicationTemplate.UseServerTemplate
             End Get
@@ -77,7 +79,7 @@ Namespace Configuration
                             Exit For
                         End If
 
-                        key.Scope = OptionScopeEnum.Application
+                        key.Scope = Prilelia.Excelerator.Types.Configuration.OptionScopeEnum.Application
                         key.KeyValue = extOption.Value
                         key.Description = extOption.Description
                         Exit For

@@ -4,7 +4,7 @@ Imports Prilelia.Excelerator.Interfaces
 
 Namespace Core
 	Public MustInherit Class EnterpriseExceleratorFactoryBase(Of T)
-		Inherits ExceleratorFactoryBase
+		Inherits Prilelia.Excelerator.IxleVo.Standard.ExceleratorFactory
 		Implements IEnterpriseExceleratorFactory
 
 		''' <summary>

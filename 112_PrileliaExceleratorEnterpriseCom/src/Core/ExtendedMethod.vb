@@ -20,7 +20,7 @@ Namespace Core
 					End If
 					field.IsMandatory = range.IsMandatory
 					If range.IsReadonly Then
-						field.SpecialProperties = ExcelSpecialProperties.[ReadOnly]
+						field.SpecialProperties = Prilelia.Excelerator.Types.MetaData.ExcelSpecialProperties.[ReadOnly]
 					End If
 					If Not String.IsNullOrWhiteSpace(range.Heading) Then
 						field.RangeHeading = range.Heading

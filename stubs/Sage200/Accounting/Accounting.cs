@@ -27,7 +27,7 @@ namespace Sage.Accounting
     {
         // One name a value, as the code lists the members by value.
         None = 0, Invoice = 1, CreditNote = 2, Payment = 3,
-        JournalDebit = 4, JournalCredit = 5, FinanceCharge = 6, Adjustment = 7, AccountEntryTran = 8, Notification = 9, PostedSettlement = 10,
+        JournalDebit = 4, Notification = 5, FinanceCharge = 6, Adjustment = 7, AccountEntryTran = 8, JournalCredit = 9, PostedSettlement = 10,
         EntryTypeCashReceived = 11,
     }
 }

@@ -248,7 +248,7 @@ namespace Sage.Accounting.PurchaseLedger
             set => Trader = value;
         }
 
-        internal override TradingAccountEntryTypeEnum EntryType => TradingAccountEntryTypeEnum.Payment;
+        internal override TradingAccountEntryTypeEnum EntryType => TradingAccountEntryTypeEnum.EntryTypeCashReceived;
         internal override int AccountSign => 1;
         internal override TradingAccountEntry NewEntry() => new PostedPurchaseAccountEntry();
         internal override string ControlAccountSetting => "CreditorsControlAccount";

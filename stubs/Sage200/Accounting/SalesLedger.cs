@@ -260,7 +260,7 @@ namespace Sage.Accounting.SalesLedger
             set => Trader = value;
         }
 
-        internal override TradingAccountEntryTypeEnum EntryType => TradingAccountEntryTypeEnum.Payment;
+        internal override TradingAccountEntryTypeEnum EntryType => TradingAccountEntryTypeEnum.EntryTypeCashReceived;
         internal override int AccountSign => -1;
         internal override TradingAccountEntry NewEntry() => new PostedSalesAccountEntry();
         internal override string ControlAccountSetting => "DebtorsControlAccount";

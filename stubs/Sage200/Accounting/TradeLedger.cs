@@ -546,7 +546,7 @@ namespace Sage.Accounting.TradeLedger
             foreach (var e in CreditEntries.Cast<TradingAllocationEntryView>().Concat(DebitEntries.Cast<TradingAllocationEntryView>()).Where(x => x.AllocateThisTime != 0))
             {
                 var amount = e.DocumentOutstandingValue < 0 ? -Math.Abs(e.AllocateThisTime) : Math.Abs(e.AllocateThisTime);
-                e.DocumentAllocatedValue += amount;
+                e.DocumentAllocatedValue += Math.Abs(amount);
                 e.DocumentOutstandingValue -= amount;
                 e.AllocateThisTime = 0;
                 e.Update();
@@ -712,12 +712,12 @@ namespace Sage.Accounting.TradeLedger
             entry.DueDate = DueDate == default(DateTime) ? InstrumentDate.AddDays(Trader.PaymentTermsDays) : DueDate;
             entry.DiscountDays = DiscountDays;
             entry.EntryType = EntryType;
-            entry.DocumentNetValue = AccountSign * NetValue;
-            entry.DocumentTaxValue = AccountSign * TaxValue;
-            entry.DocumentGrossValue = AccountSign * GrossValue;
-            entry.DocumentDiscountValue = AccountSign * DiscountValue;
-            entry.DocumentTaxDiscountValue = AccountSign * TaxDiscountValue;
-            entry.DocumentOutstandingValue = entry.DocumentGrossValue;
+            entry.DocumentNetValue = EntrySign * NetValue;
+            entry.DocumentTaxValue = EntrySign * TaxValue;
+            entry.DocumentGrossValue = GrossValue;
+            entry.DocumentDiscountValue = EntrySign * DiscountValue;
+            entry.DocumentTaxDiscountValue = EntrySign * TaxDiscountValue;
+            entry.DocumentOutstandingValue = EntrySign * GrossValue;
             entry.UserName = Application.ActiveUserName;
             entry.PostedDate = DateTime.Today;
             entry.Update();

@@ -54,7 +54,7 @@ namespace Prilelia.Tests.PurchaseLedgerAllocationServer
                 var items = container.Resolve<IPLBrowseServices>().GetSuppliersCreditDebitEntries(
                     new AllocationGetDataArgs("SUP001", CreditsOrDebitsEnum.Both, new List<string>()));
 
-                Assert.Equal(-90m, items.CreditEntries.Single(e => e.Reference == invoice).Outstanding);
+                Assert.Equal(90m, items.DebitEntries.Single(e => e.Reference == invoice).Outstanding);
             }
         }
 
@@ -70,7 +70,7 @@ namespace Prilelia.Tests.PurchaseLedgerAllocationServer
                 var saved = api.Save(Batch("1200", cashItem));
 
                 Assert.Empty(saved.ErrorList);
-                Assert.Equal(25m, new PostedPurchaseAccountEntries().Cast<PostedTradingAccountEntry>().Single(e => e.InstrumentNo == payment).DocumentOutstandingValue);
+                Assert.Equal(-25m, new PostedPurchaseAccountEntries().Cast<PostedTradingAccountEntry>().Single(e => e.InstrumentNo == payment).DocumentOutstandingValue);
             }
         }
 

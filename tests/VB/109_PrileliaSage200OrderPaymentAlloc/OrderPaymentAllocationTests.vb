@@ -66,7 +66,7 @@ Namespace OrderPaymentAllocationServer
             End Using
         End Sub
 
-        <Fact(Skip:="Waits for the Sage 200 stand-in to post receipts as entries that 058 allocates")>
+        <Fact>
         Public Sub PaymentForAnInvoicedOrderIsAllocatedToItsInvoice()
             Dim number = PostOrder("BRO001")
             ' Invoiced in Sage itself.

@@ -8,7 +8,7 @@ Namespace IxleVoStandard
 
     ''' <summary>
     ''' The demo company's database, reset, and the connection dialog's service as the add-in's
-    ''' container joins it. The test assembly's App.config sends the SQL Server provider to MariaDB.
+    ''' container joins it. The test assembly's App.config (tests/VB/App.config) sends the SQL Server provider to MariaDB.
     ''' </summary>
     Public Class StandardDatabase
         Public ReadOnly Property Socket As String

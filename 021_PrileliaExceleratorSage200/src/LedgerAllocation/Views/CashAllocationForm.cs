@@ -1,6 +1,6 @@
 namespace Prilelia.Excelerator.Sage200.LedgerAllocation.Views
 {
-	public class CashAllocationForm<T> : Prilelia.Excelerator.UI.ValidationFormWithAsync<CashAllocation> where T : ViewModel.AllocationDetailViewModel, new()
+	public class CashAllocationForm<T> : Prilelia.Excelerator.UI.ValidationFormWithAsync<CashAllocation> where T : Prilelia.Excelerator.Sage200.UI.LedgerAllocation.AllocationDetailViewModel, new()
 	{
 		protected override void InitForm()
 		{

@@ -20,7 +20,7 @@ namespace Prilelia.Excelerator.Sage200.LedgerAllocation.Views
 		}
 	}
 
-	public class CashAmountInputForm : Prilelia.Excelerator.UI.ValidationFormWithAsync<CashAmountInput>
+	public class CashAmountInputForm : Prilelia.Excelerator.UI.ValidationFormWithAsync<Prilelia.Excelerator.Sage200.UI.LedgerAllocation.CashAmountInput>
 	{
 		protected override void InitForm()
 		{

@@ -30,6 +30,9 @@ namespace Prilelia.Sage200.Finance.Server.LedgerInvoice.Allocation
         where THeader : TraderAllocationDTO
         where TDetail: AllocationDetailDTO
     {
+        /// <summary>Raised while the API works, with the text of the step it has reached.</summary>
+        public event EventHandler<API.Types.Interfaces.ProgressEventArgs> Progress;
+
 
         #region Fields
 
@@ -182,6 +185,9 @@ namespace Prilelia.Sage200.Finance.Server.LedgerInvoice.Allocation
                         oneAllocation = true;
                         ((TradingAllocationAdjustment)cashItem.SageAllocationObject).Allocate(); //Do the actual allocation and save. Only done after validation cos of no rollback
                     }
+                    // A cash item with a receipt or an allocation is saved, and so is its bank.
+                    if (cashItem.SageObject != null || cashItem.SageAllocationObject != null)
+                        cashItem.IsSaved = bank.IsSaved = true;
 
                 }
             if (!oneAllocation)

@@ -43,6 +43,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.CashBook.CBReceipts
         /// than the contract.
         /// </summary>
         [CustomSerialization]
+        [DTOField("Transaction Date")]
         public DateTime? TransactionDate { get; set; }
 
         [DataMember]
@@ -86,14 +87,17 @@ namespace Prilelia.Sage200.Finance.Server.Types.CashBook.CBReceipts
         /// member.
         /// </summary>
         [CustomSerialization("TaxCode")]
+        [DTOField("Tax Code")]
         public string TaxCode { get; set; }
 
         /// <summary>
         /// Has neither DataMember nor custom serialization, so it is never sent with the contract.
         /// </summary>
+        [DTOField("Tax Rate")]
         public string TaxRate { get; set; }
 
         [CustomSerialization]
+        [DTOField("Tax Code Number")]
         public short? TaxCodeShort { get; set; }
 
         [DataMember]

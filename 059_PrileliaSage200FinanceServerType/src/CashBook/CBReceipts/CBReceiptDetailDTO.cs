@@ -46,6 +46,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.CashBook.CBReceipts
         /// <summary>
         /// Created on first read so tax and nominal code can write into it without null checks.
         /// </summary>
+        [DTOField("Nominal Account", SpecialProperties.Internal)]
         public FinancialNominalAccountDTO NominalAccountDTO{
             get
             {
@@ -110,6 +111,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.CashBook.CBReceipts
         /// Tax code and tax rate carry no DataMember, so they are dropped when the line is
         /// serialized.
         /// </summary>
+        [DTOField("Tax Code")]
         public String TaxCode
         {
             get { return _TaxCode; }
@@ -139,6 +141,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.CashBook.CBReceipts
             set { _TransactionAnalysisCode = value; }
         }
 
+        [DTOField("Tax Rate")]
         public String TaxRate
         {
             get { return _TaxRate; }
@@ -201,6 +204,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.CashBook.CBReceipts
         /// Numeric tax code required by ITaxCode, kept apart from the string TaxCode; the two are
         /// not kept in sync.
         /// </summary>
+        [DTOField("Tax Code Number")]
         public short? TaxCodeShort
         {
             get { return _TaxCodeShort; }
