@@ -259,7 +259,7 @@ Namespace MetaData
 
             Return New MetaDataField With {.DataLength = CShort(dtoAttr.Length), _
                 .Description = dtoAttr.Description, _
-                .IsMandatory = CBool(CInt(dtoAttr.SpecialProperties) And CInt(SpecialProperties.IsMandatory)), _
+                .IsMandatory = CBool(CLng(dtoAttr.SpecialProperties) And CLng(SpecialProperties.IsMandatory)), _
                 .IsReadonly = False, _
                 .Name = propInf.Name, _
                 .PropertyType = CType(dataTypeName, PropertyType), _
@@ -292,7 +292,7 @@ Namespace MetaData
             retVal.PropertyType = type
             retVal.DataLength = CShort(dtoAttr.Length)
             retVal.Description = dtoAttr.Description
-            retVal.IsMandatory = CBool(CInt(dtoAttr.SpecialProperties) And CInt(SpecialProperties.IsMandatory))
+            retVal.IsMandatory = CBool(CLng(dtoAttr.SpecialProperties) And CLng(SpecialProperties.IsMandatory))
             retVal.IsReadonly = False
             retVal.Name = propInf.Name
             retVal.IsCompanyProperty = dtoAttr.IsCompanyProperty

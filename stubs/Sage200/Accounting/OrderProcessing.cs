@@ -16,11 +16,13 @@ using Sage.ObjectStore.Builder;
 
 namespace Sage.Accounting.OrderProcessing
 {
+    // The names the built code uses; the code reads a status back by its name (Enum.GetName, less
+    // "EnumDocumentStatus"), and with these names Mono gives EnumDocumentStatusLive for a live document.
     public enum DocumentStatusEnum
     {
-        Live = 0, EnumDocumentStatusLive = 0, Active = 0, Normal = 0, dsOutstanding = 0, InProgress = 0,
-        OnHold = 1, EnumDocumentStatusOnHold = 1, Held = 1, dsOnHold = 1,
-        Completed = 2, EnumDocumentStatusComplete = 2, EnumDocumentStatusCompleted = 2, dsHistorical = 2, FullyInvoiced = 2, Posted = 2,
+        Live = 0, EnumDocumentStatusLive = 0, Active = 0,
+        OnHold = 1, EnumDocumentStatusOnHold = 1, Held = 1,
+        Completed = 2, EnumDocumentStatusComplete = 2, EnumDocumentStatusCompleted = 2, FullyInvoiced = 2, Posted = 2,
         EnumDocumentStatusCancelled = 3, EnumDocumentStatusPrinted = 4, DontProcess = 5, CustomerPayment = 6,
     }
 

@@ -128,7 +128,7 @@ namespace Prilelia.Tests.Sage200Client
 
         // Options as the module's options service defines them, with the defaults a test gives
         // (the options file is not written under Mono).
-        public static OptionDefinitionList WithDefaults(OptionDefinitionList options, Dictionary<string, string> defaults)
+        public static Prilelia.Excelerator.Types.Configuration.OptionDefinitionList WithDefaults(Prilelia.Excelerator.Types.Configuration.OptionDefinitionList options, Dictionary<string, string> defaults)
         {
             foreach (var option in options)
             {

@@ -84,7 +84,7 @@ Public Class SLInvoiceDTO
     ''' kept as given.
     ''' </summary>
     <DataMember()>
-    <DTOField("Customer's Name", 30)>
+    <DTOField("Customer's Name", 30, SpecialProperties:=SpecialProperties.RightPaddingOnly)>
     Public Overrides Property Name As String
         Get
             Return _Name
