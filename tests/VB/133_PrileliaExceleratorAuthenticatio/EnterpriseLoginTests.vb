@@ -7,7 +7,7 @@ Imports Prilelia.Excelerator.Authentication.Core
 Imports Prilelia.Excelerator.Enterprise.Common.Service.Core
 Imports Xunit
 
-Namespace Prilelia.Tests.Authentication
+Namespace Authentication
 
     ''' <summary>
     ''' The central server for the tests: the stand-in in its own process on port 8096 (App.config),
