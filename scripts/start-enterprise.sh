@@ -7,7 +7,7 @@
 #
 # WORKBOOK and the steps are the host example's (see the README). The server keeps its data file
 # (users, roles, companies, applications) in build/enterprise/EnterpriseData.json, copied from
-# stubs/EnterpriseServer on the first run; users MANAGER/manager and CLERK/clerk. The host runs in
+# stubs/EnterpriseServer when that one is newer; users MANAGER/manager and CLERK/clerk. The host runs in
 # the IxleVo installation (build/ixlevo) as EnterpriseHost.exe, whose configuration names the
 # Enterprise container (ContainerAssembly) and the server's address (EnterpriseServiceUrl). Its
 # profile is build/enterprise-home. The server stops when the host ends.
@@ -21,11 +21,12 @@ port="${ENTERPRISE_PORT:-8095}"
 [ -f build/app/ExcelHost.exe ] || dotnet build stubs/ExcelHost/ExcelHost.vbproj -nologo -v q -clp:ErrorsOnly
 scripts/ixlevo-db.sh start >/dev/null
 mkdir -p build/enterprise
-[ -f build/enterprise/EnterpriseData.json ] || cp stubs/EnterpriseServer/EnterpriseData.json build/enterprise/
+cp -u stubs/EnterpriseServer/EnterpriseData.json build/enterprise/
 mono --debug build/ixlevo/Prilelia.EnterpriseServer.StandIn.exe build/enterprise/EnterpriseData.json "$port" > build/enterprise/server.log 2>&1 &
 server=$!
 trap 'kill $server 2>/dev/null || true' EXIT
-for _ in $(seq 50); do grep -q "stand-in at" build/enterprise/server.log 2>/dev/null && break; sleep 0.2; done
+for _ in $(seq 150); do grep -q "stand-in at" build/enterprise/server.log 2>/dev/null && break; kill -0 $server 2>/dev/null || break; sleep 0.2; done
+grep -q "stand-in at" build/enterprise/server.log || { cat build/enterprise/server.log; echo "The Enterprise server stand-in did not start." >&2; exit 1; }
 cp build/app/ExcelHost.exe build/ixlevo/EnterpriseHost.exe
 cat > build/ixlevo/EnterpriseHost.exe.config <<XML
 <?xml version="1.0" encoding="utf-8"?>

@@ -1,7 +1,7 @@
 using Prilelia.IxleVo.Finance.Types.BOM;
-using Prilelia.Excelerator.Browses;
-using Prilelia.Excelerator.Interfaces;
-using Prilelia.Excelerator.MetaData;
+using Prilelia.Excelerator.Types.Browse;
+using Prilelia.Excelerator.Types.Interfaces;
+using Prilelia.Excelerator.Types.MetaData;
 
 namespace Prilelia.Excelerator.BOM
 {
@@ -75,7 +75,7 @@ namespace Prilelia.Excelerator.BOM
 			
             // Component warehouse is the key range, with component code as an extra key range;
             // together they identify a detail line.
-            metaData.KeyRange = Utils.GetFullPropertyName<BOMDetailDTO>(x => x.ComponentWarehouse);
+            metaData.KeyRange = ExUtils.GetFullPropertyName<BOMDetailDTO>(x => x.ComponentWarehouse);
              metaData.ExtraKeyRanges.Add<BOMDetailDTO>(x=>x.ComponentCode);
             return metaData;
         }

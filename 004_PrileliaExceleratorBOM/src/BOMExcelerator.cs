@@ -1,7 +1,6 @@
 using Prilelia.API.Types.Interfaces;
 using Prilelia.DTO.Base.Core;
 using Prilelia.Excelerator.IxleVo.Distribution.Browse;
-using Prilelia.Excelerator.IxleVo.Distribution.Validate;
 using Prilelia.IxleVo.BOM;
 using Prilelia.IxleVo.Distribution.Types;
 using Prilelia.IxleVo.Distribution.Types.ST;
@@ -16,11 +15,10 @@ namespace Prilelia.Excelerator.BOM
     /// Spreadsheet front end for bills of materials: downloads selected stock items' BOMs into the
     /// sheet and loads, validates and saves edited ones through the BOM API.
     /// </summary>
-    public class BOMExcelerator : TransactionsExceleratorBase
+    public class BOMExcelerator : IxleVo.TransactionsExceleratorBase
     {
         readonly IBOMAPI  _proxy;
         private BOMBaseDTO _BOMBaseDTO;
-        public BOMExcelMetaDataSource ExcelMetaDataSource { get; set; }
 
         public BOMExcelerator(IBOMAPI proxy)
             :base (proxy)
@@ -90,10 +88,10 @@ namespace Prilelia.Excelerator.BOM
             set { _BOMBaseDTO = (BOMBaseDTO)value; }
         }
 
-        protected override string SavedMessage
+        protected override string SavedMessage(IMainBusinessObject result)
         {
             // The progress indicator is hidden as a side effect of reading the message.
-            get { HideProgress(); return "Save successfully"; }
+            HideProgress(); return "Save successfully";
         }
 
         protected override string HelpFileName

@@ -1,4 +1,4 @@
-Imports Prilelia.Excelerator.MetaData
+Imports Prilelia.Excelerator.Types.MetaData
 
 ''' <summary>
 ''' Spreadsheet metadata for customer records. It extends the account metadata of the base class
@@ -41,7 +41,7 @@ Public Class CustomerExcelMetaDataSource
     ''' finally the key range. The steps run in this order because each later step looks up
     ''' fields that an earlier step added.
     ''' </summary>
-    Protected Overrides Sub DefineExcelMetadata(ByVal metaData As Prilelia.Excelerator.MetaData.ExcelBasicMetaData)
+    Protected Overrides Sub DefineExcelMetadata(ByVal metaData As Prilelia.Excelerator.Types.MetaData.ExcelBasicMetaData)
 
         ' This call must come first. AccountCode, PriceList, VATRegister, Bic, IBAN, Name, the
         ' address fields and analysis codes 1 to 5 are never added in this class. Item still
@@ -53,18 +53,18 @@ Public Class CustomerExcelMetaDataSource
         ' headings, such as "Pricing & Delivery" rather than "Pricing Delivery". Keep the two
         ' in step when renaming a group.
         With metaData.GroupHeadingsList
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("EC Details", "EC Details"))
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("Credit Details", "Credit Details"))
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("Pricing & Delivery", "Pricing Delivery"))
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("VAT Details", "VAT Details"))
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("Bank Details", "Bank Details"))
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("Analysis & Severity", "Analysis & Severity"))
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("References", "References"))
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("Location & Class", "Location & Class"))
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("Figures & Dates", "Figures & Dates"))
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("Payment & Invoice Details", "Payment & Invoice Details"))
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("Shipping Information", "Shipping Information"))
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("Interest & Administration", "Interest & Administration"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("EC Details", "EC Details"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("Credit Details", "Credit Details"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("Pricing & Delivery", "Pricing Delivery"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("VAT Details", "VAT Details"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("Bank Details", "Bank Details"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("Analysis & Severity", "Analysis & Severity"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("References", "References"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("Location & Class", "Location & Class"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("Figures & Dates", "Figures & Dates"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("Payment & Invoice Details", "Payment & Invoice Details"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("Shipping Information", "Shipping Information"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("Interest & Administration", "Interest & Administration"))
         End With
 
 
@@ -184,7 +184,7 @@ Public Class CustomerExcelMetaDataSource
     ''' workbooks, so keep each one exactly as written. That holds even where it differs from
     ''' the field name, as with Website as "btx" or LastInvoice as "date_ltsue".
     ''' </summary>
-    Protected Overridable Sub DefineOldRangeNames(ByVal metaDataFields As Prilelia.Excelerator.MetaData.ExcelBasicMetaDataList)
+    Protected Overridable Sub DefineOldRangeNames(ByVal metaDataFields As Prilelia.Excelerator.Types.MetaData.ExcelBasicMetaDataList)
         With metaDataFields
 
             ' Account Dets
@@ -194,7 +194,7 @@ Public Class CustomerExcelMetaDataSource
             .Item(Of Prilelia.IxleVo.Finance.Types.Data.CustomerDTO)(Function(x) x.Address2).PreviousVersionRangeName = "address2"
             .Item(Of Prilelia.IxleVo.Finance.Types.Data.CustomerDTO)(Function(x) x.Address3).PreviousVersionRangeName = "address3"
             .Item(Of Prilelia.IxleVo.Finance.Types.Data.CustomerDTO)(Function(x) x.Address4).PreviousVersionRangeName = "address4"
-            .Item(Of Prilelia.IxleVo.Finance.Types.Data.CustomerDTO)(Function(x) x.Address6).PreviousVersionRangeName = "address6"
+            .Item(Of Prilelia.IxleVo.Finance.Types.Data.CustomerDTO)(Function(x) x.PostCode).PreviousVersionRangeName = "address6"
             ' Telephone is shown as the fifth address line. These two lines replace its
             ' description and heading. Its old name "address5" below ties it to that range in
             ' older workbooks. This method runs after the base definitions, so these values

@@ -123,11 +123,11 @@ Public Class DownloadDetails
         ' With no radio button checked, the result is append; Loaded checks ClearAll, so clear is
         ' the default.
         If ClearAll.IsChecked Then
-            _ClearOption = DownloadClearOption.clear
+            _ClearOption = DownloadClearOption.ClearAll
         ElseIf AppendFromCurrentRow.IsChecked Then
-            _ClearOption = DownloadClearOption.copyFromCursor
+            _ClearOption = DownloadClearOption.AppendFromCurrent
         Else
-            _ClearOption = DownloadClearOption.append
+            _ClearOption = DownloadClearOption.Append
         End If
 
         ' The settings receive the ordered and copied values, not the raw selections.

@@ -8,7 +8,7 @@ Imports Prilelia.Excelerator.Configuration
 Imports Prilelia.Excelerator.Interfaces
 
 Public Class Excelerator
-    Inherits TransactionsExceleratorBase
+    Inherits IxleVo.TransactionsExceleratorBase
 
     Dim _overReceiptAction As OverLimitOptions
 
@@ -18,7 +18,7 @@ Public Class Excelerator
         DeclineAll
     End Enum
 
-    Private WithEvents _actSheet As Excel.Worksheet
+    Private WithEvents _actSheet As Microsoft.Office.Interop.Excel.Worksheet
     Private _fastEntryMode As Boolean
     Private _checkForChanges As Boolean
     Private _changeSinceLoad As Boolean
@@ -47,7 +47,7 @@ Public Class Excelerator
         End Set
     End Property
 
-    Protected Overrides Property BusinessDTO As Core.IMainBusinessObject
+    Protected Overrides Property BusinessDTO As DTO.Base.Core.IMainBusinessObject
 
     Public Overrides Function ValidateBatch() As List(Of ErrorMessageDTO)
         _isValidationMode = True
@@ -61,7 +61,7 @@ Public Class Excelerator
         Try
             ' The option is read again on every validation, so a change takes effect without
             ' reloading.
-            Me.SpreadsheetIOAPI.BlankCarriesForward = CType(Me.OptionsConfigurationProvider, IOptionsConfigurationProvider).GetBooleanValue("BlankCarriesForward")
+            Me.SpreadsheetIOAPI.BlankCarriesForward = Me.OptionsConfigurationProvider.GetBooleanValue("BlankCarriesForward")
             Return MyBase.ValidateBatch
 
         Finally
@@ -75,25 +75,17 @@ Public Class Excelerator
         ' Each save starts asking again, so an earlier "Accept All" does not carry over into
         ' the next save.
         _overReceiptAction = OverLimitOptions.ContinueAsking
-        Me.SpreadsheetIOAPI.BlankCarriesForward = CType(Me.OptionsConfigurationProvider, IOptionsConfigurationProvider).GetBooleanValue("BlankCarriesForward")
+        Me.SpreadsheetIOAPI.BlankCarriesForward = Me.OptionsConfigurationProvider.GetBooleanValue("BlankCarriesForward")
         Return MyBase.SaveBatch
     End Function
 
-    Protected Overrides Function GetReference(dto As Core.IMainBusinessObject) As String
+    Protected Overrides Function GetReference(dto As DTO.Base.Core.IMainBusinessObject) As String
         Dim poDTO As POReceiptBaseDTO = dto
         ' Only the first batch gives the reference, so the batch list must not be empty.
         Return poDTO.POReceiptBatchList(0).TransactionNo
     End Function
 
-    Protected Overrides ReadOnly Property SavedMessage As String
-        Get
-            Return "PO Receipt saved"
-        End Get
-    End Property
-
-
-    Protected Overrides ReadOnly Property SavedMessage(result As Core.IMainBusinessObject) As String
-        Get
+    Protected Overrides Function SavedMessage(result As DTO.Base.Core.IMainBusinessObject) As String
             Dim batchDTO As POReceiptBaseDTO = result
 
             If batchDTO.POReceiptBatchList.Count = 1 Then
@@ -102,10 +94,9 @@ Public Class Excelerator
                 Return batchDTO.POReceiptBatchList.Count.ToString & " receipt batches saved"
             End If
 
-        End Get
-    End Property
+    End Function
 
-    Protected Overrides Sub UpdateSheetAfterSave(batchDTO As Core.IMainBusinessObject)
+    Protected Overrides Sub UpdateSheetAfterSave(batchDTO As DTO.Base.Core.IMainBusinessObject)
         Dim poDTO As POReceiptBaseDTO = batchDTO
 
         ' SourceID is used as the sheet row the batch came from, so each transaction number is
@@ -115,7 +106,7 @@ Public Class Excelerator
         Next
     End Sub
 
-    Protected Overrides Function LoadSheet() As Core.IMainBusinessObject
+    Protected Overrides Function LoadSheet() As DTO.Base.Core.IMainBusinessObject
         Me.ShowProgress("Loading data")
         Dim batchDTO As POReceiptBaseDTO
         Try
@@ -133,14 +124,14 @@ Public Class Excelerator
     Private Sub PopulatePOLine(ByRef lRow As Integer, ByRef poDetailDTO As PODetailDTO)
         With poDetailDTO
             Me.SpreadsheetIOAPI.PutValue(Of POReceiptDTO)(lRow, Function(x) x.POLineNumber, .OrderLineNo)
-            Me.SpreadsheetIOAPI.PutValue(Of PODetailDTO)(lRow, Function(x) x.Warehouse, .Warehouse)
-            Me.SpreadsheetIOAPI.PutValue(Of PODetailDTO)(lRow, Function(x) x.Product, .Product)
+            Me.SpreadsheetIOAPI.PutValue(Of POReceiptDTO)(lRow, Function(x) x.PODetail.Warehouse, .Warehouse)
+            Me.SpreadsheetIOAPI.PutValue(Of POReceiptDTO)(lRow, Function(x) x.PODetail.Product, .Product)
             ' The quantity still open is in transaction units. For example, 10 ordered and 4
             ' received gives 6. It goes negative once more has been received than was ordered.
-            Me.SpreadsheetIOAPI.PutValue(Of PODetailDTO)(lRow, Function(x) x.QtyUnallocated, (.QtyOrdered.Transaction - .QtyReceived.Transaction))
-            Me.SpreadsheetIOAPI.PutValue(Of PODetailDTO)(lRow, Function(x) x.UnitCode, .UnitCode)
-            Me.SpreadsheetIOAPI.PutValue(Of PODetailDTO)(lRow, Function(x) x.Description, .Description)
-            Me.SpreadsheetIOAPI.PutValue(Of PODetailDTO)(lRow, Function(x) x.LongDescription, .LongDescription)
+            Me.SpreadsheetIOAPI.PutValue(Of POReceiptDetailDTO)(lRow, Function(x) x.OutStandingQty, (.QtyOrdered.Transaction - .QtyReceived.Transaction))
+            Me.SpreadsheetIOAPI.PutValue(Of POReceiptDTO)(lRow, Function(x) x.PODetail.UnitCode, .UnitCode)
+            Me.SpreadsheetIOAPI.PutValue(Of POReceiptDTO)(lRow, Function(x) x.PODetail.Description, .Description)
+            Me.SpreadsheetIOAPI.PutValue(Of POReceiptDTO)(lRow, Function(x) x.PODetail.LongDescription, .LongDescription)
             Me.SpreadsheetIOAPI.PutValue(Of POReceiptDTO)(lRow, Function(x) x.Price, .Price)
 
         End With
@@ -177,7 +168,7 @@ Public Class Excelerator
 
     End Sub
 
-    Private Sub ActSheetChange(target As Excel.Range)
+    Private Sub ActSheetChange(target As Microsoft.Office.Interop.Excel.Range) Handles _actSheet.Change
 
         Try
 
@@ -186,7 +177,7 @@ Public Class Excelerator
             End If
 
             'Exit the sub if fast entry is not set.
-            If Not _fastEntryMode Then
+            If Not SpreadsheetAPI.CheckFastEntry Then
                 Exit Sub
             End If
 
@@ -198,7 +189,7 @@ Public Class Excelerator
 
             ' Edits to several cells, such as a paste, are ignored unless LoadOrderOnEntry is
             ' on.
-            If (target.Columns.Count > 1 OrElse target.Rows.Count > 1) AndAlso Not CType(Me.OptionsConfigurationProvider, IOptionsConfigurationProvider).GetBooleanValue("LoadOrderOnEntry") Then
+            If (target.Columns.Count > 1 OrElse target.Rows.Count > 1) AndAlso Not Me.OptionsConfigurationProvider.GetBooleanValue("LoadOrderOnEntry") Then
                 Exit Sub
             End If
 
@@ -207,9 +198,9 @@ Public Class Excelerator
             Defineranges()
 
             With Me.SpreadsheetIOAPI
-                Dim orderNoRange As Excel.Range
+                Dim orderNoRange As Microsoft.Office.Interop.Excel.Range
 
-                sPORange = CStr(.GetValue(CInt(_actSheet.Name), .ExcelMetaData.Item(Of POReceiptDTO)(Function(x) x.PONumber).RangeName))
+                sPORange = New Types.MetaData.ExcelRangeNames(Function() _actSheet.Name).FullRangeName(ExcelMetaDataCache.GetData().Item(Of POReceiptDTO)(Function(x) x.PONumber))
 
                 Try
                     orderNoRange = _actSheet.Range(sPORange)
@@ -226,10 +217,10 @@ Public Class Excelerator
                     Exit Sub
                 End If
 
-                Dim rngIntersect As Excel.Range = _actSheet.Application.Intersect(orderNoRange, target)
+                Dim rngIntersect As Microsoft.Office.Interop.Excel.Range = _actSheet.Application.Intersect(orderNoRange, target)
 
                 'Otherwise, not on the same row
-                If rngIntersect Is Nothing AndAlso Not CType(Me.OptionsConfigurationProvider, IOptionsConfigurationProvider).GetBooleanValue("LoadOrderOnEntry") Then
+                If rngIntersect Is Nothing AndAlso Not Me.OptionsConfigurationProvider.GetBooleanValue("LoadOrderOnEntry") Then
 
                     PopulateOnLoadOnEntry(CStr(orderNoRange.Value), target)
 
@@ -261,7 +252,7 @@ Public Class Excelerator
                     ' With LoadOrderOnEntry on, no line numbers are passed. Otherwise a
                     ' one-element array holding 0 is passed. Start row 1 clears the detail
                     ' ranges first.
-                    PopulateWithPODetails(orderNoRange.Value, 1, If(CType(Me.OptionsConfigurationProvider, IOptionsConfigurationProvider).GetBooleanValue("LoadOrderOnEntry"), New List(Of Integer).ToArray(), New Integer(0) {}))
+                    PopulateWithPODetails(orderNoRange.Value, 1, If(Me.OptionsConfigurationProvider.GetBooleanValue("LoadOrderOnEntry"), (New List(Of Integer)).ToArray(), New Integer(0) {}))
 
                     _checkForChanges = True
                 Else
@@ -279,12 +270,21 @@ Public Class Excelerator
         End Try
     End Sub
 
-    Private Overloads Sub PopulateOnLoadOnEntry(poNumber As String, target As Excel.Range)
+    ''' <summary>
+    ''' While fast entry is on, each value typed on the sheet comes here first; the sheet's own
+    ''' change event (ActSheetChange) follows for the same cell, on the sheet it was typed on.
+    ''' </summary>
+    Public Overrides Sub OnFastEntry(enteredValue As String)
+        _actSheet = CObj(SpreadsheetAPI).ActiveWrkSheet
+        MyBase.OnFastEntry(enteredValue)
+    End Sub
+
+    Private Overloads Sub PopulateOnLoadOnEntry(poNumber As String, target As Microsoft.Office.Interop.Excel.Range)
 
         With Me.SpreadsheetIOAPI
-            Dim orderNoRange As Excel.Range
+            Dim orderNoRange As Microsoft.Office.Interop.Excel.Range
 
-            Dim sPORange As String = CStr(.GetValue(CInt(_actSheet.Name), .ExcelMetaData.Item(Of POReceiptDTO)(Function(x) x.POLineNumber).RangeName))
+            Dim sPORange As String = New Types.MetaData.ExcelRangeNames(Function() _actSheet.Name).FullRangeName(ExcelMetaDataCache.GetData().Item(Of POReceiptDTO)(Function(x) x.POLineNumber))
 
             Try
                 orderNoRange = _actSheet.Range(sPORange)
@@ -292,7 +292,7 @@ Public Class Excelerator
                 Exit Sub
             End Try
 
-            Dim rngIntersect As Excel.Range = _actSheet.Application.Intersect(orderNoRange, target)
+            Dim rngIntersect As Microsoft.Office.Interop.Excel.Range = _actSheet.Application.Intersect(orderNoRange, target)
 
             If rngIntersect Is Nothing Then
                 Exit Sub
@@ -332,7 +332,7 @@ Public Class Excelerator
 
         ' Only the first business error is reported.
         If poDTO.HasErrors Then
-            Me.HandleBusinessError(poDTO.ErrorList(0))
+            EventPublisher.Publish(New Types.Events.BusinessErrorDTOEvent(poDTO.ErrorList(0)))
         End If
 
         Dim clearSupplier As Boolean
@@ -340,15 +340,15 @@ Public Class Excelerator
         ' Only a load at row 1 replaces the whole sheet. Loads at other rows add to what is
         ' already there.
         If lStartRow = 1 Then
-            Me.SpreadsheetIOAPI.ClearDetailRanges()
+            Me.SpreadsheetIOAPI.ClearAllRanges(True)
         End If
 
         ' A single-row supplier range is a header cell, so the supplier goes in row 1.
         ' Otherwise it goes on the start row.
-        clearSupplier = (Me.SpreadsheetIOAPI.GetRowCount(Me.RangeNames.FullRangeName("Supplierno")) = 1)
+        clearSupplier = (Me.SpreadsheetIOAPI.GetRowCount(Types.MetaData.ExUtils.GetFullPropertyName(Of POReceiptBatchDTO)(Function(x) x.Supplier)) = 1)
 
 
-        Me.SpreadsheetIOAPI.PutValue((If(clearSupplier, 1, lStartRow)), Me.RangeNames.FullRangeName("Supplierno"), poDTO.Supplier)
+        Me.SpreadsheetIOAPI.PutValue((If(clearSupplier, 1, lStartRow)), Types.MetaData.ExUtils.GetFullPropertyName(Of POReceiptBatchDTO)(Function(x) x.Supplier), poDTO.Supplier)
 
         Dim lRow As Integer = lStartRow
 
@@ -442,12 +442,12 @@ Public Class Excelerator
     End Sub
 
 
-    Public Overrides Sub ValidateRanges()
+    Public Overrides Function ValidateRanges() As IList(Of ErrorMessageDTO)
 
         Defineranges()
-        CType(Me.SpreadsheetAPI, ISpreadsheetDesignerAPI).ValidateRanges()
+        Return MyBase.ValidateRanges()
 
-    End Sub
+    End Function
 
     Protected Overrides Sub AddExcelMetaData(apiMetaDataList As Prilelia.API.Types.MetaData.MetaDataDefinition)
     End Sub

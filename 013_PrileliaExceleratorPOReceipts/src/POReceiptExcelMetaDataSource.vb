@@ -1,6 +1,6 @@
-Imports Prilelia.Excelerator.Interfaces
-Imports Prilelia.Excelerator.MetaData
-Imports Prilelia.Excelerator.Browses
+Imports Prilelia.Excelerator.Types.Interfaces
+Imports Prilelia.Excelerator.Types.MetaData
+Imports Prilelia.Excelerator.Types.Browse
 Imports Prilelia.IxleVo.Distribution.Types.Receipts
 
 ''' <summary>
@@ -15,13 +15,13 @@ Public Class POReceiptExcelMetaDataSource
     ''' The browse properties must be set before GetMetaData runs, because each field stores the
     ''' browse object this instance holds at that moment.
     ''' </summary>
-    Public Property DateBrowse As IBrowse Implements IExcelMetaDataSource.DateBrowse
+    Public Property DateBrowse As IBrowse
 
-    Public Property SuppliersBrowse As IBrowse Implements IExcelMetaDataSource.SuppliersBrowse
+    Public Property SuppliersBrowse As IBrowse
 
-    Public Property StockCodesBrowse As IBrowse Implements IExcelMetaDataSource.StockCodesBrowse
+    Public Property StockCodesBrowse As IBrowse
 
-    Public Property StockBinBrowse As IBrowse Implements IExcelMetaDataSource.StockBinBrowse
+    Public Property StockBinBrowse As IBrowse
 
     ''' <summary>
     ''' These two browses are not part of IExcelMetaDataSource, so a caller must set them
@@ -54,9 +54,9 @@ Public Class POReceiptExcelMetaDataSource
             .DefaultCanBeHeader = True
 
             ' The transaction number and supplier are looked up rather than typed in freely.
-            .Add(Of POReceiptBatchDTO)(Function(x) x.TransactionNo, HeadDetailInd.Detail, GroupNames.Transaction, "Trans No").SpecialProperties = ExcelSpecialProperties.LookedUp
+            .Add(Of POReceiptBatchDTO)(Function(x) x.TransactionNo, HeadDetailInd.Detail, GroupNames.Transaction, "Trans No").SpecialProperties = ExcelSpecialProperties.Browse
             With .Add(Of POReceiptBatchDTO)(Function(x) x.Supplier, HeadDetailInd.Detail, GroupNames.Transaction, "Supplier")
-                .SpecialProperties = ExcelSpecialProperties.LookedUp
+                .SpecialProperties = ExcelSpecialProperties.Browse
                 .BrowseColumn = "Suppliers"
                 .BrowseObject = Me.SuppliersBrowse
             End With
@@ -66,7 +66,7 @@ Public Class POReceiptExcelMetaDataSource
             ' The PO number belongs to the receipt group, not the batch group, because each
             ' receipt in a batch can be against a different order.
             With .Add(Of POReceiptDTO)(Function(x) x.PONumber, HeadDetailInd.Detail, GroupNames.Receipt, "PO Number")
-                .SpecialProperties = ExcelSpecialProperties.LookedUp
+                .SpecialProperties = ExcelSpecialProperties.Browse
                 .CanBeHeader = True
                 .BrowseColumn ="PurchaseOrders"
                 .BrowseObject = PONumberBrowse
@@ -75,39 +75,39 @@ Public Class POReceiptExcelMetaDataSource
 
             .Add(Of POReceiptBatchDTO)(Function(x) x.ShippingReference, HeadDetailInd.Detail, GroupNames.Transaction, "Shipping Reference")
             .Add(Of POReceiptBatchDTO)(Function(x) x.Comments, HeadDetailInd.Detail, GroupNames.Transaction, "Comment")
-            .Add(Of POReceiptBatchDTO)(Function(x) x.DefaultLotNo, HeadDetailInd.Summary, GroupNames.Transaction, "Def Lot Number")
+            .Add(Of POReceiptBatchDTO)(Function(x) x.DefaultLotNo, HeadDetailInd.Detail, GroupNames.Transaction, "Def Lot Number")
             With .Add(Of POReceiptBatchDTO)(Function(x) x.Username, HeadDetailInd.None, GroupNames.Transaction, "User")
                 .CanBeHeader = True
             End With
 
             'now the lines
-            .Add(Of POReceiptDTO)(Function(x) x.MoreToCome, HeadDetailInd.Summary, GroupNames.Detailline, "MTC")
+            .Add(Of POReceiptDTO)(Function(x) x.MoreToCome, HeadDetailInd.Detail, GroupNames.Detailline, "MTC")
             ' The line number is looked up through the PO line browse.
-            With .Add(Of POReceiptDTO)(Function(x) x.POLineNumber, HeadDetailInd.Summary, GroupNames.Receipt, "Line No")
-                .SpecialProperties = ExcelSpecialProperties.LookedUp
+            With .Add(Of POReceiptDTO)(Function(x) x.POLineNumber, HeadDetailInd.Detail, GroupNames.Receipt, "Line No")
+                .SpecialProperties = ExcelSpecialProperties.Browse
                 .BrowseObject = POLineBrowse
             End With
 
             ' The warehouse and product come from the order line, so they are shown but cannot
             ' be edited.
-            .Add(OF POReceiptDTO)(Function(x)x.PODetail.Warehouse, HeadDetailInd.Summary, GroupNames.Receipt, "W/H").SpecialProperties = ExcelSpecialProperties.ReadOnly
-            .Add(Of POReceiptDTO)(Function(x) x.PODetail.Product, HeadDetailInd.Summary, GroupNames.Receipt, "Product Code").SpecialProperties = ExcelSpecialProperties.ReadOnly
-            .Add(Of POReceiptDetailDTO)(Function(x) x.ReceivedQty, HeadDetailInd.Summary, GroupNames.detailLine, "Rec'd Qty").SpecialProperties = ExcelSpecialProperties.LookedUp
-            .Add(Of POReceiptDTO)(Function(x) x.Price, HeadDetailInd.Summary, GroupNames.detailLine, "Cost")
-            .Add(of POReceiptDTO)(Function(x)x.PODetail.Description, HeadDetailInd.Summary, GroupNames.detailLine, "Product Description")
-            .Add(of POReceiptDTO)(Function(x)x.PODetail.LongDescription, HeadDetailInd.Summary, GroupNames.detailLine, "Product Long Description")
-            .Add(Of POReceiptDetailDTO)(Function(x) x.BinNo, HeadDetailInd.Summary, GroupNames.Detailline, "Bin").BrowseObject = StockBinBrowse
+            .Add(OF POReceiptDTO)(Function(x)x.PODetail.Warehouse, HeadDetailInd.Detail, GroupNames.Receipt, "W/H").SpecialProperties = ExcelSpecialProperties.ReadOnly
+            .Add(Of POReceiptDTO)(Function(x) x.PODetail.Product, HeadDetailInd.Detail, GroupNames.Receipt, "Product Code").SpecialProperties = ExcelSpecialProperties.ReadOnly
+            .Add(Of POReceiptDetailDTO)(Function(x) x.ReceivedQty, HeadDetailInd.Detail, GroupNames.detailLine, "Rec'd Qty").SpecialProperties = ExcelSpecialProperties.Browse
+            .Add(Of POReceiptDTO)(Function(x) x.Price, HeadDetailInd.Detail, GroupNames.detailLine, "Cost")
+            .Add(of POReceiptDTO)(Function(x)x.PODetail.Description, HeadDetailInd.Detail, GroupNames.detailLine, "Product Description")
+            .Add(of POReceiptDTO)(Function(x)x.PODetail.LongDescription, HeadDetailInd.Detail, GroupNames.detailLine, "Product Long Description")
+            .Add(Of POReceiptDetailDTO)(Function(x) x.BinNo, HeadDetailInd.Detail, GroupNames.Detailline, "Bin").BrowseObject = StockBinBrowse
             ' This value is derived from the order line and cannot be edited.
-            .Add(Of POReceiptDetailDTO)(Function(x) x.OutStandingQty, HeadDetailInd.Summary, GroupNames.Detailline, "Outstanding Quantity").SpecialProperties = ExcelSpecialProperties.ReadOnly
-            .Add(Of POReceiptDetailDTO)(Function(x) x.LotNo, HeadDetailInd.Summary, GroupNames.Detailline, "Lot Number")
-            .Add(Of POReceiptDTO)(Function(x) x.PODetail.UnitCode, HeadDetailInd.Summary, GroupNames.Detailline, "Unit")
-            .Add(Of POReceiptDetailDTO)(Function(x) x.BestBeforeDate, HeadDetailInd.Summary, GroupNames.Detailline, "Best Before").BrowseObject = DateBrowse
-            .Add(Of POReceiptDetailDTO)(Function(x) x.ExpiryDate, HeadDetailInd.Summary, GroupNames.Detailline, "Expiry").BrowseObject = DateBrowse
-            .Add(Of POReceiptDetailDTO)(Function(x) x.InspectedDate, HeadDetailInd.Summary, GroupNames.Detailline, "Inspected Date").BrowseObject = DateBrowse
+            .Add(Of POReceiptDetailDTO)(Function(x) x.OutStandingQty, HeadDetailInd.Detail, GroupNames.Detailline, "Outstanding Quantity").SpecialProperties = ExcelSpecialProperties.ReadOnly
+            .Add(Of POReceiptDetailDTO)(Function(x) x.LotNo, HeadDetailInd.Detail, GroupNames.Detailline, "Lot Number")
+            .Add(Of POReceiptDTO)(Function(x) x.PODetail.UnitCode, HeadDetailInd.Detail, GroupNames.Detailline, "Unit")
+            .Add(Of POReceiptDetailDTO)(Function(x) x.BestBeforeDate, HeadDetailInd.Detail, GroupNames.Detailline, "Best Before").BrowseObject = DateBrowse
+            .Add(Of POReceiptDetailDTO)(Function(x) x.ExpiryDate, HeadDetailInd.Detail, GroupNames.Detailline, "Expiry").BrowseObject = DateBrowse
+            .Add(Of POReceiptDetailDTO)(Function(x) x.InspectedDate, HeadDetailInd.Detail, GroupNames.Detailline, "Inspected Date").BrowseObject = DateBrowse
             ' Unlike the other detail dates, Sell By has no date browse attached.
-            .Add(Of POReceiptDetailDTO)(Function(x) x.SellByDate, HeadDetailInd.Summary, GroupNames.Detailline, "Sell By")
-            .Add(Of POReceiptDetailDTO)(Function(x) x.Inspector, HeadDetailInd.Summary, GroupNames.Detailline, "Inspector")
-            .Add(Of POReceiptDetailDTO)(Function(x) x.Passed, HeadDetailInd.Summary, GroupNames.Detailline, "P/Ind")
+            .Add(Of POReceiptDetailDTO)(Function(x) x.SellByDate, HeadDetailInd.Detail, GroupNames.Detailline, "Sell By")
+            .Add(Of POReceiptDetailDTO)(Function(x) x.Inspector, HeadDetailInd.Detail, GroupNames.Detailline, "Inspector")
+            .Add(Of POReceiptDetailDTO)(Function(x) x.Passed, HeadDetailInd.Detail, GroupNames.Detailline, "P/Ind")
 
             'back compatibility items... (do not remove)
             .Item(Of POReceiptBatchDTO)(Function(x) x.TransactionNo).PreviousVersionRangeName = RangeNames.TransNo
@@ -142,7 +142,7 @@ Public Class POReceiptExcelMetaDataSource
 
             ' The key range is the full property path of the received quantity, not a name
             ' from RangeNames.
-            metadata.KeyRange = Utils.GetFullPropertyName(Of POReceiptDetailDTO)(Function(x) x.ReceivedQty)
+            metadata.KeyRange = ExUtils.GetFullPropertyName(Of POReceiptDetailDTO)(Function(x) x.ReceivedQty)
 
         End With 'MetaDataFields
 

@@ -18,7 +18,7 @@ Imports System.Collections.ObjectModel
 ''' onto the sheet and, on save, drops any lists the user deselects.
 ''' </summary>
 Public Class Excelerator
-    Inherits TransactionsExceleratorBase
+    Inherits IxleVo.TransactionsExceleratorBase
 
     Private Const V1FormatRangesKeyName = "PriceListUseV1FormatRanges"
 
@@ -87,11 +87,11 @@ Public Class Excelerator
         Dim options = MyBase.GetOptions
         ' Both sizes default to 20 lists per kind; BeforeLoadMetaData reads these keys to size
         ' the metadata.
-        options.Add(New ApplicationElement() With {.Description = "Customer Price List Size", .Key = SopPriceListSize, .KeyValue = 20.ToString, .ValueType = Configuration.ValueType.Integer})
-        options.Add(New ApplicationElement() With {.Description = "Supplier Price List Size", .Key = PopPriceListSize, .KeyValue = 20.ToString, .ValueType = Configuration.ValueType.Integer})
+        options.Add(New ApplicationElement() With {.Description = "Customer Price List Size", .Key = SopPriceListSize, .KeyValue = 20.ToString, .ValueType = Types.Configuration.OptionValueType.Integer})
+        options.Add(New ApplicationElement() With {.Description = "Supplier Price List Size", .Key = PopPriceListSize, .KeyValue = 20.ToString, .ValueType = Types.Configuration.OptionValueType.Integer})
 
-        options.Add(New ApplicationElement() With {.Description = "Use V1 Format Ranges", .Key = V1FormatRangesKeyName, .ValueType = Configuration.ValueType.Boolean, .Scope = OptionScopeEnum.DeveloperOnly})
-        options.Add(New ApplicationElement() With {.Description = "Old Format Ranges", .Key = "UseOldRangeFormat", .ValueType = Configuration.ValueType.Boolean, .Scope = OptionScopeEnum.DeveloperOnly})
+        options.Add(New ApplicationElement() With {.Description = "Use V1 Format Ranges", .Key = V1FormatRangesKeyName, .ValueType = Types.Configuration.OptionValueType.Boolean, .Scope = Types.Configuration.OptionScopeEnum.System})
+        options.Add(New ApplicationElement() With {.Description = "Old Format Ranges", .Key = "UseOldRangeFormat", .ValueType = Types.Configuration.OptionValueType.Boolean, .Scope = Types.Configuration.OptionScopeEnum.System})
 
         Return options
     End Function
@@ -106,21 +106,21 @@ Public Class Excelerator
         PriceListExcelMetaDataSource.NumberOfPOPPriceList = OptionsConfigurationProvider.GetIntegerValue(PopPriceListSize)
     End Sub
 
-    Public Overrides Sub EnterOptions()
+    Protected Overrides Function InternalEnterOptions() As Boolean
         ' Sizes are read before the options dialog so a change can be detected afterwards.
         Dim currentSOPSize = OptionsConfigurationProvider.GetIntegerValue(SopPriceListSize)
         Dim currentPOPSize = OptionsConfigurationProvider.GetIntegerValue(PopPriceListSize)
-        MyBase.EnterOptions()
+        InternalEnterOptions = MyBase.InternalEnterOptions()
 
         'if the size has changed
         If (currentSOPSize <> OptionsConfigurationProvider.GetIntegerValue(SopPriceListSize) OrElse currentPOPSize <> OptionsConfigurationProvider.GetIntegerValue(PopPriceListSize)) Then
 
             'clear out the metadata and re-create it next time we try.
-            ExcelMetaData.Clear()
-            RangeGroupStatus.ResetRangeStatus()
+            ExcelMetaDataCache.ClearCache()
+            RangeGroupStatusCache.ResetRangeStatus()
             DefineRanges()
         End If
-    End Sub
+    End Function
 
     ''' <summary>
     ''' Lists with a blank name are skipped and the rest start selected. The selector form opens
@@ -183,10 +183,9 @@ Public Class Excelerator
         Else
 
             Dim priceListDtoDownload As New PriceListArrayMainDTO
-            Dim download As New Download With {.FinanceBrowseAPI = FinanceBrowseAPI}
+            Dim download As New Download(CreateBrowseParams()) With {.FinanceBrowseAPI = FinanceBrowseAPI}
 
             DefineRanges()
-            SpreadsheetAPI.ValidateRanges()
             ' Range groups are keyed by the first segment of the property name, so
             ' "PriceListSOP.X" counts as an SOP range.
             Dim sopRangeGroupNames As Boolean = RangeGroupStatus.StatusList.GroupBy(Function(r) r.PropertyName.Name.Split(CChar(".")).First()).Any(Function(g) g.Key.StartsWith("PriceListSOP"))
@@ -197,7 +196,7 @@ Public Class Excelerator
             ' without a choice leaves priceListMode empty, which ends the download at the
             ' check below.
             If popRangeGroupNames And sopRangeGroupNames Then
-                Dim sb As New SelectBrowse
+                Dim sb As New SelectBrowse(CreateBrowseParams())
                 sb.browseOptions.Add(New ProductBrowseOptionDTO With {.BrowseOption = "Sales Order Price List"})
                 sb.browseOptions.Add(New ProductBrowseOptionDTO With {.BrowseOption = "Purchase Order Price List"})
                 sb.DisplayBrowse()
@@ -269,17 +268,13 @@ Public Class Excelerator
                          End Sub)
     End Sub
 
-    Protected Overrides ReadOnly Property SavedMessage As String
-        Get
+    Protected Overrides Function SavedMessage2(result As DTO.Base.Core.IMainBusinessObject) As String
             Return "Price List saved"
-        End Get
-    End Property
+    End Function
 
-    Protected Overrides ReadOnly Property SavedMessage(result As Core.IMainBusinessObject) As String
-        Get
+    Protected Overrides Function SavedMessage(result As DTO.Base.Core.IMainBusinessObject) As String
             Return "Saved"
-        End Get
-    End Property
+    End Function
 
     Protected Overrides ReadOnly Property HelpFileName As String
         Get
@@ -324,7 +319,7 @@ Public Class Excelerator
         Return result
     End Function
 
-    Protected Overrides Function LoadSheet() As Core.IMainBusinessObject
+    Protected Overrides Function LoadSheet() As DTO.Base.Core.IMainBusinessObject
         ValidateRanges()
         ShowProgress("Loading data")
 
@@ -371,13 +366,13 @@ Public Class Excelerator
         End Try
     End Function
 
-    Private _BusinessDTO As Core.IMainBusinessObject
+    Private _BusinessDTO As DTO.Base.Core.IMainBusinessObject
 
-    Protected Overrides Property BusinessDTO As Core.IMainBusinessObject
+    Protected Overrides Property BusinessDTO As DTO.Base.Core.IMainBusinessObject
         Get
             Return _BusinessDTO
         End Get
-        Set(value As Core.IMainBusinessObject)
+        Set(value As DTO.Base.Core.IMainBusinessObject)
             _BusinessDTO = value
         End Set
     End Property
@@ -394,11 +389,11 @@ Public Class Excelerator
         End Get
     End Property
 
-    Public Overrides Sub ValidateRanges()
+    Public Overrides Function ValidateRanges() As IList(Of ErrorMessageDTO)
         DefineRanges()
 
-        SpreadsheetAPI.ValidateRanges()
-    End Sub
+        Return MyBase.ValidateRanges()
+    End Function
 
     Public Overrides Sub DefineRanges()
         ' Old-format ranges are used when forced, or when previous ranges are supported and
@@ -406,7 +401,7 @@ Public Class Excelerator
         DefineRanges(ForcePreviousRanges OrElse (SupportPreviousRanges AndAlso OptionsConfigurationProvider.GetBooleanValue("UseOldRangeFormat")), OptionsConfigurationProvider.GetBooleanValue(V1FormatRangesKeyName))
     End Sub
 
-    Protected Overrides Sub UpdateSheetAfterSave(batchDto As Core.IMainBusinessObject)
+    Protected Overrides Sub UpdateSheetAfterSave(batchDto As DTO.Base.Core.IMainBusinessObject)
 
     End Sub
 
@@ -417,7 +412,7 @@ Public Class Excelerator
             If _priceListLoader Is Nothing Then
                 ' Created on first use from the RangeGroupStatus, SpreadsheetIO, ExcelMetaData
                 ' and SpreadsheetIOAPI current at that moment. It is not rebuilt afterwards.
-                _priceListLoader = New PriceListLoader(RangeGroupStatus, SpreadsheetIO, ExcelMetaData, SpreadsheetIOAPI)
+                _priceListLoader = New PriceListLoader(RangeGroupStatus, SpreadsheetIO, ExcelMetaDataCache.GetData(), SpreadsheetIOAPI)
             End If
             Return _priceListLoader
         End Get
@@ -430,7 +425,7 @@ Public Class Excelerator
             If _priceListToSheet Is Nothing Then
                 ' Same lazy creation as PriceListLoader: it takes the current range status, IO
                 ' and metadata objects on first access.
-                _priceListToSheet = New PriceListToSheet(RangeGroupStatus, SpreadsheetIO, ExcelMetaData, SpreadsheetIOAPI)
+                _priceListToSheet = New PriceListToSheet(RangeGroupStatus, SpreadsheetIO, ExcelMetaDataCache.GetData(), SpreadsheetIOAPI)
             End If
             Return _priceListToSheet
         End Get

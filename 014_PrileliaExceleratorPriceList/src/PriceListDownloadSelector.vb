@@ -190,9 +190,9 @@ Public Class PriceListDownloadSelectorViewModel
     Public Sub New(closeHandler As CloseHandler)
 
         'Make OK Command
-        OKCommand = New UserControls.RelayCommand(AddressOf OnOk, Function() Me.SOPDownloadPriceLists.Any(Function(p) p.IsSelected) OrElse Me.POPDownloadPriceLists.Any(Function(p) p.IsSelected))
+        OKCommand = New [Shared].UserControls.RelayCommand(AddressOf OnOk, Function() Me.SOPDownloadPriceLists.Any(Function(p) p.IsSelected) OrElse Me.POPDownloadPriceLists.Any(Function(p) p.IsSelected))
         'Make Cancel Command
-        CancelCommand = New UserControls.RelayCommand(AddressOf OnCancel)
+        CancelCommand = New [Shared].UserControls.RelayCommand(AddressOf OnCancel)
 
         CloseMe = closeHandler
     End Sub

@@ -1,8 +1,8 @@
 Option Strict On
 Option Explicit On
-Imports Prilelia.Excelerator.MetaData
-Imports Prilelia.Excelerator.Browses
-Imports Prilelia.Excelerator.Interfaces
+Imports Prilelia.Excelerator.Types.MetaData
+Imports Prilelia.Excelerator.Types.Browse
+Imports Prilelia.Excelerator.Types.Interfaces
 Imports Prilelia.IxleVo.Finance.Types.PriceList
 Imports Prilelia.Excelerator.PriceList.Browse
 
@@ -36,7 +36,7 @@ Public Class PriceListExcelMetaDataSource : Implements IExcelMetaDataSource
     ''' <summary>
     ''' Returns the Excel metadata for the purchase and sales price lists.
     ''' </summary>
-    Public Function GetMetaData() As MetaData.ExcelBasicMetaData Implements IExcelMetaDataSource.GetMetaData
+    Public Function GetMetaData() As ExcelBasicMetaData Implements IExcelMetaDataSource.GetMetaData
         Dim viewModel = New ExcelBasicMetaData()
         viewModel.HasDownloadOnlyRanges = False
         ' A count of zero or less is replaced by 5 and written back to the property, so a later
@@ -65,14 +65,12 @@ Public Class PriceListExcelMetaDataSource : Implements IExcelMetaDataSource
             ' be set over several lines.
             Dim bc = .Add(Of PriceListArrayMainDTO)(Function(x) x.ProductServiceCode, HeadDetailInd.Both, String.Empty)
             bc.BrowseObject = ProductBrowse
-            bc.SpecialProperties = ExcelSpecialProperties.ProductCode
+            bc.SpecialProperties = ExcelSpecialProperties.Browse
             bc.PreviousVersionRangeName = "product"
-            ' Description and standard price allow nulls, but the product code does not get
-            ' AllowNull.
-            .Add(Of PriceListArrayMainDTO)(Function(x) x.ProductDescription, HeadDetailInd.Both, String.Empty).SpecialProperties = ExcelSpecialProperties.AllowNull
+            .Add(Of PriceListArrayMainDTO)(Function(x) x.ProductDescription, HeadDetailInd.Both, String.Empty).SpecialProperties = ExcelSpecialProperties.None
             bc = .Add(Of PriceListArrayMainDTO)(Function(x) x.StandardPrice, HeadDetailInd.Both, String.Empty)
             bc.PreviousVersionRangeName = "standard_price"
-            bc.SpecialProperties = ExcelSpecialProperties.AllowNull
+            bc.SpecialProperties = ExcelSpecialProperties.None
 
             With viewModel.ExcelArrayMetaDataList.Add(Of PriceListArrayMainDTO)(Function(x) x.PriceListPOP.PriceListPOPList)
                 ' This must equal the count used in the POP group loop above. Otherwise the
@@ -85,15 +83,15 @@ Public Class PriceListExcelMetaDataSource : Implements IExcelMetaDataSource
                 ' The {0:D2} item pads an integer to two digits, so 7 gives pop_supplier07. Values
                 ' from 100 upward give three digits.
                 .ExcelBasicMetaDataList.Add(Of PriceListPOPDTO)(Function(x) x.Account, HeadDetailInd.Head, "POPGroup").PreviousVersionRangeName = "pop_supplier{0:D2}"
-                ' The chained assignment above discards the new field. Item(Count - 1) reaches it
+                ' The chained assignment above discards the new field. Last() reaches it
                 ' again, so this line must stay directly after its Add.
-                .ExcelBasicMetaDataList.Item(.ExcelBasicMetaDataList.Count - 1).BrowseObject = SupplierBrowse
+                .ExcelBasicMetaDataList.Last().BrowseObject = SupplierBrowse
                 .ExcelBasicMetaDataList.Add(Of PriceListPOPDTO)(Function(x) x.AccountName, HeadDetailInd.Head, "POPGroup")
                 .ExcelBasicMetaDataList.Add(Of PriceListPOPDTO)(Function(x) x.PriceList, HeadDetailInd.Head, "POPGroup").PreviousVersionRangeName = "pop_price_list{0:D2}"
-                .ExcelBasicMetaDataList.Item(.ExcelBasicMetaDataList.Count - 1).BrowseObject = PriceListBrowse
+                .ExcelBasicMetaDataList.Last().BrowseObject = PriceListBrowse
                 .ExcelBasicMetaDataList.Add(Of PriceListPOPDTO)(Function(x) x.PriceListDescription, HeadDetailInd.Head, "POPGroup").PreviousVersionRangeName = "pop_description{0:D2}"
                 .ExcelBasicMetaDataList.Add(Of PriceListPOPDTO)(Function(x) x.CurrencyCode, HeadDetailInd.Head, "POPGroup").PreviousVersionRangeName = "pop_currency_code{0:D2}"
-                .ExcelBasicMetaDataList.Item(.ExcelBasicMetaDataList.Count - 1).BrowseObject = CurrencyBrowse
+                .ExcelBasicMetaDataList.Last().BrowseObject = CurrencyBrowse
 
                 .ExcelBasicMetaDataList.Add(Of PriceListPOPDetailDTO)(Function(x) x.Price, HeadDetailInd.Detail, "POPGroup").PreviousVersionRangeName = "pop_price{0:D2}"
                 .ExcelBasicMetaDataList.Add(Of PriceListPOPDetailDTO)(Function(x) x.NewPrice, HeadDetailInd.Detail, "POPGroup").PreviousVersionRangeName = "pop_new_price{0:D2}"
@@ -110,7 +108,7 @@ Public Class PriceListExcelMetaDataSource : Implements IExcelMetaDataSource
 
                 ' POP slots get the price list as an extra key. SOP slots below get both the
                 ' product code and the price list.
-                .ExtraKeyRanges.Add(Utils.GetFullPropertyName(Of PriceListPOPDTO)(Function(x) x.PriceList))
+                .ExtraKeyRanges.Add(ExUtils.GetFullPropertyName(Of PriceListPOPDTO)(Function(x) x.PriceList))
             End With
 
             .Add(Of PriceListArrayMainDTO)(Function(x) x.PriceListSOP.PriceListSOPList, HeadDetailInd.Both, "SOPGroup")
@@ -124,11 +122,11 @@ Public Class PriceListExcelMetaDataSource : Implements IExcelMetaDataSource
                 .ArrayLength = Me.NumberOfSOPPriceList
                 .SubGroup = "PriceListSOP"
                 .ExcelBasicMetaDataList.Add(Of PriceListSOPDTO)(Function(x) x.PriceList, HeadDetailInd.Head, "SOPGroup").PreviousVersionRangeName = "sop_price_list{0:D2}"
-                .ExcelBasicMetaDataList.Item(.ExcelBasicMetaDataList.Count - 1).BrowseObject = PriceListBrowse
+                .ExcelBasicMetaDataList.Last().BrowseObject = PriceListBrowse
                 .ExcelBasicMetaDataList.Add(Of PriceListSOPDTO)(Function(x) x.PriceListDescription, HeadDetailInd.Head, "SOPGroup").PreviousVersionRangeName = "sop_description{0:D2}"
 
                 .ExcelBasicMetaDataList.Add(Of PriceListSOPDTO)(Function(x) x.CurrencyCode, HeadDetailInd.Head, "SOPGroup").PreviousVersionRangeName = "sop_currency_code{0:D2}"
-                .ExcelBasicMetaDataList.Item(.ExcelBasicMetaDataList.Count - 1).BrowseObject = CurrencyBrowse
+                .ExcelBasicMetaDataList.Last().BrowseObject = CurrencyBrowse
 
                 .ExcelBasicMetaDataList.Add(Of PriceListSOPDetailDTO)(Function(x) x.Price, HeadDetailInd.Detail, "SOPGroup").PreviousVersionRangeName = "sop_price{0:D2}"
                 .ExcelBasicMetaDataList.Add(Of PriceListSOPDetailDTO)(Function(x) x.NewPrice, HeadDetailInd.Detail, "SOPGroup").PreviousVersionRangeName = "sop_new_price{0:D2}"
@@ -144,13 +142,13 @@ Public Class PriceListExcelMetaDataSource : Implements IExcelMetaDataSource
                 bc.PreviousVersionRangeName = "sop_end_date{0:D2}"
                 ' This key comes from the SOP detail type, not from the head type used on the next
                 ' line.
-                .ExtraKeyRanges.Add(Utils.GetFullPropertyName(Of PriceListSOPDetailDTO)(Function(x) x.ProductServiceCode))
-                .ExtraKeyRanges.Add(Utils.GetFullPropertyName(Of PriceListSOPDTO)(Function(x) x.PriceList))
+                .ExtraKeyRanges.Add(ExUtils.GetFullPropertyName(Of PriceListSOPDetailDTO)(Function(x) x.ProductServiceCode))
+                .ExtraKeyRanges.Add(ExUtils.GetFullPropertyName(Of PriceListSOPDTO)(Function(x) x.PriceList))
             End With
 
             ' The product code is the key range for the whole sheet, alongside the per-array extra
             ' keys added above.
-            viewModel.KeyRange = Utils.GetFullPropertyName(Of PriceListArrayMainDTO)(Function(x) x.ProductServiceCode)
+            viewModel.KeyRange = ExUtils.GetFullPropertyName(Of PriceListArrayMainDTO)(Function(x) x.ProductServiceCode)
         End With
 
         Return viewModel

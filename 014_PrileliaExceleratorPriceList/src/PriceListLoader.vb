@@ -1,8 +1,8 @@
 Imports System.Reflection
-Imports Prilelia.Excelerator.Interfaces
-Imports Prilelia.Excelerator.SpreadsheetInterface
+Imports Prilelia.Excelerator.Types.Interfaces
+Imports Prilelia.Excelerator.Types.Ranges
 Imports Prilelia.IxleVo.Finance.Types.PriceList
-Imports Prilelia.Excelerator.MetaData
+Imports Prilelia.Excelerator.Types.MetaData
 Imports Prilelia.DTO.Base
 
 ''' <summary>
@@ -11,12 +11,12 @@ Imports Prilelia.DTO.Base
 ''' </summary>
 Friend Class PriceListLoader
 
-    Public Property RangeGroupStatus As IRangeGroupStatus
-    Public Property ExcelMetaData As ExcelMetaData
+    Public Property RangeGroupStatus As RangeGroupStatusDTO
+    Public Property ExcelMetaData As ExcelMetaDataDTO
     Public SpreadSheetIO As ISpreadsheetIO
-    Public SpreadSheetIOAPI As SpreadsheetIOAPI
+    Public SpreadSheetIOAPI As Core.SpreadsheetIOAPI
 
-    Public Sub New(rangeGroupStatus As IRangeGroupStatus, spreadSheetIO As ISpreadsheetIO, excelMetadata As ExcelMetaData, spreadSheetIOApi As SpreadsheetIOAPI)
+    Public Sub New(rangeGroupStatus As RangeGroupStatusDTO, spreadSheetIO As ISpreadsheetIO, excelMetadata As ExcelMetaDataDTO, spreadSheetIOApi As Core.SpreadsheetIOAPI)
         Me.RangeGroupStatus = rangeGroupStatus
         Me.ExcelMetaData = excelMetadata
         Me.SpreadSheetIO = spreadSheetIO
@@ -163,7 +163,7 @@ Friend Class PriceListLoader
             ' Rows that already carry a product/service code are added as detail lines as they
             ' are, without header values being set.
             If productServiceCode IsNot Nothing Then
-                dto.PriceListDetailList.Add(childObject)
+                CObj(dto).PriceListDetailList.Add(childObject)
                 Continue For
             End If
 
@@ -180,7 +180,7 @@ Friend Class PriceListLoader
 
                 Next
 
-                dto.PriceListDetailList.Add(childObject)
+                CObj(dto).PriceListDetailList.Add(childObject)
 
                 'Reset detail so it doesn't add a duplicate entry
                 childObject = Nothing

@@ -1,7 +1,7 @@
 Imports System.Reflection
-Imports Prilelia.Excelerator.Interfaces
-Imports Prilelia.Excelerator.MetaData
-Imports Prilelia.Excelerator.SpreadsheetInterface
+Imports Prilelia.Excelerator.Types.Interfaces
+Imports Prilelia.Excelerator.Types.MetaData
+Imports Prilelia.Excelerator.Types.Ranges
 Imports Prilelia.Excelerator.Types.File
 Imports Prilelia.IxleVo.Finance.Types.PriceList
 Imports Prilelia.DTO.Base
@@ -13,33 +13,33 @@ Imports Prilelia.Excelerator
 ''' row numbers come from the SourceID values set there.
 ''' </summary>
 Friend Class PriceListToSheet
-    Private _RangeGroupStatus As IRangeGroupStatus
-    Public Property RangeGroupStatus As IRangeGroupStatus
+    Private _RangeGroupStatus As RangeGroupStatusDTO
+    Public Property RangeGroupStatus As RangeGroupStatusDTO
         Get
             Return _RangeGroupStatus
         End Get
-        Set(ByVal value As IRangeGroupStatus)
+        Set(ByVal value As RangeGroupStatusDTO)
             _RangeGroupStatus = value
         End Set
     End Property
 
-    Private _ExcelMetaData As ExcelMetaData
-    Public Property ExcelMetaData As ExcelMetaData
+    Private _ExcelMetaData As ExcelMetaDataDTO
+    Public Property ExcelMetaData As ExcelMetaDataDTO
         Get
             Return _ExcelMetaData
         End Get
-        Set(ByVal value As ExcelMetaData)
+        Set(ByVal value As ExcelMetaDataDTO)
             _ExcelMetaData = value
         End Set
     End Property
 
     Public SpreadSheetIO As ISpreadsheetIO
-    Public SpreadSheetIOAPI As SpreadsheetIOAPI
+    Public SpreadSheetIOAPI As Core.SpreadsheetIOAPI
 
-    Public Sub New(ByVal rangeGroupStatus As IRangeGroupStatus, _
+    Public Sub New(ByVal rangeGroupStatus As RangeGroupStatusDTO, _
                    ByVal spreadSheetIO As ISpreadsheetIO, _
-                   ByVal excelMetadata As ExcelMetaData, _
-                   ByVal spreadSheetIOApi As SpreadsheetIOAPI)
+                   ByVal excelMetadata As ExcelMetaDataDTO, _
+                   ByVal spreadSheetIOApi As Core.SpreadsheetIOAPI)
         Me.RangeGroupStatus = rangeGroupStatus
         Me.ExcelMetaData = excelMetadata
         Me.SpreadSheetIO = spreadSheetIO

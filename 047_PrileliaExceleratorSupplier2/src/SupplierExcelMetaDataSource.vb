@@ -24,7 +24,7 @@ Public Class SupplierExcelMetaDataSource
   ''' Must run after the Browse properties are set. Each BrowseObject below takes the property's
   ''' value at this moment, so a browse assigned later never reaches its field.
   ''' </summary>
-  Protected Overrides Sub DefineExcelMetadata(metaData As Excelerator.MetaData.ExcelBasicMetaData)
+  Protected Overrides Sub DefineExcelMetadata(metaData As Excelerator.Types.MetaData.ExcelBasicMetaData)
     ' This call runs first because YTDSales, CumulativeSales, AccountCode and VATRegister are
     ' only looked up below, not added. They must already exist from the base account fields.
     MyBase.DefineExcelMetadata(metaData)
@@ -32,41 +32,41 @@ Public Class SupplierExcelMetaDataSource
     ' Fields name their group by the first argument, so a group string on a field must match it
     ' exactly. For example, fields use "Pricing & Delivery", not "Pricing Delivery".
     With metaData.GroupHeadingsList
-      .Add(New Excelerator.MetaData.ExcelDisplayGroup("EC Details", "EC Details"))
-      .Add(New Excelerator.MetaData.ExcelDisplayGroup("Pricing & Delivery", "Pricing Delivery"))
-      .Add(New Excelerator.MetaData.ExcelDisplayGroup("VAT Details", "VAT Details"))
-      .Add(New Excelerator.MetaData.ExcelDisplayGroup("Bank Details", "Bank Details"))
-      .Add(New Excelerator.MetaData.ExcelDisplayGroup("Analysis & Severity", "Analysis & Severity"))
-      .Add(New Excelerator.MetaData.ExcelDisplayGroup("References", "References"))
-      .Add(New Excelerator.MetaData.ExcelDisplayGroup("Figures & Dates", "Figures & Dates"))
-      .Add(New Excelerator.MetaData.ExcelDisplayGroup("Tax Retentions", "Tax Retentions"))
+      .Add(New Excelerator.Types.MetaData.ExcelDisplayGroup("EC Details", "EC Details"))
+      .Add(New Excelerator.Types.MetaData.ExcelDisplayGroup("Pricing & Delivery", "Pricing Delivery"))
+      .Add(New Excelerator.Types.MetaData.ExcelDisplayGroup("VAT Details", "VAT Details"))
+      .Add(New Excelerator.Types.MetaData.ExcelDisplayGroup("Bank Details", "Bank Details"))
+      .Add(New Excelerator.Types.MetaData.ExcelDisplayGroup("Analysis & Severity", "Analysis & Severity"))
+      .Add(New Excelerator.Types.MetaData.ExcelDisplayGroup("References", "References"))
+      .Add(New Excelerator.Types.MetaData.ExcelDisplayGroup("Figures & Dates", "Figures & Dates"))
+      .Add(New Excelerator.Types.MetaData.ExcelDisplayGroup("Tax Retentions", "Tax Retentions"))
     End With
 
     With metaData.MetaDataFields
-      .Add(Of SupplierDTO)(Function(x) x.SpecialPrice, Excelerator.MetaData.HeadDetailInd.Detail, "Pricing & Delivery")
-      .Add(Of SupplierDTO)(Function(x) x.EDISupplier, Excelerator.MetaData.HeadDetailInd.Detail, "Bank Details")
-      .Add(Of SupplierDTO)(Function(x) x.CitSupplier, Excelerator.MetaData.HeadDetailInd.Detail, "Bank Details")
-      .Add(Of SupplierDTO)(Function(x) x.AnalysisCodes.Code6, Excelerator.MetaData.HeadDetailInd.Detail,
+      .Add(Of SupplierDTO)(Function(x) x.SpecialPrice, Excelerator.Types.MetaData.HeadDetailInd.Detail, "Pricing & Delivery")
+      .Add(Of SupplierDTO)(Function(x) x.EDISupplier, Excelerator.Types.MetaData.HeadDetailInd.Detail, "Bank Details")
+      .Add(Of SupplierDTO)(Function(x) x.CitSupplier, Excelerator.Types.MetaData.HeadDetailInd.Detail, "Bank Details")
+      .Add(Of SupplierDTO)(Function(x) x.AnalysisCodes.Code6, Excelerator.Types.MetaData.HeadDetailInd.Detail,
                            "Analysis & Severity", "Analysis 6").BrowseObject = AnalysisCodesBrowse
       ' Uses the current-cell supplier browse, while the account code column takes the full
       ' supplier browse.
-      .Add(Of SupplierDTO)(Function(x) x.PaymentReference, Excelerator.MetaData.HeadDetailInd.Detail,
+      .Add(Of SupplierDTO)(Function(x) x.PaymentReference, Excelerator.Types.MetaData.HeadDetailInd.Detail,
                            "References", "Payment Reference").BrowseObject = SupplierBrowseCurrentCellOnly
-      .Add(Of SupplierDTO)(Function(x) x.DateLastSale, Excelerator.MetaData.HeadDetailInd.Detail, "Figures & Dates", "Date Last Sale")
-      .Add(Of SupplierDTO)(Function(x) x.BalanceBroughtForward, Excelerator.MetaData.HeadDetailInd.Detail, "Figures & Dates", "Balance Brought Forward Indicator")
-      .Add(Of SupplierDTO)(Function(x) x.PaymentType, Excelerator.MetaData.HeadDetailInd.Detail, "", "Payment Type",True).BrowseObject = PaymentTypeBrowse
-      .Add(Of SupplierDTO)(Function(x) x.PayIndicator, Excelerator.MetaData.HeadDetailInd.Detail, "", "Payment Indicator",True).BrowseObject = PaymentIndicatorBrowse
-      .Add(Of SupplierDTO)(Function(x) x.PaymentCategory, Excelerator.MetaData.HeadDetailInd.Detail, "", "Payment Category")
-      .Add(Of SupplierDTO)(Function(x) x.SupplierCategory, Excelerator.MetaData.HeadDetailInd.Detail, "", "Supplier Category")
-      .Add(Of SupplierDTO)(Function(x) x.DiscountCode, Excelerator.MetaData.HeadDetailInd.Detail, "") 'This is supplier stuff - it has to be
-      .Add(Of SupplierDTO)(Function(x) x.AccountType, Excelerator.MetaData.HeadDetailInd.Detail, "", "Account Type") 'This is supplier stuff - it has to be
-      .Add(Of SupplierDTO)(Function(x) x.Surname, Excelerator.MetaData.HeadDetailInd.Detail, "Tax Retentions")
-      .Add(Of SupplierDTO)(Function(x) x.Firstname, Excelerator.MetaData.HeadDetailInd.Detail, "Tax Retentions", "First Name")
-      .Add(Of SupplierDTO)(Function(x) x.DateOfBirth, Excelerator.MetaData.HeadDetailInd.Detail, "Tax Retentions", "Date Of Birth")
-      .Add(Of SupplierDTO)(Function(x) x.PlaceOfBirth, Excelerator.MetaData.HeadDetailInd.Detail, "Tax Retentions", "Place Of Birth")
-      .Add(Of SupplierDTO)(Function(x) x.TaxID, Excelerator.MetaData.HeadDetailInd.Detail, "Tax Retentions", "Tax ID")
-      .Add(Of SupplierDTO)(Function(x) x.RetentionCode, Excelerator.MetaData.HeadDetailInd.Detail, "Tax Retentions", "Retention Code").BrowseObject = RetentionCodeBrowse
-      With .Add(Of SupplierDTO)(Function(x) x.SsdState, Excelerator.MetaData.HeadDetailInd.Detail, "EC Details")
+      .Add(Of SupplierDTO)(Function(x) x.DateLastSale, Excelerator.Types.MetaData.HeadDetailInd.Detail, "Figures & Dates", "Date Last Sale")
+      .Add(Of SupplierDTO)(Function(x) x.BalanceBroughtForward, Excelerator.Types.MetaData.HeadDetailInd.Detail, "Figures & Dates", "Balance Brought Forward Indicator")
+      .Add(Of SupplierDTO)(Function(x) x.PaymentType, Excelerator.Types.MetaData.HeadDetailInd.Detail, "", "Payment Type",True).BrowseObject = PaymentTypeBrowse
+      .Add(Of SupplierDTO)(Function(x) x.PayIndicator, Excelerator.Types.MetaData.HeadDetailInd.Detail, "", "Payment Indicator",True).BrowseObject = PaymentIndicatorBrowse
+      .Add(Of SupplierDTO)(Function(x) x.PaymentCategory, Excelerator.Types.MetaData.HeadDetailInd.Detail, "", "Payment Category")
+      .Add(Of SupplierDTO)(Function(x) x.SupplierCategory, Excelerator.Types.MetaData.HeadDetailInd.Detail, "", "Supplier Category")
+      .Add(Of SupplierDTO)(Function(x) x.DiscountCode, Excelerator.Types.MetaData.HeadDetailInd.Detail, "") 'This is supplier stuff - it has to be
+      .Add(Of SupplierDTO)(Function(x) x.AccountType, Excelerator.Types.MetaData.HeadDetailInd.Detail, "", "Account Type") 'This is supplier stuff - it has to be
+      .Add(Of SupplierDTO)(Function(x) x.Surname, Excelerator.Types.MetaData.HeadDetailInd.Detail, "Tax Retentions")
+      .Add(Of SupplierDTO)(Function(x) x.Firstname, Excelerator.Types.MetaData.HeadDetailInd.Detail, "Tax Retentions", "First Name")
+      .Add(Of SupplierDTO)(Function(x) x.DateOfBirth, Excelerator.Types.MetaData.HeadDetailInd.Detail, "Tax Retentions", "Date Of Birth")
+      .Add(Of SupplierDTO)(Function(x) x.PlaceOfBirth, Excelerator.Types.MetaData.HeadDetailInd.Detail, "Tax Retentions", "Place Of Birth")
+      .Add(Of SupplierDTO)(Function(x) x.TaxID, Excelerator.Types.MetaData.HeadDetailInd.Detail, "Tax Retentions", "Tax ID")
+      .Add(Of SupplierDTO)(Function(x) x.RetentionCode, Excelerator.Types.MetaData.HeadDetailInd.Detail, "Tax Retentions", "Retention Code").BrowseObject = RetentionCodeBrowse
+      With .Add(Of SupplierDTO)(Function(x) x.SsdState, Excelerator.Types.MetaData.HeadDetailInd.Detail, "EC Details")
         .Description = "Despatch State"
         .RangeHeading = "Despatch State"
         .BrowseObject = DespatchStatusBrowse
@@ -98,7 +98,7 @@ Public Class SupplierExcelMetaDataSource
   ''' Overridable so a derived source can replace or extend the legacy names. It is called only
   ''' after all fields exist, so an override can reach any of them.
   ''' </summary>
-  Protected Overridable Sub DefineOldRangeNames(metaDataFields As Excelerator.MetaData.ExcelBasicMetaDataList)
+  Protected Overridable Sub DefineOldRangeNames(metaDataFields As Excelerator.Types.MetaData.ExcelBasicMetaDataList)
     With metaDataFields
       .Item(Of SupplierDTO)(Function(x) x.AccountCode).PreviousVersionRangeName = "supplier"
       .Item(Of SupplierDTO)(Function(x) x.Name).PreviousVersionRangeName = "name"
@@ -106,7 +106,7 @@ Public Class SupplierExcelMetaDataSource
       .Item(Of SupplierDTO)(Function(x) x.Address2).PreviousVersionRangeName = "address2"
       .Item(Of SupplierDTO)(Function(x) x.Address3).PreviousVersionRangeName = "address3"
       .Item(Of SupplierDTO)(Function(x) x.Address4).PreviousVersionRangeName = "address4"
-      .Item(Of SupplierDTO)(Function(x) x.Address6).PreviousVersionRangeName = "postcode"
+      .Item(Of SupplierDTO)(Function(x) x.PostCode).PreviousVersionRangeName = "postcode"
       .Item(Of SupplierDTO)(Function(x) x.Telephone).PreviousVersionRangeName = "telephone"
       .Item(Of SupplierDTO)(Function(x) x.Fax).PreviousVersionRangeName = "fax"
       .Item(Of SupplierDTO)(Function(x) x.Telex).PreviousVersionRangeName = "telex"

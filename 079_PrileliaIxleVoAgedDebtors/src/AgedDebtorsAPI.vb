@@ -25,7 +25,7 @@ Public MustInherit Class AgedAccountsAPI(Of TChild As {New, BaseCreditorsDebtors
   End Function
 
   Protected Overrides Function LicenceServiceFactory() As API.Framework.Licence.LicenceService
-    Return Nothing
+    Return New AgedDebtorsLicence()
   End Function
 
   Public Overrides Function Save(batchDTO As MainBusinessDTO) As MainBusinessDTO

@@ -1,5 +1,5 @@
 Imports Prilelia.Excelerator.Browses
-Imports Prilelia.Excelerator.MetaData
+Imports Prilelia.Excelerator.Types.MetaData
 Imports Prilelia.Excelerator.Shared
 Imports Prilelia.IxleVo.Finance.Types.GL
 
@@ -26,7 +26,7 @@ Public Class AccountCodeExcelMetaDataSource
         End With
 
         ' The account code is the key column for uploads and downloads.
-        metaData.KeyRange = Utils.GetFullPropertyName(Of AccountCodeDTO)(Function(x) x.Code)
+        metaData.KeyRange = ExUtils.GetFullPropertyName(Of AccountCodeDTO)(Function(x) x.Code)
     End Sub
 
 End Class

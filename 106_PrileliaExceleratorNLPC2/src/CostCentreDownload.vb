@@ -5,6 +5,10 @@ Imports Prilelia.DTO.Base
 Public Class CostCentreDownload
     Inherits IxleVo.Finance.Browse.NLPCDownload(Of CostCentreDownloadDTO)
 
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
+
     ''' <summary>
     ''' This must be set before the list loads, because GetData calls it without a null check.
     ''' </summary>

@@ -1,6 +1,6 @@
 Imports Prilelia.IxleVo.Finance.Types.GL
 Imports Prilelia.IxleVo.Finance.Types
-Imports Prilelia.Excelerator.MetaData
+Imports Prilelia.Excelerator.Types.MetaData
 Imports Prilelia.Excelerator.IxleVo.Finance
 Imports Prilelia.Excelerator.IxleVo.Finance.Browse
 Imports Prilelia.Excelerator.NLPC2.Browse
@@ -14,7 +14,7 @@ Public Class CostCentreExcelMetaDataSource
     Public Property CostCentreBrowse As CostCentreBrowse
     Public Property CurrencyCodeBrowse As CurrencyCode
 
-    Protected Overrides Sub DefineExcelMetadata(ByVal metaData As MetaData.ExcelBasicMetaData)
+    Protected Overrides Sub DefineExcelMetadata(ByVal metaData As Types.MetaData.ExcelBasicMetaData)
 
         metaData.HasDownloadOnlyRanges = False
 

@@ -4,6 +4,10 @@ Imports Prilelia.DTO.Base
 
 Public Class PostingCodeDownload
     Inherits IxleVo.Finance.Browse.NLPCDownload(Of PostingCodeDownloadDTO)
+
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
+    End Sub
     ''' <summary>
     ''' The browse API is injected here. GetData dereferences it without a check, so loading fails
     ''' if it was never set.

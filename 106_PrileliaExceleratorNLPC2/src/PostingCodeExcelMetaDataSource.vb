@@ -1,6 +1,6 @@
 Imports Prilelia.Excelerator.Browses
 Imports Prilelia.Excelerator.NLPC2.Browse
-Imports Prilelia.Excelerator.MetaData
+Imports Prilelia.Excelerator.Types.MetaData
 Imports Prilelia.Excelerator.Shared
 Imports Prilelia.IxleVo.Finance.Types.GL
 
@@ -44,7 +44,7 @@ Public Class PostingCodeExcelMetaDataSource
         End With
 
         ' The posting code is the key column for uploads and downloads.
-        metaData.KeyRange = Utils.GetFullPropertyName(Of PostingCodeDTO)(Function(x) x.Code)
+        metaData.KeyRange = ExUtils.GetFullPropertyName(Of PostingCodeDTO)(Function(x) x.Code)
     End Sub
 
 End Class

@@ -96,10 +96,10 @@ Public Class AccountCodeExcelerator
         Dim list = MyBase.GetOptions()
         ' This key must match the one read in DefineRanges. Both options are server-only booleans
         ' added after the base options.
-        list.Add(New Prilelia.Excelerator.Configuration.ApplicationElement With {.Description = "Use V1 Format Ranges", .Key = V1FormatRangesKeyName, .ValueType = Prilelia.Excelerator.Configuration.ValueType.Boolean, .Scope = Prilelia.Excelerator.Configuration.OptionScopeEnum.ServerOnly})
+        list.Add(New Prilelia.Excelerator.Configuration.ApplicationElement With {.Description = "Use V1 Format Ranges", .Key = V1FormatRangesKeyName, .ValueType = Types.Configuration.OptionValueType.Boolean, .Scope = Types.Configuration.OptionScopeEnum.System})
         ' Unlike the V1 key, this key has no record-type prefix, so one stored value applies to
         ' account codes, cost centres and posting codes alike.
-        list.Add(New Prilelia.Excelerator.Configuration.ApplicationElement With {.Description = "Old Format Ranges", .Key = "UseOldRangeFormat", .ValueType = Prilelia.Excelerator.Configuration.ValueType.Boolean, .Scope = Prilelia.Excelerator.Configuration.OptionScopeEnum.ServerOnly})
+        list.Add(New Prilelia.Excelerator.Configuration.ApplicationElement With {.Description = "Old Format Ranges", .Key = "UseOldRangeFormat", .ValueType = Types.Configuration.OptionValueType.Boolean, .Scope = Types.Configuration.OptionScopeEnum.System})
         Return list
     End Function
 
@@ -158,8 +158,8 @@ End Class
 Public Class AccountCodeDownload
     Inherits NLPCDownload(Of AccountCodeDownloadDTO)
 
-    Public Sub New()
-        MyBase.New()
+    Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+        MyBase.New(browseParams)
     End Sub
 
     Public Property AccountCodeBrowseAPI As IAccountCodeBrowseAPI
@@ -176,7 +176,7 @@ Public Class AccountCodeDownload
 
     Protected Overrides Sub ConfigureBrowse()
         Dim colSense As New List(Of ColumnDetails)
-        With New Prilelia.Excelerator.Shared.Forms.ColumnFactory(Of AccountCodeDownloadDTO)
+        With New ColumnFactory(Of AccountCodeDownloadDTO)
             ' Each of these columns casts the row to AccountCodeCommonDownloadDTO, and a row of
             ' another type raises InvalidCastException when the column is read. Create is read
             ' from the download DTO itself.
@@ -210,7 +210,7 @@ End Class
 Public Class CostCentreExcelerator
     Inherits MasterExceleratorBase(Of ICostCentreAPI, CostCentreDTO, CostCentreList, CostCentreBaseDTO)
 
-    Private download As New CostCentreDownload
+    Private download As CostCentreDownload
 
     Public Property DownloadBrowse As CostCentreDownload
     Public Property FinanceBrowseAPI As ICostCentreBrowseAPI
@@ -285,8 +285,8 @@ Public Class CostCentreExcelerator
 
     Public Overrides Function GetOptions() As System.Collections.Generic.List(Of Configuration.ApplicationElement)
         Dim list = MyBase.GetOptions()
-        list.Add(New Prilelia.Excelerator.Configuration.ApplicationElement With {.Description = "Use V1 Format Ranges", .Key = V1FormatRangesKeyName, .ValueType = Prilelia.Excelerator.Configuration.ValueType.Boolean, .Scope = Prilelia.Excelerator.Configuration.OptionScopeEnum.ServerOnly})
-        list.Add(New Prilelia.Excelerator.Configuration.ApplicationElement With {.Description = "Old Format Ranges", .Key = "UseOldRangeFormat", .ValueType = Prilelia.Excelerator.Configuration.ValueType.Boolean, .Scope = Prilelia.Excelerator.Configuration.OptionScopeEnum.ServerOnly})
+        list.Add(New Prilelia.Excelerator.Configuration.ApplicationElement With {.Description = "Use V1 Format Ranges", .Key = V1FormatRangesKeyName, .ValueType = Types.Configuration.OptionValueType.Boolean, .Scope = Types.Configuration.OptionScopeEnum.System})
+        list.Add(New Prilelia.Excelerator.Configuration.ApplicationElement With {.Description = "Old Format Ranges", .Key = "UseOldRangeFormat", .ValueType = Types.Configuration.OptionValueType.Boolean, .Scope = Types.Configuration.OptionScopeEnum.System})
         Return list
     End Function
 
@@ -414,8 +414,8 @@ Public Class PostingCodeExcelerator
 
     Public Overrides Function GetOptions() As System.Collections.Generic.List(Of Configuration.ApplicationElement)
         Dim list = MyBase.GetOptions()
-        list.Add(New Prilelia.Excelerator.Configuration.ApplicationElement With {.Description = "Use V1 Format Ranges", .Key = V1FormatRangesKeyName, .ValueType = Prilelia.Excelerator.Configuration.ValueType.Boolean, .Scope = Prilelia.Excelerator.Configuration.OptionScopeEnum.ServerOnly})
-        list.Add(New Prilelia.Excelerator.Configuration.ApplicationElement With {.Description = "Old Format Ranges", .Key = "UseOldRangeFormat", .ValueType = Prilelia.Excelerator.Configuration.ValueType.Boolean, .Scope = Prilelia.Excelerator.Configuration.OptionScopeEnum.ServerOnly})
+        list.Add(New Prilelia.Excelerator.Configuration.ApplicationElement With {.Description = "Use V1 Format Ranges", .Key = V1FormatRangesKeyName, .ValueType = Types.Configuration.OptionValueType.Boolean, .Scope = Types.Configuration.OptionScopeEnum.System})
+        list.Add(New Prilelia.Excelerator.Configuration.ApplicationElement With {.Description = "Old Format Ranges", .Key = "UseOldRangeFormat", .ValueType = Types.Configuration.OptionValueType.Boolean, .Scope = Types.Configuration.OptionScopeEnum.System})
         Return list
     End Function
 

@@ -36,7 +36,7 @@ Public Class StockExcelMetaDataSource
     ''' Rebuilds the group list, then registers every StockDTO field, then sets the key ranges last.
     ''' The key ranges therefore name fields that already exist in the list.
     ''' </summary>
-    Protected Overrides Sub DefineExcelMetadata(ByVal metaData As Prilelia.Excelerator.MetaData.ExcelBasicMetaData)
+    Protected Overrides Sub DefineExcelMetadata(ByVal metaData As Prilelia.Excelerator.Types.MetaData.ExcelBasicMetaData)
 
         With metaData.GroupHeadingsList
 
@@ -48,22 +48,22 @@ Public Class StockExcelMetaDataSource
             ' The first argument is the key that field definitions name as their group, and the
             ' second is the heading text. For example, "Ledger Details" fields pass "Ledger
             ' Details" as their third Add argument. Twelve groups are added, in this order.
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("Unit Details", "Unit Details"))
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("Product Groups", "Product Groups"))
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("Ledger Details", "Ledger Details"))
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("EC Details", "EC Details"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("Unit Details", "Unit Details"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("Product Groups", "Product Groups"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("Ledger Details", "Ledger Details"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("EC Details", "EC Details"))
 
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("Supersessions & Alternatives", "Supersessions & Alternatives"))
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("Dimensions", "Dimensions"))
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("Costing & Pricing", "Costing & Pricing"))
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("Inventory Policy", "Inventory Policy"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("Supersessions & Alternatives", "Supersessions & Alternatives"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("Dimensions", "Dimensions"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("Costing & Pricing", "Costing & Pricing"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("Inventory Policy", "Inventory Policy"))
             ' The key carries "(download)" but the heading does not. Every field in this group
             ' passes the exact key string "Stock Status (download)", so renaming the key means
             ' editing each of those Add calls.
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("Stock Status (download)", "Stock Status"))
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("Period Usages (download)", "Period Usages"))
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("Project Accounting", "Project Accounting"))
-            .Add(New Prilelia.Excelerator.MetaData.ExcelDisplayGroup("Technical Description", "Technical Description"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("Stock Status (download)", "Stock Status"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("Period Usages (download)", "Period Usages"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("Project Accounting", "Project Accounting"))
+            .Add(New Prilelia.Excelerator.Types.MetaData.ExcelDisplayGroup("Technical Description", "Technical Description"))
 
         End With
 
@@ -78,15 +78,15 @@ Public Class StockExcelMetaDataSource
             ' expressions must match exactly, nested path included. Item also has to come after
             ' the Add it refers to.
             .Item(Of StockDTO)(Function(x) x.Warehouse).PreviousVersionRangeName = "Warehouse"
-            ' AddDownloadOnly is set to False explicitly on the two key columns only. Every other
+            ' AddMirrorDownload (the download-only mirror) is set to False explicitly on the two key columns only. Every other
             ' field keeps whatever default Add gives it.
-            .Item(Of StockDTO)(Function(x) x.Warehouse).AddDownloadOnly = False
+            .Item(Of StockDTO)(Function(x) x.Warehouse).AddMirrorDownload = False
 
             ' Product shares the StockCodes browse with Warehouse.
             .Add(Of StockDTO)(Function(x) x.Product) _
             .BrowseObject = StockCodes
             .Item(Of StockDTO)(Function(x) x.Product).PreviousVersionRangeName = "Product"
-            .Item(Of StockDTO)(Function(x) x.Product).AddDownloadOnly = False
+            .Item(Of StockDTO)(Function(x) x.Product).AddMirrorDownload = False
 
             ' Fields that pass no group argument, from Warehouse through StockTakeToleran, sit
             ' under none of the twelve headings.

@@ -23,7 +23,7 @@ Public Class NLJournalsExcelMetaDataSource
 
     Public Property CurrencyTypeBrowse As IxleVo.Finance.Browse.CurrencyType
 
-    Protected Overrides Function CreateItemNoRange() As MetaData.ExcelBasicMetaDataField
+    Protected Overrides Function CreateItemNoRange() As Types.MetaData.ExcelBasicMetaDataField
         Dim re = MyBase.CreateItemNoRange()
         re.RangeHeading = "Jrn No."
         Return re
@@ -39,19 +39,19 @@ Public Class NLJournalsExcelMetaDataSource
     ''' The empty overrides mean this class adds no account number, non-recoverable VAT or user
     ''' total column.
     ''' </summary>
-    Protected Overrides Sub AddAccountNumber(metaDataList As MetaData.ExcelBasicMetaDataList)
+    Protected Overrides Sub AddAccountNumber(metaDataList As Types.MetaData.ExcelBasicMetaDataList)
 
     End Sub
 
-    Protected Overrides Sub AddCurrNonRecoverableVAT(metaDataList As MetaData.ExcelBasicMetaDataList)
+    Protected Overrides Sub AddCurrNonRecoverableVAT(metaDataList As Types.MetaData.ExcelBasicMetaDataList)
 
     End Sub
 
-    Protected Overrides Sub AddUserTotal(metaDataList As MetaData.ExcelBasicMetaDataList)
+    Protected Overrides Sub AddUserTotal(metaDataList As Types.MetaData.ExcelBasicMetaDataList)
 
     End Sub
 
-    Protected Overrides Function CreateTransactionValue() As MetaData.ExcelBasicMetaDataField
+    Protected Overrides Function CreateTransactionValue() As Types.MetaData.ExcelBasicMetaDataField
         Dim value = MyBase.CreateTransactionValue()
         value.RangeHeading = "Value"
         Return value
@@ -70,7 +70,7 @@ Public Class NLJournalsExcelMetaDataSource
     ''' Order matters here: removals and Item lookups need the field to exist already, either
     ''' from MyBase.GetMetaData or from an Add earlier in this method.
     ''' </summary>
-    Public Overrides Function GetMetaData() As MetaData.ExcelBasicMetaData
+    Public Overrides Function GetMetaData() As Types.MetaData.ExcelBasicMetaData
         Dim re = MyBase.GetMetaData()
         Dim metaDataList = re.MetaDataFields
 
@@ -82,59 +82,60 @@ Public Class NLJournalsExcelMetaDataSource
 
         ' Description is the only header field added as HeadAndDetail; the other header fields
         ' here are HeadOnly.
-        metaDataList.Add(Of NLJournalDTO)(Function(x) x.Description, MetaData.HeadDetailInd.HeadAndDetail, "ItemGroup")
+        metaDataList.Add(Of NLJournalDTO)(Function(x) x.Description, Types.MetaData.HeadDetailInd.HeaderDetail, "ItemGroup")
 
-        With metaDataList.Add(Of NLJournalDTO)(Function(x) x.ActionIndicator, MetaData.HeadDetailInd.HeadOnly, "ItemGroup")
+        With metaDataList.Add(Of NLJournalDTO)(Function(x) x.ActionIndicator, Types.MetaData.HeadDetailInd.HeaderOnly, "ItemGroup")
             .BrowseObject = ActionIndicatorBrowse
             .RangeHeading = "Action Ind."
         End With
 
-        With metaDataList.Add(Of NLJournalDTO)(Function(x) x.YearIndicator, MetaData.HeadDetailInd.HeadOnly, "ItemGroup")
+        With metaDataList.Add(Of NLJournalDTO)(Function(x) x.YearIndicator, Types.MetaData.HeadDetailInd.HeaderOnly, "ItemGroup")
             .BrowseObject = YearIndicatorBrowse
             .RangeHeading = "Year Ind."
         End With
 
-        metaDataList.Add(Of NLJournalDTO)(Function(x) x.GroupIndicator, MetaData.HeadDetailInd.HeadOnly, "ItemGroup").RangeHeading = "Group Ind."
-        metaDataList.Add(Of NLJournalDTO)(Function(x) x.JournalType, MetaData.HeadDetailInd.HeadOnly, "ItemGroup").RangeHeading = "Journal Type"
+        metaDataList.Add(Of NLJournalDTO)(Function(x) x.GroupIndicator, Types.MetaData.HeadDetailInd.HeaderOnly, "ItemGroup").RangeHeading = "Group Ind."
+        metaDataList.Add(Of NLJournalDTO)(Function(x) x.JournalType, Types.MetaData.HeadDetailInd.HeaderOnly, "ItemGroup").RangeHeading = "Journal Type"
 
-        With metaDataList.Add(Of NLJournalDTO)(Function(x) x.ExpiryDate, MetaData.HeadDetailInd.HeadOnly, "ItemGroup")
+        With metaDataList.Add(Of NLJournalDTO)(Function(x) x.ExpiryDate, Types.MetaData.HeadDetailInd.HeaderOnly, "ItemGroup")
             .RangeHeading = "Expiry Date"
             .BrowseObject = DateBrowse
         End With
 
-        metaDataList.Add(Of NLJournalDTO)(Function(x) x.Source2, MetaData.HeadDetailInd.HeadOnly, "ItemGroup")
+        metaDataList.Add(Of NLJournalDTO)(Function(x) x.Source2, Types.MetaData.HeadDetailInd.HeaderOnly, "ItemGroup")
 
-        metaDataList.Add(Of NLJournalDTO)(Function(x) x.ExtendedLongText, MetaData.HeadDetailInd.HeadOnly, ExtendedTextGroup, "Extended Header Text")
-        metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.ExtendedLongText, MetaData.HeadDetailInd.DetailOnly, ExtendedTextGroup, "Extended Detail Text")
+        metaDataList.Add(Of NLJournalDTO)(Function(x) x.ExtendedLongText, Types.MetaData.HeadDetailInd.HeaderOnly, ExtendedTextGroup, "Extended Header Text")
+        metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.ExtendedLongText, Types.MetaData.HeadDetailInd.DetailOnly, ExtendedTextGroup, "Extended Detail Text")
 
-        metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.BaseRepExcRate, MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
-        metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.BaseReptFixRateInd, MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
-        metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.TransBaseExcRate, MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
-        metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.TransBaseFixRateInd, MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
+        metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.BaseRepExcRate, Types.MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
+        metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.BaseReptFixRateInd, Types.MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
+        metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.TransBaseExcRate, Types.MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
+        metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.TransBaseFixRateInd, Types.MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
 
         ' TransactionValue is not added in this method, so this lookup relies on the base list
         ' having added it.
         metaDataList.Item(Of NLJournalDetailDTO)(Function(x) x.TransactionValue).Description = "Value"
-        metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.LocalValue, MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
-        metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.ReportingValue, MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
-        metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.RevalueStat, MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
+        metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.LocalValue, Types.MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
+        metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.ReportingValue, Types.MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
+        metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.RevalueStat, Types.MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
 
-        Dim currencyType = metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.TransCurrencyType, MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
+        Dim currencyType = metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.TransCurrencyType, Types.MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
         currencyType.RangeHeading = "Currency Type"
         currencyType.BrowseObject = CurrencyTypeBrowse
 
-        Dim currencyCode = metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.TransCurrencyCode, MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
+        Dim currencyCode = metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.TransCurrencyCode, Types.MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
         currencyCode.RangeHeading = "Currency Code"
         currencyCode.BrowseObject = CurrencyCodeBrowse
 
-        metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.DebitValue, MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
-        metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.CreditValue, MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
+        metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.DebitValue, Types.MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
+        metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.CreditValue, Types.MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
 
         ' Company comes from the shared base DTO and is given no display group.
-        Dim goodsVATIndicator = metaDataList.Add(Of NLJournalBaseDTO)(Function(x) x.Company, MetaData.HeadDetailInd.HeadOnly, Nothing, "Sage Company")
+        Dim goodsVATIndicator = metaDataList.Add(Of NLJournalBaseDTO)(Function(x) x.Company, Types.MetaData.HeadDetailInd.HeaderOnly, Nothing, "Sage Company")
         goodsVATIndicator.BrowseColumn = "sage_company"
         ' AddDownloadOnly is False, so the company column is not treated as download-only.
-        goodsVATIndicator.AddDownloadOnly = False
+        ' (002's C# field has no AddDownloadOnly: its fields are never download-only by themselves.)
+        'goodsVATIndicator.AddDownloadOnly = False
         goodsVATIndicator.PreviousVersionRangeName = "sage_company"
 
         metaDataList.Item(Of NLJournalDetailDTO)(Function(x) x.GoodsVATIndicator).Description = "Goods VAT Indicator"
@@ -234,13 +235,13 @@ Public Class NLJournalsExcelMetaDataSource
     ''' The group ids must match the group strings used in GetMetaData. The third argument nests
     ''' the analysis groups under the item and detail groups.
     ''' </summary>
-    Protected Overrides Sub AddGroupHeadings(groupList As MetaData.ExcelDisplayGroupList)
-        groupList.Add(New MetaData.ExcelDisplayGroup("ItemGroup", ItemGroupName))
-        groupList.Add(New MetaData.ExcelDisplayGroup("DetailGroup", "Detail"))
-        groupList.Add(New MetaData.ExcelDisplayGroup("AnalysisGroup", "Analysis", "ItemGroup"))
-        groupList.Add(New MetaData.ExcelDisplayGroup("DetailAnalysisGroup", "Detail Analysis", "DetailGroup"))
+    Protected Overrides Sub AddGroupHeadings(groupList As Types.MetaData.ExcelDisplayGroupList)
+        groupList.Add(New Types.MetaData.ExcelDisplayGroup("ItemGroup", ItemGroupName))
+        groupList.Add(New Types.MetaData.ExcelDisplayGroup("DetailGroup", "Detail"))
+        groupList.Add(New Types.MetaData.ExcelDisplayGroup("AnalysisGroup", "Analysis", "ItemGroup"))
+        groupList.Add(New Types.MetaData.ExcelDisplayGroup("DetailAnalysisGroup", "Detail Analysis", "DetailGroup"))
 
-        groupList.Add(New MetaData.ExcelDisplayGroup(ExtendedTextGroup, "DA0583 Extended"))
+        groupList.Add(New Types.MetaData.ExcelDisplayGroup(ExtendedTextGroup, "DA0583 Extended"))
 
     End Sub
 

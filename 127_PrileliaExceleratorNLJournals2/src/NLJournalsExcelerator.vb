@@ -8,7 +8,7 @@ Imports Prilelia.IxleVo.Finance.Types.Financial
 Imports Prilelia.API.Types.Interfaces
 
 Public Class NLJournalsExcelerator
-    Inherits TransactionsExceleratorBase
+    Inherits IxleVo.TransactionsExceleratorBase
 
 #Region "Member Variables"
 
@@ -86,10 +86,10 @@ Public Class NLJournalsExcelerator
 
         Dim options As List(Of ApplicationElement) = MyBase.GetOptions()
 
-        options.Add(New ApplicationElement With {.Description = "Show dropdown on download screen", .Key = "NLJournalsShowDropdownOnDownload", .ValueType = Configuration.ValueType.BooleanType, .Scope = OptionScopeEnum.All})
-        options.Add(New ApplicationElement With {.Description = "Use V1 Format Ranges", .Key = V1FormatRangesKeyName, .ValueType = Configuration.ValueType.BooleanType, .Scope = OptionScopeEnum.All})
-        options.Add(New ApplicationElement With {.Description = "Round value decimal places", .Key = "NLRoundValidateDecimalPlaces", .ValueType = Configuration.ValueType.BooleanType, .Scope = OptionScopeEnum.All})
-        options.Add(New ApplicationElement With {.Description = "Ignore zero value lines", .Key = IgnoreZeroValueOptionKey, .ValueType = Configuration.ValueType.BooleanType, .Scope = OptionScopeEnum.All})
+        options.Add(New ApplicationElement With {.Description = "Show dropdown on download screen", .Key = "NLJournalsShowDropdownOnDownload", .ValueType = Types.Configuration.OptionValueType.Boolean, .Scope = Types.Configuration.OptionScopeEnum.System})
+        options.Add(New ApplicationElement With {.Description = "Use V1 Format Ranges", .Key = V1FormatRangesKeyName, .ValueType = Types.Configuration.OptionValueType.Boolean, .Scope = Types.Configuration.OptionScopeEnum.System})
+        options.Add(New ApplicationElement With {.Description = "Round value decimal places", .Key = "NLRoundValidateDecimalPlaces", .ValueType = Types.Configuration.OptionValueType.Boolean, .Scope = Types.Configuration.OptionScopeEnum.System})
+        options.Add(New ApplicationElement With {.Description = "Ignore zero value lines", .Key = IgnoreZeroValueOptionKey, .ValueType = Types.Configuration.OptionValueType.Boolean, .Scope = Types.Configuration.OptionScopeEnum.System})
 
         Return options
 
@@ -167,14 +167,11 @@ Public Class NLJournalsExcelerator
         End Get
     End Property
 
-    Protected Overrides ReadOnly Property SavedMessage As String
-        Get
+    Protected Overrides Function SavedMessage2(ByVal result As DTO.Base.Core.IMainBusinessObject) As String
             Return "Journal saved"
-        End Get
-    End Property
+    End Function
 
-    Protected Overrides ReadOnly Property SavedMessage(ByVal result As DTO.Base.Core.IMainBusinessObject) As String
-        Get
+    Protected Overrides Function SavedMessage(ByVal result As DTO.Base.Core.IMainBusinessObject) As String
             Dim nlJournals As NLJournalBaseDTO = CType(result, NLJournalBaseDTO)
             ' With zero journals this falls through to the plural branch and reads "0 journals
             ' saved".
@@ -183,8 +180,7 @@ Public Class NLJournalsExcelerator
             Else
                 Return String.Format("{0} journals saved", nlJournals.NLJournalsList.Count)
             End If
-        End Get
-    End Property
+    End Function
 
     Protected Overrides Sub UpdateSheetAfterSave(ByVal batchDTO As DTO.Base.Core.IMainBusinessObject)
         Dim nlJrnlBase As NLJournalBaseDTO = CType(batchDTO, NLJournalBaseDTO)
@@ -195,16 +191,16 @@ Public Class NLJournalsExcelerator
         Next
     End Sub
 
-    Public Overrides Sub ValidateRanges()
+    Public Overrides Function ValidateRanges() As IList(Of DTO.Base.ErrorMessageDTO)
         DefineRanges()
-        SpreadsheetAPI.ValidateRanges()
-    End Sub
+        Return MyBase.ValidateRanges()
+    End Function
 
     Public Sub DownloadUnPostedJournals()
-        Dim browse As New NLJournalsItemBrowse
+        Dim browse As New NLJournalsItemBrowse(CreateBrowseParams())
         browse.NLJournalsAPI = NLJournalsAPI
         DefineRanges()
-        SpreadsheetAPI.ValidateRanges()
+        ValidateRanges()
         browse.DisplayBrowse()
         ' Only the first selected row is downloaded, even when several are selected.
         If (browse.ItemSource.SelectedData IsNot Nothing) AndAlso (browse.ItemSource.SelectedData.Count > 0) Then
@@ -226,7 +222,7 @@ Public Class NLJournalsExcelerator
         vm.DoDisplayDropdowns = OptionsConfigurationProvider.GetBooleanValue("NLJournalsShowDropdownOnDownload")
         vm.NLJournalsAPI = NLJournalsAPI
         DefineRanges()
-        SpreadsheetAPI.ValidateRanges()
+        ValidateRanges()
         If form.ShowDialog(vm) = Wpf.Enums.MessageBoxWindowResult.Yes Then
             ' A non-blank transaction group takes precedence over the journal number.
             Dim isTransGroup As Boolean = Not String.IsNullOrWhiteSpace(vm.TransactionGroup)
@@ -297,29 +293,29 @@ Public Class NLJournalsExcelerator
 
     Private Sub PopulateItem(ByRef lIndex As Integer, ByVal transItem As NLJournalDTO)
         ' Populate the DTO data onto the spreadsheet
-        SpreadsheetIOAPI.PutValue(lIndex, Function(x) x.Description, transItem.Description)
-        SpreadsheetIOAPI.PutValue(lIndex, Function(x) x.Dated, transItem.Dated)
-        SpreadsheetIOAPI.PutValue(lIndex, Function(x) x.ItemNo, transItem.ItemNo)
-        SpreadsheetIOAPI.PutValue(lIndex, Function(x) x.EffectiveDate, transItem.EffectiveDate)
+        SpreadsheetIOAPI.PutValue(Of NLJournalDTO)(lIndex, Function(x) x.Description, transItem.Description)
+        SpreadsheetIOAPI.PutValue(Of NLJournalDTO)(lIndex, Function(x) x.Dated, transItem.Dated)
+        SpreadsheetIOAPI.PutValue(Of NLJournalDTO)(lIndex, Function(x) x.ItemNo, transItem.ItemNo)
+        SpreadsheetIOAPI.PutValue(Of NLJournalDTO)(lIndex, Function(x) x.EffectiveDate, transItem.EffectiveDate)
     End Sub
 
     Private Sub PopulateDetail(ByRef lIndex As Integer, ByVal finDetail As NLJournalDetailDTO)
-        SpreadsheetIOAPI.PutValue(lIndex, Function(x) x.TransactionValue, finDetail.LocalValue)
+        SpreadsheetIOAPI.PutValue(Of NLJournalDetailDTO)(lIndex, Function(x) x.TransactionValue, finDetail.LocalValue)
         SpreadsheetIOAPI.PutValue(Of NLJournalDetailDTO)(lIndex, Function(x) x.CreditValue, finDetail.CreditValue)
         SpreadsheetIOAPI.PutValue(Of NLJournalDetailDTO)(lIndex, Function(x) x.DebitValue, finDetail.DebitValue)
-        SpreadsheetIOAPI.PutValue(lIndex, Function(x) x.VATCode, finDetail.VATCode)
-        SpreadsheetIOAPI.PutValue(lIndex, Function(x) x.NominalCode, finDetail.NominalCode)
-        SpreadsheetIOAPI.PutValue(lIndex, Function(x) x.Description, finDetail.Description)
-        SpreadsheetIOAPI.PutValue(lIndex, Function(x) x.ExtendedLongText, finDetail.ExtendedLongText)
+        SpreadsheetIOAPI.PutValue(Of NLJournalDetailDTO)(lIndex, Function(x) x.VATCode, finDetail.VATCode)
+        SpreadsheetIOAPI.PutValue(Of NLJournalDetailDTO)(lIndex, Function(x) x.NominalCode, finDetail.NominalCode)
+        SpreadsheetIOAPI.PutValue(Of NLJournalDetailDTO)(lIndex, Function(x) x.Description, finDetail.Description)
+        SpreadsheetIOAPI.PutValue(Of NLJournalDetailDTO)(lIndex, Function(x) x.ExtendedLongText, finDetail.ExtendedLongText)
         SpreadsheetIOAPI.PutValue(Of NLJournalDetailDTO)(lIndex, Function(x) x.BaseRepExcRate, finDetail.BaseRepExcRate)
-        SpreadsheetIOAPI.PutValue(lIndex, Function(x) x.BaseReptFixRateInd, finDetail.BaseReptFixRateInd)
+        SpreadsheetIOAPI.PutValue(Of NLJournalDetailDTO)(lIndex, Function(x) x.BaseReptFixRateInd, finDetail.BaseReptFixRateInd)
         SpreadsheetIOAPI.PutValue(Of NLJournalDetailDTO)(lIndex, Function(x) x.TransBaseExcRate, finDetail.TransBaseExcRate)
-        SpreadsheetIOAPI.PutValue(lIndex, Function(x) x.TransBaseFixRateInd, finDetail.TransBaseFixRateInd)
-        SpreadsheetIOAPI.PutValue(lIndex, Function(x) x.LocalValue, finDetail.LocalValue)
+        SpreadsheetIOAPI.PutValue(Of NLJournalDetailDTO)(lIndex, Function(x) x.TransBaseFixRateInd, finDetail.TransBaseFixRateInd)
+        SpreadsheetIOAPI.PutValue(Of NLJournalDetailDTO)(lIndex, Function(x) x.LocalValue, finDetail.LocalValue)
         SpreadsheetIOAPI.PutValue(Of NLJournalDetailDTO)(lIndex, Function(x) x.ReportingValue, finDetail.ReportingValue)
-        SpreadsheetIOAPI.PutValue(lIndex, Function(x) x.RevalueStat, finDetail.RevalueStat)
-        SpreadsheetIOAPI.PutValue(lIndex, Function(x) x.TransCurrencyType, finDetail.TransCurrencyType)
-        SpreadsheetIOAPI.PutValue(lIndex, Function(x) x.GoodsVATIndicator, finDetail.GoodsVATIndicator)
+        SpreadsheetIOAPI.PutValue(Of NLJournalDetailDTO)(lIndex, Function(x) x.RevalueStat, finDetail.RevalueStat)
+        SpreadsheetIOAPI.PutValue(Of NLJournalDetailDTO)(lIndex, Function(x) x.TransCurrencyType, finDetail.TransCurrencyType)
+        SpreadsheetIOAPI.PutValue(Of NLJournalDetailDTO)(lIndex, Function(x) x.GoodsVATIndicator, finDetail.GoodsVATIndicator)
         PopulateDetailVAT(lIndex, finDetail)
         ' lIndex is passed ByRef, so advancing it here puts the next detail line on the next row
         ' for the caller.

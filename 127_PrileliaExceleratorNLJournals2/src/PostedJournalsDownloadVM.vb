@@ -22,14 +22,14 @@ Public Class PostedJournalsDownloadVM
                                          ' Result is set before closing so the caller reads OK
                                          ' once the window is gone.
                                          Me.Result = MessageBoxWindowResult.OK
-                                         CloseWindow()
+                                         CloseWindow.Invoke()
                                      End Sub,
                                      Function(o) Me.Validate)
     End Sub
 
     Private Sub GetTransactions(obj As Object)
         ' The current value pre-fills the browse; only one row can be picked.
-        Dim browse As New NLJournalsPostedDownload With {.UseMultiSelection = False, .NLJournalsAPI = NLJournalsAPI, .EnteredValue = Me.JournalNo}
+        Dim browse As New NLJournalsPostedDownload(IxleVo.ExceleratorBase.CreateBrowseParams()) With {.UseMultiSelection = False, .NLJournalsAPI = NLJournalsAPI, .EnteredValue = Me.JournalNo}
         browse.DisplayBrowse()
 
         ' Cancelling or picking nothing leaves the existing value untouched.
@@ -39,7 +39,7 @@ Public Class PostedJournalsDownloadVM
     End Sub
 
     Private Sub GetTransactionsByGroup(obj As Object)
-        Dim browse As New NLJournalsPostedDownload With {.UseMultiSelection = False, .NLJournalsAPI = NLJournalsAPI, .EnteredValue = Me.TransactionGroup}
+        Dim browse As New NLJournalsPostedDownload(IxleVo.ExceleratorBase.CreateBrowseParams()) With {.UseMultiSelection = False, .NLJournalsAPI = NLJournalsAPI, .EnteredValue = Me.TransactionGroup}
         browse.DisplayBrowse()
 
         If Not browse.ItemSource.SelectedData Is Nothing AndAlso browse.ItemSource.SelectedData.Count > 0 Then

@@ -65,9 +65,9 @@ Public MustInherit Class FinanceExceleratorBase(Of TBase As {IFinancialBase}, TB
     Public Overridable Sub DownloadInformation()
         Dim myDownload As New Download
         DefineRanges()
-        SpreadsheetAPI.ValidateRanges()
+        ValidateRanges()
         With myDownload
-            .FinanceBatchList = BusinessAPI.GetBatches(DownloadStatus)
+            .FinanceBatchList = CType(BusinessAPI, IFinanceAPI).GetBatches(DownloadStatus)
             Dim strCompanyName As String = ""
             Dim strTitle As String = DownloadTitle
             GetEnteredCompany(strCompanyName)
@@ -93,9 +93,9 @@ Public MustInherit Class FinanceExceleratorBase(Of TBase As {IFinancialBase}, TB
         Dim resultBatch As FinancialBatchDTO
         'Indicators set
         If (GoodsVATRangeExists()) Then
-            resultBatch = BusinessAPI.GetDataforDownload(selectedBatch)
+            resultBatch = CType(BusinessAPI, IFinanceAPI).GetDataforDownload(selectedBatch)
         Else
-            resultBatch = BusinessAPI.GetDataforDownloadWithAllocate(selectedBatch)
+            resultBatch = CType(BusinessAPI, IFinanceAPI).GetDataforDownloadWithAllocate(selectedBatch)
 
             If resultBatch Is Nothing Then
                 Throw New ExceleratorException("Batch " + selectedBatch + " not found")
@@ -240,7 +240,7 @@ Public MustInherit Class FinanceExceleratorBase(Of TBase As {IFinancialBase}, TB
         ' Context is cleared only when the batch has fewer than 2 items, where there is only one
         ' item for an error to point at.
         If BatchList.Batches.ElementAtOrDefault(0).Items.Count < 2 Then
-            For Each err In errors
+            For Each err As ErrorMessageDTO In errors
                 err.Context = String.Empty
             Next
         End If
@@ -378,10 +378,10 @@ Public MustInherit Class FinanceExceleratorBase(Of TBase As {IFinancialBase}, TB
 
 #End Region
 
-    Public Overrides Sub ValidateRanges()
+    Public Overrides Function ValidateRanges() As IList(Of ErrorMessageDTO)
         DefineRanges()
-        SpreadsheetAPI.ValidateRanges()
-    End Sub
+        Return MyBase.ValidateRanges()
+    End Function
 
 
     Protected Overridable Sub CheckAllDetailsCanBeDisplayed(ByVal resultDTO As TBatch)
@@ -427,8 +427,8 @@ Public MustInherit Class FinanceExceleratorBase(Of TBase As {IFinancialBase}, TB
         MyBase.GetOptions()
         Dim options = MyBase.GetOptions()
 
-        options.Add(New ApplicationElement With {.Description = "Round value decimal places", .Key = "RoundValidateDecimalPlaces", .ValueType = ValueType.ValueY_N, .Scope = OptionScopeEnum.Sheet})
-        options.Add(New ApplicationElement With {.Description = "Ignore zero value lines", .Key = IgnoreZeroValueOptionKey, .ValueType = ValueType.ValueY_N, .Scope = OptionScopeEnum.Sheet})
+        options.Add(New ApplicationElement With {.Description = "Round value decimal places", .Key = "RoundValidateDecimalPlaces", .ValueType = Types.Configuration.OptionValueType.Boolean, .Scope = Types.Configuration.OptionScopeEnum.Sheet})
+        options.Add(New ApplicationElement With {.Description = "Ignore zero value lines", .Key = IgnoreZeroValueOptionKey, .ValueType = Types.Configuration.OptionValueType.Boolean, .Scope = Types.Configuration.OptionScopeEnum.Sheet})
         Return options
     End Function
 End Class

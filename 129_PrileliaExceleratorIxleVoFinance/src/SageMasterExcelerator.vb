@@ -1,5 +1,5 @@
 Imports Prilelia.DTO.Base.Core
-Imports Prilelia.Excelerator.MetaData
+Imports Prilelia.Excelerator.Types.MetaData
 Imports Prilelia.IxleVo.Common.Types
 Imports Prilelia.IxleVo.Common.Types.Data
 Imports Prilelia.API.Types
@@ -44,7 +44,8 @@ Public MustInherit Class MasterExceleratorBase(Of TAPI As IMasterRecordAPI(Of TD
         End Set
     End Property
 
-    Protected Overrides Sub HandleBusinessError(errorMessage As ErrorMessageDTO)
+    Protected Overrides Sub HandleErrorAfterSave(dto As IMainBusinessObject)
+        Dim errorMessage As ErrorMessageDTO = dto.ErrorList(0)
         Dim block As IMasterRecordBase = BusinessDTO
         ' Counts are added only in low contention mode and only when records were already
         ' saved. For example, 3 added and 2 updated before a failure gives "created (3) or
@@ -54,7 +55,7 @@ Public MustInherit Class MasterExceleratorBase(Of TAPI As IMasterRecordAPI(Of TD
                 .Description = String.Format("Records were created ({0}) or updated ({1}) before an error occured. Error was:{2}{3}", block.RecordsAdded, block.RecordsUpdated, Environment.NewLine, .Description)
             End With
         End If
-        MyBase.HandleBusinessError(errorMessage)
+        MyBase.HandleErrorAfterSave(dto)
     End Sub
 
     Public Sub New(ByVal api As TAPI)
@@ -91,16 +92,14 @@ Public MustInherit Class MasterExceleratorBase(Of TAPI As IMasterRecordAPI(Of TD
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Protected Overrides ReadOnly Property SavedMessage() As String
-        Get
+    Protected Overrides Function SavedMessage(result As IMainBusinessObject) As String
             ' Items with any other Change state, including None, fall into neither count.
             Dim addedLines As Integer = CInt(BaseDTO.Items.LongCount(Function(x) x.Change = DTOChange.Added))
             Dim updatedLines As Integer = CInt(BaseDTO.Items.LongCount(Function(x) x.Change = DTOChange.Changed))
 
             Return "No of record(s) Added : " & addedLines.ToString & Environment.NewLine & _
                 "No of record(s) Updated : " & updatedLines.ToString
-        End Get
-    End Property
+    End Function
 
     Private Property _itemsChanged As Integer
 
@@ -110,8 +109,8 @@ Public MustInherit Class MasterExceleratorBase(Of TAPI As IMasterRecordAPI(Of TD
         End Get
     End Property
 
-    Protected Overrides Function AttemptSave() As MainBusinessDTO
-        Dim result = MyBase.AttemptSave()
+    Protected Overrides Function AttemptSave(loadedData As MainBusinessDTO) As MainBusinessDTO
+        Dim result = MyBase.AttemptSave(loadedData)
         ' Taken after the base save, so it reflects the flags as they stand after the attempt.
         ' It counts every state except None, not only Added and Changed.
         _itemsChanged = BaseDTO.Items.LongCount(Function(x) x.Change <> DTOChange.None)
@@ -124,14 +123,14 @@ Public MustInherit Class MasterExceleratorBase(Of TAPI As IMasterRecordAPI(Of TD
         End Get
     End Property
 
-    Public Overrides Sub ValidateRanges()
+    Public Overrides Function ValidateRanges() As IList(Of ErrorMessageDTO)
         ' Ranges are rebuilt from the current options before the sheet checks them.
         DefineRanges()
-        SpreadsheetAPI.ValidateRanges()
-    End Sub
+        Return MyBase.ValidateRanges()
+    End Function
 
     Protected Overrides Sub AddExcelMetaData(ByVal metadata As MetaDataDefinition)
-        If SpreadsheetIOAPI.ExcelMetaData.Count <= 0 Then
+        If ExcelMetaDataCache.GetData().Count <= 0 Then
         End If
     End Sub
 
@@ -202,72 +201,73 @@ Public MustInherit Class MasterExceleratorBase(Of TAPI As IMasterRecordAPI(Of TD
         Dim appList = MyBase.GetOptions()
         appList.Add(New Excelerator.Configuration.ApplicationElement() With {.Description = "Show Record Exists Warnings",
                 .Key = RecordExistsOptionKey,
-                .ValueType = Excelerator.Configuration.ValueType.BooleanValue,
-                .Scope = OptionScopeEnum.Global})
+                .ValueType = Types.Configuration.OptionValueType.Boolean,
+                .Scope = Types.Configuration.OptionScopeEnum.System})
         appList.Add(New Excelerator.Configuration.ApplicationElement() With {.Description = "Validate unchanged records",
                         .Key = ValidateAllOptionKey,
-                        .ValueType = Excelerator.Configuration.ValueType.BooleanValue,
-                        .Scope = OptionScopeEnum.Global})
+                        .ValueType = Types.Configuration.OptionValueType.Boolean,
+                        .Scope = Types.Configuration.OptionScopeEnum.System})
         appList.Add(New Excelerator.Configuration.ApplicationElement() With {.Description = "Validate data not on the sheet",
                         .Key = ValidateUnchangedFieldsOptionKey,
-                        .ValueType = Excelerator.Configuration.ValueType.BooleanValue,
-                        .Scope = OptionScopeEnum.Global})
+                        .ValueType = Types.Configuration.OptionValueType.Boolean,
+                        .Scope = Types.Configuration.OptionScopeEnum.System})
 
         ' Offered only when the source is the master source, the only one DefineRanges passes
         ' this setting to.
-        If TypeOf ExcelMetaData.ExcelMetaDataSource Is MasterExcelMetaDataSourceBase(Of TBaseDTO) Then
+        If TypeOf ExcelMetaDataSource Is MasterExcelMetaDataSourceBase(Of TBaseDTO) Then
             appList.Add(New Excelerator.Configuration.ApplicationElement() With {.Description = "Ignore Blank Cells",
                 .Key = IgnoreBlankCells,
-                .ValueType = Excelerator.Configuration.ValueType.BooleanValue,
-                .Scope = OptionScopeEnum.Global})
+                .ValueType = Types.Configuration.OptionValueType.Boolean,
+                .Scope = Types.Configuration.OptionScopeEnum.System})
         End If
 
         If SupportV1Ranges Then
             appList.Add(New Excelerator.Configuration.ApplicationElement() With {.Description = "Use V1 Format Ranges",
                                                                                  .Key = V1FormatRangesKeyName,
-                                                                                 .ValueType = Excelerator.Configuration.ValueType.BooleanValue,
-                                                                                 .Scope = OptionScopeEnum.Global})
+                                                                                 .ValueType = Types.Configuration.OptionValueType.Boolean,
+                                                                                 .Scope = Types.Configuration.OptionScopeEnum.System})
         End If
 
         If Me.SupportPreviousRanges Then
             appList.Add(New Excelerator.Configuration.ApplicationElement() With {.Description = "Old Format Ranges",
                               .Key = "UseOldRangeFormat",
-                              .ValueType = Excelerator.Configuration.ValueType.BooleanValue,
-                              .Scope = OptionScopeEnum.Global})
+                              .ValueType = Types.Configuration.OptionValueType.Boolean,
+                              .Scope = Types.Configuration.OptionScopeEnum.System})
         End If
 
         ' Low contention defaults to on, and download only ranges default to off.
         appList.Add(New Excelerator.Configuration.ApplicationElement() With {.Description = "Low Contention (NOLOCK and small transactions)",
                           .Key = LowContentionOption,
-                          .ValueType = Excelerator.Configuration.ValueType.BooleanValue,
-                          .Scope = OptionScopeEnum.Global,
+                          .ValueType = Types.Configuration.OptionValueType.Boolean,
+                          .Scope = Types.Configuration.OptionScopeEnum.System,
                           .KeyValue = "True"})
         appList.Add(New Excelerator.Configuration.ApplicationElement() With {.Description = "Use Download Only Ranges",
                           .Key = UseDownloadOnlyRanges,
-                          .ValueType = Excelerator.Configuration.ValueType.BooleanValue,
-                          .Scope = OptionScopeEnum.Global,
+                          .ValueType = Types.Configuration.OptionValueType.Boolean,
+                          .Scope = Types.Configuration.OptionScopeEnum.System,
                           .KeyValue = "False"})
         Return appList
     End Function
 
-    Public Overrides Sub EnterOptions()
+    Protected Overrides Function InternalEnterOptions() As Boolean
         ' The blank cell setting is fixed into metadata when it is built. So a change made in
         ' the dialog must discard the metadata and range status and rebuild the ranges. An
         ' unchanged value keeps them.
         Dim preValue = OptionsConfigurationProvider.GetBooleanValue(IgnoreBlankCells)
-        MyBase.EnterOptions()
+        Dim entered = MyBase.InternalEnterOptions()
         Dim postValue = OptionsConfigurationProvider.GetBooleanValue(IgnoreBlankCells)
         If preValue <> postValue Then
-            ExcelMetaData.Clear()
-            RangeGroupStatus.ResetRangeStatus()
+            ExcelMetaDataCache.ClearCache()
+            RangeGroupStatusCache.ResetRangeStatus()
             DefineRanges()
         End If
-    End Sub
+        Return entered
+    End Function
 
     Public Overrides Sub DefineRanges()
         ' Options are copied onto the source before ranges are defined, so GetMetaData builds
         ' with them.
-        Dim summary = TryCast(ExcelMetaData.ExcelMetaDataSource, MasterExcelMetaDataSourceBase(Of TBaseDTO))
+        Dim summary = TryCast(ExcelMetaDataSource, MasterExcelMetaDataSourceBase(Of TBaseDTO))
         If summary IsNot Nothing Then
             summary.IgnoreBlankCells = OptionsConfigurationProvider.GetBooleanValue(IgnoreBlankCells)
             summary.UseDownloadOnlyRanges = OptionsConfigurationProvider.GetBooleanValue(UseDownloadOnlyRanges)
@@ -313,7 +313,7 @@ Public MustInherit Class MasterExceleratorBase(Of TAPI As IMasterRecordAPI(Of TD
             ' before the user picks anything.
             DefineRanges()
 
-            SpreadsheetAPI.ValidateRanges()
+            ValidateRanges()
 
             downloadBrowseClassFactory.DisplayBrowse()
 
@@ -341,15 +341,15 @@ Public MustInherit Class MasterExceleratorBase(Of TAPI As IMasterRecordAPI(Of TD
     ''' ClearAllRanges empties the ranges and starts at row 1. Start appends after the key
     ''' range, so an extent of 10 gives row 11. Any option not listed returns -1.
     ''' </summary>
-    Protected Overridable Function GetStartingPoint(ByVal downloadClearOption As DownloadClearOption) As Integer
+    Protected Overridable Function GetStartingPoint(ByVal downloadClearOption As Models.DownloadClearOptionEnum) As Integer
         Dim start As Integer = -1
         Select Case downloadClearOption
-            Case DownloadClearOption.ClearAllRanges
+            Case Models.DownloadClearOptionEnum.ClearAll
                 start = 1
                 SpreadsheetIOAPI.ClearAllRanges()
-            Case DownloadClearOption.First
+            Case Models.DownloadClearOptionEnum.AppendFromCurrent
                 SpreadsheetIOAPI.InAnyRange(start)
-            Case DownloadClearOption.Start
+            Case Models.DownloadClearOptionEnum.Append
                 start = SpreadsheetIOAPI.GetRangeExtent(KeyRangeName) + 1
         End Select
         Return start
@@ -373,7 +373,7 @@ End Class
 ''' subclasses add the rest.
 ''' </summary>
 Public MustInherit Class MasterExcelMetaDataSourceBase(Of TC As CompanyBusinessDTO)
-    Implements IExcelMetaDataSource
+    Implements Types.Interfaces.IExcelMetaDataSource
 
     Protected MustOverride Sub DefineExcelMetadata(ByVal metaData As ExcelBasicMetaData)
 
@@ -381,7 +381,7 @@ Public MustInherit Class MasterExcelMetaDataSourceBase(Of TC As CompanyBusinessD
 
     Public Property UseDownloadOnlyRanges As Boolean
 
-    Public Function GetMetaData() As ExcelBasicMetaData Implements IExcelMetaDataSource.GetMetaData
+    Public Function GetMetaData() As ExcelBasicMetaData Implements Types.Interfaces.IExcelMetaDataSource.GetMetaData
         Dim ds = New ExcelBasicMetaData()
         ' Ignoring blank cells turns off the default blank range.
         ds.MetaDataFields.DefaultBlankRangeExists = Not IgnoreBlankCells

@@ -41,7 +41,8 @@ Public MustInherit Class ExceleratorFactory : Inherits ExceleratorFactoryBase
     ''' <summary>
     ''' The module comes from its object definitions, not from the add-in's container.
     ''' </summary>
-    Protected Overrides Function InternalCreateExcelerator(parentScope As Autofac.ILifetimeScope) As ExceleratorBase
+    Protected Overrides Function InternalCreateExcelerator(parentScope As Autofac.ILifetimeScope) As Core.ExceleratorBase
+        IxleVo.ExceleratorBase.BeginModuleScope(parentScope)
         Return CreateExcelerator()
     End Function
 
@@ -51,8 +52,8 @@ Public MustInherit Class ExceleratorFactory : Inherits ExceleratorFactoryBase
         End Get
     End Property
 
-    Public Overridable Function CreateExcelerator() As ExceleratorBase
-        Dim excelerator As ExceleratorBase = ApplicationContext.GetObject("Excelerator")
+    Public Overridable Function CreateExcelerator() As Core.ExceleratorBase
+        Dim excelerator As Core.ExceleratorBase = ApplicationContext.GetObject("Excelerator")
         Dim configProvider As IConfigurationProvider = ApplicationContext.GetObject("ConfigurationProvider")
         Dim companyNameProvider As ICompanyNameProvider = ApplicationContext.GetObject("CompanyNameProvider")
         AddHandler configProvider.GetCompany, AddressOf excelerator.GetEnteredCompany

@@ -15,6 +15,8 @@ namespace Prilelia.EnterpriseServer.StandIn
         public List<RoleRow> Roles { get; set; } = new List<RoleRow>();
         public List<CompanyRow> Companies { get; set; } = new List<CompanyRow>();
         public List<ApplicationRow> Applications { get; set; } = new List<ApplicationRow>();
+        /// <summary>What a company's connection adds to its server and database: port, user, password.</summary>
+        public string DatabaseLogin { get; set; }
 
         [JsonIgnore] public string FileName { get; private set; }
 
@@ -75,6 +77,14 @@ namespace Prilelia.EnterpriseServer.StandIn
     {
         public string Name { get; set; }
         public bool UseServerTemplate { get; set; }
+        // The module's server: its Spring definitions (assembly:// address), the API object in
+        // them, the WCF contract it is served behind at <application>/<ServiceName>, and its
+        // metadata source (an object of the definitions, or a type name).
+        public string Definitions { get; set; }
+        public string ApiObject { get; set; }
+        public string Contract { get; set; }
+        public string ServiceName { get; set; }
+        public string MetaDataSource { get; set; }
         public List<OptionRow> Options { get; set; } = new List<OptionRow>();
     }
 

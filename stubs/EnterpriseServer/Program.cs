@@ -1,6 +1,7 @@
 // Stand-in for the Enterprise central server (not in the tree): hosts the log-in service at
 // <address>/Authentication and the IP service at <address>/IPServices and
-// <address>/<application>/IPServices, on this machine's loopback address.
+// <address>/<application>/IPServices, and each module's API at <address>/<application>/<service>
+// (ModuleServices.cs), on this machine's loopback address.
 //
 //   mono Prilelia.EnterpriseServer.StandIn.exe [DATAFILE] [PORT]
 //
@@ -10,6 +11,7 @@
 // http://127.0.0.1:8095/Enterprise.
 using System;
 using System.IO;
+using System.Linq;
 using System.ServiceModel;
 using System.Threading;
 using Prilelia.Enterprise.Types;
@@ -27,22 +29,39 @@ namespace Prilelia.EnterpriseServer.StandIn
             Server.TemplateFolder = Path.Combine(folder, "EnterpriseTemplates");
             Server.BaseUrl = "http://127.0.0.1:" + port + "/Enterprise";
 
+            // Every open host keeps a pool thread waiting for its next request: enough threads for
+            // them all and the calls.
+            ThreadPool.SetMinThreads(64, 64);
             var binding = new BasicHttpBinding { MaxReceivedMessageSize = int.MaxValue, MaxBufferSize = int.MaxValue };
-            var auth = new ServiceHost(new AuthenticationServices(), new Uri(Server.BaseUrl + "/Authentication"));
-            auth.AddServiceEndpoint(typeof(IAuthenticationServices), binding, "");
-            var ip = new ServiceHost(new IPServices(), new Uri(Server.BaseUrl + "/"));
-            ip.AddServiceEndpoint(typeof(IIPServices), binding, "IPServices");
+            // One host per address: Mono's WCF answers only one endpoint address of a host.
+            var hosts = new System.Collections.Generic.List<ServiceHost>
+            {
+                Open(new AuthenticationServices(), typeof(IAuthenticationServices), Server.BaseUrl + "/Authentication", binding)
+            };
+            hosts.Add(Open(new IPServices(), typeof(IIPServices), Server.BaseUrl + "/IPServices", binding));
             foreach (var app in Server.Data.Applications)
-                ip.AddServiceEndpoint(typeof(IIPServices), binding, app.Name + "/IPServices");
-            auth.Open();
-            ip.Open();
+                hosts.Add(Open(new IPServices(), typeof(IIPServices), Server.BaseUrl + "/" + app.Name + "/IPServices", binding));
+            foreach (var app in Server.Data.Applications.Where(a => a.Definitions != null))
+            {
+                var module = new ModuleService(app);
+                Server.Modules[app.Name] = module;
+                hosts.Add(module.Open(binding));
+            }
             Console.WriteLine("Enterprise server stand-in at " + Server.BaseUrl + " (data " + dataFile + ")");
             var stop = new ManualResetEvent(false);
             Console.CancelKeyPress += (s, e) => { e.Cancel = true; stop.Set(); };
             stop.WaitOne();
-            auth.Close();
-            ip.Close();
+            hosts.ForEach(h => h.Close());
             return 0;
+        }
+
+        private static ServiceHost Open(object service, Type contract, string address, System.ServiceModel.Channels.Binding binding)
+        {
+            var host = new ServiceHost(service, new Uri(address));
+            host.Description.Behaviors.Find<System.ServiceModel.Description.ServiceDebugBehavior>().HttpHelpPageEnabled = false;
+            host.AddServiceEndpoint(contract, binding, "");
+            host.Open();
+            return host;
         }
     }
 }

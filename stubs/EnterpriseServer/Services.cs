@@ -28,6 +28,7 @@ namespace Prilelia.EnterpriseServer.StandIn
         public static string TemplateFolder;
         public static readonly ConcurrentDictionary<string, string> Sessions = new ConcurrentDictionary<string, string>();
         public static readonly object Lock = new object();
+        public static readonly ConcurrentDictionary<string, ModuleService> Modules = new ConcurrentDictionary<string, ModuleService>();
 
         public static FaultException<ServiceFault> Fault(string message) =>
             new FaultException<ServiceFault>(new ServiceFault { Message = message }, message);
@@ -178,11 +179,16 @@ namespace Prilelia.EnterpriseServer.StandIn
         }
 
         /// <summary>
-        /// The range permissions of the user's role; the module's own metadata comes from its API.
+        /// The metadata of the caller's application (its module's metadata source) with the range
+        /// permissions of the user's role.
         /// </summary>
         public CombinedIPAndAPIMetadata GetCombinedMetadata()
         {
             var user = Server.CurrentUser();
+            var application = Server.IncomingHeader().ApplicationName ?? string.Empty;
+            if (!Server.Modules.TryGetValue(application, out var module))
+                throw Server.Fault("The application " + application + " is not served.");
+            var metaData = module.GetMetaData();
             var ranges = new RangePermissionsList();
             foreach (var r in Server.Data.Role(user.RoleId).Ranges)
                 ranges.Add(new BusinessRanges(r.RangeName)
@@ -193,7 +199,7 @@ namespace Prilelia.EnterpriseServer.StandIn
                     IsMandatory = r.IsMandatory,
                     IsReadonly = r.IsReadonly
                 });
-            return new CombinedIPAndAPIMetadata { MetaDataDefinition = new MetaDataDefinition(), RangePermissionsList = ranges };
+            return new CombinedIPAndAPIMetadata { MetaDataDefinition = metaData, RangePermissionsList = ranges };
         }
     }
 }

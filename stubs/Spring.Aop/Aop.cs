@@ -187,6 +187,10 @@ namespace Spring.Aop.Framework
             Type[] interfaces = _interfaces.Count > 0 ? _interfaces.ToArray() : Target.GetType().GetInterfaces().Where(i => i.IsPublic || i.IsNestedPublic).ToArray();
             if (!ProxyTargetType && interfaces.Length > 0)
             {
+                // A WCF channel is a remoting proxy whose type is the interface itself: the calls
+                // go to it through the interceptor.
+                if (System.Runtime.Remoting.RemotingServices.IsTransparentProxy(Target))
+                    return Generator.CreateInterfaceProxyWithoutTarget(interfaces[0], interfaces.Skip(1).ToArray(), interceptor);
                 return Generator.CreateInterfaceProxyWithTarget(interfaces[0], interfaces.Skip(1).ToArray(), Target, interceptor);
             }
             return Generator.CreateClassProxyWithTarget(Target.GetType(), interfaces, Target, interceptor);
@@ -251,7 +255,7 @@ namespace Spring.Aop.Framework
             }
             try
             {
-                return _invocation.MethodInvocationTarget.Invoke(Target, _invocation.Arguments);
+                return (_invocation.MethodInvocationTarget ?? _invocation.Method).Invoke(Target, _invocation.Arguments);
             }
             catch (TargetInvocationException e) when (e.InnerException != null)
             {

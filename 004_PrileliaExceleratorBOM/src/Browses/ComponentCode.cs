@@ -11,6 +11,10 @@ namespace Prilelia.Excelerator.BOM.Browses
     /// </summary>
     public class ComponentCode : StockCodeBase
     {
+        public ComponentCode(Prilelia.Excelerator.Types.Browse.IBrowseExceleratorBaseParams browseParams) : base(browseParams)
+        {
+        }
+
         protected override void CopyResults(int lineIndex, StockCodeBrowseDTO resultSet)
         {
              // Stock code is split as a two-character warehouse prefix followed by the code, e.g.

@@ -9,6 +9,10 @@ namespace Prilelia.Excelerator.BOM.Browses
     /// </summary>
     public class ComponentUnit : StockUnits
     {
+        public ComponentUnit(Prilelia.Excelerator.Types.Browse.IBrowseExceleratorBaseParams browseParams) : base(browseParams)
+        {
+        }
+
         protected override void CopyResults(int lineIndex, STUnitDDTO resultSet)
         {
             SpreadsheetIOAPI.PutValue<BOMDetailDTO>(lineIndex, x => x.ComponentUnit, resultSet.UnitCode);

@@ -10,6 +10,10 @@ namespace Prilelia.Excelerator.BOM.Browses
     /// </summary>
     public class ComponentWarehouse : StockCodeBase
     {
+        public ComponentWarehouse(Prilelia.Excelerator.Types.Browse.IBrowseExceleratorBaseParams browseParams) : base(browseParams)
+        {
+        }
+
         protected override void CopyResults(int lineIndex, StockCodeBrowseDTO resultSet)
         {
             SpreadsheetIOAPI.PutValue<BOMDetailDTO>(lineIndex, x => x.ComponentWarehouse, resultSet.StockCode.Substring(0, 2));

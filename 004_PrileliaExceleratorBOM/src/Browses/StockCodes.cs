@@ -10,6 +10,10 @@ namespace Prilelia.Excelerator.BOM.Browses
     /// </summary>
     public class StockCodes : StockCodeBase
     {
+        public StockCodes(Prilelia.Excelerator.Types.Browse.IBrowseExceleratorBaseParams browseParams) : base(browseParams)
+        {
+        }
+
 
         protected override void CopyResults(int lineIndex, StockCodeBrowseDTO resultSet)
         {

@@ -9,6 +9,10 @@ Namespace Browse
     Public Class InvoiceReferenceBrowse
         Inherits Prilelia.Excelerator.IxleVo.Browse.SL.CustomersBase
 
+        Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
+
         Public Property FinanceBrowseAPI As Prilelia.IxleVo.Finance.Types.Customer.ICustomerBrowseApi
 
         Protected Overrides Sub CopyResults(useIndex As Integer, resultSet As AccountDownloadDTO)

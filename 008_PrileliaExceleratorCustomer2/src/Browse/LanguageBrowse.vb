@@ -9,6 +9,10 @@ Namespace Browse
     Public Class LanguageBrowse
         Inherits SimpleCodeDescBrowsesBase
 
+        Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
+
         Public Property FinanceBrowseAPI As Prilelia.IxleVo.Finance.Types.Customer.ICustomerBrowseApi
 
         Protected Overrides Function GetData() As System.Collections.Generic.IList(Of Prilelia.IxleVo.Finance.Types.CE.CECenacodeDTO)

@@ -10,6 +10,10 @@ Namespace Browse
     Public Class SOPPriceListBrowse
         Inherits SimpleBrowseBase(Of PriceListDTO)
 
+        Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
+
         Public Property FinanceBrowseAPI As Prilelia.IxleVo.Finance.Types.Customer.ICustomerBrowseApi
 
         Protected Overrides Sub ConfigureBrowse()

@@ -13,6 +13,10 @@ Namespace Browse
     Public MustInherit Class ShipperBrowseBase
         Inherits Prilelia.Excelerator.IxleVo.Browse.PL.SuppliersBase
 
+        Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
+
         Public Property FinanceBrowseAPI As Prilelia.IxleVo.Finance.Types.Customer.ICustomerBrowseApi
 
         Protected Overrides Function GetData() As IList(Of AccountDownloadDTO)
@@ -27,6 +31,10 @@ Namespace Browse
     Public Class ShipperBrowse1
         Inherits ShipperBrowseBase
 
+        Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
+
         Protected Overrides Sub CopyResults(lineIndex As Integer, resultSet As AccountDownloadDTO)
             ' The chosen supplier's account code goes into the Shipper1 column of the row.
             SpreadsheetIOAPI.PutValue(Of CustomerDTO)(lineIndex, Function(x) CType(x.Shipper1, Object), resultSet.AccountCode)
@@ -35,6 +43,10 @@ Namespace Browse
 
     Public Class ShipperBrowse2
         Inherits ShipperBrowseBase
+
+        Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
 
         Protected Overrides Sub CopyResults(lineIndex As Integer, resultSet As AccountDownloadDTO)
 
@@ -45,6 +57,10 @@ Namespace Browse
 
     Public Class ShipperBrowse3
         Inherits ShipperBrowseBase
+
+        Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
 
         Protected Overrides Sub CopyResults(lineIndex As Integer, resultSet As AccountDownloadDTO)
 

@@ -9,6 +9,10 @@ Namespace Browse
     Public Class VATRegisterBrowse
         Inherits Prilelia.Excelerator.IxleVo.Browse.CE.VATRegisterBase
 
+        Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
+
 #Region "Properties"
 
         Private _FinanceBrowseAPI As Prilelia.IxleVo.Finance.Types.Customer.ICustomerBrowseApi

@@ -3,17 +3,21 @@ Imports Prilelia.IxleVo.Finance
 Namespace Browse
 
     Public Class SupplierBrowse
-        Inherits [Shared].BrowseCore.MultipleBrowseBase(Of Types.Account.AccountDownloadDTO)
+        Inherits UI.BrowseCore.MultipleBrowseBase(Of Global.Prilelia.IxleVo.Finance.Types.Account.AccountDownloadDTO)
+
+        Public Sub New(browseParams As Types.Browse.IBrowseExceleratorBaseParams)
+            SpreadsheetIOAPI = browseParams.SpreadsheetIOAPI : RangeGroupStatusCache = browseParams.RangeGroupStatusCache : EventPublisher = browseParams.EventPublisher
+        End Sub
 
         ''' <summary>
         ''' Must be assigned before GetData runs.
         ''' </summary>
-        Public Property FinanceBrowseAPI As Types.PriceList.IPriceListBrowseAPI
+        Public Property FinanceBrowseAPI As Global.Prilelia.IxleVo.Finance.Types.PriceList.IPriceListBrowseAPI
 
         Protected Overrides Sub ConfigureBrowse()
-            Dim cols As New List(Of [Shared].Forms.ColumnDetails)()
+            Dim cols As New List(Of Types.Browse.ColumnDetails)()
 
-            Dim ucf As New [Shared].Forms.ColumnFactory(Of Types.Account.AccountDownloadDTO)()
+            Dim ucf As New UI.BrowseCore.ColumnFactory(Of Global.Prilelia.IxleVo.Finance.Types.Account.AccountDownloadDTO)()
             Dim customerCode = ucf.Create("Supplier", Function(x) x.AccountCode)
             customerCode.ColumnWidth = 100
             cols.Add(customerCode)
@@ -26,7 +30,7 @@ Namespace Browse
             BrowseForm.Title = "Supplier Browse"
         End Sub
 
-        Public Overrides Sub CopyResult(useIndex As Integer, resultSet As Types.Account.AccountDownloadDTO)
+        Public Overrides Sub CopyResult(useIndex As Integer, resultSet As Global.Prilelia.IxleVo.Finance.Types.Account.AccountDownloadDTO)
 
             SpreadsheetIOAPI.PutValue(useIndex, CurrentRange, resultSet.AccountCode)
             ' The name goes to a sibling range named after the current one. For example,
@@ -39,13 +43,13 @@ Namespace Browse
             selectedSupplier = resultSet.AccountCode
         End Sub
         Public Property selectedSupplier As String
-        Protected Overrides Function GetData() As List(Of [Shared].Forms.IItemSource)
-            Dim suppliersSource As New [Shared].Forms.ItemSource(Of Types.Account.AccountDownloadDTO)
+        Protected Overrides Function GetData() As List(Of Types.Interfaces.IItemSource)
+            Dim suppliersSource As New Types.Browse.ItemSource(Of Global.Prilelia.IxleVo.Finance.Types.Account.AccountDownloadDTO)
             suppliersSource.Items = FinanceBrowseAPI.GetSuppliers.ToList
 
-            Return New List(Of [Shared].Forms.IItemSource)({suppliersSource})
+            Return New List(Of Types.Interfaces.IItemSource)({suppliersSource})
         End Function
-        Protected Overrides Function FilterRecord(value As String, checkValueInItems As IList(Of Types.Account.AccountDownloadDTO)) As IList
+        Protected Overrides Function FilterRecord(value As String, checkValueInItems As IList(Of Global.Prilelia.IxleVo.Finance.Types.Account.AccountDownloadDTO)) As IList
             Return Nothing
         End Function
     End Class

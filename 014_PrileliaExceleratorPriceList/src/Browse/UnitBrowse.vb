@@ -6,18 +6,22 @@ Namespace Browse
     ''' Lists stock units and writes the chosen unit code into the worksheet.
     ''' </summary>
     Public Class UnitBrowse
-        Inherits [Shared].BrowseCore.MultipleBrowseBase(Of Types.PriceList.STUnitDTO)
+        Inherits UI.BrowseCore.MultipleBrowseBase(Of Global.Prilelia.IxleVo.Finance.Types.PriceList.STUnitDTO)
+
+        Public Sub New(browseParams As Types.Browse.IBrowseExceleratorBaseParams)
+            SpreadsheetIOAPI = browseParams.SpreadsheetIOAPI : RangeGroupStatusCache = browseParams.RangeGroupStatusCache : EventPublisher = browseParams.EventPublisher
+        End Sub
 
         ''' <summary>
         ''' Must be assigned before the browse loads data, because GetData calls it without a null
         ''' check.
         ''' </summary>
-        Public Property FinanceBrowseAPI As Types.PriceList.IPriceListBrowseAPI
+        Public Property FinanceBrowseAPI As Global.Prilelia.IxleVo.Finance.Types.PriceList.IPriceListBrowseAPI
 
         Protected Overrides Sub ConfigureBrowse()
-            Dim cols As New List(Of [Shared].Forms.ColumnDetails)()
+            Dim cols As New List(Of Types.Browse.ColumnDetails)()
 
-            Dim ucf As New [Shared].Forms.ColumnFactory(Of Types.PriceList.STUnitDTO)()
+            Dim ucf As New UI.BrowseCore.ColumnFactory(Of Global.Prilelia.IxleVo.Finance.Types.PriceList.STUnitDTO)()
             Dim ucCustomerCode = ucf.Create("UnitCode", Function(x) x.UnitCode)
             ucCustomerCode.ColumnWidth = 100
             cols.Add(ucCustomerCode)
@@ -31,7 +35,7 @@ Namespace Browse
             BrowseForm.Title = "Unit Browse"
         End Sub
 
-        Public Overrides Sub CopyResult(useIndex As Integer, resultSet As Types.PriceList.STUnitDTO)
+        Public Overrides Sub CopyResult(useIndex As Integer, resultSet As Global.Prilelia.IxleVo.Finance.Types.PriceList.STUnitDTO)
 
             ' Only the unit code is written, into the current range at the row given by useIndex.
             ' The descriptions stay out of the sheet.
@@ -39,15 +43,15 @@ Namespace Browse
 
         End Sub
 
-        Protected Overrides Function GetData() As List(Of [Shared].Forms.IItemSource)
-            Dim unitSource As New [Shared].Forms.ItemSource(Of Types.PriceList.STUnitDTO)
+        Protected Overrides Function GetData() As List(Of Types.Interfaces.IItemSource)
+            Dim unitSource As New Types.Browse.ItemSource(Of Global.Prilelia.IxleVo.Finance.Types.PriceList.STUnitDTO)
             ' ToList takes a snapshot, so the rows shown stay fixed until GetData runs again.
             unitSource.Items = FinanceBrowseAPI.GetStockUnits.ToList
-            Return New List(Of [Shared].Forms.IItemSource)({unitSource})
+            Return New List(Of Types.Interfaces.IItemSource)({unitSource})
 
         End Function
 
-        Protected Overrides Function FilterRecord(value As String, checkValueInItems As IList(Of Types.PriceList.STUnitDTO)) As IList
+        Protected Overrides Function FilterRecord(value As String, checkValueInItems As IList(Of Global.Prilelia.IxleVo.Finance.Types.PriceList.STUnitDTO)) As IList
             Return Nothing
         End Function
 

@@ -24,6 +24,7 @@ namespace Prilelia.Excelerator.Types.MetaData
         System = 4096,
         UKPostCode = 8192,
         WriteOnce = 16384,
+        RangeBasedOnBatchNo = 32768,
         DownloadOnly = IsDownloadOnly,
         DownloadOnlyRange = IsDownloadOnly,
         ReadOnly = IsDownloadOnly,

@@ -126,11 +126,10 @@ Namespace Account
             End Set
         End Property
         ''' <summary>
-        ''' Private, so it can be reached from outside only through IAddressArray.County. It holds a
-        ''' separate value from the public County property. XmlSerializer writes public members
-        ''' only, so this value is carried by DataContract serialization alone.
+        ''' Also reached through IAddressArray.County; the customer and supplier sheets read and write
+        ''' it as Address 4. It holds a separate value from the public County property.
         ''' </summary>
-        <XmlElement(IsNullable:=False), DataMember(), DTOFieldAttribute("Address 4",32)> Private Property Address4 As String Implements IAddressArray.County
+        <XmlElement(IsNullable:=False), DataMember(), DTOFieldAttribute("Address 4",32)> Public Property Address4 As String Implements IAddressArray.County
             Get
                 Return _Address4
             End Get

@@ -315,7 +315,7 @@ Namespace BOM
         ''' Marked INCLUDED instead of given a length, because it holds a nested list rather than a
         ''' single field.
         ''' </summary>
-        <DTOField("BOM Detail", SpecialProperties.INCLUDED)>
+        <DTOField("BOM Detail", SpecialProperties.INCLUDED Or SpecialProperties.ChildList)>
         <DataMember()>
         Public Property BOMDetailList As BOMDetailList
             Get

@@ -33,11 +33,13 @@ Namespace Financial
         ''' <summary>
         ''' Expenditure or Revenue Code.
         ''' </summary>
+        <DTOField("Expenditure or Revenue Code")>
         Public Property ExpRevCode As String Implements IFinancialTransDetail.ExpRevCode
 
         ''' <summary>
         ''' Project Code
         ''' </summary>
+        <DTOField("Project Code")>
         Public Property ProjectCode As String Implements IFinancialTransDetail.ProjectCode
 
         ''' <summary>
@@ -70,6 +72,7 @@ Namespace Financial
         ''' </summary>
         Public Property GeneratedGLCode As String Implements IFinancialTransDetail.GeneratedGLCode
 
+        <DTOField("Goods or VAT Indicator")>
         Public Property GoodsVATIndicator As String Implements IFinancialTransDetail.GoodsVATIndicator
 
         ''' <summary>
@@ -113,6 +116,7 @@ Namespace Financial
         ''' initializers, so the field can arrive as Nothing. The getter recreates it, so it never
         ''' returns Nothing.
         ''' </summary>
+        <DTOField("Analysis Codes", SpecialProperties.IsComplexType)>
         Public ReadOnly Property AnalysisCodes As AnalysisCodesDTO Implements IFinancialTransDetail.AnalysisCodes
             Get
                 If _analysisCodes Is Nothing Then
@@ -125,6 +129,7 @@ Namespace Financial
         ''' <summary>
         ''' Local Value of Detailed Account in Company base currency.
         ''' </summary>
+        <DTOField("Local Value")>
         Public Property LocalValue As Double? Implements IFinancialTransDetail.LocalValue
 
         ''' <summary>
@@ -135,6 +140,7 @@ Namespace Financial
         ''' <summary>
         ''' Transaction Currency Value.
         ''' </summary>
+        <DTOField("Transaction Value")>
         Public Property TransactionValue As Double? Implements IFinancialTransDetail.TransactionValue
 
         ''' <summary>

@@ -31,8 +31,11 @@ Public MustInherit Class FinancialTransItemDTO
     Public Property Address2 As String Implements IFinancialTransItem.Address2
     Public Property Address3 As String Implements IFinancialTransItem.Address3
     Public Property Address4 As String Implements IFinancialTransItem.Address4
+    <DTOField("Effective Date")>
     Public Property EffectiveDate() As Date? Implements IFinancialTransItem.EffectiveDate
+    <DTOField("Dated")>
     Public Property Dated() As Date? Implements IFinancialTransItem.Dated
+    <DTOField("Transaction Period")>
     Public Property TransPeriod As String Implements IFinancialTransItem.TransPeriod
     Public Overridable Property TransYear As String Implements IFinancialTransItem.TransYear
     Public Property UserItemTotal() As Double? Implements IFinancialTransItem.UserItemTotal
@@ -53,6 +56,7 @@ Public MustInherit Class FinancialTransItemDTO
 
     <DataMember()>
     Friend _analysisCodes As New AnalysisCodesDTO
+    <DTOField("Analysis Codes", SpecialProperties.IsComplexType)>
     Public ReadOnly Property AnalysisCodes() As AnalysisCodesDTO Implements IFinancialTransItem.AnalysisCodes
         Get
             ' DataContractSerializer does not run field initializers. This recreates the codes

@@ -15,6 +15,7 @@ Namespace GL
 
     Public Property PostingCodeData As PostingCodeDTO Implements GL.IGLCodeDetails.PostingCodeData
     Public Property ShortCodeData As NLShortCodeDTO Implements GL.IGLCodeDetails.ShortCodeData
+    <DTO.Base.Attributes.DTOField("Nominal Code")>
     Public Property NominalCode As String Implements GL.IGLCodeDetails.NominalCode
     Public Property CostCentre As String Implements GL.IGLCodeDetails.CostCentre
     Public Property AccountCode As String Implements GL.IGLCodeDetails.AccountCode

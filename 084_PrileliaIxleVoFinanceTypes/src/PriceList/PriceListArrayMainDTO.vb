@@ -27,7 +27,7 @@ Public Class PriceListArrayMainDTO
     Private _pricelistPopMainDto As PriceListPOPMainDTO
 
     <DataMember()>
-    <DTOField("POP Price List", SpecialProperties.Array)>
+    <DTOField("POP Price List", SpecialProperties.Array Or SpecialProperties.IsComplexType)>
     Public Property PriceListPOP() As PriceListPOPMainDTO
         Get
             ' Created on first read, so callers never get Nothing. This also holds after
@@ -46,7 +46,7 @@ Public Class PriceListArrayMainDTO
     Private _pricelistSopMainDto As PriceListSOPMainDTO
 
     <DataMember()>
-    <DTOField("SOP Price List", SpecialProperties.Array)>
+    <DTOField("SOP Price List", SpecialProperties.Array Or SpecialProperties.IsComplexType)>
     Public Property PriceListSOP() As PriceListSOPMainDTO
         Get
             ' Lazily created for the same reason as PriceListPOP.

@@ -335,7 +335,7 @@ Namespace Receipts
 #Region "Purchase Order "
 
         Private _poDetail As PODetailDTO
-        <DataMember(), DTOField("Purchase Order Lines", SpecialProperties.LookupDTOProperty)> _
+        <DataMember(), DTOField("Purchase Order Lines", SpecialProperties.LookupDTOProperty Or SpecialProperties.ComplexType)> _
         Public Property PODetail() As PODetailDTO
             Get
                 ' Reading never returns Nothing: an empty PODetailDTO is created on demand, even

@@ -882,7 +882,7 @@ Namespace ST
         ''' IExpRevCode should allow for that. It sits outside the Fields region but is still a
         ''' DataMember, so it travels with the record.
         ''' </summary>
-        <DataMember, DTOField("PR.Exp.Rev - Ref #7 (Code)", SpecialProperties.NotInUse)>
+        <DataMember, DTOField("PR.Exp.Rev - Ref #7 (Code)", SpecialProperties.NotInUse Or SpecialProperties.IgnoreProperty)>
         Public Property PRExpRevDTO As PRExpRevDTO Implements IExpRevCode.PRExpRevDTO
 
     End Class

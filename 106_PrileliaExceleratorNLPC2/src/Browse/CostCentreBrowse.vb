@@ -9,14 +9,18 @@ Namespace Browse
     ''' three listed columns.
     ''' </summary>
     Public Class CostCentreBrowse
-        Inherits [Shared].BrowseCore.SimpleBrowseBase(Of CostCentreDownloadDTO)
+        Inherits SimpleBrowseBase(Of CostCentreDownloadDTO)
+
+        Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
 
         Property FinanceBrowseAPI As ICostCentreBrowseAPI
         Property FinanceAPI As ICostCentreAPI
 
         Protected Overrides Sub ConfigureBrowse()
 
-            Dim col As New List(Of [Shared].Forms.ColumnDetails)
+            Dim col As New List(Of ColumnDetails)
             col.Add(ColumnFactory.Create("Cost Centre", Function(x) x.Code))
             col.Add(ColumnFactory.Create("Description", Function(x) x.Description))
             col.Add(ColumnFactory.Create("Currency", Function(x) x.Currency))

@@ -1,13 +1,17 @@
 Namespace Browse
 
     Public Class CreditDebitBrowse
-        Inherits [Shared].BrowseCore.SimpleBrowseKeyValue
+        Inherits SimpleBrowseKeyValue
+
+        Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
 
         Protected Overrides Sub AddValues()
-            ValueList.Add(New [Shared].BrowseCore.BrowseKeyValueDTO("C", "Credit"))
-            ValueList.Add(New [Shared].BrowseCore.BrowseKeyValueDTO("D", "Debit"))
+            ValueList.Add(New CodeAndNameDTO("C", "Credit"))
+            ValueList.Add(New CodeAndNameDTO("D", "Debit"))
             ' Neither's key is a single space, so picking it gives a blank character.
-            ValueList.Add(New [Shared].BrowseCore.BrowseKeyValueDTO(" ", "Neither"))
+            ValueList.Add(New CodeAndNameDTO(" ", "Neither"))
         End Sub
 
 

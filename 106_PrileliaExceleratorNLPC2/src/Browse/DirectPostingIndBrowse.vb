@@ -4,7 +4,11 @@ Namespace Browse
     ''' Fixed-choice picker that sets its own caption and first column heading.
     ''' </summary>
     Public Class DirectPostingIndBrowse
-        Inherits [Shared].BrowseCore.AdvBrowseKeyValue
+        Inherits AdvBrowseKeyValue
+
+        Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
 
         Protected Overrides ReadOnly Property BrowseCaption() As String
             Get
@@ -22,9 +26,9 @@ Namespace Browse
         ''' The three choices are fixed, so no finance lookup is made when the list opens.
         ''' </summary>
         Protected Overrides Sub AddValues()
-            ValueList.Add(New [Shared].BrowseCore.BrowseKeyValueDTO("Y", "Yes"))
-            ValueList.Add(New [Shared].BrowseCore.BrowseKeyValueDTO("N", "No"))
-            ValueList.Add(New [Shared].BrowseCore.BrowseKeyValueDTO("G", "Group"))
+            ValueList.Add(New CodeAndNameDTO("Y", "Yes"))
+            ValueList.Add(New CodeAndNameDTO("N", "No"))
+            ValueList.Add(New CodeAndNameDTO("G", "Group"))
         End Sub
 
     End Class

@@ -9,14 +9,18 @@ Namespace Browse
     ''' the four listed columns.
     ''' </summary>
     Public Class PostingCodeBrowse
-        Inherits [Shared].BrowseCore.SimpleBrowseBase(Of PostingCodeDownloadDTO)
+        Inherits SimpleBrowseBase(Of PostingCodeDownloadDTO)
+
+        Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+            MyBase.New(browseParams)
+        End Sub
 
         Property FinanceBrowseAPI As IPostingCodeBrowseAPI
         Property FinanceAPI As IPostingCodeAPI
 
         Protected Overrides Sub ConfigureBrowse()
 
-            Dim col As New List(Of [Shared].Forms.ColumnDetails)
+            Dim col As New List(Of ColumnDetails)
             col.Add(ColumnFactory.Create("Posting Code", Function(x) x.Code))
             col.Add(ColumnFactory.Create("Description", Function(x) x.Description))
             col.Add(ColumnFactory.Create("Direct", Function(x) x.Direct))

@@ -6,6 +6,10 @@ Namespace Download
 	Public Class CostOfSaleCodesDownload(Of TMasterRecordDTO)
 		Inherits DownloadBrowseBase(Of TMasterRecordDTO)
 
+		Public Sub New(browseParams As IBrowseExceleratorBaseParams)
+			MyBase.New(browseParams)
+		End Sub
+
 		Public Property FinanceBrowseAPI As ICostOfSaleCodesBrowseAPI
 
 		Protected Overrides Sub ConfigureBrowse()

@@ -18,7 +18,9 @@ namespace Prilelia.Tests.Sage200Shared
             {
                 Assert.Equal("Sage 200 Excelerators", addIn.Tab.Caption);
                 var groups = addIn.Tab.Controls.OfType<ADXRibbonGroup>().ToList();
-                Assert.Equal(new[] { "Sage 200 Excelerators", "Orders", "Customers" }, groups.Select(x => x.Caption));
+                // The saved order first; the other shipped modules follow it.
+                Assert.Equal(new[] { "Sage 200 Excelerators", "Orders", "Customers" }, groups.Take(3).Select(x => x.Caption));
+                Assert.Contains("NL Journals", groups.Skip(3).Select(x => x.Caption));
 
                 // Before logging in only Login shows; the modules' groups wait for the logon.
                 var product = groups[0];
