@@ -52,11 +52,12 @@ Namespace VelveRelAddin
 
         <Fact>
         Public Sub AVbaCallRunsTheModuleTheLoaderNames()
-            Dim notInstalled = Assert.Throws(Of ExceleratorException)(Sub() _started.Addin.InvokeMenuOption(Nothing, "NL Journals", "ValidateBatch"))
+            ' The NL journals module is made and run on the empty sheet, which lacks its key range.
+            Dim ran = Assert.ThrowsAny(Of Exception)(Sub() _started.Addin.InvokeMenuOption(Nothing, "NL Journals", "ValidateBatch"))
             Dim noModule = Assert.Throws(Of ExceleratorException)(Sub() _started.Addin.InvokeMenuOption(Nothing, "Payroll", "ValidateBatch"))
             Dim noType = Assert.Throws(Of Prilelia.Excelerator.Exceptions.ExceleratorException)(Sub() _started.Addin.InvokeExceleratorMethod("Payroll.ExceleratorFactory", "ValidateBatch"))
 
-            Assert.Contains("Prilelia.Excelerator.NLJournals2.dll", notInstalled.Message)
+            Assert.True(ran.GetBaseException().GetType().Name = "KeyRangeMissingExException", ran.GetBaseException().ToString())
             Assert.Equal("Module Payroll not found", noModule.Message)
             Assert.Equal("Assembly type Payroll.ExceleratorFactory not found", noType.Message)
         End Sub
