@@ -55,8 +55,7 @@ Public Class ExceleratorCashBook
         Public Property Receipts As New List(Of String)
     End Class
 
-    Protected Overrides ReadOnly Property SavedMessage() As String
-        Get
+    Protected Overrides Function SavedMessage2(result As IMainBusinessObject) As String
             Dim count As Integer = BatchList.Batches.LongCount(Function(item As CBBatchDTO) item.IsSaved)
             Dim message As String
 
@@ -80,8 +79,7 @@ Public Class ExceleratorCashBook
                 message = "No record saved."
             End If
             Return message
-        End Get
-    End Property
+    End Function
 
     Public Overrides Sub GetEnteredCompany(ByRef company As String)
         If RangeGroupStatus.PropertyExists(Of CBItemDTO)(Function(x) x.Company) Then
@@ -111,7 +109,7 @@ Public Class ExceleratorCashBook
     Public Overrides Sub DownloadInformation()
         ' Ranges must be defined before the reference row count is read.
         DefineRanges()
-        Dim browse As Browses.IBrowse = SpreadsheetIOAPI.ExcelMetaData.Item(Of CBReceiptsBaseDTO)(Function(x) x.Reference).ExcelData.BrowseObject
+        Dim browse As Browses.IBrowse = ExcelMetaData.Item(Of CBReceiptsBaseDTO)(Function(x) x.Reference).ExcelData.BrowseObject
         browse.SpreadsheetIOAPI = SpreadsheetIOAPI
         ' Multi-selection is allowed only when the reference range covers more than one row.
         browse.UseMultiSelection = SpreadsheetIOAPI.GetRowCount(Of CBReceiptsBaseDTO)(Function(x) x.Reference) > 1
@@ -119,8 +117,7 @@ Public Class ExceleratorCashBook
         browse = Nothing
     End Sub
 
-    Protected Overrides ReadOnly Property SavedMessage(result As IMainBusinessObject) As String
-        Get
+    Protected Overrides Function SavedMessage(result As IMainBusinessObject) As String
             Dim batch As CBReceiptsBaseDTO = CType(result, CBReceiptsBaseDTO)
             Dim count As Integer = batch.BatchList.LongCount(Function(item) item.IsSaved)
             Dim message As String
@@ -164,8 +161,7 @@ Public Class ExceleratorCashBook
                 message = "No record saved."
             End If
             Return message
-        End Get
-    End Property
+    End Function
 
     Protected Overrides Sub UpdateSheetAfterSave(batchDTO As IMainBusinessObject)
         Dim batch As CBReceiptsBaseDTO = CType(batchDTO, CBReceiptsBaseDTO)

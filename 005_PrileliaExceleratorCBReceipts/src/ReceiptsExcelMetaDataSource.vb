@@ -1,5 +1,5 @@
 Imports Prilelia.Excelerator.CBReceipts.Browse
-Imports Prilelia.Excelerator.MetaData
+Imports Prilelia.Excelerator.Types.MetaData
 Imports Prilelia.Excelerator.IxleVo.Finance
 Imports Prilelia.Excelerator.IxleVo.Finance.Browse
 Imports Prilelia.IxleVo.Finance.Types.CB.DTO

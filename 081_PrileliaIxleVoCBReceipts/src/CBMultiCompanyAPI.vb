@@ -35,7 +35,7 @@ Public Class CBMultiCompanyAPI
   Public Property CBPaymentsNextNumber As INextBatchNumber
   Public Property MultiCompanyReferenceNextNumber As IMultiCompanyReferenceNextNumber
   Public Property MultiCompanyAPIAudit As IMultiCompanyAPIAudit
-  Public Property BaseValidator As PrileliaValidatorGroup
+  Public Property BaseValidator As Prilelia.API.Common.Validation.IDTOValidator
   Public Property MultiCompanyTransactionManager As IPlatformTransactionManager
   Public Property MultiCompanyAnalysisDAO As IMultiCompanyAnalysisDAO
   Public Property TransactionManagerFinder As ITransactionManagerFinder
@@ -100,7 +100,6 @@ Public Class CBMultiCompanyAPI
       Throw
     End Try
 
-    batchDTO.ErrorList = ErrorList
     Return batchDTO
   End Function
 #End Region
@@ -109,16 +108,18 @@ Public Class CBMultiCompanyAPI
 
   Public Overrides Function Validate(ByVal batchDTO As MainBusinessDTO) As IList(Of ErrorMessageDTO)
 
+    ' Receipts and payments are told apart first, so each item meets its customer or supplier check.
+    SplitBatchesByType.Split(CType(batchDTO, IFinancialBase).BatchList)
     ' Reference validation runs only when base validation found no errors.
     If MyBase.Validate(batchDTO).Count > 0 Then
-      Return ErrorList
+      Return batchDTO.ErrorList
     End If
 
     ' M'Base Validation
     ValidateMultiCompanyReference(batchDTO)
 
     ' Return list on completion
-    Return ErrorList
+    Return batchDTO.ErrorList
   End Function
 
 #End Region
@@ -126,7 +127,7 @@ Public Class CBMultiCompanyAPI
 #Region " Private Functions"
 
   Private Function ValidateMultiCompanyReference(ByVal baseDTO As CBReceiptsBaseDTO) As Boolean
-    Return BaseValidator.Validate(baseDTO, ValidationErrors)
+    Return BaseValidator.Validate(baseDTO)
   End Function
 
   ''' <summary>
@@ -145,8 +146,12 @@ Public Class CBMultiCompanyAPI
     ' Split batches into receipts and puchases.. CBreceipts contains both receipts and payments
     SplitBatchesByType.Split(financialBatchList)
 
-    ' Validate the batches
-    Return ValidateBatchList(financialBatchList.Batches, validationMode)
+    ' Validate the batches with the cash book's validators; their messages land on the sheet's DTO.
+    Dim parentDTO As CBReceiptsBaseDTO = CType(CType(financialBatchList, CBReceiptBatchList).Parent, CBReceiptsBaseDTO)
+    CashBookValidatorsList.ValidationMode = validationMode
+    Dim valid As Boolean = CashBookValidatorsList.Validate(parentDTO)
+    MapMessagesInList(parentDTO.ErrorList)
+    Return valid
 
   End Function
 

@@ -88,21 +88,15 @@ End Class
 
 ''' <summary>
 ''' The layout of a finance batch sheet (cash book, ledger invoices): the batch's number above
-''' the items' layout, and each item's name and address.
+''' the items' layout; the module's source adds the batch group's heading and each item's name and address.
 ''' </summary>
 Public MustInherit Class FinancialTransMetaDataSource(Of TBatch As FinancialBatchDTO, TItem As FinancialTransItemDTO, TDetail As FinancialTransDetailDTO)
     Inherits FinancialTransItemMetaDataSource(Of TItem, TDetail)
 
     Public Overrides Function GetMetaData() As ExcelBasicMetaData
         Dim metaData = MyBase.GetMetaData()
-        metaData.GroupHeadingsList.Add(New ExcelDisplayGroup("BatchGroup", "Batch"))
         With metaData.MetaDataFields
             .Add(Of TBatch)(Function(x) x.BatchNo, HeadDetailInd.Header, "BatchGroup", "Batch No.")
-            .Add(Of TItem)(Function(x) x.Name, HeadDetailInd.Header, "ItemGroup", "Name")
-            .Add(Of TItem)(Function(x) x.Address1, HeadDetailInd.Header, "ItemGroup", "Address 1")
-            .Add(Of TItem)(Function(x) x.Address2, HeadDetailInd.Header, "ItemGroup", "Address 2")
-            .Add(Of TItem)(Function(x) x.Address3, HeadDetailInd.Header, "ItemGroup", "Address 3")
-            .Add(Of TItem)(Function(x) x.Address4, HeadDetailInd.Header, "ItemGroup", "Address 4")
         End With
         Return metaData
     End Function

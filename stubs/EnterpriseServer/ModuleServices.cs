@@ -52,7 +52,7 @@ namespace Prilelia.EnterpriseServer.StandIn
             behavior.InstanceContextMode = InstanceContextMode.Single;
             behavior.ConcurrencyMode = ConcurrencyMode.Multiple;
             host.Description.Behaviors.Find<ServiceDebugBehavior>().HttpHelpPageEnabled = false;
-            host.AddServiceEndpoint(Contract, binding, "").Behaviors.Add(this);
+            Program.SerializeAsTheClient(host.AddServiceEndpoint(Contract, binding, "")).Behaviors.Add(this);
             host.Open();
             return host;
         }

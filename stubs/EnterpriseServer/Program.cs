@@ -13,6 +13,8 @@ using System;
 using System.IO;
 using System.Linq;
 using System.ServiceModel;
+using System.ServiceModel.Description;
+using Prilelia.Excelerator.Enterprise.Common.Core;
 using System.Threading;
 using Prilelia.Enterprise.Types;
 
@@ -58,10 +60,22 @@ namespace Prilelia.EnterpriseServer.StandIn
         private static ServiceHost Open(object service, Type contract, string address, System.ServiceModel.Channels.Binding binding)
         {
             var host = new ServiceHost(service, new Uri(address));
-            host.Description.Behaviors.Find<System.ServiceModel.Description.ServiceDebugBehavior>().HttpHelpPageEnabled = false;
-            host.AddServiceEndpoint(contract, binding, "");
+            host.Description.Behaviors.Find<ServiceDebugBehavior>().HttpHelpPageEnabled = false;
+            SerializeAsTheClient(host.AddServiceEndpoint(contract, binding, ""));
             host.Open();
             return host;
+        }
+
+        /// <summary>
+        /// The client's serializer (112's ChannelBase): references kept, and the contract's known
+        /// types given to every operation, also those of an inherited interface.
+        /// </summary>
+        public static ServiceEndpoint SerializeAsTheClient(ServiceEndpoint endpoint)
+        {
+            foreach (var operation in endpoint.Contract.Operations)
+                operation.Behaviors.Remove<DataContractSerializerOperationBehavior>();
+            ChannelBase<object>.SetDataContractSerializerBehavior(endpoint.Contract);
+            return endpoint;
         }
     }
 }

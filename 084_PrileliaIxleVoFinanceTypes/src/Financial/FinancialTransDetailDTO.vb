@@ -78,6 +78,7 @@ Namespace Financial
         ''' <summary>
         ''' Vat code.
         ''' </summary>
+        <DTOField("VAT Code")>
         Public Overridable Property VATCode As String Implements IFinancialTransDetail.VATCode
 
         ''' <summary>

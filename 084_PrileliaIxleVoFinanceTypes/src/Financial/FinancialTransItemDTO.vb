@@ -27,9 +27,13 @@ Public MustInherit Class FinancialTransItemDTO
     ''' neither writes nor reads them.
     ''' </summary>
     Public Property AccountDTO As AccountBaseDTO Implements IFinancialTransItem.AccountDTO
+    <DTOField("Address 1")>
     Public Property Address1 As String Implements IFinancialTransItem.Address1
+    <DTOField("Address 2")>
     Public Property Address2 As String Implements IFinancialTransItem.Address2
+    <DTOField("Address 3")>
     Public Property Address3 As String Implements IFinancialTransItem.Address3
+    <DTOField("Address 4")>
     Public Property Address4 As String Implements IFinancialTransItem.Address4
     <DTOField("Effective Date")>
     Public Property EffectiveDate() As Date? Implements IFinancialTransItem.EffectiveDate
@@ -37,8 +41,11 @@ Public MustInherit Class FinancialTransItemDTO
     Public Property Dated() As Date? Implements IFinancialTransItem.Dated
     <DTOField("Transaction Period")>
     Public Property TransPeriod As String Implements IFinancialTransItem.TransPeriod
+    <DTOField("Transaction Year")>
     Public Overridable Property TransYear As String Implements IFinancialTransItem.TransYear
+    <DTOField("Item Total")>
     Public Property UserItemTotal() As Double? Implements IFinancialTransItem.UserItemTotal
+    <DTOField("Item VAT Total")>
     Public Property UserItemVATTotal() As Double? Implements IFinancialTransItem.UserItemVATTotal
     Public Property ItemTotal As Double Implements IFinancialTransItem.ItemTotal
     Public Property CurrencyItemTotal As Double Implements IFinancialTransItem.CurrencyItemTotal

@@ -634,7 +634,7 @@ Namespace PurchaseOrders
       Set(ByVal Value As String)
         ' A value longer than 10 characters raises through Err.Raise with vbObjectError, and the
         ' previous code is kept. Analysis2 and Analysis3 follow the same rule.
-        If Value.Length > 10 Then
+        If Value IsNot Nothing AndAlso Value.Length > 10 Then
           Err.Raise(vbObjectError, "PODetailDTO.Analysis1",
                     "Analysis1: " & Value & " has invalid length " & Value.Length)
         End If
@@ -647,7 +647,7 @@ Namespace PurchaseOrders
         Return _analysis2
       End Get
       Set(ByVal Value As String)
-        If Value.Length > 10 Then
+        If Value IsNot Nothing AndAlso Value.Length > 10 Then
           Err.Raise(vbObjectError, "PODetailDTO.Analysis2",
                     "Analysis2: " & Value & " has invalid length " & Value.Length)
         End If
@@ -660,7 +660,7 @@ Namespace PurchaseOrders
         Return _analysis3
       End Get
       Set(ByVal Value As String)
-        If Value.Length > 10 Then
+        If Value IsNot Nothing AndAlso Value.Length > 10 Then
           Err.Raise(vbObjectError, "PODetailDTO.Analysis3",
                     "Analysis3: " & Value & " has invalid length " & Value.Length)
         End If

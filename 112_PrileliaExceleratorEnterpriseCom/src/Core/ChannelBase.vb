@@ -48,6 +48,7 @@ Namespace Core
 
 			Dim factoryChannel As New ChannelFactory(Of T)(binding, endpointAddr)
 			factoryChannel.Endpoint.Behaviors.Add(MessageInspector)
+			SetDataContractSerializerBehavior(factoryChannel.Endpoint.Contract)
 			' Only the channel is kept; the factory is not stored.
 			_channel = factoryChannel.CreateChannel()
 			Return _channel
@@ -76,9 +77,14 @@ Namespace Core
 			End Try
 		End Function
 
-		Private Shared Sub SetDataContractSerializerBehavior(contractDescription As ContractDescription)
+		Public Shared Sub SetDataContractSerializerBehavior(contractDescription As ContractDescription)
 			' Use our own ReferencePreservingDataContractSerializerOperationBehavior to preserve references during serialization.
+			' The contract's known types reach every operation, also those of an inherited interface.
+			Dim knownTypes = contractDescription.ContractType.GetCustomAttributes(GetType(ServiceKnownTypeAttribute), True).Cast(Of ServiceKnownTypeAttribute)().Where(Function(a) a.Type IsNot Nothing)
 			For Each operation As OperationDescription In contractDescription.Operations
+				For Each known In knownTypes.Where(Function(a) Not operation.KnownTypes.Contains(a.Type))
+					operation.KnownTypes.Add(known.Type)
+				Next
 				operation.Behaviors.Add(New ReferencePreservingDataContractSerializerOperationBehavior(operation))
 			Next operation
 		End Sub

@@ -30,7 +30,7 @@ Namespace IxleVoExchangeRates
         End Function
 
         Private Function Download(code As String) As List(Of ExchangeRateDTO)
-            Return _api.Download(New ExchangeRateDownloadRanges() With {.FromCode = code, .ToCode = code, .FromYear = "26", .ToYear = "26"})
+            Return _api.Download(New ExchangeRateDownloadRanges() With {.FromCode = code, .ToCode = code, .FromYear = "26", .ToYear = "26", .FromType = "SPT", .ToType = "SPT"})
         End Function
 
         <Fact>
