@@ -1,7 +1,8 @@
 Option Explicit On
 
 Imports Prilelia.IxleVo.Finance.Types.BudgetActuals
-Imports Prilelia.Excelerator.MetaData
+Imports Prilelia.Excelerator.Types.MetaData
+Imports Prilelia.Excelerator.IxleVo.Finance
 Imports Prilelia.Excelerator.Browses
 
 ''' <summary>
@@ -39,7 +40,7 @@ Public Class ExcelMetaDataSource
 
 #Region "Public Properties"
 
-    Public Property NominalCodeBrowse As IBrowse
+    Public Property NominalCodeBrowse As Types.Interfaces.IBrowse
 
 
 #End Region
@@ -100,11 +101,11 @@ Public Class ExcelMetaDataSource
             ' The three actuals blocks share AddPeriods. The PeriodType argument picks which
             ' summary fields and which legacy name prefix are used, and the group constant
             ' places the fields under the matching heading.
-            AddPeriods(Utils.GetFullPropertyName(Of BudgetActualsDTO)(Function(x) x.CurrentYearActuals), ExcelMetaDataSource.CYA, excelMetaData.MetaDataFields, ExcelMetaDataSource.PeriodType.Current)
+            AddPeriods(ExUtils.GetFullPropertyName(Of BudgetActualsDTO)(Function(x) x.CurrentYearActuals), ExcelMetaDataSource.CYA, excelMetaData.MetaDataFields, ExcelMetaDataSource.PeriodType.Current)
 
-            AddPeriods(Utils.GetFullPropertyName(Of BudgetActualsDTO)(Function(x) x.PreviousYearActuals), ExcelMetaDataSource.PYA, excelMetaData.MetaDataFields, ExcelMetaDataSource.PeriodType.Previous)
+            AddPeriods(ExUtils.GetFullPropertyName(Of BudgetActualsDTO)(Function(x) x.PreviousYearActuals), ExcelMetaDataSource.PYA, excelMetaData.MetaDataFields, ExcelMetaDataSource.PeriodType.Previous)
 
-            AddPeriods(Utils.GetFullPropertyName(Of BudgetActualsDTO)(Function(x) x.FutureYearActuals), ExcelMetaDataSource.FYA, excelMetaData.MetaDataFields, ExcelMetaDataSource.PeriodType.Future)
+            AddPeriods(ExUtils.GetFullPropertyName(Of BudgetActualsDTO)(Function(x) x.FutureYearActuals), ExcelMetaDataSource.FYA, excelMetaData.MetaDataFields, ExcelMetaDataSource.PeriodType.Future)
 
             AddDownloadParameters(excelMetaData.MetaDataFields)
 
@@ -185,51 +186,51 @@ Public Class ExcelMetaDataSource
                     ' Legacy range names must match the names in existing workbooks character
                     ' for character, including their spelling. Renaming one stops older
                     ' workbooks from mapping to this field.
-                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.CurrentPeriodBalance", parentRangeName), 1, group:=group) With {.AddDownloadOnly = False, _
+                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.CurrentPeriodBalance", parentRangeName), HeadDetailInd.Detail, Nothing, group) With {.AddMirrorDownload = False, _
                             .OverrideRangeName = Nothing, .PreviousVersionRangeName = "current_per_acutal"})
-                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.YearToDateBalance", parentRangeName), 1, group:=group) With {.AddDownloadOnly = False, _
+                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.YearToDateBalance", parentRangeName), HeadDetailInd.Detail, Nothing, group) With {.AddMirrorDownload = False, _
                         .OverrideRangeName = Nothing, .PreviousVersionRangeName = "ytd_actuals"})
-                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.YearTotal", parentRangeName), 1, group:=group) With {.AddDownloadOnly = False, _
+                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.YearTotal", parentRangeName), HeadDetailInd.Detail, Nothing, group) With {.AddMirrorDownload = False, _
                            .OverrideRangeName = Nothing, .PreviousVersionRangeName = "total_year_move"})
-                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.CurrentBalance", parentRangeName), 1, group:=group) With {.AddDownloadOnly = False, _
+                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.CurrentBalance", parentRangeName), HeadDetailInd.Detail, Nothing, group) With {.AddMirrorDownload = False, _
                         .OverrideRangeName = Nothing, .PreviousVersionRangeName = "current_balance"})
-                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.OpeningYearBalance", parentRangeName), 1, group:=group) With {.AddDownloadOnly = False, _
+                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.OpeningYearBalance", parentRangeName), HeadDetailInd.Detail, Nothing, group) With {.AddMirrorDownload = False, _
                         .OverrideRangeName = Nothing, .PreviousVersionRangeName = "opening_year_bal"})
-                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.ClosingYearBalance", parentRangeName), 1, group:=group) With {.AddDownloadOnly = False, _
+                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.ClosingYearBalance", parentRangeName), HeadDetailInd.Detail, Nothing, group) With {.AddMirrorDownload = False, _
                         .OverrideRangeName = Nothing, .PreviousVersionRangeName = "closing_balance"})
                     previousPeriodOldNameVersion = "period_actual"
                 Case ExcelMetaDataSource.PeriodType.Previous
-                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.CurrentPeriodBalance", parentRangeName), 1, group:=group) With {.AddDownloadOnly = False, _
+                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.CurrentPeriodBalance", parentRangeName), HeadDetailInd.Detail, Nothing, group) With {.AddMirrorDownload = False, _
                         .OverrideRangeName = Nothing, .PreviousVersionRangeName = "prev_curr_per_acutal"})
-                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.YearToDateBalance", parentRangeName), 1, group:=group) With {.AddDownloadOnly = False, _
+                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.YearToDateBalance", parentRangeName), HeadDetailInd.Detail, Nothing, group) With {.AddMirrorDownload = False, _
                         .OverrideRangeName = Nothing, .PreviousVersionRangeName = "prev_ytd_actuals"})
-                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.YearTotal", parentRangeName), 1, group:=group) With {.AddDownloadOnly = False, _
+                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.YearTotal", parentRangeName), HeadDetailInd.Detail, Nothing, group) With {.AddMirrorDownload = False, _
                            .OverrideRangeName = Nothing, .PreviousVersionRangeName = "prev_total_year_move"})
-                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.OpeningYearBalance", parentRangeName), 1, group:=group) With {.AddDownloadOnly = False, _
+                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.OpeningYearBalance", parentRangeName), HeadDetailInd.Detail, Nothing, group) With {.AddMirrorDownload = False, _
                         .OverrideRangeName = Nothing, .PreviousVersionRangeName = "prev_year_open_bal"})
-                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.Adjustments", parentRangeName), 1, group:=group) With {.AddDownloadOnly = False, _
+                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.Adjustments", parentRangeName), HeadDetailInd.Detail, Nothing, group) With {.AddMirrorDownload = False, _
                         .OverrideRangeName = Nothing, .PreviousVersionRangeName = "prev_year_adj"})
                     previousPeriodOldNameVersion = "prev_year_moveme"
                 Case ExcelMetaDataSource.PeriodType.Future
-                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.CurrentPeriodBalance", parentRangeName), 1, group:=group) With {.AddDownloadOnly = False, _
+                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.CurrentPeriodBalance", parentRangeName), HeadDetailInd.Detail, Nothing, group) With {.AddMirrorDownload = False, _
                         .OverrideRangeName = Nothing, .PreviousVersionRangeName = "future_current_per_acutal"})
-                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.YearToDateBalance", parentRangeName), 1, group:=group) With {.AddDownloadOnly = False, _
+                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.YearToDateBalance", parentRangeName), HeadDetailInd.Detail, Nothing, group) With {.AddMirrorDownload = False, _
                         .OverrideRangeName = Nothing, .PreviousVersionRangeName = "future_ytd_actuals"})
-                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.YearTotal", parentRangeName), 1, group:=group) With {.AddDownloadOnly = False, _
+                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.YearTotal", parentRangeName), HeadDetailInd.Detail, Nothing, group) With {.AddMirrorDownload = False, _
                         .OverrideRangeName = Nothing, .PreviousVersionRangeName = "future_total_year_move"})
                     previousPeriodOldNameVersion = "futr_year_moveme"
                 Case ExcelMetaDataSource.PeriodType.Budget
                     ' The "{0}" in budget legacy names is left in place so that each of the
                     ' repeated budget entries can fill in its own number.
-                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.CurrentPeriodBalance", parentRangeName), 1, group:=group) With {.AddDownloadOnly = False, _
+                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.CurrentPeriodBalance", parentRangeName), HeadDetailInd.Detail, Nothing, group) With {.AddMirrorDownload = False, _
                         .OverrideRangeName = Nothing, .PreviousVersionRangeName = "current_per_budget{0}"})
-                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.YearToDateBalance", parentRangeName), 1, group:=group) With {.AddDownloadOnly = False, _
+                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.YearToDateBalance", parentRangeName), HeadDetailInd.Detail, Nothing, group) With {.AddMirrorDownload = False, _
                         .OverrideRangeName = Nothing, .PreviousVersionRangeName = "ytd_budget{0}"})
-                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.YearTotal", parentRangeName), 1, group:=group) With {.AddDownloadOnly = False, _
+                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.YearTotal", parentRangeName), HeadDetailInd.Detail, Nothing, group) With {.AddMirrorDownload = False, _
                         .OverrideRangeName = Nothing, .PreviousVersionRangeName = "annual_budget{0}"})
-                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.OpeningYearBalance", parentRangeName), 1, group:=group) With {.AddDownloadOnly = False, _
+                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.OpeningYearBalance", parentRangeName), HeadDetailInd.Detail, Nothing, group) With {.AddMirrorDownload = False, _
                         .OverrideRangeName = Nothing, .PreviousVersionRangeName = "down_opening_bal{0}"})
-                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.Adjustments", parentRangeName), 1, group:=group) With {.AddDownloadOnly = False, _
+                    .Add(New ExcelBasicMetaDataField(String.Format("{0}.Adjustments", parentRangeName), HeadDetailInd.Detail, Nothing, group) With {.AddMirrorDownload = False, _
                         .OverrideRangeName = Nothing, .PreviousVersionRangeName = "down_adjustment{0}"})
                     previousPeriodOldNameVersion = "down_budget_period{0}"
             End Select
@@ -243,7 +244,7 @@ Public Class ExcelMetaDataSource
                 ' "period_actual03". For budgets the prefix already holds "{0}", which
                 ' String.Format does not re-parse, so it stays literal:
                 ' "down_budget_period{0}03".
-                .Add(New ExcelBasicMetaDataField(String.Format("{0}.Period{1:D2}", parentRangeName, i), 1, group:=group) With {.AddDownloadOnly = False, .OverrideRangeName = Nothing, _
+                .Add(New ExcelBasicMetaDataField(String.Format("{0}.Period{1:D2}", parentRangeName, i), HeadDetailInd.Detail, Nothing, group) With {.AddMirrorDownload = False, .OverrideRangeName = Nothing, _
                     .PreviousVersionRangeName = If(typeOfPeriod = ExcelMetaDataSource.PeriodType.Budget, String.Format("{0}{1:D2}", previousPeriodOldNameVersion, i), String.Format("{0}{1:D2}", previousPeriodOldNameVersion, i))})
             Next
         End With

@@ -24,8 +24,8 @@ Imports Prilelia.IxleVo.Finance.Types.Financial
 Imports Prilelia.IxleVo.Finance.Types.GL
 Imports Prilelia.Wpf
 
-Public Class Excelerator
-    Inherits ExceleratorBase
+Partial Public Class Excelerator
+    Inherits IxleVo.ExceleratorBase
 
     Private Const NUM_BUDGETS As Integer = 18
 
@@ -98,7 +98,7 @@ Public Class Excelerator
 
     Public Property CurrentApplication As Excel.Application
         Get
-            If _currentApplication Is Nothing Then _currentApplication = CType(SpreadsheetIO, ExcelSpreadsheetIO).CurrentApplication
+            If _currentApplication Is Nothing Then _currentApplication = Autofac.ResolutionExtensions.Resolve(Of Excel.Application)(ModuleScope)
             Return _currentApplication
         End Get
         Set
@@ -106,11 +106,9 @@ Public Class Excelerator
         End Set
     End Property
 
-    Protected Overrides ReadOnly Property SavedMessage As String
-        Get
+    Protected Overrides Function SavedMessage(result As IMainBusinessObject) As String
             Return If(TypeOf BusinessDTO Is NLJournalBaseDTO, $"{CType(BusinessDTO, NLJournalBaseDTO).NLJournalsList.First.ItemNo} is saved", String.Empty)
-        End Get
-    End Property
+    End Function
 
     Public ReadOnly Property ActiveSheet As Excel.Worksheet
         Get
@@ -197,7 +195,7 @@ Public Class Excelerator
         End With
 
         If useSpreadsheetPostingCodes Then
-            Dim PostingCodes As String = SpreadsheetIOAPI.RangeNames.FullRangeName(ExcelMetaData(MetaData.Utils.GetFullPropertyName(Of BudgetActualsDTO)(Function(d) d.Code)).RangeName)
+            Dim PostingCodes As String = RangeNames.FullRangeName(ExcelMetaData(MetaData.Utils.GetFullPropertyName(Of BudgetActualsDTO)(Function(d) d.Code)).RangeName)
             Dim sCode As String
             Dim CodeArray As List(Of CodeListItem) = New List(Of CodeListItem)
             For i As Integer = 1 To SpreadsheetIO.GetRowCount(PostingCodes)
@@ -225,7 +223,7 @@ Public Class Excelerator
             CustomMessage.ShowInformation("No data found")
             Return 0
         End If
-        SpreadsheetIOAPI.PutDTOListToSheet(colBudgetActuals)
+        SpreadsheetIOAPI.PutDTOListToSheet(colBudgetActuals, 1)
 
         Return colBudgetActuals.Count
     End Function
@@ -260,14 +258,14 @@ Public Class Excelerator
             Dim AccountCodeSheet As Boolean
 
             sValues = SpreadsheetIO.GetActiveRangeValue
-            AccountCodeSheet = Not SpreadsheetIOAPI.RangeGroupStatus.PropertyExists(Of BudgetActualsDTO)(Function(x) x.Code)
+            AccountCodeSheet = Not RangeGroupStatus.PropertyExists(Of BudgetActualsDTO)(Function(x) x.Code)
             TransactionRange.CodeListType = If(AccountCodeSheet, CodeListType.CostCentre, CodeListType.Nominal)
 
             Dim CurrentSheet As String = Nothing
             Dim CurrentRange As String = Nothing
             Dim CheckRanges As Boolean = True
             Dim iBudget As Double = 0.0
-            Dim ExcelMeta As ExcelMetaDataField
+            Dim ExcelMeta As Types.MetaData.ExcelMetaDataField
 
             For Each r As Excel.Range In CType(ActiveSheet.Application.Selection, Excel.Range)
 
@@ -474,6 +472,7 @@ Public Class Excelerator
     Public Overrides Function BrowseAvailableForThisRange() As Boolean
         Dim Result As Boolean
 
+        _postingExcelMeta = Nothing
         Result = MyBase.BrowseAvailableForThisRange
 
         If Not Result Then
@@ -483,11 +482,11 @@ Public Class Excelerator
 
             CustomSpreadSheetObjProvider.DefineRanges()
 
-            CurrentExcelMeta = CustomSpreadSheetObjProvider.GetSpreadSheetIOAPI.InAnyRange(OffsetInBrowseRange)
+            _postingExcelMeta = CustomSpreadSheetObjProvider.GetSpreadSheetIOAPI.InAnyRange(OffsetInBrowseRange)
 
-            If CurrentExcelMeta Is Nothing Then Return False
+            If _postingExcelMeta Is Nothing Then Return False
 
-            If String.IsNullOrWhiteSpace(CurrentExcelMeta.ExcelData.BrowseColumn) And CurrentExcelMeta.ExcelData.BrowseObject Is Nothing Then
+            If String.IsNullOrWhiteSpace(_postingExcelMeta.ExcelData.BrowseColumn) And _postingExcelMeta.ExcelData.BrowseObject Is Nothing Then
                 Return False
             End If
 
@@ -497,27 +496,29 @@ Public Class Excelerator
         End If
     End Function
 
-    Protected Overrides Function CreateBrowseObject(ByVal enteredValue As String, ByVal filterIfOneFound As Boolean) As IBrowse
-        Dim retVal As IBrowse
+    Protected Overrides Function CreateBrowseObject(ByVal enteredValue As String, ByVal filterIfOneFound As Boolean) As Types.Interfaces.IBrowse
+        Dim retVal As Browses.IBrowse
 
-        If ExcelMetaData.Contains(CurrentExcelMeta.PropertyName.FullName) Then Return MyBase.CreateBrowseObject(enteredValue, filterIfOneFound)
+        If _postingExcelMeta Is Nothing Then Return MyBase.CreateBrowseObject(enteredValue, filterIfOneFound)
 
         CustomSpreadSheetObjProvider.DefineRanges()
 
         'Return the range when the item can be found in sheet A and sheet b when sheet A is active and vice versa
-        If CustomSpreadSheetObjProvider.GetSpreadSheetIOAPI.ExcelMetaData.Contains(CurrentExcelMeta.PropertyName.FullName) Then
-            retVal = CurrentExcelMeta.ExcelData.BrowseObject
+        If CustomSpreadSheetObjProvider.GetSpreadSheetIOAPI.ExcelMetaData.Contains(_postingExcelMeta.PropertyName.FullName) Then
+            retVal = _postingExcelMeta.ExcelData.BrowseObject
             retVal.SpreadsheetIOAPI = CustomSpreadSheetObjProvider.GetSpreadSheetIOAPI
             retVal.Index = OffsetInBrowseRange
-            retVal.CurrentRange = CurrentExcelMeta
+            retVal.CurrentRange = _postingExcelMeta
             retVal.EnteredValue = enteredValue
             retVal.DontFilterIfOneFound = filterIfOneFound
             retVal.IsFastEntry = SpreadsheetAPI.CheckFastEntry AndAlso IsFastEntry
-            retVal.ProgressPublisher = Me
-            retVal.UseMultiSelection = CustomSpreadSheetObjProvider.GetSpreadSheetIOAPI.RangeGroupStatus.StatusList(CurrentExcelMeta.PropertyName.FullName).RangeSize > 1
+            retVal.ProgressPublisher = TryCast(Me, DTO.Base.Interfaces.IProgressPublisher)
+            retVal.UseMultiSelection = CustomSpreadSheetObjProvider.GetSpreadSheetIOAPI.RangeGroupStatus.StatusList(_postingExcelMeta.PropertyName.FullName).RangeSize > 1
             retVal.ProgramName = ProgramName
 
-            Return retVal
+            ' A browse of the posting sheet is shown here: the base shows the sheet's own browses.
+            retVal.DisplayBrowse()
+            Return Nothing
         Else
             Return Nothing
         End If
@@ -544,9 +545,9 @@ Public Class Excelerator
         Dim adjustmentTotal As Dictionary(Of String, Double)
         Dim CodeRowCount As Integer
         Dim CodePropertyName As String
-        Dim ExcelMeta As ExcelMetaDataField
+        Dim ExcelMeta As Types.MetaData.ExcelMetaDataField
 
-        For Each dto In sheetDTO.NewTransactionList
+        For Each dto As PostingTransactionDTO In sheetDTO.NewTransactionList
             If Not dto Is Nothing Then
                 If Not String.IsNullOrWhiteSpace(dto.PostingCode) Then
                     If dto.TransactionValue IsNot Nothing Then
@@ -896,17 +897,17 @@ Public Class Excelerator
         ElseIf propName = MetaData.Utils.GetFullPropertyName(Of BudgetActualsDTO)(Function(x) x.PreviousYearMovement.PeriodIndex) Then
             sSQL = "prev_year_moveme" & sYTDPeriod
         Else
-            sSQL = (From exmeta As ExcelMetaDataField In ExcelMetaData Where exmeta.RangeName = sRangeName).First.ExcelData.PreviousVersionRangeName
+            sSQL = (From exmeta As Types.MetaData.ExcelMetaDataField In ExcelMetaData Where exmeta.RangeName = sRangeName).First.ExcelData.PreviousVersionRangeName
         End If
 
         sMappedColumn = sSQL
         Return sMappedColumn
     End Function
 
-    Public Overrides Sub ValidateRanges()
+    Public Overrides Function ValidateRanges() As IList(Of DTO.Base.ErrorMessageDTO)
         DefineRanges()
-        SpreadsheetAPI.ValidateRanges()
-    End Sub
+        Return MyBase.ValidateRanges()
+    End Function
 
     Public Sub AdjustmentJournal()
         SaveBatch()

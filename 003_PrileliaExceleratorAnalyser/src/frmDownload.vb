@@ -29,7 +29,7 @@ Friend Class frmDownload
     Private Const NUMBER_CONDITIONS As Short = 3
 
     Property BudgetDownloadView As BudgetDownloadView
-    Public Property ExcelMetaData As ExcelMetaData
+    Public Property ExcelMetaData As Types.MetaData.ExcelMetaDataDTO
     Public Property ConditionsList As List(Of Condition)
     Public Property BudgetCodes As List(Of BudgetActuals.BudgetBrowseDTO)
     Public Property PeriodList As List(Of String)
@@ -373,7 +373,7 @@ Friend Class frmDownload
 
                         ' Offers only value properties from the current or previous year actuals
                         ' groups, excluding closing_balance.
-                        If metaDataField.PropertyType = PropertyType.Value AndAlso
+                        If Not {PropertyType.Complex, PropertyType.Array, PropertyType.ChildList}.Contains(metaDataField.PropertyType) AndAlso
                           metaDataField.ExcelData.DisplayGroup <> "budget_up" AndAlso
                           (metaDataField.ExcelData.DisplayGroup = "CurrentYearActuals" Or
                            metaDataField.ExcelData.DisplayGroup = "PreviousYearActuals") AndAlso

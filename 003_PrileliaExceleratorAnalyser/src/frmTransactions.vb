@@ -21,7 +21,7 @@ Friend Class frmTransactions
 
     Public Property BudgetActualsAPI As BudgetActuals.IBudgetActualsAPI
     Public Property ExConfiguration As IExConfiguration
-    Public Property ExcelMetaData As ExcelMetaData
+    Public Property ExcelMetaData As Types.MetaData.ExcelMetaDataDTO
     Public Property SpreadsheetAPI As ISpreadsheetAPI
     Public Property SpreadsheetIOAPI As SpreadsheetInterface.SpreadsheetIOAPI
 

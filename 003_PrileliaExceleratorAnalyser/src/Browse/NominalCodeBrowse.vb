@@ -83,7 +83,7 @@ Namespace Browse
 
             ' The description is only written when the sheet's metadata has a Description range;
             ' otherwise it is dropped without any error.
-            If SpreadsheetIOAPI.ExcelMetaData.Contains(Utils.GetFullPropertyName(Of BudgetActualsDTO)(Function(x) x.Description)) Then
+            If RangeGroupStatusCache.GetData().PropertyExists(Of BudgetActualsDTO)(Function(x) x.Description) Then
                 SpreadsheetIOAPI.PutValue(Of BudgetActualsDTO)(
                     useIndex,
                     Function(x) x.Description,
