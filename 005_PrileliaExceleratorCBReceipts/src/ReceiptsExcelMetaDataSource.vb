@@ -72,6 +72,11 @@ Public Class ReceiptsExcelMetaDataSource
             .Add(Of CBItemDTO)(Function(x) x.Address5, HeadDetailInd.Detail, "AddressGroup")
             .Add(Of CBItemDTO)(Function(x) x.Address6, HeadDetailInd.Detail, "AddressGroup")
 
+            ' The company each receipt is posted to (the module reads it while it loads the sheet), and
+            ' the multi-company reference that a save writes back and a download asks for.
+            .Add(Of CBItemDTO)(Function(x) x.Company, HeadDetailInd.Header, "ItemGroup", "Company")
+            .Add(Of CBReceiptsBaseDTO)(Function(x) x.Reference, HeadDetailInd.HeaderOnly, "BatchGroup", "Reference")
+
             ' Built by an overridable function, so a subclass can change the payer range
             ' without replacing GetMetaData.
             .Add(PayerDesc)

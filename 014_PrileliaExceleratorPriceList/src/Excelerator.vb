@@ -401,6 +401,14 @@ Public Class Excelerator
         DefineRanges(ForcePreviousRanges OrElse (SupportPreviousRanges AndAlso OptionsConfigurationProvider.GetBooleanValue("UseOldRangeFormat")), OptionsConfigurationProvider.GetBooleanValue(V1FormatRangesKeyName))
     End Sub
 
+    ''' <summary>
+    ''' The server saves every list of the batch in one transaction and marks none of them: a batch
+    ''' that holds lists and came back without errors was saved.
+    ''' </summary>
+    Protected Overrides Function CheckIfAnySaved(data As MainBusinessDTO) As Boolean
+        Return Not data.IsEmpty()
+    End Function
+
     Protected Overrides Sub UpdateSheetAfterSave(batchDto As DTO.Base.Core.IMainBusinessObject)
 
     End Sub

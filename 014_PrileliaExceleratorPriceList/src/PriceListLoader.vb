@@ -151,7 +151,12 @@ Friend Class PriceListLoader
         Dim childObject As BusinessDTO = Nothing
         Dim productServiceCode As Object
 
-        For i As Integer = 0 To CType(multiRowRangeValues(keyRange), Object(,)).Length / 2
+        ' Header fields always take the first value of each single-row range.
+        For Each row In singleRowRangeValues
+            SetValue(dto, row.Key, 1)
+        Next
+
+        For i As Integer = 1 To CType(multiRowRangeValues(keyRange), Object(,)).GetLength(0)
 
             childObject = GetChildObject(childObjectType, i, multiRowRangeValues, keyRange)
             If childObject Is Nothing Then Continue For
@@ -161,18 +166,12 @@ Friend Class PriceListLoader
             productServiceCode = childObject.GetType().GetProperty("ProductServiceCode").GetValue(childObject)
 
             ' Rows that already carry a product/service code are added as detail lines as they
-            ' are, without header values being set.
+            ' are.
             If productServiceCode IsNot Nothing Then
                 CObj(dto).PriceListDetailList.Add(childObject)
                 Continue For
             End If
 
-            For Each row In singleRowRangeValues
-
-                ' Header fields always take the first value of each single-row range.
-                SetValue(dto, row.Key, 0)
-
-            Next
             If populateDetails Then
                 For Each row In multiRowRangeValues
 
@@ -186,8 +185,7 @@ Friend Class PriceListLoader
                 childObject = Nothing
 
             Else
-                ' Without details, only the first row that has no code is used to fill the
-                ' header.
+                ' Without details, reading stops at the first row that has no code.
                 Exit For
             End If
         Next
@@ -201,6 +199,8 @@ Friend Class PriceListLoader
         ' A row whose key cell in column 1 is empty is skipped.
         If multiRowRangeValues(keyRange)(index, 1) Is Nothing Then Return Nothing
         childObject = Activator.CreateInstance(childObjectType)
+        ' The line's row in the ranges, as the sheet writer reads it back (SourceID) and errors are placed.
+        childObject.SourceId = index
         For Each multiRowRange In multiRowRangeValues
             SetValue(childObject, multiRowRange.Key, index)
         Next

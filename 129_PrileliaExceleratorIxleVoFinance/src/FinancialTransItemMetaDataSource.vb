@@ -5,7 +5,8 @@ Imports Prilelia.IxleVo.Finance.Types.Financial
 ''' The layout of a finance transaction sheet: an item (document) a row group under "ItemGroup"
 ''' with its analysis under "AnalysisGroup", and its detail lines under "DetailGroup" with theirs
 ''' under "DetailAnalysisGroup". A module's source changes the headings, columns and groups that
-''' differ through the overridable parts; the key range is the detail's transaction value.
+''' differ through the overridable parts; the key range is the detail's transaction value. A new
+''' item number or account on a row starts a new item, as any other item range does.
 ''' </summary>
 Public MustInherit Class FinancialTransItemMetaDataSource(Of TItem As FinancialTransItemDTO, TDetail As FinancialTransDetailDTO)
     Implements Types.Interfaces.IExcelMetaDataSource
@@ -19,7 +20,7 @@ Public MustInherit Class FinancialTransItemMetaDataSource(Of TItem As FinancialT
     End Property
 
     Protected Overridable Function CreateItemNoRange() As ExcelBasicMetaDataField
-        Return New ExcelBasicMetaDataField(ExUtils.GetFullPropertyName(Of TItem)(Function(x) x.ItemNo), HeadDetailInd.Header, "Item No.", "ItemGroup")
+        Return New ExcelBasicMetaDataField(ExUtils.GetFullPropertyName(Of TItem)(Function(x) x.ItemNo), HeadDetailInd.Header, "Item No.", "ItemGroup", ExcelSpecialProperties.IsControlRange)
     End Function
 
     Protected Overridable Function CreateTransactionValue() As ExcelBasicMetaDataField
@@ -27,7 +28,7 @@ Public MustInherit Class FinancialTransItemMetaDataSource(Of TItem As FinancialT
     End Function
 
     Protected Overridable Function CreateAccountRange() As ExcelBasicMetaDataField
-        Return New ExcelBasicMetaDataField(ExUtils.GetFullPropertyName(Of TItem)(Function(x) x.Account), HeadDetailInd.Header, "Account", "ItemGroup")
+        Return New ExcelBasicMetaDataField(ExUtils.GetFullPropertyName(Of TItem)(Function(x) x.Account), HeadDetailInd.Header, "Account", "ItemGroup", ExcelSpecialProperties.IsControlRange)
     End Function
 
     Protected Overridable Sub AddAccountNumber(metaDataList As ExcelBasicMetaDataList)

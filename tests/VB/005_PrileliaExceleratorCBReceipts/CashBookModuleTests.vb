@@ -56,6 +56,40 @@ Namespace IxleVoCashBookModule
             Assert.True(String.IsNullOrWhiteSpace(saved.Reference))
         End Sub
 
+        <Fact>
+        Public Sub TheSheetsReceiptsAreSavedAndTheirBatchNumberWrittenBack()
+            Dim excelerator = _sheet.CashBookModule(licensed:=True)
+            _sheet.Receipts(("C001", "CHQ620", 10), ("C001", "CHQ621", 20))
+
+            excelerator.SaveBatch()
+
+            Dim saved = Assert.Single(_sheet.User.Messages, Function(m) m.EndsWith(" saved"))
+            Assert.EndsWith(CStr(_sheet.Cell("J2")) & " saved", saved)
+            Assert.Equal(_sheet.Cell("J2"), _sheet.Cell("J3"))
+        End Sub
+
+        <Fact>
+        Public Sub AnUnknownCustomerOnTheSheetComesBackOnItsOwnRow()
+            Dim excelerator = _sheet.CashBookModule(licensed:=True)
+            _sheet.Receipts(("C001", "CHQ610", 10), ("C999", "CHQ611", 20))
+
+            excelerator.ValidateBatch()
+
+            ' The server's customer check names an unknown customer without a payer name twice.
+            Dim failure = Assert.Single(_sheet.User.Errors.Select(Function(e) (e.MessageId, Row:=CInt(e.SourceId))).Distinct())
+            Assert.Equal(("ValidCustomerInvalidCustomer", 2), failure) ' the receipt on the second row of the range
+        End Sub
+
+        <Fact>
+        Public Sub AnUnlicensedSaveStopsAtTheLicence()
+            Dim excelerator = _sheet.CashBookModule()
+            _sheet.Receipts(("C001", "CHQ612", 10))
+
+            Assert.Throws(Of Prilelia.API.Framework.Exceptions.PrileliaLicenceException)(Sub() excelerator.SaveBatch())
+
+            Assert.Null(_sheet.Cell("J2"))
+        End Sub
+
         ''' <summary>A receipt on bank B01 dated 12/03/2026 with one goods line of 10.</summary>
         Private Shared Function Receipt(customer As String, cheque As String) As CBReceiptsBaseDTO
             Dim receipts As New CBReceiptsBaseDTO() With {.Description = "Takings"}
