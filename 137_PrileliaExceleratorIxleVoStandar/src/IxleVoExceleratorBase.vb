@@ -69,10 +69,16 @@ Namespace Global.Prilelia.Excelerator.IxleVo
                                                                   ModuleScope.Resolve(Of IReadonlyRangeGroupStatusCache)(), ModuleScope.Resolve(Of IEventPublisher)())
         End Function
 
-        Protected ReadOnly Property OptionsConfigurationProvider As IOptionsConfigurationService
+        Private _optionsConfigurationProvider As Object
+
+        ''' <summary>The module's options; the Enterprise loader puts its provider here, with the server's options.</summary>
+        Public Property OptionsConfigurationProvider As Object
             Get
-                Return OptionsConfigurationService
+                Return If(_optionsConfigurationProvider, OptionsConfigurationService)
             End Get
+            Set(value As Object)
+                _optionsConfigurationProvider = value
+            End Set
         End Property
 
         Protected ReadOnly Property RangeGroupStatus As Types.Ranges.RangeGroupStatusDTO
