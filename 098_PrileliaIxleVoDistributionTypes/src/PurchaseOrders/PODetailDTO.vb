@@ -752,7 +752,7 @@ Namespace PurchaseOrders
         _percentageDiscount = Value
       End Set
     End Property
-    <DataMember(), DTOField("Order Line No")>
+    <DataMember(EmitDefaultValue:=False), DTOField("Order Line No")>
     Public Property OrderLineNo() As Integer
       Get
         Return _orderLineNo

@@ -50,6 +50,24 @@ Namespace EnterpriseClients
             provider.Logout()
         End Sub
 
+        <Fact>
+        Public Sub AReceiptValidatedThroughTheServerIsRefusedByItsLicenceCheck()
+            Dim provider = LogIn("CLERK", "clerk")
+            Dim excel As New Microsoft.Office.Interop.Excel.Application()
+            Dim receipts = ReceiptsModule(provider, excel)
+            Dim sheet = CType(excel.ActiveSheet, Microsoft.Office.Interop.Excel.Worksheet)
+            For Each cell In {("B1", CObj("S001")), ("B2", CObj("PO0001")), ("A5", CObj(1)), ("D5", CObj(2))}
+                sheet.Range(cell.Item1).Select()
+                sheet.Range(cell.Item1).Value = cell.Item2
+            Next
+
+            Dim refused = Assert.ThrowsAny(Of Exception)(Sub() receipts.ValidateBatch())
+
+            Assert.IsAssignableFrom(Of System.ServiceModel.FaultException)(refused)
+            Assert.Contains("Product not licenced", refused.Message)
+            provider.Logout()
+        End Sub
+
     End Class
 
 End Namespace
