@@ -13,20 +13,33 @@ Namespace EnterpriseClients
     ''' sign-in answered with the user and password the test names.
     ''' </summary>
     Public Class EnterpriseAddin
-        Implements IAuthenticationUIProvider
+        Implements IAuthenticationUIProvider, IDisposable
         Public ReadOnly Property Excel As New Microsoft.Office.Interop.Excel.Application()
         Public ReadOnly Property Addin As VelveRel.AddinModule
         Public User As String, Password As String
 
         Public Sub New()
-            Dim settings = CType(GetType(VelveRel.AddinModule).Assembly.GetType("VelveRel.My.MySettings").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
-            settings("ContainerAssembly") = "Prilelia.Excelerator.Enterprise"
+            _previousContainer = Settings("ContainerAssembly")
+            Settings("ContainerAssembly") = "Prilelia.Excelerator.Enterprise"
             Addin = New VelveRel.AddinModule()
             Addin.OnConnection(Excel)
             Addin.OnRibbonCreate("Microsoft.Excel.Workbook")
             Excel.Workbooks.Add()
             Addin.OnStartupComplete()
             Authentication.AuthenticationUIProvider = Me
+        End Sub
+
+        Private ReadOnly _previousContainer As Object
+
+        Private Shared ReadOnly Property Settings As ApplicationSettingsBase
+            Get
+                Return CType(GetType(VelveRel.AddinModule).Assembly.GetType("VelveRel.My.MySettings").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
+            End Get
+        End Property
+
+        ''' <summary>The other tests' add-ins start with the container the settings name again.</summary>
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Settings("ContainerAssembly") = _previousContainer
         End Sub
 
         Public ReadOnly Property Authentication As AuthenticationProvider
