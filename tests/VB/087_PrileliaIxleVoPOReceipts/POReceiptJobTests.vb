@@ -2,6 +2,7 @@ Imports Prilelia.IxleVo.Distribution.Types
 Imports Prilelia.IxleVo.Distribution.Types.Receipts
 Imports Prilelia.IxleVo.Common.SageConfiguration
 Imports Xunit
+Imports Tests.IxleVoModules
 
 Namespace IxleVoPOReceipts
 

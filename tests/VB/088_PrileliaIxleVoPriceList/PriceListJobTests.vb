@@ -1,6 +1,7 @@
 Imports Prilelia.DTO.Base
 Imports Prilelia.IxleVo.Finance.Types.PriceList
 Imports Xunit
+Imports Tests.IxleVoModules
 
 Namespace IxleVoPriceList
 

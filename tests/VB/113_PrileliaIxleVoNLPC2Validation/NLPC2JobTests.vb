@@ -1,6 +1,7 @@
 Imports Prilelia.IxleVo.Finance.Types
 Imports Prilelia.IxleVo.Finance.Types.GL
 Imports Xunit
+Imports Tests.IxleVoModules
 
 Namespace IxleVoNLPC2
 

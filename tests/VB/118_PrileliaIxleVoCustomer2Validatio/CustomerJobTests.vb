@@ -2,6 +2,7 @@ Imports Prilelia.IxleVo.Finance.Types
 Imports Prilelia.IxleVo.Finance.Types.Account
 Imports Prilelia.IxleVo.Finance.Types.Data
 Imports Xunit
+Imports Tests.IxleVoModules
 
 Namespace IxleVoCustomer
 

@@ -1,4 +1,5 @@
 Imports Prilelia.IxleVo.Common.SageConfiguration
+Imports Tests.IxleVoModules
 
 Namespace IxleVoSupplier
 

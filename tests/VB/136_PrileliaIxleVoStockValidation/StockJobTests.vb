@@ -2,6 +2,7 @@ Imports Prilelia.DTO.Base
 Imports Prilelia.IxleVo.Distribution.Types
 Imports Prilelia.IxleVo.Distribution.Types.ST
 Imports Xunit
+Imports Tests.IxleVoModules
 
 Namespace IxleVoStock
 

@@ -5,7 +5,7 @@ Imports Prilelia.API.Types.Licence
 Imports Prilelia.IxleVo.Common.SageConfiguration
 Imports Spring.Context.Support
 
-Namespace IxleVoNLPC2
+Namespace IxleVoModules
 
     ''' <summary>The only test double: the licence check the program hands in as "LicenceCheck".</summary>
     Public Class LicenceCheckDouble
@@ -25,7 +25,8 @@ Namespace IxleVoNLPC2
     End Class
 
     ''' <summary>
-    ''' The demo company's database, reset, and a module as its object definitions join it,
+    ''' The IxleVo server modules' tests (087, 088, 113, 118, 120, 136; their props name this file):
+    ''' the demo company's database, reset, and a module as its object definitions join it,
     ''' pointed at that database as the loader points the provider at the selected company.
     ''' </summary>
     Public MustInherit Class ModuleCompany
