@@ -22,7 +22,7 @@ port="${ENTERPRISE_PORT:-8095}"
 scripts/ixlevo-db.sh start >/dev/null
 mkdir -p build/enterprise
 cp -u stubs/EnterpriseServer/EnterpriseData.json build/enterprise/
-mono --debug build/ixlevo/Prilelia.EnterpriseServer.StandIn.exe build/enterprise/EnterpriseData.json "$port" > build/enterprise/server.log 2>&1 &
+mono --debug build/ixlevo/Prilelia.EnterpriseServer.StandIn.exe build/enterprise/EnterpriseData.json "$port" "${IXLEVO_DB_PORT:-3307}" > build/enterprise/server.log 2>&1 &
 server=$!
 trap 'kill $server 2>/dev/null || true' EXIT
 for _ in $(seq 150); do grep -q "stand-in at" build/enterprise/server.log 2>/dev/null && break; kill -0 $server 2>/dev/null || break; sleep 0.2; done

@@ -15,7 +15,7 @@ namespace Prilelia.EnterpriseServer.StandIn
         public List<RoleRow> Roles { get; set; } = new List<RoleRow>();
         public List<CompanyRow> Companies { get; set; } = new List<CompanyRow>();
         public List<ApplicationRow> Applications { get; set; } = new List<ApplicationRow>();
-        /// <summary>What a company's connection adds to its server and database: port, user, password.</summary>
+        /// <summary>What a company's connection adds to its server, port and database: user, password.</summary>
         public string DatabaseLogin { get; set; }
 
         [JsonIgnore] public string FileName { get; private set; }

@@ -146,7 +146,7 @@ namespace Prilelia.EnterpriseServer.StandIn
             if (row == null || !Server.Data.Role(user.RoleId).Companies.Contains(company))
                 throw Server.Fault("The company " + company + " is not authorised for " + user.UserId + ".");
             var provider = (SageDBProvider)Context.GetObject("SageDBProvider");
-            provider.ConnectionString = "Server=" + row.Server + ";Database=" + row.DbName + ";" + Server.Data.DatabaseLogin;
+            provider.ConnectionString = "Server=" + row.Server + ";Port=" + Server.DatabasePort + ";Database=" + row.DbName + ";" + Server.Data.DatabaseLogin;
         }
     }
 }

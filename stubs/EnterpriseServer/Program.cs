@@ -3,12 +3,13 @@
 // <address>/<application>/IPServices, and each module's API at <address>/<application>/<service>
 // (ModuleServices.cs), on this machine's loopback address.
 //
-//   mono Prilelia.EnterpriseServer.StandIn.exe [DATAFILE] [PORT]
+//   mono Prilelia.EnterpriseServer.StandIn.exe [DATAFILE] [PORT] [DATABASEPORT]
 //
 // DATAFILE defaults to EnterpriseData.json beside the program (password changes are written back
 // to it); the templates are the files under EnterpriseTemplates/<application>/ beside the program.
 // PORT defaults to 8095, so the client's appSetting EnterpriseServiceUrl is
-// http://127.0.0.1:8095/Enterprise.
+// http://127.0.0.1:8095/Enterprise. DATABASEPORT is the port of the companies' database server
+// (scripts/ixlevo-db.sh's $IXLEVO_DB_PORT), default 3307.
 using System;
 using System.IO;
 using System.Linq;
@@ -27,6 +28,7 @@ namespace Prilelia.EnterpriseServer.StandIn
             var folder = AppDomain.CurrentDomain.BaseDirectory;
             var dataFile = args.Length > 0 ? args[0] : Path.Combine(folder, "EnterpriseData.json");
             var port = args.Length > 1 ? int.Parse(args[1]) : 8095;
+            Server.DatabasePort = args.Length > 2 ? args[2] : "3307";
             Server.Data = EnterpriseData.Load(dataFile);
             Server.TemplateFolder = Path.Combine(folder, "EnterpriseTemplates");
             Server.BaseUrl = "http://127.0.0.1:" + port + "/Enterprise";

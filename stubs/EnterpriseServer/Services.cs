@@ -25,6 +25,8 @@ namespace Prilelia.EnterpriseServer.StandIn
 
         public static EnterpriseData Data;
         public static string BaseUrl;
+        /// <summary>The port of the companies' database server, as the start hands it on.</summary>
+        public static string DatabasePort;
         public static string TemplateFolder;
         public static readonly ConcurrentDictionary<string, string> Sessions = new ConcurrentDictionary<string, string>();
         public static readonly object Lock = new object();

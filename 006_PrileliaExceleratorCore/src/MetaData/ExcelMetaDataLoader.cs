@@ -195,6 +195,7 @@ namespace Prilelia.Excelerator.Core.MetaData
                     {
                         var fName = excelRangePropry.PropertyName.FullName();
                         string previousVersionRangeName = excelRangePropry.PreviousVersionRangeName;
+                        string propertyName = excelRangePropry.PropertyName.Name;
                         if (md.MetaDataDefinition.Contains(fName))
                         {
                             // A positive Excel-side length overrides the API array length.
@@ -261,11 +262,16 @@ namespace Prilelia.Excelerator.Core.MetaData
                                 }
                                 _eventPublisher?.Publish(new OnCreateArrayRangeEvent(newMdFld, i));
                                 excelMetaDTO.Add(newMdFld);
-                                if (isExtra)
+                                if (isExtra && !excelBasicData.ExtraKeyRanges.Contains(newMdFld.PropertyName.FullName()))
                                 {
                                     excelBasicData.ExtraKeyRanges.Add(newMdFld.PropertyName.FullName());
                                 }
                             }
+                            // The field gets its own names back (and a key range is added once), so a
+                            // definition that its source keeps and hands out again (112's Enterprise
+                            // source) expands the same.
+                            excelRangePropry.PropertyName.Name = propertyName;
+                            excelRangePropry.PreviousVersionRangeName = previousVersionRangeName;
                         }
                     }
                 }

@@ -5,21 +5,24 @@ Imports Prilelia.DTO.Base.Attributes
 
 Namespace PriceList
     ''' <summary>
-    ''' Save and validate of one kind of main business DTO.
+    ''' Save and validate of one kind of main business DTO, in process; over the wire they are the
+    ''' IBusinessAPI operations that the module's client calls.
     ''' </summary>
-    <ServiceContract(Namespace:="http://www.vendor.example/IxleVo")>
     Public Interface IAPI(Of T)
-        <OperationContract> <CompanyPermissionRequired()>
-        Function Save(batchDTO As T) As T
+        Inherits IBusinessAPI
 
-        <OperationContract> <CompanyPermissionRequired()>
-        Function Validate(batchDTO As T) As IList(Of ErrorMessageDTO)
+        <CompanyPermissionRequired()>
+        Shadows Function Save(batchDTO As T) As T
+
+        <CompanyPermissionRequired()>
+        Shadows Function Validate(batchDTO As T) As IList(Of ErrorMessageDTO)
     End Interface
 
     ''' <summary>
     ''' Saves and validates sales and purchase price lists; Mode is the kind of list worked on.
     ''' </summary>
     <ServiceContract(Namespace:="http://www.vendor.example/IxleVo")>
+    <ServiceKnownType(GetType(PriceListArrayMainDTO))>
     Public Interface IPriceListAPI
         Inherits IAPI(Of MainBusinessDTO)
 

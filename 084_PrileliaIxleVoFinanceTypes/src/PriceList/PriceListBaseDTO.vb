@@ -45,6 +45,7 @@ Public MustInherit Class PriceListBaseDTO(Of T As {IParentList, New})
     End Property
 End Class
 
+<DataContract(Namespace:="http://www.prilelia.co.uk/IxleVo")>
 Public MustInherit Class PriceListBaseDTO
     Inherits MainBusinessDTO
 

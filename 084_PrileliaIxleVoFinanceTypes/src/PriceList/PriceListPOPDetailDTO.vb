@@ -38,6 +38,7 @@ Public Class PriceListPOPDTO
     End Property
 End Class
 
+<System.Runtime.Serialization.DataContract(Namespace:="http://www.prilelia.co.uk/IxleVo")>
 Public Class PriceListPOPMainDTO
     Inherits BusinessDTO
 

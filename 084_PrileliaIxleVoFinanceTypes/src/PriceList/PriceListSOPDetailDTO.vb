@@ -18,6 +18,7 @@ End Class
 ''' <summary>
 ''' Purchase line. Its Mode keeps the account out of Key.
 ''' </summary>
+<System.Runtime.Serialization.DataContract(Namespace:="http://www.prilelia.co.uk/IxleVo")>
 Public Class PriceListPOPDetailDTO
     Inherits PriceListDetailDTO
     Public Overrides ReadOnly Property Mode As EnumPriceListMode

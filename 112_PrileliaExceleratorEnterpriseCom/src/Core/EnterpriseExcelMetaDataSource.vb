@@ -1,6 +1,6 @@
 Imports Prilelia.Excelerator.Cache
-Imports Prilelia.Excelerator.Interfaces
-Imports Prilelia.Excelerator.MetaData
+Imports Prilelia.Excelerator.Types.Interfaces
+Imports Prilelia.Excelerator.Types.MetaData
 Imports Prilelia.IP.Types
 
 Namespace Core

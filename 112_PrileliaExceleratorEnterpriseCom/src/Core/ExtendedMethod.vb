@@ -1,4 +1,4 @@
-Imports Prilelia.Excelerator.MetaData
+Imports Prilelia.Excelerator.Types.MetaData
 Imports Prilelia.IP.Types
 
 Namespace Core

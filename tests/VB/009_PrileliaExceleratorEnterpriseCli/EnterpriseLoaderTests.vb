@@ -105,7 +105,7 @@ Namespace EnterpriseClients
             Dim modules = _started.ModuleGroups()
             _started.Control(Of ADXRibbonButton)("Logout").PerformClick()
 
-            Assert.Equal({"PO Receipts", "Stock"}, modules)
+            Assert.Equal({"PO Receipts", "Price Lists", "Stock", "Suppliers"}, modules.OrderBy(Function(m) m))
             Assert.Equal(("DEMO", "TRAIN"), (first, picked))
         End Sub
     End Class

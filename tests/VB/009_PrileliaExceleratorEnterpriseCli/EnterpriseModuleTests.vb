@@ -3,11 +3,20 @@ Imports Autofac.Events
 Imports Prilelia.Excelerator
 Imports Prilelia.Excelerator.Authentication
 Imports Prilelia.Excelerator.Authentication.Core
-Imports Prilelia.Excelerator.Enterprise.Clients.POReceipts
+Imports Prilelia.Excelerator.Enterprise.Common.Core
 Imports Prilelia.Excelerator.Enterprise.Common.Service.Core
+Imports Prilelia.Excelerator.Types.Events
 Imports Xunit
 
 Namespace EnterpriseClients
+
+    ''' <summary>The add-in's confirmations, answered yes.</summary>
+    Public Class ConfirmedYes
+        Implements IHandleEvent(Of DisplayConfirmationEvent)
+        Public Sub Handle(e As DisplayConfirmationEvent) Implements IHandleEvent(Of DisplayConfirmationEvent).Handle
+            e.Result = True
+        End Sub
+    End Class
 
     Public Class EnterpriseModuleTests
         Implements IClassFixture(Of Authentication.EnterpriseServerFixture)
@@ -26,25 +35,46 @@ Namespace EnterpriseClients
             Return provider
         End Function
 
-        ''' <summary>The PO receipts module as the Enterprise loader makes it after the log-in, on a receipt sheet.</summary>
-        Private Shared Function ReceiptsModule(provider As AuthenticationProvider, excel As Microsoft.Office.Interop.Excel.Application) As Prilelia.Excelerator.POReceipts.Excelerator
+        ''' <summary>
+        ''' A module as the Enterprise loader makes it after the log-in (its factory, named as the
+        ''' module definition names it, with the user's application), on a sheet with the given
+        ''' ranges and cells.
+        ''' </summary>
+        Private Shared Function MakeModule(Of T)(provider As AuthenticationProvider, factory As EnterpriseExceleratorFactoryBase(Of T),
+                                                 ranges As (String, String)(), cells As (String, Object)()) As Prilelia.Excelerator.Core.ExceleratorBase
+            Dim excel As New Microsoft.Office.Interop.Excel.Application()
             Dim sheet = CType(excel.Workbooks.Add().ActiveSheet, Microsoft.Office.Interop.Excel.Worksheet)
-            For Each range In {("POReceiptBatchDTO.Supplier", "$B$1"), ("POReceiptDTO.PONumber", "$B$2"),
-                               ("POReceiptDTO.POLineNumber", "$A$5:$A$8"), ("POReceiptDetailDTO.ReceivedQty", "$D$5:$D$8")}
+            For Each range In ranges
                 excel.ActiveWorkbook.Names.Add(sheet.Name & "__" & range.Item1, "=" & sheet.Name & "!" & range.Item2)
+            Next
+            For Each cell In cells
+                sheet.Range(cell.Item1).Select()
+                sheet.Range(cell.Item1).Value = cell.Item2
             Next
             Dim addin As New ContainerBuilder()
             addin.RegisterEventing()
-            addin.RegisterType(Of ExceleratorFactoryBase.GlobalEventHandler)().As(Of ExceleratorFactoryBase.GlobalEventHandler, IHandleEvent(Of Prilelia.Excelerator.Types.Events.IGlobalEvent))().InstancePerLifetimeScope()
+            addin.RegisterType(Of ExceleratorFactoryBase.GlobalEventHandler)().As(Of ExceleratorFactoryBase.GlobalEventHandler, IHandleEvent(Of IGlobalEvent))().InstancePerLifetimeScope()
             addin.RegisterInstance(excel).As(Of Microsoft.Office.Interop.Excel.Application)()
-            Dim factory = New ExceleratorPOReceiptsFactory() With {.ApplicationDetail = provider.Applications.Single(Function(a) a.Name = "POReceipts")}
-            Return CType(CType(factory, IExceleratorFactory).CreateExcelerator(addin.Build()), Prilelia.Excelerator.POReceipts.Excelerator)
+            addin.RegisterType(Of ConfirmedYes)().As(Of IHandleEvent(Of DisplayConfirmationEvent))()
+            factory.ApplicationDetail = provider.Applications.Single(Function(a) factory.GetType().Name = "Excelerator" & a.Name & "Factory")
+            Return CType(factory, IExceleratorFactory).CreateExcelerator(addin.Build())
         End Function
+
+        ''' <summary>The server's licence check refuses the call: its fault comes back to the client.</summary>
+        Private Shared Sub RefusedByTheServersLicenceCheck(job As Action)
+            Dim refused = Assert.ThrowsAny(Of Exception)(job)
+            Assert.IsAssignableFrom(Of System.ServiceModel.FaultException)(refused)
+            Assert.Contains("Product not licenced", refused.Message)
+        End Sub
+
+        Private Shared ReadOnly ReceiptRanges As (String, String)() = {("POReceiptBatchDTO.Supplier", "$B$1"), ("POReceiptDTO.PONumber", "$B$2"),
+                               ("POReceiptDTO.POLineNumber", "$A$5:$A$8"), ("POReceiptDetailDTO.ReceivedQty", "$D$5:$D$8")}
+        Private Shared ReadOnly Receipt As (String, Object)() = {("B1", "S001"), ("B2", "PO0001"), ("A5", 1), ("D5", 2)}
 
         <Fact>
         Public Sub AfterTheLogInTheReceiptsModuleIsMadeWithTheServersMetadata()
             Dim provider = LogIn("CLERK", "clerk")
-            Dim receipts = ReceiptsModule(provider, New Microsoft.Office.Interop.Excel.Application())
+            Dim receipts = CType(MakeModule(provider, New Prilelia.Excelerator.Enterprise.Clients.POReceipts.ExceleratorPOReceiptsFactory(), ReceiptRanges, {}), Prilelia.Excelerator.POReceipts.Excelerator)
             Assert.NotNull(receipts.POReceiptsAPI)
             Assert.NotEmpty(receipts.MetaDataSource.GetMetaData())
             provider.Logout()
@@ -53,18 +83,53 @@ Namespace EnterpriseClients
         <Fact>
         Public Sub AReceiptValidatedThroughTheServerIsRefusedByItsLicenceCheck()
             Dim provider = LogIn("CLERK", "clerk")
-            Dim excel As New Microsoft.Office.Interop.Excel.Application()
-            Dim receipts = ReceiptsModule(provider, excel)
-            Dim sheet = CType(excel.ActiveSheet, Microsoft.Office.Interop.Excel.Worksheet)
-            For Each cell In {("B1", CObj("S001")), ("B2", CObj("PO0001")), ("A5", CObj(1)), ("D5", CObj(2))}
-                sheet.Range(cell.Item1).Select()
-                sheet.Range(cell.Item1).Value = cell.Item2
-            Next
+            Dim receipts = MakeModule(provider, New Prilelia.Excelerator.Enterprise.Clients.POReceipts.ExceleratorPOReceiptsFactory(), ReceiptRanges, Receipt)
 
-            Dim refused = Assert.ThrowsAny(Of Exception)(Sub() receipts.ValidateBatch())
+            RefusedByTheServersLicenceCheck(Sub() receipts.ValidateBatch())
+            provider.Logout()
+        End Sub
 
-            Assert.IsAssignableFrom(Of System.ServiceModel.FaultException)(refused)
-            Assert.Contains("Product not licenced", refused.Message)
+        <Fact>
+        Public Sub AReceiptSaveConfirmedIsRefusedByTheServersLicenceCheck()
+            Dim provider = LogIn("CLERK", "clerk")
+            Dim receipts = MakeModule(provider, New Prilelia.Excelerator.Enterprise.Clients.POReceipts.ExceleratorPOReceiptsFactory(), ReceiptRanges, Receipt)
+
+            RefusedByTheServersLicenceCheck(Sub() receipts.SaveBatch())
+            provider.Logout()
+        End Sub
+
+        <Fact>
+        Public Sub TheStockSheetTakesTheRolesHeadingAndMandatoryFlag()
+            Dim provider = LogIn("MANAGER", "manager")
+            Dim stock = MakeModule(provider, New Prilelia.Excelerator.Enterprise.Clients.Stock.ExceleratorStockFactory(),
+                                   {("StockDTO.Warehouse", "$A$2:$A$6"), ("StockDTO.Product", "$B$2:$B$6")}, {})
+
+            Dim description = stock.ExcelMetaDataCache.GetData()("StockDTO.Description").ExcelData
+
+            Assert.Equal(("Item description", True), (description.RangeHeading, description.IsMandatory))
+            provider.Logout()
+        End Sub
+
+        <Fact>
+        Public Sub APriceListValidatedThroughTheServerIsRefusedByItsLicenceCheck()
+            Dim provider = LogIn("MANAGER", "manager")
+            Dim priceList = MakeModule(provider, New Prilelia.Excelerator.Enterprise.Clients.PriceList.ExceleratorPriceListFactory(),
+                                       {("PriceListArrayMainDTO.ProductServiceCode", "$A$2:$A$6"), ("PriceListArrayMainDTO.PriceListPOP.PriceListPOP_1.Price", "$B$2:$B$6"),
+                                        ("PriceListArrayMainDTO.PriceListPOP.PriceListPOP_1.Account", "$H$1"), ("PriceListArrayMainDTO.PriceListPOP.PriceListPOP_1.PriceList", "$I$1")},
+                                       {("H1", "S001"), ("I1", "Q1"), ("A2", "WIDGET"), ("B2", 2.4)})
+
+            RefusedByTheServersLicenceCheck(Sub() priceList.ValidateBatch())
+            provider.Logout()
+        End Sub
+
+        <Fact>
+        Public Sub ASupplierValidatedThroughTheServerIsRefusedByItsLicenceCheck()
+            Dim provider = LogIn("MANAGER", "manager")
+            Dim suppliers = MakeModule(provider, New Prilelia.Excelerator.Enterprise.Clients.Supplier2.ExceleratorSupplierFactory(),
+                                       {("SupplierDTO.AccountCode", "$A$2:$A$6"), ("SupplierDTO.Name", "$B$2:$B$6")},
+                                       {("A2", "S900"), ("B2", "New supplier")})
+
+            RefusedByTheServersLicenceCheck(Sub() suppliers.ValidateBatch())
             provider.Logout()
         End Sub
 

@@ -6,7 +6,8 @@ Namespace Authentication
 
     ''' <summary>
     ''' The central server for the tests: the stand-in in its own process on port 8096 (App.config),
-    ''' on a copy of its data file.
+    ''' on a copy of its data file, with the companies' database started and its port handed on as
+    ''' the start does.
     ''' </summary>
     Public Class EnterpriseServerFixture
         Implements IDisposable
@@ -22,7 +23,9 @@ Namespace Authentication
             Dim exe = Path.Combine(root, "build/ixlevo/Prilelia.EnterpriseServer.StandIn.exe")
             DataFile = Path.Combine(Path.GetTempPath(), "EnterpriseData-" & Guid.NewGuid().ToString("N") & ".json")
             File.Copy(Path.Combine(root, "stubs/EnterpriseServer/EnterpriseData.json"), DataFile)
-            _server = Process.Start(New ProcessStartInfo("mono", """" & exe & """ """ & DataFile & """ 8096") With {
+            Process.Start(New ProcessStartInfo("bash", "scripts/ixlevo-db.sh start") With {.WorkingDirectory = root, .UseShellExecute = False}).WaitForExit()
+            Dim databasePort = If(Environment.GetEnvironmentVariable("IXLEVO_DB_PORT"), "3307")
+            _server = Process.Start(New ProcessStartInfo("mono", """" & exe & """ """ & DataFile & """ 8096 " & databasePort) With {
                 .UseShellExecute = False, .RedirectStandardOutput = True})
             Dim line As String
             Do
