@@ -742,24 +742,31 @@ namespace Sage.Accounting.Stock
         public virtual StockItem StockItem { get; set; }
         public virtual BinItem LocationFrom { get; set; }
         public virtual BinItem LocationTo { get; set; }
-        public virtual decimal TransferQuantity { get; set; }
+        private decimal _transferQuantity;
+        /// <summary>Set once the source bin is chosen, the quantity is checked against the bin's stock.</summary>
+        public virtual decimal TransferQuantity { get => _transferQuantity; set { _transferQuantity = value; if (LocationFrom != null) CheckStockLevel(); } }
         public virtual DateTime TransferDate { get; set; } = DateTime.Today;
         public virtual string Reference { get; set; }
         public virtual string SecondReference { get; set; }
         public virtual TraceableGoodsOutAdjustment TraceableAdjustment { get; } = new TraceableGoodsOutAdjustment();
 
-        /// <summary>Checks the transfer; a short bin raises a warning unless it is allowed.</summary>
+        /// <summary>Checks the transfer.</summary>
         public virtual void Validate()
         {
             if (StockItem == null) throw new SageAccountingException("A stock item must be given.");
             if (LocationFrom == null || LocationTo == null) throw new SageAccountingException("Both locations must be given.");
             if (Key(LocationFrom) == Key(LocationTo)) throw new SageAccountingException("The locations must differ.");
             if (TransferQuantity <= 0) throw new SageAccountingException("The quantity must be more than zero.");
+        }
+
+        /// <summary>A short bin raises a warning unless it is allowed.</summary>
+        private void CheckStockLevel()
+        {
             var from = ObjectStoreEngine.Get<BinItem>(Key(LocationFrom)) ?? LocationFrom;
             if (TransferQuantity > from.QuantityInStock)
-                Application.AllowableWarnings.Raise(this, new StockLevelBelowZeroException("The transfer would take the stock level of " + StockItem.Code + " in " + from.BinName + " below zero."));
+                Application.AllowableWarnings.Raise(this, new StockLevelBelowZeroException("The transfer would take the stock level of " + StockItem?.Code + " in " + from.BinName + " below zero."));
             if (TransferQuantity > from.QuantityInStock - from.QuantityAllocated)
-                Application.AllowableWarnings.Raise(this, new InsufficientFreeStockException("There is not enough free stock of " + StockItem.Code + " in " + from.BinName + "."));
+                Application.AllowableWarnings.Raise(this, new InsufficientFreeStockException("There is not enough free stock of " + StockItem?.Code + " in " + from.BinName + "."));
         }
 
         /// <summary>Moves the stock and records the transfer with the next transaction number.</summary>

@@ -106,6 +106,22 @@ namespace Prilelia.Tests.StockTransfersClient
         }
 
         [Fact]
+        public void SaveBatch_OfMoreThanTheBinHolds_EndsWithTheStockLevelWarningOnItsRow_AndMovesNothing()
+        {
+            using (var f = Sheet())
+            {
+                var a1 = InBin("A1");
+                Row(f, 2, "BOLT", "Home", StockModule.Unique("T"), 999999);
+
+                f.Excelerator<StockTransfersExcelerator>().SaveBatch();
+
+                var warning = f.User.Shown.OfType<BusinessWarningUIEvent>().Single().WarningArgs.WarningData;
+                Assert.Equal(("The transfer would take the stock level of BOLT in A1 below zero.", (object)1), (warning.Parameters.Single(), warning.SourceId));
+                Assert.Equal(a1, InBin("A1"));
+            }
+        }
+
+        [Fact]
         public void ValidateBatch_ReportsAnUnknownStockItemWithItsRow()
         {
             using (var f = Sheet())
