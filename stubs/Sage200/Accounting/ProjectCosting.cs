@@ -166,15 +166,19 @@ namespace Sage.Accounting.ProjectCosting.Integration
         public bool AsCostElseRevenue { get; set; } = true;
         public PCProjectAnalysisItems ProjectAnalysisItems { get; } = new PCProjectAnalysisItems();
 
+        private IProjectAnalysed _transaction;
+
         /// <summary>Joins the coordinator to the transaction it analyses.</summary>
         internal T For<T>(IProjectAnalysed transaction) where T : PCProjectTradingAnalysisCoordinator
         {
+            _transaction = transaction;
             transaction?.ProjectCoordinators.Add(this);
             ProjectAnalysisItems.DefaultTaxCode = (transaction as TradeLedger.TradingInstrument)?.Trader?.DefaultTaxCode;
             return (T)this;
         }
 
-        /// <summary>Records the items as project transactions of the URN.</summary>
+        /// <summary>Records the items as project transactions of the URN (those of an invoice or
+        /// credit note signed as it posts to its account).</summary>
         internal void Post(long urn)
         {
             foreach (var i in ProjectAnalysisItems)
@@ -186,7 +190,7 @@ namespace Sage.Accounting.ProjectCosting.Integration
                     ParentProjectItemTitle = i.Project?.Title, Narrative = i.Narrative ?? TransactionAnalysisHeading,
                     NominalAccountNumber = i.NominalSpecification?.Reference, NominalCostCentre = i.NominalSpecification?.CostCentre,
                     NominalDepartment = i.NominalSpecification?.Department, TaxCode = i.TaxCode?.Code.ToString(),
-                    ActualGoodsAmount = i.GoodsValue,
+                    ActualGoodsAmount = ((_transaction as TradeLedger.TradingNotificationInstrument)?.AccountSign ?? 1) * i.GoodsValue,
                 }.Update();
             }
         }

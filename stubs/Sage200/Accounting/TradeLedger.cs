@@ -425,7 +425,7 @@ namespace Sage.Accounting.TradeLedger
         /// <summary>The account the entry was posted to.</summary>
         public virtual Trader Trader => null;
 
-        public virtual TransactionDrillDown TransactionDrillDown => new TransactionDrillDown(URN);
+        public virtual TransactionDrillDown TransactionDrillDown => new TransactionDrillDown(URN, true);
         public virtual TransactionDrillDown TradingTransactionDrillDown => TransactionDrillDown;
     }
 
@@ -433,11 +433,13 @@ namespace Sage.Accounting.TradeLedger
     {
     }
 
-    /// <summary>The nominal and tax entries posted with one URN.</summary>
+    /// <summary>The nominal and tax entries posted with one URN; for an account entry, its
+    /// document's analysis as posted.</summary>
     public partial class TransactionDrillDown
     {
         private readonly long _urn;
-        internal TransactionDrillDown(long urn) { _urn = urn; }
+        private readonly bool _document;
+        internal TransactionDrillDown(long urn, bool document = false) { _urn = urn; _document = document; }
 
         /// <summary>The nominal entries posted with the URN.</summary>
         public PersistentObjectCollection<TaxModule.Views.NominalAccountEntryView> NominalEntries
@@ -445,6 +447,7 @@ namespace Sage.Accounting.TradeLedger
             get
             {
                 var c = new PersistentObjectCollection<TaxModule.Views.NominalAccountEntryView>();
+                if (_document) c.Owner = new PostedNominalAnalysisView();
                 c.Query.Filters.Add(new Filter("URN", _urn));
                 return c;
             }
@@ -456,6 +459,7 @@ namespace Sage.Accounting.TradeLedger
             get
             {
                 var c = new PersistentObjectCollection<TaxModule.Views.TaxAccountEntryView>();
+                if (_document) c.Owner = new PostedTaxAnalysisView();
                 c.Query.Filters.Add(new Filter("URN", _urn));
                 c.Query.Filters.Add(new Filter("EntryType", (int)TaxTypeEnum.Tax));
                 return c;

@@ -27,13 +27,43 @@ namespace Sage.Accounting.TradeLedger
         public override decimal NominalAnalysisTotal => base.NominalAnalysisTotal + ProjectItems.Sum(i => i.GoodsValue);
 
         /// <summary>Posts the nominal analysis, tax and control account, and the project lines to
-        /// their nominal accounts.</summary>
+        /// their nominal accounts; then keeps the document's analysis for the drill-down of its
+        /// account entry, signed as the document posts to its account (an SL invoice or a PL
+        /// credit note positive, an SL credit note or a PL invoice negative): the nominal analysis
+        /// lines and the control line (their balance), and apart from them the tax analysis, a
+        /// line for each tax code. The project lines have views of their own.</summary>
         internal override void PostNominal(long urn)
         {
             base.PostNominal(urn);
             foreach (var i in ProjectItems.Where(i => i.NominalSpecification != null))
                 NominalLedger.PostedNominalAccountEntry.Post(urn, i.NominalSpecification, -AccountSign * i.GoodsValue, InstrumentNo, i.Narrative ?? InstrumentItemNarrative, InstrumentDate, Meta.Table, 0, null);
+            foreach (NominalAnalysisItem i in NominalAnalysisItems)
+                PostedNominalAnalysisView.Post(urn, i.NominalSpecification, i.Narrative ?? InstrumentItemNarrative, AccountSign * i.Amount);
+            PostedNominalAnalysisView.Post(urn, Common.NominalSpecification.ForSetting(ControlAccountSetting), Trader.Reference, -AccountSign * GrossValue);
+            foreach (var t in TaxAnalysisItems.Where(t => t.TaxCode != null))
+                new PostedTaxAnalysisView { URN = urn, Code = t.TaxCode.Code, Name = t.TaxCode.Name, TaxRate = t.TaxCode.Rate, EntryType = (int)TaxTypeEnum.Tax, TaxAmount = AccountSign * t.TaxAmount }.Update();
         }
+    }
+
+    /// <summary>A nominal analysis line of a posted invoice or credit note, or its control line.</summary>
+    [Sage.ObjectStore.Builder.PersistentObject(TableName = "PostedNominalAnalysis")]
+    public partial class PostedNominalAnalysisView : TaxModule.Views.NominalAccountEntryView
+    {
+        internal static void Post(long urn, Common.NominalSpecification spec, string narrative, decimal value)
+        {
+            var code = NominalLedger.NominalCodesFactory.Fetch(spec);
+            new PostedNominalAnalysisView
+            {
+                URN = urn, AccountNumber = code.Reference, AccountCostCentre = code.CostCentreCode, AccountDepartment = code.DepartmentCode,
+                AccountName = code.Name, Narrative = narrative, GoodsValueInBaseCurrency = value,
+            }.Update();
+        }
+    }
+
+    /// <summary>The tax analysis of a posted invoice or credit note for one tax code.</summary>
+    [Sage.ObjectStore.Builder.PersistentObject(TableName = "PostedTaxAnalysis")]
+    public partial class PostedTaxAnalysisView : TaxModule.Views.TaxAccountEntryView
+    {
     }
 
     /// <summary>A nominal analysis line is released with its document.</summary>

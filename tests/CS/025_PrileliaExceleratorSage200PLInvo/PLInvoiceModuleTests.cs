@@ -56,8 +56,9 @@ namespace Prilelia.Tests.Sage200Fin
         private static string Text(object value) => Convert.ToString(value, CultureInfo.InvariantCulture);
 
         // Posted with its tax and project analysis, the invoice comes back through the
-        // transaction enquiry onto the cleared sheet; the enquiry's reverse sign option reverses
-        // a purchase invoice's amounts.
+        // transaction enquiry onto the cleared sheet as typed (the tax control account is no line
+        // of its own): the enquiry's reverse sign option turns a purchase invoice's lines, posted
+        // as credits, back to their typed amounts.
         [Fact]
         public void SaveBatch_PostsTheInvoice_AndDownloadPurchaseInvoicePutsItBack()
         {
@@ -77,10 +78,8 @@ namespace Prilelia.Tests.Sage200Fin
                 f.SheetIO.ClearAllRanges();
                 Assert.Null(f.Container.Resolve<PLInvoiceExceleratorService>().DownloadInvoices(new[] { urn }.ToList(), api, true, true));
 
-                var amount = (double)posted.PLInvoiceDetailList.First(l => l.NominalAccountDTO.AccountReference == "5000").Amount.Value;
                 Assert.Equal(new[] { "SUP001", reference, Text(urn) }, new[] { "A2", "B2", "J2" }.Select(c => Text(f.Get(c))));
-                var line = Enumerable.Range(2, 4).First(r => Text(f.Get("D" + r)) == "5000");
-                Assert.Equal(Text(-amount), Text(f.Get("E" + line)));
+                Assert.Equal(new[] { "5000 200 PRJ001", "  " }, Enumerable.Range(2, 2).Select(r => Text(f.Get("D" + r)) + " " + Text(f.Get("E" + r)) + " " + Text(f.Get("H" + r))));
             }
         }
 

@@ -133,27 +133,25 @@ namespace Prilelia.Tests.Sage200Fin
         }
 
         // The invoices picked in the transaction enquiry come onto the sheet, each with its
-        // nominal lines; with the enquiry's reverse sign option a credit note's amounts come with
-        // their sign reversed, an invoice's as posted.
+        // nominal lines as typed (the tax control account is no line of its own): the enquiry's
+        // reverse sign option turns the credit note's lines, posted as credits, back to its typed
+        // amounts.
         [Fact]
-        public void DownloadSalesInvoice_PutsThePickedInvoicesOnTheSheet()
+        public void DownloadSalesInvoice_PutsThePickedInvoicesOnTheSheetAsTyped()
         {
             using (var f = Sheet())
             {
-                var invoice = Invoice(f, 2, "BRO001", "Invoice", ("4000", 30.0, 6.0));
-                var credit = Invoice(f, 3, "BRO001", "CreditNote", ("4010", 10.0, 2.0));
-                f.Set("A3", "ABB001");
+                var invoice = Invoice(f, 2, "BRO001", "Invoice", ("4000", 250.0, null), ("4010", 12.5, null));
+                f.Set("J3", "Zero rated");
+                var credit = Invoice(f, 4, "ABB001", "CreditNote", ("4010", 40.0, null));
                 var urns = ((SalesInvoiceBaseDTO)f.Save()).SalesInvoiceList.Select(i => i.URN.Value).ToList();
                 f.SheetIO.ClearAllRanges();
-                var api = f.Api<ISalesInvoiceAPI>();
-                var posted = api.GetSelectedTransactions(new ItemsGetDataArgs(urns, GetTransactionNominalAnalysisEnum.ExcludeControl))
-                    .Select(t => (double)((SalesInvoiceDetailDTO)t.Children[0]).Amount.Value).ToList();
 
-                var issues = f.Container.Resolve<SLInvoiceExceleratorService>().DownloadInvoices(urns, api, true, true);
+                var issues = f.Container.Resolve<SLInvoiceExceleratorService>().DownloadInvoices(urns, f.Api<ISalesInvoiceAPI>(), true, true);
 
                 Assert.Null(issues);
-                Assert.Equal(new[] { invoice, "4000", Text(posted[0]), Text(urns[0]) }, new[] { "B2", "H2", "I2", "L2" }.Select(c => Text(f.Get(c))));
-                Assert.Equal(new[] { credit, "4010", Text(-posted[1]), Text(urns[1]) }, new[] { "B4", "H4", "I4", "L4" }.Select(c => Text(f.Get(c))));
+                Assert.Equal(new[] { invoice + " 4000 250 " + urns[0], " 4010 12.5 ", credit + " 4010 40 " + urns[1], "   " },
+                    Enumerable.Range(2, 4).Select(r => string.Join(" ", new[] { "B", "H", "I", "L" }.Select(c => Text(f.Get(c + r))))));
             }
         }
 
