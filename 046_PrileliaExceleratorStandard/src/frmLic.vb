@@ -194,7 +194,9 @@ Public Class frmLic
 
 
     Private Sub LicenceMethod_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LicenceConfiguration.Click
-        Dim frmConfig As New frmLicenceMethods(Me.ExConfiguration)
+        ' The licence code's machine identifier methods, by their index.
+        Dim frmConfig As New frmLicenceMethods(Me.ExConfiguration) With {
+            .AvailableAlgorithms = Global.Prilelia.Licence.SystemIdentifierMethod.GetAllSystemIdentifierMethods().ToDictionary(Function(m) m.Index, Function(m) m.TypeDescription & " - " & m.UserHint)}
         ' The status is not reloaded after this dialog closes.
         frmConfig.ShowDialog()
     End Sub

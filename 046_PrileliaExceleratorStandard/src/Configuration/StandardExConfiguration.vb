@@ -15,8 +15,8 @@ Public Class StandardExConfiguration
     Private ReadOnly _licenceConfiguration As New LicenceConfigurationPersist
 
     Public Function GetLicenceSettings() As LicenceSettings Implements IStandardExConfiguration.GetLicenceSettings
-        ' A new section starts with the section's default key, 1.
-        Dim section = _licenceConfiguration.GetSettings(Sub(s) s.AlgorithmKey = 1)
+        ' A new section starts with the section's default key, 0: the licence code's own method, A.
+        Dim section = _licenceConfiguration.GetSettings(Sub(s) s.AlgorithmKey = 0)
         Return New LicenceSettings With {.AlgorithmKey = section.AlgorithmKey}
     End Function
 
@@ -89,7 +89,7 @@ End Class
 Public Class LicenceSection
     Inherits ConfigurationSection
 
-    <ConfigurationProperty("AlgorithmKey", DefaultValue:=1, IsRequired:=False)>
+    <ConfigurationProperty("AlgorithmKey", DefaultValue:=0, IsRequired:=False)>
     Public Property AlgorithmKey As Integer
         Get
             Return CInt(Me("AlgorithmKey"))
