@@ -37,7 +37,7 @@ namespace Sage.Accounting.Stock
         }
 
         /// <summary>A new item starts with a base and a stock unit of measure, both of the
-        /// company's first unit, saved with the item.</summary>
+        /// company's first unit (which its unit names then give), saved with the item.</summary>
         private StockItemUnitUOMTypes DefaultUnits(StockItemUnitUOMTypes units)
         {
             if (IsNew && units.Count == 0)
@@ -45,6 +45,7 @@ namespace Sage.Accounting.Stock
                 var unit = new Units().FirstOrDefault();
                 units.Add(new StockItemUnitUOMType { UnitOfMeasureType = UnitTypeEnum.Base, PendingUnit = new StockItemUnit { Unit = unit } });
                 units.Add(new StockItemUnitUOMType { UnitOfMeasureType = UnitTypeEnum.Stock, PendingUnit = new StockItemUnit { Unit = unit } });
+                BaseUnitName = StockUnitName = unit?.Name;
             }
             return units;
         }

@@ -45,6 +45,23 @@ namespace Prilelia.Tests.StockServer
             }
         }
 
+        // The company's first unit is the one a new item starts with: saved in it, the item
+        // keeps it as its stock unit.
+        [Fact]
+        public void NewItemSavedInTheFirstUnitDownloadsWithIt()
+        {
+            using (var container = StockModule.Build(new StandardObjectBindings()))
+            {
+                var api = StockModule.Api<IStockAPI>(container);
+                var item = StockModule.NewItem(StockModule.Unique("S"));
+                item.StockUnit = "Each";
+
+                Assert.Empty(((IBusinessAPI)api).Save(StockModule.Batch(item)).ErrorList);
+
+                Assert.Equal("Each", Download(api, item.Code).StockUnit);
+            }
+        }
+
         [Fact]
         public void DeleteRemovesAnItemButKeepsOneHoldingStockAndRefusesAnUnknownCode()
         {
