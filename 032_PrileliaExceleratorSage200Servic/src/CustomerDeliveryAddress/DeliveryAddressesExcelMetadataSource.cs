@@ -59,8 +59,9 @@ namespace Prilelia.Excelerator.Sage200.Services.CustomerDeliveryAddress
             ExcelBasicMetaDataList fields = metaData.MetaDataFields;
 
             // The account reference is the primary header column and may act as the sheet header.
-            // It identifies the customer that owns the addresses below it.
-            fields.Add<CustomerDeliveryAddressDTO>(x => x.AccountReference, HeadDetailInd.Header, CustomerGroup).SpecialProperties = ExcelSpecialProperties.PrimaryForHeadBlue;
+            // It identifies the customer that owns the addresses below it, and a new account
+            // starts a new customer.
+            fields.Add<CustomerDeliveryAddressDTO>(x => x.AccountReference, HeadDetailInd.Header, CustomerGroup).SpecialProperties = ExcelSpecialProperties.PrimaryForHeadBlue | ExcelSpecialProperties.IsControlRange;
             fields.Item<CustomerDeliveryAddressDTO>(x => x.AccountReference).CanBeHeader = true;
             fields.Add<CustomerDeliveryAddressDTO>(x => x.AccountName, HeadDetailInd.Header, CustomerGroup);
 
@@ -68,35 +69,35 @@ namespace Prilelia.Excelerator.Sage200.Services.CustomerDeliveryAddress
             // The tooltip warns that without the index range, all of the customer's addresses are
             // deleted and replaced by the rows on the sheet. The index is what lets existing
             // addresses be amended.
-            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.Index, HeadDetailInd.Header, DeliveryAddressGroup).Tooltip = "The index range is used to track records when amending existing delivery addresses. If not used, then all addresses for the customer will be deleted and replaced by the addresses held on the sheet.";
+            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.Index, HeadDetailInd.Detail, DeliveryAddressGroup).Tooltip = "The index range is used to track records when amending existing delivery addresses. If not used, then all addresses for the customer will be deleted and replaced by the addresses held on the sheet.";
 
-            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.Description, HeadDetailInd.Header, DeliveryAddressGroup);
+            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.Description, HeadDetailInd.Detail, DeliveryAddressGroup);
 
-            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.PostalName, HeadDetailInd.Header, DeliveryAddressGroup);
+            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.PostalName, HeadDetailInd.Detail, DeliveryAddressGroup);
 
-            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.AddressLine1, HeadDetailInd.Header, DeliveryAddressGroup);
-            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.AddressLine2, HeadDetailInd.Header, DeliveryAddressGroup);
-            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.AddressLine3, HeadDetailInd.Header, DeliveryAddressGroup);
-            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.AddressLine4, HeadDetailInd.Header, DeliveryAddressGroup);            
-            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.City, HeadDetailInd.Header, DeliveryAddressGroup);
-            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.County, HeadDetailInd.Header, DeliveryAddressGroup);
+            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.AddressLine1, HeadDetailInd.Detail, DeliveryAddressGroup);
+            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.AddressLine2, HeadDetailInd.Detail, DeliveryAddressGroup);
+            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.AddressLine3, HeadDetailInd.Detail, DeliveryAddressGroup);
+            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.AddressLine4, HeadDetailInd.Detail, DeliveryAddressGroup);            
+            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.City, HeadDetailInd.Detail, DeliveryAddressGroup);
+            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.County, HeadDetailInd.Detail, DeliveryAddressGroup);
 
-            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.Contact, HeadDetailInd.Header, DeliveryAddressGroup);
+            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.Contact, HeadDetailInd.Detail, DeliveryAddressGroup);
 
-            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.DeliveryPostcode, HeadDetailInd.Header, DeliveryAddressGroup);
+            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.DeliveryPostcode, HeadDetailInd.Detail, DeliveryAddressGroup);
             // The address Country column is headed "Country Code". The separate CountryCode
             // property in the VAT group is headed "VAT Country Code", so the two do not clash.
-            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.Country, HeadDetailInd.Header, DeliveryAddressGroup, "Country Code");
+            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.Country, HeadDetailInd.Detail, DeliveryAddressGroup, "Country Code");
 
-            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.Telephone, HeadDetailInd.Header, DeliveryAddressGroup);
-            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.Fax, HeadDetailInd.Header, DeliveryAddressGroup);
-            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.Email, HeadDetailInd.Header, DeliveryAddressGroup);
+            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.Telephone, HeadDetailInd.Detail, DeliveryAddressGroup);
+            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.Fax, HeadDetailInd.Detail, DeliveryAddressGroup);
+            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.Email, HeadDetailInd.Detail, DeliveryAddressGroup);
 
-            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.TaxNumber, HeadDetailInd.Header, TaxGroup, "VAT Number");
-            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.TaxCode, HeadDetailInd.Header, TaxGroup);
-            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.CountryCode, HeadDetailInd.Header, TaxGroup, "VAT Country Code");
+            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.TaxNumber, HeadDetailInd.Detail, TaxGroup, "VAT Number");
+            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.TaxCode, HeadDetailInd.Detail, TaxGroup);
+            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.CountryCode, HeadDetailInd.Detail, TaxGroup, "VAT Country Code");
 
-            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.IsDefault, HeadDetailInd.Header, DeliveryAddressGroup, "Set as Default");
+            fields.Add<CustomerDeliveryAddressItemDTO>(x => x.IsDefault, HeadDetailInd.Detail, DeliveryAddressGroup, "Set as Default");
 
             // The key range is the address description, not the index or account reference.
             metaData.KeyRange = ExUtils.GetFullPropertyName<CustomerDeliveryAddressItemDTO>(x => x.Description);

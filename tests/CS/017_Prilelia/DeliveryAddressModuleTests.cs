@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using Autofac;
+using Autofac.Events;
 using Autofac.Extras.AggregateService;
 using Prilelia.Excelerator.Core;
 using Prilelia.Excelerator.Sage200.CustomerDeliveryAddress;
@@ -10,6 +11,7 @@ using Prilelia.Excelerator.Sage200.Finance;
 using Prilelia.Excelerator.Sage200.Services.CustomerDeliveryAddress;
 using Prilelia.Excelerator.Sage200.Types.Browse;
 using Prilelia.Excelerator.Sage200.Types.Interfaces;
+using Prilelia.Excelerator.Types.Events;
 using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Sage200.Finance.Types;
 using Prilelia.Tests.Sage200Traders;
@@ -22,9 +24,18 @@ namespace Prilelia.Tests.Sage200Clients
     // The delivery addresses module (017) as CustomerDeliveryAddressObjectBindings joins it, over
     // its server (055).
     [Collection("Sage 200 company")]
-    public class DeliveryAddressModuleTests
+    public class DeliveryAddressModuleTests : IHandleEvent<BusinessWarningUIEvent>
     {
         private readonly NoWindow _window = new NoWindow();
+
+        // The user answers a warning with its default option, as the warning window's OK does.
+        public void Handle(BusinessWarningUIEvent e)
+        {
+            var warning = e.WarningArgs.WarningData;
+            warning.SelectedOption = warning.OptionList[warning.DefaultOption];
+            warning.HasBeenHandled = true;
+            e.WarningArgs.ContinueSelected = true;
+        }
 
         private void DeliveryAddressObjects(ContainerBuilder builder)
         {
@@ -39,6 +50,7 @@ namespace Prilelia.Tests.Sage200Clients
                 return new DeliveryAddressesExcelMetadataSource(c.Resolve<IOptionsConfigurationService>(), () => sageApp.SageVersion);
             }).As<IExcelMetaDataSource>();
             builder.RegisterInstance(_window).As<IItemPrint>();
+            builder.RegisterInstance(this).As<IHandleEvent<BusinessWarningUIEvent>>();
         }
 
         private ModuleSheet Sheet()
@@ -79,6 +91,46 @@ namespace Prilelia.Tests.Sage200Clients
 
                 Assert.Empty(f.User.Failures);
                 Assert.Equal("Warehouse:1 Dock Road:N,Shop:5 Market Place:Y", Addresses(f, account));
+            }
+        }
+
+        // The rows of each customer on the sheet are saved to that customer.
+        [Fact]
+        public void SaveBatch_TwoCustomers_EachGetsTheirOwnAddresses()
+        {
+            using (var f = Sheet())
+            {
+                var first = NewCustomer();
+                var second = NewCustomer();
+                f.Set("A2", first); f.Set("B2", "Depot");
+                f.Set("A3", second); f.Set("B3", "Shop");
+
+                f.Module<DeliveryAddresses>().SaveBatch();
+
+                Assert.Empty(f.User.Failures);
+                Assert.Equal(new[] { "Depot::N", "Shop::N" }, new[] { Addresses(f, first), Addresses(f, second) });
+            }
+        }
+
+        // An address left off a sheet with the index range is deleted when the warning is
+        // answered "Delete".
+        [Fact]
+        public void SaveBatch_AnAddressLeftOffTheSheet_IsDeletedOnDelete()
+        {
+            using (var f = Sheet())
+            {
+                f.AddRange("CustomerDeliveryAddressItemDTO.Index", "$F$2:$F$5");
+                var account = NewCustomer();
+                f.Set("A2", account); f.Set("B2", "Depot"); f.Set("B3", "Office");
+                var module = f.Module<DeliveryAddresses>();
+                module.SaveBatch();
+                f.Set("F2", 1); f.Set("B3", null);
+
+                module.SaveBatch();
+
+                Assert.Empty(f.User.Failures);
+                Assert.Equal(2, f.User.Results.Count);
+                Assert.Equal("Depot::N", Addresses(f, account));
             }
         }
 

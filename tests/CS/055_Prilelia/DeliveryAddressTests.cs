@@ -45,14 +45,15 @@ namespace Prilelia.Tests.CustomerDeliveryAddressServer
                 var account = NewCustomer();
 
                 var saved = api.Save(Batch(account,
-                    new CustomerDeliveryAddressItemDTO { Description = "Warehouse", AddressLine1 = "1 Dock Road", DeliveryPostcode = "NE2 2DD", IsDefault = "N" },
+                    new CustomerDeliveryAddressItemDTO { Description = "Warehouse", AddressLine1 = "1 Dock Road", City = "Cork", County = "Munster", Country = "IE", DeliveryPostcode = "NE2 2DD", IsDefault = "N" },
                     new CustomerDeliveryAddressItemDTO { Description = "Shop", AddressLine1 = "5 Market Place", DeliveryPostcode = "NE3 3MP", IsDefault = "Y" }));
 
                 Assert.Empty(saved.ErrorList);
                 var downloaded = api.GetCustomerDeliveryAddressDetails(account);
                 Assert.Equal(new[] { "Warehouse:1 Dock Road:N", "Shop:5 Market Place:Y" },
                     downloaded.CustomerDeliveryAddressItemList.Select(a => a.Description + ":" + a.AddressLine1 + ":" + a.IsDefault));
-                Assert.Equal("GB", downloaded.CustomerDeliveryAddressItemList[0].Country);
+                var warehouse = downloaded.CustomerDeliveryAddressItemList[0];
+                Assert.Equal(new[] { "Cork", "Munster", "IE", "GB" }, new[] { warehouse.City, warehouse.County, warehouse.Country, downloaded.CustomerDeliveryAddressItemList[1].Country });
             }
         }
 

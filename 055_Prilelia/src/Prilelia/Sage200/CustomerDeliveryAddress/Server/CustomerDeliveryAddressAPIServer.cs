@@ -127,9 +127,10 @@ namespace Prilelia.Sage200.CustomerDeliveryAddress.Server
             try
             {
                 var validationGroup = InternalValidate(customerDeliveryAddressBaseDto, ValidationMode.Save);
-                // Nothing is written if any validator added an error, so one bad line blocks the
-                // whole batch.
-                if (validationGroup.ErrorList.Count == 0)
+                // Nothing is written if any validator added an error or an unanswered warning, so
+                // one bad line blocks the whole batch. A warning answered on an earlier call stays
+                // on the list of a batch sent again in process, marked as ignored.
+                if (!validationGroup.HasErrorsOrCancelledWarnings)
                 {
                     InternalSaveCustomerDeliveryAddress(customerDeliveryAddressBaseDto);
                 }
@@ -175,6 +176,7 @@ namespace Prilelia.Sage200.CustomerDeliveryAddress.Server
                         foreach (object itemToDelete in customerDeliveryAddress.ItemsToDelete)
                         {
                             ((CustDeliveryAddress)itemToDelete).Delete();
+                            customerDeliveryAddress.IsSaved = true;
                         }
                     }
 
@@ -207,6 +209,7 @@ namespace Prilelia.Sage200.CustomerDeliveryAddress.Server
 
         /// <summary>
         /// Releases every Sage object the validators attached, so no Sage handles outlive the call.
+        /// The address lines stay: in process the client sends this same DTO again after a warning.
         /// </summary>
         private void DisposeObjects(CustomerDeliveryAddressBaseDTO baseDto)
         {
@@ -260,7 +263,6 @@ namespace Prilelia.Sage200.CustomerDeliveryAddress.Server
                                 customerDeliveryAddressItemDto.SageObject = null;
                             }
                         }
-                        customerDeliveryAddress.CustomerDeliveryAddressItemList.Clear();
 
                         customerDeliveryAddress.DeleteNonExistingLine = null!;
                     }

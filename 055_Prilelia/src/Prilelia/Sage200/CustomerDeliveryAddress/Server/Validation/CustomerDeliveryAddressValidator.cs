@@ -131,6 +131,14 @@ namespace Prilelia.Sage200.CustomerDeliveryAddress.Server.Validation
             {
                 sopDeliveryAddress.AddressLine4 = objectToValidate.AddressLine4;
             }            
+            if (objectToValidate.City != null && objectToValidate.City != sopDeliveryAddress.City)
+            {
+                sopDeliveryAddress.City = objectToValidate.City;
+            }
+            if (objectToValidate.County != null && objectToValidate.County != sopDeliveryAddress.County)
+            {
+                sopDeliveryAddress.County = objectToValidate.County;
+            }
             if (objectToValidate.DeliveryPostcode != null && objectToValidate.DeliveryPostcode != sopDeliveryAddress.PostCode)
             {
                 sopDeliveryAddress.PostCode = objectToValidate.DeliveryPostcode;
@@ -187,11 +195,11 @@ namespace Prilelia.Sage200.CustomerDeliveryAddress.Server.Validation
         {
 
             CountryCode countryCode = null;
-            // The address country is looked up from County and the VAT country from CountryCode;
-            // either blank keeps the current value.
+            // The address country is looked up from Country (the "Country Code" column) and the
+            // VAT country from CountryCode; either blank keeps the current value.
             if (source is "AddressCountryCode")
             {
-                if(string.IsNullOrWhiteSpace(objectToValidate.County)) 
+                if(string.IsNullOrWhiteSpace(objectToValidate.Country)) 
                 {
                     return true;
                 }
@@ -203,13 +211,11 @@ namespace Prilelia.Sage200.CustomerDeliveryAddress.Server.Validation
                     return true;
                 }
             }
-            string sourceToCountryCode = source == "AddressCountryCode" ? objectToValidate.County : objectToValidate.CountryCode;
+            string sourceToCountryCode = source == "AddressCountryCode" ? objectToValidate.Country : objectToValidate.CountryCode;
             countryCode = _countrySDAO.GetCounty(sourceToCountryCode);
 
             if (countryCode == null)
             {
-                // The message for an address country shows Country, which may differ from the
-                // County value actually looked up.
                 AddMessage("CustomerDeliveryAddressValidator.InvalidCountryCode",
                            source == "AddressCountryCode" ? objectToValidate.Country : objectToValidate.CountryCode);
 
