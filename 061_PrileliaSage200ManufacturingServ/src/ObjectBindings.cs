@@ -63,17 +63,20 @@ namespace Prilelia.Sage200.Manufacturing.Server
             builder.RegisterType<MrpReplenishmentOptionsValidator>();
             builder.RegisterType<OrderBatchQuantitiesValidator>();
             builder.RegisterType<WarehouseLocationValidator>();
+            builder.RegisterType<ChangeValidator>();
             // Message keys passed to AddMessage, such as "InvalidLinkedValue", are looked up in
             // the manufacturingMessageUK resources.
             builder.RegisterType<MessageSource>().As<IMessageSource>()
                 .WithProperty("Resources", new List<Type> { typeof(manufacturingMessageUK) });
 
-            //	Override the validator group from Stock module to include new Manufacturing tab validators
+            //	Override the validator group from Stock module to include new Manufacturing tab validators.
+            //	The stock change check gives way to this module's ChangeValidator, after those
+            //	validators, so that an edit of the manufacturing fields alone is saved.
             builder.Register(
-                    (c, p) => S200ObjectBindings.CreateValidatorGroup(commonComponents.GetValidators().Concat(new[]
+                    (c, p) => S200ObjectBindings.CreateValidatorGroup(commonComponents.GetValidators().Where(v => !Equals(v, typeof(Stock.Server.Validation.StockChangeValidator))).Concat(new[]
                     {
                         typeof(MrpGeneralOptionsValidator), typeof(MrpInformationValidator), typeof(MrpReplenishmentOptionsValidator),
-                        typeof(OrderBatchQuantitiesValidator), typeof(WarehouseLocationValidator)
+                        typeof(OrderBatchQuantitiesValidator), typeof(WarehouseLocationValidator), typeof(ChangeValidator)
                     }), c))
                 .Named<DTOValidatorGroup>("StockManufacturingValidatorGroup");
 

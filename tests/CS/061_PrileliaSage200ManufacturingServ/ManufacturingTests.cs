@@ -75,6 +75,29 @@ namespace Prilelia.Tests.ManufacturingServer
             }
         }
 
+        // An edit of the manufacturing fields alone saves them.
+        [Fact]
+        public void ManufacturingOnlyEditOfAnExistingItemIsSaved()
+        {
+            using (var container = StockModule.Build(new StandardObjectBindings()))
+            {
+                var api = StockModule.Api<IManufacturingAPI>(container, new NamedParameter("printingService", null));
+                var code = StockModule.Unique("M");
+                var item = StockModule.NewItem(code);
+                item.ManufacturingDTO.DefaultWarehouse = "Home";
+                ((IBusinessAPI)api).Save(StockModule.Batch(item));
+                var edit = new StockDto { Code = code, Name = item.Name, ProductGroupCode = item.ProductGroupCode, StockUnit = item.StockUnit };
+                edit.ManufacturingDTO.DefaultWarehouse = "Home";
+                edit.ManufacturingDTO.CanCancelWorksOrders = "Y";
+
+                var saved = ((IBusinessAPI)api).Save(StockModule.Batch(edit));
+
+                Assert.Empty(saved.ErrorList);
+                Assert.True(edit.IsSaved);
+                Assert.Equal("Y", api.Downloads(new MasterDataServiceArgs(new List<object> { code })).Single().ManufacturingDTO.CanCancelWorksOrders);
+            }
+        }
+
         [Fact]
         public void InvalidManufacturingFieldsComeBackOnTheRowAndNothingIsSaved()
         {
