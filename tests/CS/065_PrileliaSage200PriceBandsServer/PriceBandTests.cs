@@ -89,10 +89,13 @@ namespace Prilelia.Tests.PriceBandsServer
             {
                 var api = StockModule.Api<IPriceBandsAPI>(container);
 
-                Assert.True(api.Print(new List<string> { "Trade" }, @"pricebook\Price Book Item Prices and Price Bands.report"));
+                // The band ids, as the item print (026) turns the names on the sheet into them.
+                var ids = api.GetPriceBandsForCodes(new PriceBandsDataServiceArgs(new List<string> { "Trade" }, true)).Select(b => b.Id.ToString()).ToList();
+
+                Assert.True(api.Print(ids, @"pricebook\Price Book Item Prices and Price Bands.report"));
 
                 var report = File.ReadAllText(Report.LastFile);
-                Assert.Contains("PriceBand = Trade", report);
+                Assert.Contains("PriceBand = 2", report);
                 Assert.Contains("Name=Trade", report);
                 Assert.DoesNotContain("Name=Standard", report);
             }
