@@ -115,6 +115,13 @@ namespace Prilelia.Sage200.Finance.Server {
                     }
 
                     purchaseOrderDto.DocumentNo = popOrder.DocumentNo;
+                    // Each saved line takes back the net and tax Sage worked out, for the sheet.
+                    foreach (PurchaseOrderDetailDTO lineDTO in purchaseOrderDto.Children) {
+                        if (lineDTO.SageObject is POPOrderReturnLine line) {
+                            lineDTO.LineNet = line.LineTotalValue;
+                            lineDTO.LineTaxValue = line.LineTaxValue;
+                        }
+                    }
 
                     // An order whose status change put it on hold was only updated, so its lines
                     // are left as they are.

@@ -117,6 +117,15 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
                 if (child.GetType().Name == "SalesOrderDTO")
                   this.SaveCustomisedData((SalesOrderDTO) child);
                 child.DocumentNo = sageObject.DocumentNo;
+                // Each saved line takes back the net and tax Sage worked out, for the sheet.
+                foreach (SalesOrderItemDTO salesOrderItemDTO in (System.Collections.IEnumerable) child.Children)
+                {
+                  if (salesOrderItemDTO.SageObject is SOPOrderReturnLine line)
+                  {
+                    salesOrderItemDTO.LineNet = new decimal?(line.LineTotalValue);
+                    salesOrderItemDTO.LineTaxValue = new decimal?(line.LineTaxValue);
+                  }
+                }
                 // Line reordering is skipped only when the hold status changed and the order is
                 // now on hold or its hold flag is unknown.
                 if (!child.IsStatusChanged || child.IsOrderOnHold == false)

@@ -102,6 +102,7 @@ namespace Prilelia.Tests.PurchaseOrderClient
                 var number = Post(f, ("WIDGET", 10, 5.5));
 
                 Assert.False(string.IsNullOrEmpty(number));
+                Assert.Equal(new[] { 55d, 11d }, new[] { f.Get("H2"), f.Get("I2") }.Select(Convert.ToDouble));
                 var line = (PurchaseOrderDetailDTO)ReadBack(f, number).Children[0];
                 Assert.Equal(new object[] { "WIDGET", 10d, 55m }, new object[] { line.Code, line.LineQuantity, line.LineNet });
             }

@@ -123,6 +123,7 @@ namespace Prilelia.Tests.OrderServers
                 var saved = (ReturnBaseDTO)api.Save(Batch(new ReturnBaseDTO(), downloaded));
 
                 Assert.True(saved.ErrorList.Count == 0, Errors(saved));
+                Assert.Equal(60m, downloaded.ReturnItemList.Single().LineNet);
                 var number = saved.ReturnsList.Single().DocumentNo;
                 var read = (ReturnDTO)api.GetReturnsByDocumentNumbers(new OrderDataServiceArgs(new List<string> { number }, false)).Single();
                 Assert.Equal(new[] { "GADGET:60" }, read.ReturnItemList.Select(l => l.Code + ":" + l.LineNet));

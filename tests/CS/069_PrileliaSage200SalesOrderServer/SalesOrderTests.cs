@@ -53,6 +53,20 @@ namespace Prilelia.Tests.OrderServers
             }
         }
 
+        // Each saved line comes back with the net and tax Sage worked out, for the sheet.
+        [Fact]
+        public void SavedOrderLinesComeBackWithTheirNetAndTax()
+        {
+            using (var container = Build(new SalesOrderStandardObjectBindings()))
+            {
+                var order = Order("ABB001", Item<SalesOrderItemDTO>("WIDGET", 3, 11m), Item<SalesOrderItemDTO>("BOLT", 10, 0.5m));
+
+                Post(Api<ISalesOrderAPI>(container), order);
+
+                Assert.Equal(new decimal?[] { 33m, 6.6m, 5m, 1m }, order.SalesOrderItemList.SelectMany(l => new[] { l.LineNet, l.LineTaxValue }));
+            }
+        }
+
         [Fact]
         public void CalculatedPricesComeBackAndNothingIsSaved()
         {
