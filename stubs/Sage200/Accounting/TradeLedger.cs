@@ -724,6 +724,10 @@ namespace Sage.Accounting.TradeLedger
             ActualPostedAccountEntryID = Key(entry).Value;
             PostNominal(urn);
             foreach (var c in ((ProjectCosting.Integration.IProjectAnalysed)this).ProjectCoordinators) c.Post(urn);
+            // The balance moves from the stored one: another document of the batch may have
+            // moved it since this account object was read.
+            var stored = (Trader)Activator.CreateInstance(Trader.GetType());
+            if (stored.Read(Trader.PrimaryKey.GetDbKey())) Trader.Balance = stored.Balance;
             Trader.Balance += AccountSign * GrossValue;
             Trader.Update();
             PostingReference = new PostingReference(urn);

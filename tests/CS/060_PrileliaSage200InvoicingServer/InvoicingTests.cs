@@ -55,6 +55,23 @@ namespace Prilelia.Tests.InvoicingServer
             }
         }
 
+        // An invoice and a credit note of one batch move the balance by their difference.
+        [Fact]
+        public void InvoiceAndCreditNoteOfOneBatchMoveTheBalanceByTheirDifference()
+        {
+            using (var container = Build(new InvoicingStandardObjectBindings()))
+            {
+                decimal Balance() => new Customers().Cast<Customer>().Single(c => c.Reference == "BRO001").Balance;
+                var before = Balance();
+
+                var saved = Api<IInvoicingAPI>(container).Save(Batch(new InvoiceBaseDTO(),
+                    Invoice("Invoice", "BRO001", Item<InvoiceItemDTO>("WIDGET", 3, 25m)), Invoice("CreditNote", "BRO001", Item<InvoiceItemDTO>("WIDGET", 2, 11m))));
+
+                Assert.True(saved.ErrorList.Count == 0, Errors(saved));
+                Assert.Equal(before + 90m - 26.4m, Balance());
+            }
+        }
+
         [Fact]
         public void PrintedInvoiceIsWrittenAsAReportAndShowsPrinted()
         {
