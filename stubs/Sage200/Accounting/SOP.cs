@@ -439,6 +439,24 @@ namespace Sage.Accounting.SOP
         public virtual StockItemTypeEnum StockItemType => StockItemTypeEnum.Stock;
         public virtual TraceableAllocationAdjustment TraceableAllocationAdjustment => null;
 
+        /// <summary>A new item prices the line: the item's price in the customer's price band, or
+        /// in the standard band where the item has none there; a price given later stands.</summary>
+        public override StockItem Item
+        {
+            get => base.Item;
+            set
+            {
+                var changed = value != null && ItemID != Key(value);
+                base.Item = value;
+                if (!changed) return;
+                var prices = value.StockItemPrices.Cast<StockItemPrice>().ToList();
+                var band = SOPOrderReturn?.Customer?.PriceBandDbKey;
+                var price = prices.FirstOrDefault(p => band != null && p.PriceBandDbKey == band && !p.UseStandard)
+                    ?? prices.FirstOrDefault(p => p.PriceBand?.ThisIsTheStandardBand == true);
+                if (price != null) UnitSellingPrice = price.Price;
+            }
+        }
+
         public virtual StockItemUnit SellingUnit
         {
             get => Link<StockItemUnit>(SellingUnitDbKey);

@@ -67,6 +67,26 @@ namespace Prilelia.Tests.OrderServers
             }
         }
 
+        // A line given no price takes the item's price in the customer's price band, or in the
+        // standard band where the item has none in it.
+        [Fact]
+        public void LinesWithoutAPriceArePricedFromTheCustomersBand()
+        {
+            using (var container = Build(new SalesOrderStandardObjectBindings()))
+            {
+                var customer = Sage.Accounting.SalesLedger.CustomerFactory.Factory.CreateNew();
+                customer.Reference = Unique("T").Substring(0, 8);
+                customer.Name = "Trade Buyer Ltd";
+                customer.PriceBand = new Sage.Accounting.PriceBook.PriceBands().Cast<Sage.Accounting.PriceBook.PriceBand>().Single(b => b.Name == "Trade");
+                customer.Update();
+                var order = Order(customer.Reference, Item<SalesOrderItemDTO>("WIDGET", 2), Item<SalesOrderItemDTO>("GADGET", 1));
+
+                Post(Api<ISalesOrderAPI>(container), order);
+
+                Assert.Equal(new decimal?[] { 18m, 25m }, order.SalesOrderItemList.Select(l => l.LineNet));
+            }
+        }
+
         [Fact]
         public void CalculatedPricesComeBackAndNothingIsSaved()
         {
