@@ -40,7 +40,7 @@ cat > build/ixlevo/EnterpriseHost.exe.config <<XML
     <supportedRuntime version="v4.0" sku=".NETFramework,Version=v4.8" />
   </startup>
   <appSettings>
-    <add key="Spring.Data.DbProvider:System.Data.SqlClient" value="MySqlConnector" />
+    <add key="Spring.Data.DbProvider:System.Data.SqlClient" value="TSqlOnMariaDb" />
     <add key="EnterpriseServiceUrl" value="http://127.0.0.1:$port/Enterprise" />
   </appSettings>
   <applicationSettings>

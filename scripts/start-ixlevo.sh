@@ -25,7 +25,7 @@ cat > build/ixlevo/ExcelHost.exe.config <<XML
     <supportedRuntime version="v4.0" sku=".NETFramework,Version=v4.8" />
   </startup>
   <appSettings>
-    <add key="Spring.Data.DbProvider:System.Data.SqlClient" value="MySqlConnector" />
+    <add key="Spring.Data.DbProvider:System.Data.SqlClient" value="TSqlOnMariaDb" />
   </appSettings>
 </configuration>
 XML

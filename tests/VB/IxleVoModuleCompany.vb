@@ -47,7 +47,7 @@ Namespace IxleVoModules
             Context.ObjectFactory.RegisterSingleton("LicenceCheck", Licence)
             Context.Refresh()
             Dim provider = GetObject(Of SageDBProvider)("SageDBProvider")
-            provider.TargetDbProvider = Spring.Data.Common.DbProviderFactory.GetDbProvider("MySqlConnector")
+            provider.TargetDbProvider = Spring.Data.Common.DbProviderFactory.GetDbProvider("TSqlOnMariaDb")
             provider.ConnectionString = "Server=" & Path.Combine(root, "build", "ixlevo-db", "mysqld.sock") & ";Database=ixlevo;User ID=ixlevo;Password=ixlevo"
         End Sub
 

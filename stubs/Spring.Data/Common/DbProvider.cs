@@ -2,8 +2,9 @@
 // ADO.NET provider factory with its connection string and the facts about the database that
 // data access code needs (parameter prefix, error codes). DbProviderFactory.GetDbProvider takes
 // the provider name the program gives; an appSettings key
-//   <add key="Spring.Data.DbProvider:System.Data.SqlClient" value="MySqlConnector"/>
-// sends that name to another provider, e.g. MySqlConnector for a MariaDB database.
+//   <add key="Spring.Data.DbProvider:System.Data.SqlClient" value="TSqlOnMariaDb"/>
+// sends that name to another provider, e.g. TSqlOnMariaDb (stubs/TSqlOnMariaDb: MySqlConnector
+// running the program's T-SQL) for a MariaDB database that stands in for SQL Server.
 using System;
 using System.Collections.Generic;
 using System.Configuration;
@@ -162,7 +163,7 @@ namespace Spring.Data.Common
         public const string RedirectSettingPrefix = "Spring.Data.DbProvider:";
 
         private static readonly string[] SqlServerNames = { "SqlServer", "SqlServer-2.0", "SqlServer-1.1", "System.Data.SqlClient" };
-        private static readonly string[] MariaDbNames = { "MySqlConnector", "MySql", "MariaDB" };
+        private static readonly string[] MariaDbNames = { "MySqlConnector", "MySql", "MariaDB", "TSqlOnMariaDb" };
 
         /// <summary>MariaDB error numbers and the SQL Server numbers that mean the same.</summary>
         private static readonly Dictionary<int, int> MariaDbToSqlServer = new Dictionary<int, int>
@@ -188,7 +189,9 @@ namespace Spring.Data.Common
             {
                 // Error numbers are reported as their SQL Server equivalents, so code written for
                 // SQL Server's numbers (duplicate keys etc.) works unchanged.
-                return new DbProvider(new DbMetadata("MariaDB", "@", SqlServerErrorCodes()), MySqlConnector.MySqlConnectorFactory.Instance,
+                System.Data.Common.DbProviderFactory factory = string.Equals(name, "TSqlOnMariaDb", StringComparison.OrdinalIgnoreCase)
+                    ? TSqlOnMariaDb.TSqlOnMariaDbFactory.Instance : (System.Data.Common.DbProviderFactory)MySqlConnector.MySqlConnectorFactory.Instance;
+                return new DbProvider(new DbMetadata("MariaDB", "@", SqlServerErrorCodes()), factory,
                     n => MariaDbToSqlServer.TryGetValue(n, out int mapped) ? mapped : n, true);
             }
             return new DbProvider(new DbMetadata(name, "@", new ErrorCodes()), DbProviderFactories.GetFactory(name));

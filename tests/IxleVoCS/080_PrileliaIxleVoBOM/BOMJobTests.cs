@@ -1,11 +1,13 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Collections.Generic;
 using System.Linq;
 using Prilelia.API.Types.Core;
 using Prilelia.API.Types.Licence;
 using Prilelia.IxleVo.BOM;
 using Prilelia.IxleVo.Common.SageConfiguration;
+using Prilelia.IxleVo.Distribution.Types.ST;
 using Prilelia.IxleVo.Finance.Types.BOM;
 using Spring.Context.Support;
 using Xunit;
@@ -44,16 +46,11 @@ namespace Prilelia.Tests.IxleVoBOM
             Context.ObjectFactory.RegisterSingleton("LicenceCheck", Licence);
             Context.Refresh();
             var provider = (SageDBProvider)Context.GetObject("SageDBProvider");
-            provider.TargetDbProvider = Spring.Data.Common.DbProviderFactory.GetDbProvider("MySqlConnector");
+            provider.TargetDbProvider = Spring.Data.Common.DbProviderFactory.GetDbProvider("TSqlOnMariaDb");
             provider.ConnectionString = "Server=" + Path.Combine(root, "build", "ixlevo-db", "mysqld.sock") + ";Database=ixlevo;User ID=ixlevo;Password=ixlevo";
         }
     }
 
-    /// <summary>
-    /// The assemblies' download, validation and save read the stored lines with T-SQL column
-    /// aliases ("select componentref=drawing_number ..."), and the stock code look-up with
-    /// "select stockcode=warehouse+product", which MariaDB does not run.
-    /// </summary>
     [Collection("IxleVo company")]
     public class BOMJobTests : IClassFixture<BOMCompany>
     {
@@ -71,6 +68,27 @@ namespace Prilelia.Tests.IxleVoBOM
         public void ComponentUnitsAreLookedUp()
         {
             Assert.Contains("EACH", _api.GetUnits().Select(u => u.Code.Trim()));
+        }
+
+        [Fact]
+        public void ABillIsPickedFromTheStockCodesSavedOverTheStoredOneAndDownloaded()
+        {
+            var gadget = _api.GetStocks().Single(s => s.StockCode == "01GADGET");
+            var stored = Assert.Single(_api.GetData(new List<StockCodeBrowseDTO> { gadget }));
+            Assert.Equal(new[] { "WIDGET", "PAINT" }, stored.BOMDetailList.Select(d => d.ComponentCode));
+
+            // The stored bill is replaced by one line of three widgets; both warnings (the bill
+            // exists, PAINT would go) are answered.
+            var batch = new BOMBaseDTO { IgnoreAllWarnings = true };
+            var bill = new BOMHeaderDTO { Warehouse = "01", Product = "GADGET" };
+            bill.BOMDetailList.Add(new BOMDetailDTO { AssemblyWarehouse = "01", ProductCode = "GADGET", ComponentWarehouse = "01", ComponentCode = "WIDGET", UsageQuantity = 3, SequenceNumber = "0001" });
+            batch.BOMHeaderList.Add(bill);
+            Assert.Empty(_api.Save(batch).ErrorList);
+
+            var saved = Assert.Single(_api.GetData(new List<StockCodeBrowseDTO> { gadget }));
+            Assert.Equal("0002", saved.RevisionNumber);
+            var line = Assert.Single(saved.BOMDetailList);
+            Assert.Equal(("WIDGET", 3.0), (line.ComponentCode, line.UsageQuantity.Value));
         }
 
         [Fact]

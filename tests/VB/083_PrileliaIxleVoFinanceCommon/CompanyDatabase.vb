@@ -26,7 +26,7 @@ Namespace IxleVoFinance
             End Using
             Context = New XmlApplicationContext("assembly://Prilelia.IxleVo.Finance.Common/Prilelia.IxleVo.Finance.Common/FinanceCommonObjects.xml")
             Dim provider = DirectCast(Context.GetObject("SageDBProvider"), SageDBProvider)
-            provider.TargetDbProvider = Spring.Data.Common.DbProviderFactory.GetDbProvider("MySqlConnector")
+            provider.TargetDbProvider = Spring.Data.Common.DbProviderFactory.GetDbProvider("TSqlOnMariaDb")
             provider.ConnectionString = "Server=" & Path.Combine(root, "build", "ixlevo-db", "mysqld.sock") & ";Database=ixlevo;User ID=ixlevo;Password=ixlevo"
         End Sub
 

@@ -43,7 +43,7 @@ Namespace IxleVoSLInvoices
             Context.ObjectFactory.RegisterSingleton("LicenceCheck", Licence)
             Context.Refresh()
             Dim provider = DirectCast(Context.GetObject("SageDBProvider"), SageDBProvider)
-            provider.TargetDbProvider = Spring.Data.Common.DbProviderFactory.GetDbProvider("MySqlConnector")
+            provider.TargetDbProvider = Spring.Data.Common.DbProviderFactory.GetDbProvider("TSqlOnMariaDb")
             provider.ConnectionString = "Server=" & Path.Combine(root, "build", "ixlevo-db", "mysqld.sock") & ";Database=ixlevo;User ID=ixlevo;Password=ixlevo"
             ' A version 7 company, as the demo company of the other IxleVo modules.
             GetObject(Of SageConfig)("SageConfig").Sage500Version = 7

@@ -21,7 +21,7 @@ Namespace IxleVoDistribution
             Using reset = Process.Start(New ProcessStartInfo("bash", "scripts/ixlevo-db.sh reset") With {.WorkingDirectory = root, .UseShellExecute = False})
                 reset.WaitForExit()
             End Using
-            Dim provider As New SageDBProvider(Spring.Data.Common.DbProviderFactory.GetDbProvider("MySqlConnector")) With {
+            Dim provider As New SageDBProvider(Spring.Data.Common.DbProviderFactory.GetDbProvider("TSqlOnMariaDb")) With {
                 .ConnectionString = "Server=" & Path.Combine(root, "build", "ixlevo-db", "mysqld.sock") & ";Database=ixlevo;User ID=ixlevo;Password=ixlevo"}
             Dim template As New Spring.Data.Generic.AdoTemplate(provider) With {.DataReaderWrapperType = GetType(Prilelia.API.Framework.Data.NullMappingDataReader)}
             Dim config As New SageConfig() With {.Policy = New SystemKeyDAO() With {.AdoTemplate = template}}

@@ -20,7 +20,7 @@ Namespace IxleVoCommon
                 reset.WaitForExit()
                 Assert.Equal(0, reset.ExitCode)
             End Using
-            Dim provider As New SageDBProvider(Spring.Data.Common.DbProviderFactory.GetDbProvider("MySqlConnector")) With {
+            Dim provider As New SageDBProvider(Spring.Data.Common.DbProviderFactory.GetDbProvider("TSqlOnMariaDb")) With {
                 .ConnectionString = "Server=" & Path.Combine(root, "build", "ixlevo-db", "mysqld.sock") & ";Database=ixlevo;User ID=ixlevo;Password=ixlevo"}
             Return New SystemKeyDAO() With {.AdoTemplate = New Spring.Data.Generic.AdoTemplate(provider)}
         End Function

@@ -66,7 +66,7 @@ Namespace IxleVoFinanceBrowse
             context.ObjectFactory.RegisterSingleton("LicenceCheck", New Prilelia.Licence.Online.StandardLicenceCheck())
             context.Refresh()
             Dim provider = DirectCast(context.GetObject("SageDBProvider"), SageDBProvider)
-            provider.TargetDbProvider = Spring.Data.Common.DbProviderFactory.GetDbProvider("MySqlConnector")
+            provider.TargetDbProvider = Spring.Data.Common.DbProviderFactory.GetDbProvider("TSqlOnMariaDb")
             provider.ConnectionString = "Server=" & Path.Combine(root, "build", "ixlevo-db", "mysqld.sock") & ";Database=ixlevo;User ID=ixlevo;Password=ixlevo"
             BrowseAPI = DirectCast(context.GetObject("CustomerBrowseAPI"), IFinanceBrowseAPI)
 
