@@ -168,7 +168,7 @@ Namespace Data
         Public Overloads Function GetData() As System.Collections.Generic.List(Of WareHouseProductDTO) Implements IWarehouseProductDAO.GetData
             Try
                 Dim bltdtos As New List(Of WareHouseProductDTO)
-                Dim sql As String = "select STOCK CODE = warehouse+product,description from " & FullTableName("stockm") & " group by warehouse,product,description'"
+                Dim sql As String = "select warehouse,product,STOCKCODE = warehouse+product,description from " & FullTableName("stockm") & " group by warehouse,product,description"
 
                 Dim ds As DataSet = MyBase.GetData(sql)
 

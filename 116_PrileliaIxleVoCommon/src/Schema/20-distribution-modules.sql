@@ -395,6 +395,12 @@ CREATE TABLE IF NOT EXISTS stockxpgm (
   consumer_unit VARCHAR(40) NOT NULL DEFAULT '',
   PRIMARY KEY (warehouse, product)
 );
+-- The stock items' project expense codes (PR.X), removed with the item.
+CREATE TABLE IF NOT EXISTS stprexm (
+  warehouse VARCHAR(2) NOT NULL, product VARCHAR(20) NOT NULL,
+  expense VARCHAR(24) NOT NULL DEFAULT '',
+  PRIMARY KEY (warehouse, product)
+);
 CREATE TABLE IF NOT EXISTS stkwhm (
   warehouse VARCHAR(2) NOT NULL PRIMARY KEY, description VARCHAR(30) NOT NULL DEFAULT ''
 );

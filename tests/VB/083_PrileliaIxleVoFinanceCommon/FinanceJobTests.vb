@@ -51,6 +51,16 @@ Namespace IxleVoFinance
         End Sub
 
         <Fact>
+        Public Sub WarehouseProductsAreListedWithTheirDescriptions()
+            ' Made as a "SageDAO" object definition makes it (its constructor is not public).
+            Dim dao = DirectCast(Activator.CreateInstance(GetType(Data.WarehouseProductDAO), True), Data.WarehouseProductDAO)
+            dao.AdoTemplate = _company.GetObject(Of Spring.Data.Generic.AdoTemplate)("SageAdoTemplate")
+            dao.SageCompanyCache = _company.GetObject(Of Spring.Caching.ICache)("SageCompanyCache")
+            dao.SageConfig = _company.GetObject(Of Prilelia.IxleVo.Common.Types.Interfaces.ISageConfiguration)("SageConfig")
+            Assert.Equal({"01 GADGET Gadget", "01 WIDGET Widget"}, dao.GetData().Select(Function(p) p.Warehouse & " " & p.Product & " " & p.Description).OrderBy(Function(p) p))
+        End Sub
+
+        <Fact>
         Public Sub VATIsWorkedOutFromTheCodesRate()
             Dim vat = _company.GetObject(Of VATAllocationService)("VATAllocationService")
             Dim batch As New SLInvoiceBatchDTO()

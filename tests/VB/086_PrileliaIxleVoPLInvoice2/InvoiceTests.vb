@@ -57,6 +57,13 @@ Namespace IxleVoPLInvoices
         End Sub
 
         <Fact>
+        Public Sub SavedInvoicesAreLookedUpBySupplierAndItem()
+            Assert.Empty(_api.Save(Batch("S001", "INV500", New Date(2026, 3, 12), ("100-6000", 10, "1"))).ErrorList)
+            Dim browse = _company.GetObject(Of IPLInvoiceBrowseAPI)("PLInvoiceBrowseAPI")
+            Assert.Contains("S001 INV500", browse.GetSupplierInvoices().Select(Function(i) i.TrimEnd()))
+        End Sub
+
+        <Fact>
         Public Sub VATIsCalculatedWithoutSaving()
             Dim base = Batch("S001", "INV200", New Date(2026, 3, 12), ("100-6000", 80.35, "3"))
             base.DontSave = True

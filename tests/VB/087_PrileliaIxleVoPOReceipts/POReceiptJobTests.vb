@@ -63,6 +63,14 @@ Namespace IxleVoPOReceipts
         End Sub
 
         <Fact>
+        Public Sub AStockLineIsReceivedAsItsStockItem()
+            Dim receipts = Batch("S001", "PO0001", 1, 2)
+            Assert.DoesNotContain(_api.Validate(receipts), Function(e) e.MessageId = "stockServiceProductNotFound")
+            Dim item = receipts.POReceiptBatchList(0).POReceiptDTOList(0).BoughtItem
+            Assert.Equal(("Widget", "EACH"), (item.Description.TrimEnd(), item.UnitCode.TrimEnd()))
+        End Sub
+
+        <Fact>
         Public Sub UnknownSupplierIsReportedAgainstItsBatch()
             Dim errors = _api.Validate(Batch("S999", "PO0001", 1, 2))
             Assert.Contains(errors, Function(e) e.SourceId = 3 AndAlso e.MessageId = "poreceiptsInvalidSupplier")

@@ -54,6 +54,12 @@ Namespace IxleVoPriceList
         End Sub
 
         <Fact>
+        Public Sub SalesPriceListIsDownloaded()
+            Dim list = _company.GetObject(Of IPriceListBrowseAPI)("PriceListBrowseAPI").GetSOPData("P1")
+            Assert.Equal(("P1", "Trade prices"), (list.PriceList, list.PriceListDescription))
+        End Sub
+
+        <Fact>
         Public Sub UnknownProductIsReportedAgainstItsLine()
             Dim errors = _api.Validate(PurchaseList("Q2", "WIDGET", "NOSUCH"))
             Dim warning = Assert.Single(errors)

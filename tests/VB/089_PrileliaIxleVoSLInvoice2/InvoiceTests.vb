@@ -90,6 +90,21 @@ Namespace IxleVoSLInvoices
         End Sub
 
         <Fact>
+        Public Sub AnUnpostedBatchIsOverwrittenWhenTheUserChoosesTo()
+            Dim first = Batch("C001", "INV500", New Date(2026, 3, 12), ("100-4000", 10, "1"))
+            Assert.Empty(_api.Save(first).ErrorList)
+            Dim again = Batch("C001", "INV501", New Date(2026, 3, 12), ("100-4000", 10, "1"))
+            again.BatchList(0).BatchNo = first.BatchList(0).BatchNo
+            Dim warning = Assert.IsType(Of Prilelia.DTO.Base.WarningMessageDTO)(Assert.Single(_api.Save(again).ErrorList))
+            warning.SelectedOption = warning.OptionList.Single(Function(o) o.Id = "Overwrite")
+            again.IgnoreWarnings.Add(warning)
+            again.ErrorList.Clear()
+            Assert.Empty(_api.Save(again).ErrorList)
+            Dim kept = DirectCast(_api.GetDataforDownload(first.BatchList(0).BatchNo), SLInvoiceBatchDTO)
+            Assert.Equal("INV501", Assert.Single(kept.SLInvoiceList).ItemNo.Trim())
+        End Sub
+
+        <Fact>
         Public Sub UnlicensedSaveIsRefused()
             _company.Licence.Summary.IsLicenced = False
             Dim base = Batch("C001", "INV400", New Date(2026, 3, 12), ("100-4000", 10, "1"))

@@ -52,7 +52,6 @@ Namespace IxleVoMasterModules
 
         <Fact>
         Public Sub ABlankDescriptionFailsItsRow()
-            ' Stock validation on its own reads WITH (NOLOCK), which MariaDB can't run: the save validates.
             _sheet.Row(2, "01", "WIDGET", "Red widget")
             _sheet.Row(3, "01", "GADGET", " ")
             _sheet.StockModule(licensed:=True).SaveBatch()

@@ -49,6 +49,16 @@ Namespace IxleVoNLPC2
         End Sub
 
         <Fact>
+        Public Sub ACostCentresCurrencyChangesOnlyWhileNothingIsPostedToIt()
+            ' Head office (100) has postings, the branch (200) none; "already exists" is answered.
+            Dim batch As New CostCentreBaseDTO() With {.IgnoreAllWarnings = True}
+            DirectCast(batch.Children, CostCentreList).Add(New CostCentreDTO() With {.Code = "100", .Description = "Head office", .CurrencyCode = "EUR", .SourceId = 1})
+            DirectCast(batch.Children, CostCentreList).Add(New CostCentreDTO() With {.Code = "200", .Description = "Branch", .CurrencyCode = "EUR", .SourceId = 2})
+            Dim errors = Api(Of ICostCentreAPI)("CostCentreAPI").Validate(batch)
+            Assert.Equal({1}, errors.Where(Function(e) e.MessageId = "CostCentreCurrencyValidator.CannotChangeCurrencyTrans").Select(Function(e) e.SourceId))
+        End Sub
+
+        <Fact>
         Public Sub PostingCodeIsSplitIntoItsCostCentreAndAccountAndMadeFromThem()
             Dim batch As New PostingCodeBaseDTO()
             DirectCast(batch.Children, PostingCodeList).Add(New PostingCodeDTO() With {.Code = "200-2200", .SourceId = 1})

@@ -70,6 +70,13 @@ Namespace IxleVoCustomer
         End Sub
 
         <Fact>
+        Public Sub DeletedCustomerIsGone()
+            Assert.Empty(_api.Save(Batch(New CustomerDTO() With {.AccountCode = "C007", .Name = "Golf Retail", .CurrencyCode = "GBP", .Language = "EN", .SourceId = 1})).ErrorList)
+            _company.GetObject(Of Prilelia.IxleVo.Finance.Common.Data.SL.ICustomerDAO)("CustomerDAO").Delete("C007")
+            Assert.Empty(_api.GetCustomers(New List(Of String) From {"C007"}))
+        End Sub
+
+        <Fact>
         Public Sub CustomerSheetLooksUpPriceListsAndCustomers()
             Dim browse = _company.GetObject(Of Prilelia.IxleVo.Finance.Types.Customer.ICustomerBrowseApi)("CustomerBrowseAPI")
             Assert.Equal({"P1"}, browse.GetPriceLists().Select(Function(p) p.PriceList))

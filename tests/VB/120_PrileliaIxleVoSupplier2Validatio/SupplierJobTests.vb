@@ -55,6 +55,13 @@ Namespace IxleVoSupplier
         End Sub
 
         <Fact>
+        Public Sub DeletedSupplierIsGone()
+            Assert.Empty(_api.Save(Batch(New SupplierDTO() With {.AccountCode = "S006", .Name = "Golf Tools", .CurrencyCode = "GBP", .VATType = "DOM", .SourceId = 1})).ErrorList)
+            _company.GetObject(Of Prilelia.IxleVo.Finance.Common.Data.PL.ISupplierDAO)("PLSupplierDAO").Delete("S006")
+            Assert.Empty(_api.GetSuppliers(New List(Of String) From {"S006"}))
+        End Sub
+
+        <Fact>
         Public Sub UnlicensedSaveIsRefused()
             _company.Licence.Licensed(False)
             Dim ex = Assert.ThrowsAny(Of Exception)(Sub() _api.Save(Batch(New SupplierDTO() With {.AccountCode = "S005", .Name = "Foxtrot"})))

@@ -18,10 +18,6 @@ Namespace IxleVoStock
         End Function
     End Class
 
-    ''' <summary>
-    ''' Stock items are amended here: the download by key (warehouse + product in SQL) and the
-    ''' validation-only pass (NOLOCK reads) run SQL that MariaDB does not.
-    ''' </summary>
     <Collection("IxleVo company")>
     Public Class StockJobTests
         Implements IClassFixture(Of StockCompany)
@@ -67,10 +63,25 @@ Namespace IxleVoStock
         End Sub
 
         <Fact>
+        Public Sub DownloadedItemsAreTheKeysAsked()
+            Dim item = Assert.Single(_api.GetData(New List(Of String) From {"01WIDGET"}))
+            Assert.Equal(("WIDGET", 2.5), (item.Product.TrimEnd(), item.StandardCost.Value))
+        End Sub
+
+        <Fact>
         Public Sub BlankDescriptionIsReportedAgainstItsRow()
+            Assert.Contains(_api.Validate(Amendment(New StockDTO() With {.Warehouse = "01", .Product = "GADGET", .Description = " ", .SourceId = 4})),
+                            Function(e) e.SourceId = 4 AndAlso e.MessageId = "CommonValidatorException.InvalidDescription")
             Dim saved = _api.Save(Amendment(New StockDTO() With {.Warehouse = "01", .Product = "GADGET", .Description = " ", .SourceId = 3}))
             Assert.Contains(saved.ErrorList, Function(e) e.SourceId = 3 AndAlso e.MessageId = "CommonValidatorException.InvalidDescription")
             Assert.Equal("Gadget", _company.Scalar("select description from stockm where warehouse = '01' and product = 'GADGET'"))
+        End Sub
+
+        <Fact>
+        Public Sub DeletedItemIsGone()
+            _company.Execute("insert into stockm (warehouse, product, description) values ('01', 'GIZMO', 'Gizmo')")
+            _company.GetObject(Of Prilelia.IxleVo.Common.Data.IMasterRecordDAO(Of StockDTO))("StockDAO").Delete(New StockDTO() With {.Warehouse = "01", .Product = "GIZMO"})
+            Assert.Equal(0, CInt(_company.Scalar("select count(*) from stockm where product = 'GIZMO'")))
         End Sub
 
         <Fact>

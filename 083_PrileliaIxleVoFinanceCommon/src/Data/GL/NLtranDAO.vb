@@ -134,13 +134,10 @@ Namespace Data.GL
             ' quotes are doubled so they cannot end the literal.
             Dim dsCount As DataSet = MyBase.GetData("select cnt=count(*) from " & FullTableName("nltranm") & " where posting_code like '" & Replace(postingCode, "'", "''") & "%'")
 
-            ' The table is looked up by the name CountTransactions rather than by index.
-            ' DataTableCollection returns Nothing for an unknown name, so the result table must
-            ' carry exactly this name.
-            If dsCount.Tables("CountTransactions").Rows.Count > 0 Then
+            If dsCount.Tables(0).Rows.Count > 0 Then
                 ' The count goes through ToString and is converted back to Long implicitly, which
                 ' depends on Option Strict being off.
-                count = dsCount.Tables("CountTransactions").Rows(0)("cnt").ToString()
+                count = dsCount.Tables(0).Rows(0)("cnt").ToString()
             End If
 
             Return count
