@@ -287,7 +287,7 @@ namespace TSqlOnMariaDb
         private static string SingleTable(List<Token> tokens, int from)
         {
             if (!Is(tokens, from, "from")) return null;
-            int end = ClauseEnd(tokens, from + 1, "where", "group", "order", "having", "union");
+            int end = ClauseEnd(tokens, from + 1, "where", "group", "order", "having", "union", "limit");
             List<Token> clause = tokens.Skip(from + 1).Take(end - from - 1).Where(t => t.Kind != Kind.Space).ToList();
             int n = 0;
             string name = DottedName(clause, ref n);
