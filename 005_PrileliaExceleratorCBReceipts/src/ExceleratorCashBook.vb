@@ -109,8 +109,8 @@ Public Class ExceleratorCashBook
     Public Overrides Sub DownloadInformation()
         ' Ranges must be defined before the reference row count is read.
         DefineRanges()
-        Dim browse As Browses.IBrowse = ExcelMetaData.Item(Of CBReceiptsBaseDTO)(Function(x) x.Reference).ExcelData.BrowseObject
-        browse.SpreadsheetIOAPI = SpreadsheetIOAPI
+        ' The range's browse works on the module's sheet, which its objects hand it.
+        Dim browse As IBrowse = ExcelMetaData.Item(Of CBReceiptsBaseDTO)(Function(x) x.Reference).ExcelData.BrowseObject
         ' Multi-selection is allowed only when the reference range covers more than one row.
         browse.UseMultiSelection = SpreadsheetIOAPI.GetRowCount(Of CBReceiptsBaseDTO)(Function(x) x.Reference) > 1
         browse.DisplayBrowse()

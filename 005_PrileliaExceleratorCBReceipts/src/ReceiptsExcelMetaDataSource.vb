@@ -38,6 +38,9 @@ Public Class ReceiptsExcelMetaDataSource
         End Get
     End Property
 
+    ''' <summary>The multi-company references, the look-up of the reference range that the download opens.</summary>
+    Public Property ReferencesBrowse As CBReferences
+
     Protected Overrides Sub AddDetailAnalysis(metaDataList As ExcelBasicMetaDataList)
 
     End Sub
@@ -75,7 +78,7 @@ Public Class ReceiptsExcelMetaDataSource
             ' The company each receipt is posted to (the module reads it while it loads the sheet), and
             ' the multi-company reference that a save writes back and a download asks for.
             .Add(Of CBItemDTO)(Function(x) x.Company, HeadDetailInd.Header, "ItemGroup", "Company")
-            .Add(Of CBReceiptsBaseDTO)(Function(x) x.Reference, HeadDetailInd.HeaderOnly, "BatchGroup", "Reference")
+            .Add(Of CBReceiptsBaseDTO)(Function(x) x.Reference, HeadDetailInd.HeaderOnly, "BatchGroup", "Reference").BrowseObject = ReferencesBrowse
 
             ' Built by an overridable function, so a subclass can change the payer range
             ' without replacing GetMetaData.

@@ -149,7 +149,10 @@ namespace Prilelia.Excelerator.Excel
                 }
 
                 // Cells[idx, Type.Missing] addresses by index within the range, so for a
-                // single-column range idx 3 is the third cell down.
+                // single-column range idx 3 is the third cell down. A number with leading zeros
+                // (a journal or reference number) goes into a text cell, where Excel keeps its zeros.
+                if (stringValue.Length > 1 && stringValue[0] == '0' && ulong.TryParse(stringValue, System.Globalization.NumberStyles.None, null, out _))
+                    (rng.Cells[idx, Type.Missing] as Microsoft.Office.Interop.Excel.Range).NumberFormat = "@";
                 rng.Cells[idx, Type.Missing] = stringValue;
             }
             finally

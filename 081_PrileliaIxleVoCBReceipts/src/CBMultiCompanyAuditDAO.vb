@@ -8,13 +8,12 @@ Imports Spring.Data.Generic
 ''' The shared references of multi-company cash book saves (cbmcaudm): the next reference number
 ''' (eight zero-padded digits after the highest one used), the reference taken, and the run's
 ''' header with its receipts and payments totals. A reference's batches are those of the current
-''' company whose analysis code holds it (CBMultiCompanyAnalysisDAO).
+''' company whose analysis code holds it (CBMultiCompanyAnalysisDAO); they name no company, as the
+''' batches of the company a connection opens do.
 ''' </summary>
 Public Class CBMultiCompanyAuditDAO
     Inherits SageBaseDAO
     Implements IMultiCompanyReferenceNextNumber, IMultiCompanyAPIAudit
-
-    Public Property CurrentCompanyNameProvider As ICurrentCompanyNameProvider
 
     Public Sub New()
         MyBase.New(SageModules.Cash)
@@ -57,9 +56,8 @@ Public Class CBMultiCompanyAuditDAO
         Dim result = AdoTemplate.QueryWithRowMapperDelegate(CommandType.Text, "select * from " & FullTableName("cbmcaudm") & " where reference_id = @reference",
                                                             Function(reader, rowNum) ToReference(reader), parameters).FirstOrDefault()
         If result IsNot Nothing Then
-            Dim company = CurrentCompanyNameProvider.GetCurrentCompanyName()
             result.Details.AddRange(AdoTemplate.QueryWithRowMapperDelegate(CommandType.Text, "select distinct batch_no from " & FullTableName("cbbatchm") & " where analysis3 = @reference",
-                Function(reader, rowNum) New MultiCompanyReferenceDetailDTO With {.Company = company, .ReferenceNo3 = CType(reader, NullMappingDataReader).GetString("batch_no").TrimEnd()}, parameters))
+                Function(reader, rowNum) New MultiCompanyReferenceDetailDTO With {.ReferenceNo3 = CType(reader, NullMappingDataReader).GetString("batch_no").TrimEnd()}, parameters))
         End If
         Return result
     End Function

@@ -268,7 +268,8 @@ Public MustInherit Class BusinessDTO
                 Return findWarning
             End If
         Next
-        Return Nothing
+        ' Then this DTO's own list, where the client keeps a warning answered for this record alone.
+        Return IgnoreWarnings.IsOnList(warningDTO)
     End Function
 
 

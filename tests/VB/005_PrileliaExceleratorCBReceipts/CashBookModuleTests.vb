@@ -81,6 +81,21 @@ Namespace IxleVoCashBookModule
         End Sub
 
         <Fact>
+        Public Sub TheDownloadPutsTheChosenReferencesBatchesBackOnTheSheet()
+            Dim excelerator = _sheet.CashBookModule(licensed:=True)
+            _sheet.Receipts(("C001", "CHQ630", 15))
+            excelerator.SaveBatch()
+            Dim reference = CStr(_sheet.Cell("K2")), batchNo = _sheet.Cell("J2")
+            _sheet.Sheet.Range("A2:K5").Value = Nothing
+            Dim source = _sheet.Factory.GetObject(Of Prilelia.Excelerator.CBReceipts.ReceiptsExcelMetaDataSource)("ReceiptsExcelMetaDataSource")
+            source.ReferencesBrowse = New PickedReference(source.ReferencesBrowse.CashBookAPI) With {.Pick = reference}
+
+            excelerator.DownloadInformation()
+
+            Assert.Equal({"B01", "C001", "CHQ630", "100-4000", batchNo, reference}, {"A2", "B2", "C2", "F2", "J2", "K2"}.Select(Function(c) _sheet.Cell(c)))
+        End Sub
+
+        <Fact>
         Public Sub AnUnlicensedSaveStopsAtTheLicence()
             Dim excelerator = _sheet.CashBookModule()
             _sheet.Receipts(("C001", "CHQ612", 10))
@@ -137,6 +152,20 @@ Namespace IxleVoCashBookModule
         End Sub
     End Class
 
+    ''' <summary>The reference look-up with the user's pick in place of its window (WPF, which does not run here).</summary>
+    Public Class PickedReference
+        Inherits Prilelia.Excelerator.CBReceipts.Browse.CBReferences
+        Public Property Pick As String
+        Public Sub New(api As ICashBookAPI)
+            MyBase.New(Prilelia.Excelerator.IxleVo.ExceleratorBase.CreateBrowseParams())
+            CashBookAPI = api
+        End Sub
+        Public Overrides Function DisplayBrowse() As Boolean
+            CopyResults(Index, GetData().Single(Function(r) r.ReferenceID = Pick))
+            Return True
+        End Function
+    End Class
+
     ''' <summary>The licence check that the tests of the posting itself stand behind.</summary>
     Public Class LicensedCheck
         Implements ILicenceCheck
@@ -167,7 +196,8 @@ Namespace IxleVoCashBookModule
             Sheet = CType(Excel.Workbooks.Add().ActiveSheet, Excel.Worksheet)
             For Each range In {("CBBatchDTO.Account", "A"), ("CBItemDTO.Account", "B"), ("CBItemDTO.ItemNo", "C"), ("CBItemDTO.Dated", "D"),
                                ("CBItemDTO.EffectiveDate", "E"), ("CBDetailDTO.NominalCode", "F"), ("CBDetailDTO.TransactionValue", "G"),
-                               ("CBDetailDTO.VATCode", "H"), ("CBDetailDTO.GoodsVATIndicator", "I"), ("CBBatchDTO.BatchNo", "J")}
+                               ("CBDetailDTO.VATCode", "H"), ("CBDetailDTO.GoodsVATIndicator", "I"), ("CBBatchDTO.BatchNo", "J"),
+                               ("CBReceiptsBaseDTO.Reference", "K")}
                 Excel.ActiveWorkbook.Names.Add(Sheet.Name & "__" & range.Item1, "=" & Sheet.Name & "!$" & range.Item2 & "$2:$" & range.Item2 & "$5")
             Next
         End Sub
@@ -204,7 +234,7 @@ Namespace IxleVoCashBookModule
 
         ''' <summary>Receipts on bank B01 dated 12/03/2026: one a row from row 2, each with one goods line.</summary>
         Public Sub Receipts(ParamArray rows As (Customer As String, Cheque As String, Amount As Double)())
-            Sheet.Range("A2:J5").Value = Nothing
+            Sheet.Range("A2:K5").Value = Nothing
             Sheet.Range("A2").Value = "B01"
             For i = 0 To rows.Length - 1
                 Dim r = (i + 2).ToString()

@@ -56,11 +56,13 @@ Namespace IxleVoMasterModules
         End Sub
 
         <Fact>
-        Public Sub AnUnknownVATTypeFailsItsRow()
+        Public Sub AnUnknownVATTypeOrCurrencyFailsItsRow()
             _sheet.Row(2, "S012", "Golf Goods", "GBP", "EU")
             _sheet.Row(3, "S013", "Hotel Supplies", "GBP", "XX")
+            _sheet.Row(4, "S015", "Juliet Joinery", "XXX", "EU")
             _sheet.Suppliers(licensed:=True).ValidateBatch()
             Assert.Contains(_sheet.User.Errors, Function(e) e.SourceId = 2 AndAlso e.MessageId.StartsWith("VatTypeValidator"))
+            Assert.Contains(_sheet.User.Errors, Function(e) e.SourceId = 3 AndAlso e.MessageId = "CurrencyValidatorException.InvalidCurrency")
             Assert.DoesNotContain(_sheet.User.Errors, Function(e) e.SourceId = 1 AndAlso Not TypeOf e Is Prilelia.DTO.Base.WarningMessageDTO)
             Assert.Null(_sheet.Scalar("select name from plsuppm where supplier = 'S012'"))
         End Sub

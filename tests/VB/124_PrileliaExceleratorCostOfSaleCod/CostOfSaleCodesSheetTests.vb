@@ -25,8 +25,11 @@ Namespace IxleVoCostOfSaleCodesSheet
             Faults.AddRange(e.validationResults.Select(Function(x) x.MessageId & ":" & CStr(x.SourceId)))
         End Sub
 
+        Private ReadOnly _answered As New HashSet(Of String)
+
+        ''' <summary>A warning shown again for the record it was answered for is declined, so a save that asks for ever stops.</summary>
         Public Sub Handle(e As BusinessWarningUIEvent) Implements IHandleEvent(Of BusinessWarningUIEvent).Handle
-            e.WarningArgs.ContinueSelected = True
+            e.WarningArgs.ContinueSelected = _answered.Add(e.WarningArgs.WarningData.MessageId & e.WarningArgs.WarningData.SourceId2.ToString())
         End Sub
 
         Public Sub Handle(e As BusinessErrorDTOEvent) Implements IHandleEvent(Of BusinessErrorDTOEvent).Handle
@@ -132,7 +135,7 @@ Namespace IxleVoCostOfSaleCodesSheet
         End Sub
 
         <Fact>
-        Public Sub ACodeIsDownloadedThenANewCodeIsSavedAndAnUnknownAccountFailsItsRow()
+        Public Sub ACodeIsDownloadedThenANewCodeIsSavedAndAmendedAndAnUnknownAccountFailsItsRow()
             ' The download browse is a WPF window: the codes it would return are downloaded.
             Assert.Empty(_sheet.Module.ValidateRanges())
             _sheet.Module.DownloadCodes(New List(Of String) From {"AW"})
@@ -146,9 +149,45 @@ Namespace IxleVoCostOfSaleCodesSheet
             Dim api = DirectCast(_sheet.Module.MasterAPI, Prilelia.IxleVo.Distribution.Types.CostOfSales.ICostOfSaleCodesAPI)
             Assert.Equal("200-4000", Assert.Single(api.GetData(New List(Of String) From {"BW"})).SalesAccount.Trim())
 
+            ' Saved again with another description, the code is amended in place.
+            _sheet.Set("C2", "Trade sales of widgets")
+            _sheet.Module.SaveBatch()
+            Assert.Empty(_sheet.Dialogs.Faults)
+            Assert.Equal("Trade sales of widgets", Assert.Single(api.GetData(New List(Of String) From {"BW"})).Description.Trim())
+
             _sheet.Set("A3", "C") : _sheet.Set("B3", "W") : _sheet.Set("E3", "100-9999")
             _sheet.Module.ValidateBatch()
             Assert.Contains(_sheet.Dialogs.Faults, Function(f) f.StartsWith("SalesAccountValidator.") AndAlso f.EndsWith(":2"))
+        End Sub
+
+        <Fact>
+        Public Sub WithLowContentionChosenARowSavedBeforeAFailingRowStaysSaved()
+            Dim options = CType(_sheet.Module.OptionsConfigurationProvider, Prilelia.Excelerator.Types.Interfaces.IOptionsConfigurationService)
+            Dim rows = CType(_sheet.Excel.ActiveSheet, Microsoft.Office.Interop.Excel.Worksheet).Range("A2:F6")
+            rows.Value = Nothing
+            Try
+                ChooseLowContention(options, "True")
+                _sheet.Set("A2", "D") : _sheet.Set("B2", "W") : _sheet.Set("C2", "Own use") : _sheet.Set("D2", "100-2200") : _sheet.Set("E2", "200-4000")
+                _sheet.Set("A3", "E") : _sheet.Set("B3", "W") : _sheet.Set("E3", "100-9999")
+
+                _sheet.Module.SaveBatch()
+
+                ' No transaction holds the first row back when the second fails.
+                Dim api = DirectCast(_sheet.Module.MasterAPI, Prilelia.IxleVo.Distribution.Types.CostOfSales.ICostOfSaleCodesAPI)
+                Assert.Single(api.GetData(New List(Of String) From {"DW"}))
+                Assert.Contains(_sheet.Dialogs.Faults, Function(f) f.EndsWith(":2"))
+            Finally
+                ChooseLowContention(options, "False")
+                rows.Value = Nothing
+                _sheet.Dialogs.Faults.Clear()
+            End Try
+        End Sub
+
+        ''' <summary>The module's Low Contention option, saved as its options dialog saves it.</summary>
+        Private Shared Sub ChooseLowContention(options As Prilelia.Excelerator.Types.Interfaces.IOptionsConfigurationService, value As String)
+            Dim all = options.GetAllOptions()
+            all.First(Function(o) o.Key = "CostOfSaleCodesExceleratorLowContention").KeyValue = value
+            options.SaveOptions(all)
         End Sub
     End Class
 End Namespace

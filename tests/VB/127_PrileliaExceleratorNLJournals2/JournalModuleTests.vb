@@ -36,6 +36,23 @@ Namespace IxleVoNLJournalsModule
         End Sub
 
         <Fact>
+        Public Sub ASavedJournalSavedAgainIsAmendedInPlace()
+            Dim excelerator = _sheet.JournalModule(licensed:=True)
+            _sheet.Journal("Accrual", New Date(2026, 3, 10), ("100-4000", 70), ("200-4000", -70))
+            excelerator.SaveBatch()
+            Dim number = CStr(_sheet.Cell("F2"))
+
+            _sheet.Sheet.Range("E2").Value = 80 : _sheet.Sheet.Range("E3").Value = -80
+            _sheet.User.Messages.Clear()
+            excelerator.SaveBatch()
+
+            Assert.Equal({"JournalNumberUsed", $"Journal {number} is saved"}, _sheet.User.Messages)
+            Assert.Equal(number, CStr(_sheet.Cell("F2")))
+            Dim journal = excelerator.NLJournalsAPI.GetUnpostedJournals(number)
+            Assert.Equal({80.0, -80.0}, journal.NLJournalDetailList.Select(Function(d) d.TransactionValue.Value))
+        End Sub
+
+        <Fact>
         Public Sub AnUnknownAccountComesBackOnItsRowAndNothingIsSaved()
             Dim excelerator = _sheet.JournalModule(licensed:=True)
             _sheet.Journal("Accrual", New Date(2026, 3, 10), ("100-4000", 100), ("100-9999", -100))
@@ -49,6 +66,17 @@ Namespace IxleVoNLJournalsModule
             excelerator.SaveBatch()
             Assert.Null(_sheet.Cell("F2"))
             Assert.NotEmpty(_sheet.User.Errors)
+        End Sub
+
+        <Fact>
+        Public Sub ALineWithoutANominalCodeComesBackOnItsRow()
+            Dim excelerator = _sheet.JournalModule(licensed:=True)
+            _sheet.Journal("Accrual", New Date(2026, 3, 10), ("100-4000", 100), ("", -100))
+
+            excelerator.ValidateBatch()
+
+            Assert.Contains(_sheet.User.Errors, Function(e) e.MessageId = "MissingAllCodes")
+            Assert.Equal({2}, _sheet.User.Errors.Select(Function(e) CInt(e.SourceId)).Distinct()) ' the second line of the range
         End Sub
 
         <Fact>

@@ -14,7 +14,7 @@ Namespace IxleVoNLJournalsModule
     ''' <summary>What the add-in's dialogs would show: confirmations are answered yes.</summary>
     Public Class ShownToUser
         Implements IHandleEvent(Of DisplayConfirmationEvent), IHandleEvent(Of InformationEvent), IHandleEvent(Of ValidationResultsAlertEvent),
-            IHandleEvent(Of BusinessErrorDTOEvent), IHandleEvent(Of AppExceptionEvent), IHandleEvent(Of RangeValidationResultsEvent)
+            IHandleEvent(Of BusinessErrorDTOEvent), IHandleEvent(Of AppExceptionEvent), IHandleEvent(Of RangeValidationResultsEvent), IHandleEvent(Of BusinessWarningUIEvent)
 
         Public ReadOnly Messages As New List(Of String)
         Public ReadOnly Errors As New List(Of ErrorMessageDTO)
@@ -36,6 +36,11 @@ Namespace IxleVoNLJournalsModule
         End Sub
         Public Sub Handle(e As RangeValidationResultsEvent) Implements IHandleEvent(Of RangeValidationResultsEvent).Handle
             Errors.AddRange(e.validationResults)
+        End Sub
+        ''' <summary>Go on past a warning; shown again for the same record, it is declined, so a save that asks for ever stops.</summary>
+        Public Sub Handle(e As BusinessWarningUIEvent) Implements IHandleEvent(Of BusinessWarningUIEvent).Handle
+            Messages.Add(e.WarningArgs.WarningData.MessageId)
+            e.WarningArgs.ContinueSelected = Messages.Where(Function(m) m = e.WarningArgs.WarningData.MessageId).Count() = 1
         End Sub
     End Class
 
@@ -82,7 +87,7 @@ Namespace IxleVoNLJournalsModule
             builder.RegisterInstance(Excel).As(Of Excel.Application)()
             builder.RegisterType(Of Prilelia.Excelerator.ExceleratorFactoryBase.GlobalEventHandler)().AsSelf().As(Of IHandleEvent(Of IGlobalEvent))().InstancePerLifetimeScope()
             builder.RegisterInstance(User).As(Of IHandleEvent(Of DisplayConfirmationEvent), IHandleEvent(Of InformationEvent), IHandleEvent(Of ValidationResultsAlertEvent))() _
-                .As(Of IHandleEvent(Of BusinessErrorDTOEvent), IHandleEvent(Of AppExceptionEvent), IHandleEvent(Of RangeValidationResultsEvent))()
+                .As(Of IHandleEvent(Of BusinessErrorDTOEvent), IHandleEvent(Of AppExceptionEvent), IHandleEvent(Of RangeValidationResultsEvent))().As(Of IHandleEvent(Of BusinessWarningUIEvent))()
             Dim factory As New JournalFactory()
             Dim excelerator = CType(factory, Prilelia.Excelerator.IExceleratorFactory).CreateExcelerator(builder.Build())
             If licensed Then

@@ -123,6 +123,8 @@ Namespace Validation.GL
             Dim structureOK As Boolean = True
             Dim workingCode As String = glCodeDTO.NominalCode
             TraceLog("Validating code:{0}", workingCode)
+            ' An empty code fits no structure and is no short code: it is not found.
+            If workingCode Is Nothing Then Return New ValidGLCodeResultDTO("GLCodeNotFound")
 
             'DA-0567 Stage 2. Start logic in RS P&L and other report programmes.
             Try
