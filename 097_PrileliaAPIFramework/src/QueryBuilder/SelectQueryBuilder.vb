@@ -7,7 +7,8 @@ Namespace QueryBuilder
     ''' Builds the text of one SELECT statement from its tables, columns, joins, where clauses and
     ''' order. Where clauses are ANDed; a clause's sub clauses are joined to it by their own logic
     ''' operator. A string value that starts with "@" names a parameter and is written as it is;
-    ''' other strings are quoted, and a SqlLiteral is written as it is.
+    ''' other strings are quoted, and a SqlLiteral is written as it is. A join's literal value is
+    ''' written as a parameter, whose value Parameters holds for the command.
     ''' </summary>
     Public Class SelectQueryBuilder
 
@@ -23,6 +24,9 @@ Namespace QueryBuilder
         ''' Server provider factory writes the hint.
         ''' </summary>
         Public Property AddNOLock As Boolean
+
+        ''' <summary>The values of the parameters that the last built query names (@p0, @p1 ...), by name without the "@".</summary>
+        Public ReadOnly Property Parameters As New Dictionary(Of String, Object)
 
         Public Sub SetDbProviderFactory(ByVal factory As DbProviderFactory)
             _factory = factory
@@ -78,6 +82,7 @@ Namespace QueryBuilder
         End Sub
 
         Public Function BuildQuery() As String
+            Parameters.Clear()
             Dim sql As New StringBuilder("SELECT ")
             sql.Append(If(_selectedColumns.Count = 0, "*", String.Join(", ", _selectedColumns)))
             If _tables.Count > 0 Then
@@ -113,8 +118,14 @@ Namespace QueryBuilder
                     kind = " LEFT JOIN "
             End Select
             Dim conditions = join.ColumnList.Select(Function(c) String.Format("{0}.{1} {2} {3}", join.ToTable, c.ToColumn, OperatorText(c.ComparisonOperator),
-                                                                               If(c.UseLiteralValue, c.LiteralValue, join.FromTable & "." & c.FromColumn)))
+                                                                               If(c.UseLiteralValue, ParameterFor(c.LiteralValue), join.FromTable & "." & c.FromColumn)))
             Return kind & join.ToTable & LockHint() & " ON " & String.Join(" AND ", conditions)
+        End Function
+
+        Private Function ParameterFor(ByVal value As Object) As String
+            Dim name As String = "p" & Parameters.Count.ToString(CultureInfo.InvariantCulture)
+            Parameters.Add(name, value)
+            Return "@" & name
         End Function
 
         Private Shared Function ClauseText(ByVal clause As WhereClause) As String

@@ -57,10 +57,9 @@ Public Class BudgetActualsDAO
         For Each item In SplitList(codes, 200)
             'download next batch of codes
             params.NominalCodes = item.Select(Function(n) n.Code).ToList()
-            Dim dtos As List(Of BudgetActualsDTO) = MyBase.Download(params)
+            Dim dtos As List(Of BudgetActualsDTO) = Download(params)
             For Each dto As BudgetActualsDTO In dtos
                 dto.SourceID = item.Item(dtos.IndexOf(dto)).Position
-                dto.Budgets = Me.BudgetsDAO.GetBudgetForPostingCodes(dto.Code, params.Budgets)
             Next
             result.AddRange(dtos)
         Next

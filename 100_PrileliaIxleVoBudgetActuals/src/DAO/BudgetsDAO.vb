@@ -52,6 +52,8 @@ Public Class BudgetsDAO
         Protected Overrides Function CreateDTOToDBBindings() As DTOToDBBindings
             Dim bindings As DTOToDBBindings = MyBase.CreateDTOToDBBindings()
             bindings.Add("BudgetCode", "budget_code")
+            ' The budgets table holds no description of a budget.
+            bindings.Add(New DTOBinding("Description", "", DTOBindingMode.IsMissing))
             Return bindings
         End Function
     End Class
@@ -65,12 +67,14 @@ Public Class BudgetsDAO
 
         Protected Overrides Function CreateDTOToDBBindings() As DTOToDBBindings
             Dim bindings As New DTOToDBBindings()
-            For i As Integer = 0 To 17
+            For i As Integer = 1 To 18
                 bindings.Add($"Period{i.ToString("D2")}", $"base_amount{i.ToString("D2")}")
                 bindings.Add($"ForeignCurrencyAmounts.Period{i.ToString("D2")}", $"base_amount_for{i.ToString("D2")}")
             Next
             bindings.Add("Adjustments", "adjustment")
             bindings.Add("OpeningYearBalance", "opening_bal")
+            PostingCodeActualsDBHelper(Of BudgetActualsDTO).AddWorkedOutBalances(bindings, "", "ForeignCurrencyAmounts.")
+            ExcludeSaveStatusFields(bindings)
             Return bindings
         End Function
 

@@ -48,7 +48,12 @@ Public Class PostingCodeActualsDAO(Of TResult As {PostingCodeActualsDTO, New})
             End If
         End If
 
-        Dim result As IList(Of TResult) = AdoTemplate.QueryWithRowMapper(Of TResult)(System.Data.CommandType.Text, output, CreateMapper())
+        ' The query's values (the budget code of the join) as parameters.
+        Dim parameters = CreateDbParameters()
+        For Each parameter In queryBuilder.Parameters
+            parameters.AddWithValue(parameter.Key, parameter.Value)
+        Next
+        Dim result As IList(Of TResult) = AdoTemplate.QueryWithRowMapper(Of TResult)(System.Data.CommandType.Text, output, CreateMapper(), parameters)
 
         'calculate year totals not persisted
         For Each dto As TResult In result

@@ -67,8 +67,8 @@ Public Class PostingCodeActualsQueryBuilder
         ' constructor leaves it Nothing, and the next line then fails.
         _parameters = Me.PostingCodeActualsParams
         ' This budget condition is added before the list-or-range choice below, so it applies on
-        ' both paths.
-        If (Me.PostingCodeActualsParams.GetCodesWithoutBudgets) Then
+        ' both paths; only with a budget chosen, as only then is nlforcm joined.
+        If Me.PostingCodeActualsParams.GetCodesWithoutBudgets AndAlso Not String.IsNullOrWhiteSpace(Me.PostingCodeActualsParams.InitialBudgetCode) Then
             Dim whereBudget = New QueryBuilder.WhereClause($"{NLFORCM}.budget_code", Comparison.EqualTo, Me.PostingCodeActualsParams.InitialBudgetCode)
             whereBudget.AddClause(LogicOperator.AND, Comparison.IsNotNull, Nothing)
             _whereStatement.Add(whereBudget)
@@ -193,7 +193,7 @@ Public Class PostingCodeActualsQueryBuilder
             AddJoin(joinPrx)
 
         Else
-            If (Me.PostingCodeActualsParams.GetCodesWithoutBudgets) Then
+            If Me.PostingCodeActualsParams.GetCodesWithoutBudgets AndAlso Not String.IsNullOrWhiteSpace(Me.PostingCodeActualsParams.InitialBudgetCode) Then
                 ' Left join, so an nlmastm row is not removed by the join when it has no nlforcm
                 ' row for this budget.
                 Dim joinFor = New Prilelia.API.Framework.QueryBuilder.JoinClause(JoinType.LeftJoin, NLFORCM, NLMastTableName)

@@ -40,16 +40,31 @@ Namespace IxleVoAnalyserModule
         End Sub
     End Class
 
-    ''' <summary>The module's factory as the module definition names it, with its objects in reach.</summary>
+    ''' <summary>The licence check the program hands the server API, as licensed.</summary>
+    Public Class LicenceCheckDouble
+        Implements Prilelia.API.Types.Core.ILicenceCheck
+
+        Public Function GetLicenceSummary(productCode As String) As Prilelia.API.Types.Licence.LicenceDataDTO Implements Prilelia.API.Types.Core.ILicenceCheck.GetLicenceSummary
+            Return New Prilelia.API.Types.Licence.LicenceDataDTO() With {.IsLicenced = True, .LicenceType = Prilelia.API.Types.Licence.LicenceType.Standard}
+        End Function
+
+        Public ReadOnly Property LicenceType As Prilelia.API.Types.Licence.LicenceType = Prilelia.API.Types.Licence.LicenceType.Standard Implements Prilelia.API.Types.Core.ILicenceCheck.LicenceType
+    End Class
+
+    ''' <summary>The module's factory as the module definition names it, with the server API's licence check behind the double.</summary>
     Public Class AnalyserFactory
         Inherits Prilelia.Excelerator.Analyser.ExceleratorFactory
-        Public Function GetObject(Of T)(name As String) As T
-            Return DirectCast(ApplicationContext.GetObject(name), T)
+
+        Protected Overrides Function InternalCreateExcelerator(parentScope As ILifetimeScope) As Prilelia.Excelerator.Core.ExceleratorBase
+            Dim analyser = MyBase.InternalCreateExcelerator(parentScope)
+            CType(ApplicationContext.GetObject("BudgetActualsAPI"), Prilelia.IxleVo.BudgetActuals.BudgetActualsAPI).LicenceCheck = New LicenceCheckDouble()
+            Return analyser
         End Function
     End Class
 
     ''' <summary>
-    ''' An analyser sheet in Excel (nominal codes, descriptions and this year's periods), on the demo
+    ''' An analyser sheet in Excel (nominal codes, descriptions, this year's period 02 and year to
+    ''' date, and the first budget's period 02), on the demo
     ''' company's database that the connection settings name, with the module as its factory makes it.
     ''' </summary>
     Public Class AnalyserSheet
@@ -62,7 +77,8 @@ Namespace IxleVoAnalyserModule
             Db.ConnectionService().SaveConnectionSettings(New DBConnectionParametersArgs(Db.Model("ixlevo"))).Wait()
             Sheet = CType(Excel.Workbooks.Add().ActiveSheet, Excel.Worksheet)
             For Each range In {("BudgetActualsDTO.Code", "A"), ("BudgetActualsDTO.Description", "B"),
-                               ("BudgetActualsDTO.CurrentYearActuals.Period02", "C")}
+                               ("BudgetActualsDTO.CurrentYearActuals.Period02", "C"), ("BudgetActualsDTO.CurrentYearActuals.YearToDateBalance", "D"),
+                               ("BudgetActualsDTO.Budgets_1.Period02", "E")}
                 Excel.ActiveWorkbook.Names.Add(Sheet.Name & "__" & range.Item1, "=" & Sheet.Name & "!$" & range.Item2 & "$2:$" & range.Item2 & "$9")
             Next
         End Sub
@@ -93,14 +109,45 @@ Namespace IxleVoAnalyserModule
             _sheet = sheet
         End Sub
 
-        ''' <summary>The download as the download form hands it on (OK with a code range, no budgets).</summary>
-        Private Shared Sub ImportIntoSheet(excelerator As Excelerator, view As BudgetDownloadView)
+        ''' <summary>The download as Download hands it on when the form's OK is pressed: the year to date
+        ''' to period 02, the codes from 100-4000 to 100-5000 or the sheet's own, and the budget chosen.</summary>
+        Private Sub Download(budget As String, Optional fromSheetCodes As Boolean = False)
+            Dim view As New BudgetDownloadView With {.StartPostCode = "100-4000", .EndPostCode = "100-5000", .YTDPeriod = "2"}
+            view.BudgetCode(0) = budget
+            Dim analyser = _sheet.AnalyserModule()
+            analyser.ValidateRanges()
             Dim import = GetType(Excelerator).GetMethod("ImportIntoSheet", BindingFlags.NonPublic Or BindingFlags.Instance)
             Try
-                import.Invoke(excelerator, {view, False, Activator.CreateInstance(import.GetParameters()(2).ParameterType)})
+                import.Invoke(analyser, {view, fromSheetCodes, Activator.CreateInstance(import.GetParameters()(2).ParameterType)})
             Catch e As TargetInvocationException
                 Throw e.InnerException
             End Try
+        End Sub
+
+        <Fact>
+        Public Sub ARangeIsDownloadedWithItsActuals()
+            Download(Nothing)
+
+            Assert.Equal({"100-4000", "100-5000", Nothing}, {_sheet.Cell("A2"), _sheet.Cell("A3"), _sheet.Cell("A4")})
+            Assert.Equal({250.0, 250.0}, {_sheet.Cell("C3"), _sheet.Cell("D3")})
+        End Sub
+
+        <Fact>
+        Public Sub ARangeIsDownloadedWithTheChosenBudget()
+            Download("BUD1")
+
+            Assert.Equal({"100-4000", -250.0, -300.0}, {_sheet.Cell("A2"), _sheet.Cell("C2"), _sheet.Cell("E2")})
+        End Sub
+
+        <Fact>
+        Public Sub TheSheetsCodesAreDownloadedWithTheChosenBudget()
+            For row = 2 To 9
+                _sheet.Sheet.Range("A" & row).Value = If(row = 2, "100-5000", Nothing)
+            Next
+
+            Download("BUD1", fromSheetCodes:=True)
+
+            Assert.Equal({"100-5000", 250.0, 200.0, Nothing}, {_sheet.Cell("A2"), _sheet.Cell("C2"), _sheet.Cell("E2"), _sheet.Cell("A3")})
         End Sub
 
         <Fact>
