@@ -144,7 +144,7 @@ Public Class ExcelMetaDataSource
     ''' Every field is hidden from the designer. The fields that start with "Orig" are read from
     ''' the linked ActualTransactionDTO rather than from the posting itself.
     ''' </summary>
-    Public Sub CreateAdjustmentMetaData(Of TDTO As PostingTransactionDTO)(ByVal metaDataFields As ExcelBasicMetaDataList)
+    Public Sub CreateAdjustmentMetaData(Of TDTO As PostingTransactionDTO)(ByVal metaDataFields As MetaData.ExcelBasicMetaDataList)
 
         With metaDataFields
             .Add(Of TDTO)(Function(t) t.PostingCode, 1, "AdjustmentGroup", "Nominal Code").ShowInDesigner = False

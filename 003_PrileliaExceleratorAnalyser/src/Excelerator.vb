@@ -933,7 +933,14 @@ Partial Public Class Excelerator
         If AdjustmentForm.VMAsType(Of ConfirmAdjustmentsViewModel).Result = Global.Prilelia.Wpf.Enums.MessageBoxWindowResult.Yes Then
             Dim basePostingTransDTO As PostingTransactionBaseDTO
             basePostingTransDTO = CalculateAdjustments(CType(CurrentApplication, Excel.Application).ActiveWorkbook, True, AdjustmentForm.VMAsType(Of ConfirmAdjustmentsViewModel).GenerateAuditSheet)
+            Return AdjustmentJournal(basePostingTransDTO)
+        Else
+            Return Nothing
+        End If
+    End Function
 
+    ''' <summary>The NL journal of the adjustments, dated and numbered as the user confirms it.</summary>
+    Private Function AdjustmentJournal(basePostingTransDTO As PostingTransactionBaseDTO) As IMainBusinessObject
             Dim nLJournalBaseDTO As New NLJournalBaseDTO
             Dim nLJournalDTO As New NLJournalDTO
             nLJournalDTO.Description = "Adjustment Journal "
@@ -966,9 +973,6 @@ Partial Public Class Excelerator
 
             BusinessDTO = nLJournalBaseDTO
             Return nLJournalBaseDTO
-        Else
-            Return Nothing
-        End If
     End Function
 
     Public Sub New(budgetActualsApi As IBudgetActualsAPI, excelMetaData As ExcelMetaData)

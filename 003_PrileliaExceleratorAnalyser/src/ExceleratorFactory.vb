@@ -9,4 +9,11 @@ Public Class ExceleratorFactory
             Return "assembly://Prilelia.Excelerator.Analyser/Prilelia.Excelerator.Analyser/AnalyserExceleratorObjects.xml"
         End Get
     End Property
+
+    ''' <summary>The posting sheets' spreadsheet works on the module's Excel.</summary>
+    Public Overrides Function CreateExcelerator() As Core.ExceleratorBase
+        Dim analyser = CType(MyBase.CreateExcelerator(), Excelerator)
+        CType(analyser.CustomSpreadSheetObjProvider.SpreadsheetIO, ExcelInterface.ExcelSpreadsheetIO).CurrentApplication = analyser.CurrentApplication
+        Return analyser
+    End Function
 End Class

@@ -37,7 +37,8 @@ End Class
 
 ''' <summary>
 ''' The look-ups of the download form: account codes, cost centres, budgets, the periods of the
-''' year and the system keys the sheet reads (NLYEAR, NLPERIOD, LASTPERIOD).
+''' year and the system keys the sheet reads (NLYEAR, NLPERIOD, LASTPERIOD) and the adjustment
+''' journal's confirmation reads (NLEFFDATE, NLADJOPEN, NLOPENPOST).
 ''' </summary>
 Public Class BudgetActualsBrowseAPI
     Inherits Finance.Common.FinanceBrowseAPI
@@ -64,6 +65,6 @@ Public Class BudgetActualsBrowseAPI
     End Function
 
     Public Function GetSystemKeys() As List(Of KeyValueDTO) Implements IBudgetActualsBrowseAPI.GetSystemKeys
-        Return {"NLYEAR", "NLPERIOD", "LASTPERIOD"}.Select(Function(k) New KeyValueDTO(k, SageConfig.GetString(k))).ToList()
+        Return {"NLYEAR", "NLPERIOD", "LASTPERIOD", "NLEFFDATE", "NLADJOPEN", "NLOPENPOST"}.Select(Function(k) New KeyValueDTO(k, SageConfig.GetString(k))).ToList()
     End Function
 End Class

@@ -30,10 +30,14 @@ Namespace Prilelia.Excelerator.ExcelInterface
 
         End Class
 
-        Public ReadOnly Property CurrentApplication As Excel.Application
+        ''' <summary>The Excel whose workbooks are read and written; the program that makes this sets it.</summary>
+        Public Property CurrentApplication As Excel.Application
             Get
                 Return _currentApplication
             End Get
+            Set(value As Excel.Application)
+                _currentApplication = value
+            End Set
         End Property
 
         Private Sub SheetBeforeRightClickHandler(ByVal sh As Object, ByVal target As Excel.Range, ByRef cancel As Boolean)

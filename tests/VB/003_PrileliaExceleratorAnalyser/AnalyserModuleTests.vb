@@ -6,6 +6,8 @@ Imports Prilelia.Excelerator.Types.Events
 Imports Prilelia.Sage1000.UI.Models
 Imports Prilelia.Sage1000.UI.Services
 Imports Prilelia.DTO.Base
+Imports Prilelia.IxleVo.Finance.Types.BudgetActuals
+Imports Prilelia.IxleVo.Finance.Types.GL
 Imports Tests.IxleVoStandard
 Imports Xunit
 Imports Excel = Microsoft.Office.Interop.Excel
@@ -148,6 +150,45 @@ Namespace IxleVoAnalyserModule
             Download("BUD1", fromSheetCodes:=True)
 
             Assert.Equal({"100-5000", 250.0, 200.0, Nothing}, {_sheet.Cell("A2"), _sheet.Cell("C2"), _sheet.Cell("E2"), _sheet.Cell("A3")})
+        End Sub
+
+        ''' <summary>Calls a member of the module that stands behind a WPF window.</summary>
+        Private Shared Function Behind(analyser As Excelerator, owner As Type, member As String, argument As Object) As Object
+            Try
+                Return owner.GetMethod(member, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(analyser, {argument})
+            Catch e As TargetInvocationException
+                Throw e.InnerException
+            End Try
+        End Function
+
+        ''' <summary>
+        ''' The adjustments of an analysis sheet as CalculateAdjustments hands them on behind the WPF
+        ''' window that confirms them (the posting sheets' layout is 002's, whose fields name a WPF type,
+        ''' so the calculation itself can't run here): 50 moved between 100-4000 and 100-6000. The
+        ''' journal is dated in the demo company's period 03 in its confirmation dialog, then saved.
+        ''' </summary>
+        <Fact>
+        Public Sub AnAdjustmentJournalIsBuiltAndSavedUnposted()
+            Dim adjustments As New PostingTransactionBaseDTO()
+            For Each line In {("100-4000", 50.0), ("100-6000", -50.0)}
+                adjustments.NewTransactionList.Add(New PostingTransactionDTO With {.PostingCode = line.Item1, .TransactionValue = line.Item2, .Description = "Adj. 100-4000"})
+            Next
+            Dim analyser = _sheet.AnalyserModule()
+            Dim answer As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler answer.Tick, Sub()
+                                        Dim dialog = System.Windows.Forms.Application.OpenForms.OfType(Of System.Windows.Forms.Form)().FirstOrDefault(Function(f) f.Name = "FrmConfirmSave")
+                                        If dialog Is Nothing Then Return
+                                        answer.Stop()
+                                        CType(dialog.Controls.Find("TDBDate", True).Single(), System.Windows.Forms.DateTimePicker).Value = New Date(2026, 3, 20)
+                                        CType(dialog.Controls.Find("CmdOk", True).Single(), System.Windows.Forms.Button).PerformClick()
+                                    End Sub
+            answer.Start()
+
+            Dim journal = CType(Behind(analyser, GetType(Excelerator), "AdjustmentJournal", adjustments), NLJournalBaseDTO)
+            Behind(analyser, GetType(Prilelia.Excelerator.Core.ExceleratorBase), "AttemptSave", journal)
+
+            Dim saved = analyser.BudgetActualsAPI.GetUnpostedJournals(journal.NLJournalsList(0).ItemNo)
+            Assert.Equal({("100-4000", 50.0), ("100-6000", -50.0)}, saved.NLJournalDetailList.Select(Function(d) (d.NominalCode.Trim(), d.TransactionValue.Value)))
         End Sub
 
         <Fact>
