@@ -158,11 +158,15 @@ namespace Prilelia.Excelerator.Shared
         }
 
         /// <summary>
-        /// Process at after instance of ext-assembly created;
+        /// Process at after instance of ext-assembly created: the module's customisation
+        /// start-ups (found in the customisation plug-in folder) are initialised with it.
         /// </summary>
         protected virtual void AfterInstanceCreated(ExceleratorModuleDef exModuleDef)
         {
-
+            foreach (var customisation in exModuleDef.CustomisationItems)
+            {
+                customisation.Initialise(exModuleDef.ExObject);
+            }
         }
 
         public virtual ExceleratorBase CreateObject(string idString)

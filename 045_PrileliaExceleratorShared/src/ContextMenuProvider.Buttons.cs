@@ -29,7 +29,6 @@ namespace Prilelia.Excelerator.Shared
             }
             _existingButtons.Clear();
             _currentSubMenuItems = null;
-            _componentName = null;
         }
     }
 }

@@ -11,7 +11,8 @@ namespace Prilelia.Excelerator.Shared
     /// <summary>
     /// The add-in's dialogs for the modules' UI events (see ExceleratorUI), with what depends on
     /// Excel and its panes: validation results show where the user's settings say, none at all
-    /// in non-interactive mode, and clearing them closes the panes.
+    /// in non-interactive mode, and clearing them closes the panes. In non-interactive mode no
+    /// dialog shows and every confirmation is answered yes.
     /// </summary>
     public class ExcelUIBroker : ExceleratorUI
     {
@@ -34,6 +35,10 @@ namespace Prilelia.Excelerator.Shared
             {
                 case NonInteractiveModeEvent nonInteractive:
                     _nonInteractive = nonInteractive.NonInteractive;
+                    break;
+                case DisplayConfirmationEvent confirmation when _nonInteractive:
+                    confirmation.Result = true;
+                    confirmation.OptionResult = confirmation.MessageBoxButtons.HasFlag(ConfirmationOptions.Yes) ? ConfirmationOptions.Yes : ConfirmationOptions.OK;
                     break;
                 case ValidationResultsClearEvent _:
                     _paneProvider.HidePanes();

@@ -506,6 +506,10 @@ Public Class AddinModule
         Dim ribbonLoader = globalContainer.Resolve(Of ModuleRibbonLoader)
         loader.ExcelApp = Me.ExcelApp
         ribbonLoader.ImageList = Me.img32
+        ' The designer tells of the workbook's browse marker, and a module's browse switches its
+        ' fast entry off while it is open.
+        ribbonLoader.BrowseMarkerChangeHandler = Sub(browseAdded) globalContainer.Resolve(Of IEventPublisher)().Publish(New BrowseMarkerChangedEvent(browseAdded))
+        AddHandler globalContainer.Resolve(Of IAssemblyLoader)().AfterCreateObject, AddressOf ribbonLoader.WireInExBase
     End Sub
 
     Public Sub Handle([event] As StopAllFastEntryEvent) Implements IHandleEvent(Of StopAllFastEntryEvent).Handle

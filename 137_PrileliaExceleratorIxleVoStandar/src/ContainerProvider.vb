@@ -40,10 +40,13 @@ Public Class ContainerProvider
                 .Register(Component.For(Of IAssemblyDefinitionsDAO)().ImplementedBy(Of AssemblyDefinitionsDAO).LifestyleSingleton)
                 .Register(Component.For(Of IAssemblyLoader)().ImplementedBy(Of AssemblyLoader).LifestyleSingleton.DependsOn(
                           Dependency.OnValue(Of Autofac.ILifetimeScope)(modulesScope), Dependency.OnValue(Of Autofac.Events.IEventPublisher)(Autofac.ResolutionExtensions.Resolve(Of Autofac.Events.IEventPublisher)(modulesScope))))
+                'The modules' event publisher, through which the loaders show errors and the range designer tells the modules
+                .Register(Component.For(Of Autofac.Events.IEventPublisher)().Instance(Autofac.ResolutionExtensions.Resolve(Of Autofac.Events.IEventPublisher)(modulesScope)))
                 'Resolve the Loader object with the standard loader
                 .Register(Component.For(Of ExceleratorLoader)().ImplementedBy(Of StandardExceleratorLoader).LifestyleSingleton)
-                'Here we specify the abstract Config as being specifically of type StandardExConfig, this instance will have additional Standard specific props and functions:
-                .Register(Component.For(Of IExConfiguration)().ImplementedBy(Of StandardExConfiguration).LifestyleSingleton)
+                'Here we specify the abstract Config as being specifically of type StandardExConfig, this instance will have additional Standard specific props and functions
+                '(also under the configuration interface the ribbon's module groups and the range designer read):
+                .Register(Component.For(Of IExConfiguration, Prilelia.Excelerator.Types.Configuration.IExConfiguration)().ImplementedBy(Of StandardExConfiguration).LifestyleSingleton)
                 'register the module specific items:
                 .Register(Component.For(Of IConnectionConfig)().ImplementedBy(Of ConnectionConfig).LifestyleSingleton)
                 .Register(Component.For(Of IConnectionServices)().ImplementedBy(Of ConnectionServices).LifestyleSingleton)

@@ -50,7 +50,8 @@ Namespace Global.Prilelia.Excelerator.IxleVo
                     b.RegisterModule(New ExceleratorObjectBindings())
                     b.RegisterModule(New Prilelia.Excelerator.Excel.ObjectBindings())
                     b.Register(Of IEventPublisher)(Function(c, p) New EventPublisher(c.Resolve(Of ILifetimeScope)())).InstancePerLifetimeScope()
-                    b.RegisterType(Of ModuleSources)().AsSelf().As(Of IExcelMetaDataSource, IMetaDataSource)().As(Of IAddExcelBrowseMetaData, ICompanyNameProvider)().SingleInstance()
+                    b.RegisterType(Of ModuleSources)().AsSelf().As(Of IExcelMetaDataSource, IMetaDataSource)().As(Of ICompanyNameProvider)().SingleInstance()
+                    b.RegisterType(Of ModuleBrowses)().As(Of IAddExcelBrowseMetaData)().SingleInstance()
                     b.Register(Function(c) c.Resolve(Of ModuleSources)().BusinessAPI).As(Of IBusinessAPI)()
                     b.RegisterType(Of ModuleOptions)().As(Of IOptionsConfigurationService)().SingleInstance()
                     b.RegisterType(Of ModuleServices)().As(Of ExceleratorServicesBase)().SingleInstance()
@@ -150,9 +151,9 @@ Namespace Global.Prilelia.Excelerator.IxleVo
             End Function
         End Class
 
-        ''' <summary>The module's API, layout, look-ups and sheet company, for the scope's services.</summary>
+        ''' <summary>The module's API, layout and sheet company, for the scope's services.</summary>
         Private Class ModuleSources
-            Implements IExcelMetaDataSource, IMetaDataSource, IAddExcelBrowseMetaData, ICompanyNameProvider
+            Implements IExcelMetaDataSource, IMetaDataSource, ICompanyNameProvider
             Friend Excelerator As ExceleratorBase
             Friend BusinessAPI As IBusinessAPI
             Private Function GetExcelMetaData() As Types.MetaData.ExcelBasicMetaData Implements IExcelMetaDataSource.GetMetaData
@@ -161,12 +162,6 @@ Namespace Global.Prilelia.Excelerator.IxleVo
             Private Function GetAPIMetaData() As API.Types.MetaData.MetaDataDefinition Implements IMetaDataSource.GetMetaData
                 Return Excelerator.MetaDataSource.GetMetaData()
             End Function
-            ''' <summary>The browses are set on the module's metadata itself.</summary>
-            Private Sub AddBrowseObjects(exMetaDataList As List(Of Types.MetaData.ExcelMetaDataField)) Implements IAddExcelBrowseMetaData.AddBrowseObjects
-            End Sub
-            Private Function GetBrowseFunc(fullPropertyName As String) As Func(Of IBrowse) Implements IAddExcelBrowseMetaData.GetBrowseFunc
-                Return Nothing
-            End Function
             ''' <summary>The company entered on the sheet (its sage_company range).</summary>
             Private Function GetSelectedCompany() As String Implements ICompanyNameProvider.GetSelectedCompany, ICompanyNameProvider.GetCurrentCompanyName
                 Dim company As String = ""
@@ -174,6 +169,20 @@ Namespace Global.Prilelia.Excelerator.IxleVo
                 Return company
             End Function
             Private ReadOnly Property MenuSelectedCompany As API.Types.Models.CompanyDetailDTO Implements ICompanyNameProvider.MenuSelectedCompany
+        End Class
+
+        ''' <summary>
+        ''' A cell's look-up: the browse (or browse function) that the module's layout sets on the
+        ''' cell's range, which the sheet's metadata keeps (002's selection).
+        ''' </summary>
+        Private Class ModuleBrowses
+            Inherits AddBrowseObjectsBase
+            Public Sub New(excelMetaDataCache As IExcelMetaDataCache)
+                MyBase.New(excelMetaDataCache)
+            End Sub
+            ''' <summary>Nothing to add: the module's layout sets the browses on its fields, and the sheet's metadata copies them.</summary>
+            Public Overrides Sub AddBrowseObjects(exMetaDataList As List(Of Types.MetaData.ExcelMetaDataField))
+            End Sub
         End Class
 
         ''' <summary>The module's options (its GetOptions), kept under the module's name.</summary>

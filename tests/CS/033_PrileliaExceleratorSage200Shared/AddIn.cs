@@ -102,6 +102,10 @@ namespace Prilelia.Tests.Sage200Shared
 
         public Excel.Worksheet Sheet => (Excel.Worksheet)Excel.ActiveSheet;
 
+        /// <summary>The add-in's loader, which its container made.</summary>
+        public ExceleratorLoader Loader => (ExceleratorLoader)typeof(PeltaTo.AddinModule)
+            .GetField("ExceleratorLoader", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).GetValue(Module);
+
         public ADXRibbonTab Tab => Module.ComponentsOf<ADXRibbonTab>().Single();
 
         public ADXRibbonGroup Group(string caption) => Tab.Controls.OfType<ADXRibbonGroup>().Single(x => x.Caption == caption);

@@ -1,6 +1,7 @@
 using System.Linq;
 using AddinExpress.MSO;
 using Prilelia.Excelerator.Types.Exceptions;
+using Prilelia.Excelerator.UI.Helpers;
 using Xunit;
 
 namespace Prilelia.Tests.Sage200Shared
@@ -31,6 +32,26 @@ namespace Prilelia.Tests.Sage200Shared
                 // The customers module's buttons are the ones its definition file lists.
                 Assert.Equal(new[] { "Download", "Validate", "Save", "Delete", "Print", "Clear", "Check Ranges", "Fast Entry", "Design", "Options", "License" },
                     Captions(addIn.Group("Customers")));
+            }
+        }
+
+        [Fact]
+        public void DesignGetsTheBrowseMarkerHandlerAndABrowseLetsGoOfFastEntry()
+        {
+            using (var addIn = new AddIn())
+            {
+                var ribbon = addIn.Loader.ModuleRibbonLoader;
+                var orders = ribbon.AssemblyLoader.CreateObject(addIn.Loader.AssemblyDefinitionsDAO.GetData().FindIndex(x => x.Caption == "Orders"));
+
+                // The designer as the Design button makes it for its pane (WPF), told of the workbook's browse marker.
+                new DesignerViewModelFactory(orders.SpreadsheetAPI, orders.RangeGroupStatusCache, ribbon.BrowseMarkerChangeHandler,
+                    ribbon.ExConfiguration, () => orders.ValidateRangesNoUI().ToList(), orders.BrowseComponentName, ribbon.EventPublisher, null);
+
+                // While a browse is open its module's fast entry can't be used.
+                orders.SwitchFastEntryHandler(true);
+                Assert.False(addIn.Group("Orders").Controls.Single(x => x.Caption == "Fast Entry").Enabled);
+                orders.SwitchFastEntryHandler(false);
+                Assert.True(addIn.Group("Orders").Controls.Single(x => x.Caption == "Fast Entry").Enabled);
             }
         }
 

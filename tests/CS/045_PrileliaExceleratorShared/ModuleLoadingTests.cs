@@ -122,6 +122,29 @@ namespace Prilelia.Tests.ExceleratorShared
             Assert.Contains("Error creating ExceleratorFactory class:Prilelia.Tests.NoSuchFactory", _shown[0].Exception.InnerException.Message);
         }
 
+        // A user's extension in the customisation plug-in folder, for the orders module.
+        public class OrdersCustomisation : ICustomisationStartup
+        {
+            public static readonly List<object> InitialisedWith = new List<object>();
+            public List<string> AssemblyTypes => new List<string> { typeof(OrderFactory).FullName };
+            public void Initialise(object excelerator) => InitialisedWith.Add(excelerator);
+        }
+
+        [Fact]
+        public void ACustomisationStartUpIsInitialisedWithItsModuleWhenTheModuleIsCreated()
+        {
+            WriteDefinition("Orders", typeof(OrderFactory).FullName);
+            Directory.CreateDirectory(Path.Combine(_folder, "Customisations"));
+            File.Copy(typeof(OrdersCustomisation).Assembly.Location, Path.Combine(_folder, "Customisations", "OrdersCustomisation.dll"));
+            var (dao, loader) = Loader();
+            dao.GetData();
+            Assert.Empty(OrdersCustomisation.InitialisedWith);
+
+            var created = loader.CreateObject(0);
+
+            Assert.Same(created, Assert.Single(OrdersCustomisation.InitialisedWith));
+        }
+
         public void Dispose()
         {
             _fixture.Dispose();

@@ -1,8 +1,14 @@
 Imports AddinExpress.MSO
 Imports Prilelia.Excelerator.IxleVo.Standard
+Imports Prilelia.Excelerator.NLJournals2
 Imports Prilelia.Excelerator.Shared
 Imports Prilelia.Excelerator.Types.Exceptions
+Imports Prilelia.Excelerator.UI.Helpers
+Imports Prilelia.Excelerator.UI.ViewModels
+Imports Prilelia.Sage1000.UI.Services
+Imports Tests.IxleVoStandard
 Imports Xunit
+Imports Excel = Microsoft.Office.Interop.Excel
 
 Namespace VelveRelAddin
 
@@ -26,14 +32,42 @@ Namespace VelveRelAddin
         End Property
     End Class
 
+    <Collection("IxleVo standard")>
     Public Class AddinStartTests
         Implements IClassFixture(Of StartedAddin)
 
+        Private Const JournalsFactory As String = "Prilelia.Excelerator.NLJournals2.ExceleratorFactory"
         Private ReadOnly _started As StartedAddin
+        Private ReadOnly _db As StandardDatabase
 
-        Public Sub New(started As StartedAddin)
+        Public Sub New(started As StartedAddin, db As StandardDatabase)
             _started = started
+            _db = db
         End Sub
+
+        ''' <summary>The NL journals module as the loader makes it, on the demo company's database.</summary>
+        Private Function JournalsModule() As NLJournalsExcelerator
+            _db.ConnectionService().SaveConnectionSettings(New DBConnectionParametersArgs(_db.Model("ixlevo"))).Wait()
+            Dim definitions = _started.Loader.AssemblyDefinitionsDAO.GetData()
+            Return CType(_started.Loader.AssemblyLoader.CreateObject(definitions.FindIndex(Function(m) m.Caption = "NL Journals")), NLJournalsExcelerator)
+        End Function
+
+        ''' <summary>A workbook of its own with a journal in the journal ranges, marked for the module's browses.</summary>
+        Private Function JournalBook(journals As NLJournalsExcelerator) As Excel.Workbook
+            Dim book = _started.Excel.Workbooks.Add()
+            Dim sheet = CType(book.ActiveSheet, Excel.Worksheet)
+            For Each range In {("NLJournalDTO.Description", "A"), ("NLJournalDTO.Dated", "B"), ("NLJournalDTO.EffectiveDate", "C"), ("NLJournalDetailDTO.NominalCode", "D"),
+                               ("NLJournalDetailDTO.TransactionValue", "E"), ("NLJournalDTO.ItemNo", "F"), ("NLJournalDetailDTO.TransCurrencyCode", "G")}
+                book.Names.Add(sheet.Name & "__" & range.Item1, "=" & sheet.Name & "!$" & range.Item2 & "$2:$" & range.Item2 & "$5")
+            Next
+            journals.SpreadsheetAPI.AddMarkerToWorkbook(journals.BrowseComponentName)
+            sheet.Range("A2").Value = "Accrual"
+            sheet.Range("B2").Value = New Date(2026, 3, 10)
+            sheet.Range("D2").Value = "100-4000"
+            sheet.Range("E2").Value = 100
+            sheet.Range("G2").Value = "GBP"
+            Return book
+        End Function
 
         <Fact>
         Public Sub TheRibbonAndTheCommandBarShowTheModulesInTheirOrder()
@@ -67,6 +101,91 @@ Namespace VelveRelAddin
             Dim result = _started.Loader.InvokeBrowse()
 
             Assert.Equal((False, "No browse available for this cell"), (result.Item1, result.Item2))
+        End Sub
+
+        <Fact>
+        Public Sub TheMenuAndCtrlF2OnAJournalsCurrencyCellOpenItsBrowseOnTheCell()
+            Dim journals = JournalsModule()
+            Dim book = JournalBook(journals)
+            Dim sheet = CType(book.ActiveSheet, Excel.Worksheet)
+            Try
+                sheet.Range("G3").Value = "USD"
+                Dim currencyCode = CType(journals.ExcelMetaDataSource, NLJournalsExcelMetaDataSource).CurrencyCodeBrowse
+                ' The browse shows its window, which is WPF and does not load here.
+                sheet.Range("G2").Select()
+                _started.Excel.UserRightClick(sheet.Range("G2"))
+                Dim browseRecords = _started.Excel.CommandBars("Cell").Controls.Cast(Of Microsoft.Office.Core.CommandBarControl)().Single(Function(c) c.Caption = "Brow&se Records")
+                Assert.ThrowsAny(Of Exception)(Sub() browseRecords.Execute())
+                Assert.Equal("GBP", currencyCode.EnteredValue)
+
+                sheet.Range("G3").Select()
+                Assert.ThrowsAny(Of Exception)(Sub() _started.Loader.InvokeBrowse())
+                Assert.Equal(("NLJournalDetailDTO.TransCurrencyCode", "USD"), (currencyCode.CurrentRange.Key(), currencyCode.EnteredValue))
+            Finally
+                book.Close()
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub AVbaSaveWithoutAUserIsConfirmedAndReachesTheLicenceCheck()
+            Dim journals = JournalsModule()
+            Dim book = JournalBook(journals)
+            Try
+                _started.Addin.InvokeExceleratorMethod(JournalsFactory, "set_NonInteractiveMode", True)
+
+                Dim refused = Assert.ThrowsAny(Of Exception)(Sub() _started.Addin.InvokeSaveMethod(JournalsFactory, "SaveBatch"))
+
+                Assert.IsType(Of Prilelia.API.Framework.Exceptions.PrileliaLicenceException)(refused.GetBaseException())
+            Finally
+                journals.NonInteractiveMode = False
+                book.Close()
+            End Try
+        End Sub
+
+        Private Shared Function Ranges(tree As IEnumerable(Of RangeVM)) As IEnumerable(Of RangeVM)
+            Return tree.SelectMany(Function(r) {r}.Concat(Ranges(r.ChildRanges)))
+        End Function
+
+        <Fact>
+        Public Sub TheDesignerPutsARangeAndTheBrowseMarkerOnTheSheet()
+            Dim journals = JournalsModule()
+            Dim book = _started.Excel.Workbooks.Add()
+            Dim sheet = CType(book.ActiveSheet, Excel.Worksheet)
+            Try
+                Dim ribbon = _started.Loader.ModuleRibbonLoader
+                ' The designer as the Design button makes it for its pane (WPF).
+                Dim designer = New DesignerViewModelFactory(journals.SpreadsheetAPI, journals.RangeGroupStatusCache, ribbon.BrowseMarkerChangeHandler, ribbon.ExConfiguration,
+                                                            Function() journals.ValidateRangesNoUI().ToList(), journals.BrowseComponentName, ribbon.EventPublisher, Nothing).CreateViewModel()
+                sheet.Range("G2").Select()
+                designer.RangeSize = 4
+
+                Ranges(designer.ChildRanges).Single(Function(r) r.FullPropertyName = "NLJournalDetailDTO.TransCurrencyCode").IsOnSheet = True
+                Dim addBrowse = designer.Options.Single(Function(o) o.Title = "Add Browse")
+                addBrowse.IsActive = True
+                addBrowse.OnSelected.Invoke(addBrowse)
+
+                Assert.Equal("=" & sheet.Name & "!$G$2:$G$5", CStr(book.Names.Item(sheet.Name & "__NLJournalDetailDTO.TransCurrencyCode").RefersTo))
+                Assert.True(journals.SpreadsheetAPI.IsMarkerAdded(journals.BrowseComponentName))
+            Finally
+                book.Close()
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub AnOptionSavedAsTheOptionsWindowSavesItIsWhatTheModuleReads()
+            Dim journals = JournalsModule()
+            ' The window (WPF) lists the options of the service the module hands it, and saves them all on OK.
+            Dim options = journals.OptionsConfigurationService.GetAllOptions()
+            Dim ignoreZeroLines = options.Single(Function(o) o.Key = "IgnoreZeroValueLines")
+            Try
+                ignoreZeroLines.KeyValue = "True"
+                journals.OptionsConfigurationService.SaveOptions(options)
+
+                Assert.True(journals.OptionsConfigurationProvider.GetBooleanValue("IgnoreZeroValueLines"))
+            Finally
+                ignoreZeroLines.KeyValue = "False"
+                journals.OptionsConfigurationService.SaveOptions(options)
+            End Try
         End Sub
     End Class
 End Namespace
