@@ -53,6 +53,40 @@ namespace Prilelia.Tests.OrderServers
             }
         }
 
+        // Each saved line comes back with the net and tax Sage worked out, for the sheet.
+        [Fact]
+        public void SavedOrderLinesComeBackWithTheirNetAndTax()
+        {
+            using (var container = Build(new SalesOrderStandardObjectBindings()))
+            {
+                var order = Order("ABB001", Item<SalesOrderItemDTO>("WIDGET", 3, 11m), Item<SalesOrderItemDTO>("BOLT", 10, 0.5m));
+
+                Post(Api<ISalesOrderAPI>(container), order);
+
+                Assert.Equal(new decimal?[] { 33m, 6.6m, 5m, 1m }, order.SalesOrderItemList.SelectMany(l => new[] { l.LineNet, l.LineTaxValue }));
+            }
+        }
+
+        // A line given no price takes the item's price in the customer's price band, or in the
+        // standard band where the item has none in it.
+        [Fact]
+        public void LinesWithoutAPriceArePricedFromTheCustomersBand()
+        {
+            using (var container = Build(new SalesOrderStandardObjectBindings()))
+            {
+                var customer = Sage.Accounting.SalesLedger.CustomerFactory.Factory.CreateNew();
+                customer.Reference = Unique("T").Substring(0, 8);
+                customer.Name = "Trade Buyer Ltd";
+                customer.PriceBand = new Sage.Accounting.PriceBook.PriceBands().Cast<Sage.Accounting.PriceBook.PriceBand>().Single(b => b.Name == "Trade");
+                customer.Update();
+                var order = Order(customer.Reference, Item<SalesOrderItemDTO>("WIDGET", 2), Item<SalesOrderItemDTO>("GADGET", 1));
+
+                Post(Api<ISalesOrderAPI>(container), order);
+
+                Assert.Equal(new decimal?[] { 18m, 25m }, order.SalesOrderItemList.Select(l => l.LineNet));
+            }
+        }
+
         [Fact]
         public void CalculatedPricesComeBackAndNothingIsSaved()
         {
