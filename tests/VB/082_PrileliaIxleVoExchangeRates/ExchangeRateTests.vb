@@ -48,9 +48,10 @@ Namespace IxleVoExchangeRates
 
         <Fact>
         Public Sub BadRatesComeBackPerRowAndAnExistingRateIsAWarning()
-            Dim errors = _api.Validate(Rates(New ExchangeRateDTO() With {.Base = "GBP", .Year = "26", .Code = "EUR", .Type = "SPT", .Period = "5", .SourceId = 3}, Rate("EUR", "13", 1.1, 4)))
+            Dim errors = _api.Validate(Rates(New ExchangeRateDTO() With {.Base = "GBP", .Year = "26", .Code = "EUR", .Type = "SPT", .Period = "5", .SourceId = 3}, Rate("EUR", "13", 1.1, 4), Rate("XYZ", "04", 1.5, 6)))
             Assert.Contains(errors, Function(e) e.SourceId = 3 AndAlso e.MessageId = "ExchangeRatesAPIError.ExchangeRateNeeded")
             Assert.Contains(errors, Function(e) e.SourceId = 4 AndAlso e.MessageId = "ExchangeRatesAPIError.InvalidPeriod")
+            Assert.Contains(errors, Function(e) e.SourceId = 6 AndAlso e.MessageId = "ExchangeRatesAPIError.CurrencyNotFound")
 
             Dim existing = _api.Validate(Rates(Rate("EUR", "03", 1.16, 5)))
             Dim warning = Assert.IsType(Of Prilelia.DTO.Base.WarningMessageDTO)(Assert.Single(existing))

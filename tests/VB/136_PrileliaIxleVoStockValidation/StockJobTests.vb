@@ -19,7 +19,7 @@ Namespace IxleVoStock
     End Class
 
     ''' <summary>
-    ''' Stock items are amended here: the download by key (warehouse + product in SQL) and the
+    ''' Stock items are saved here: the download by key (warehouse + product in SQL) and the
     ''' validation-only pass (NOLOCK reads) run SQL that MariaDB does not.
     ''' </summary>
     <Collection("IxleVo company")>
@@ -43,10 +43,18 @@ Namespace IxleVoStock
         End Function
 
         <Fact>
-        Public Sub AmendedItemIsWritten()
-            Dim saved = _api.Save(Amendment(New StockDTO() With {.Warehouse = "01", .Product = "WIDGET", .Description = "Blue widget", .SourceId = 1}))
-            Assert.Empty(saved.ErrorList)
+        Public Sub NewAndAmendedItemsAreSavedTogether()
+            Dim batch = Amendment(New StockDTO() With {.Warehouse = "01", .Product = "WIDGET", .Description = "Blue widget", .SourceId = 1})
+            DirectCast(batch.Children, StockList).Add(New StockDTO() With {.Warehouse = "01", .Product = "SPROCKET", .Description = "Sprocket", .UnitCode = "EACH", .SourceId = 2})
+            Assert.Empty(_api.Save(batch).ErrorList)
             Assert.Equal("Blue widget", _company.Scalar("select description from stockm where warehouse = '01' and product = 'WIDGET'"))
+            Assert.Equal("Sprocket", _company.Scalar("select description from stockm where warehouse = '01' and product = 'SPROCKET'"))
+        End Sub
+
+        <Fact>
+        Public Sub UnknownUnitIsReportedAgainstItsRow()
+            Dim saved = _api.Save(Amendment(New StockDTO() With {.Warehouse = "01", .Product = "GADGET", .UnitCode = "CRATE", .SourceId = 4}))
+            Assert.Contains(saved.ErrorList, Function(e) e.SourceId = 4 AndAlso e.MessageId = "StockUnitValidatorException.InvalidStockUnit")
         End Sub
 
         <Fact>

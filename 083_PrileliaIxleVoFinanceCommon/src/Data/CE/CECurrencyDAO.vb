@@ -157,9 +157,13 @@ Public Class CECurrencyDAO
         ' on.
         Dim rowMapper As IRowMapper(Of CECurrencyDTO) = If(ProjectConfig.DA0659, New CECurrRowMapperDA0659(), _
                                                            New CECurrRowMapper())
-        ' Spring's QueryForObject expects exactly one row for the base, year, code and type given.
-        Return AdoTemplate.QueryForObject(Of CECurrencyDTO) _
-        (CommandType.Text, sSQL, rowMapper)
+        ' No row for the base, year, code and type gives Nothing, which the callers test for.
+        Try
+            Return AdoTemplate.QueryForObject(Of CECurrencyDTO) _
+            (CommandType.Text, sSQL, rowMapper)
+        Catch ex As Spring.Dao.EmptyResultDataAccessException
+            Return Nothing
+        End Try
     End Function
 
 #Region " Save  "

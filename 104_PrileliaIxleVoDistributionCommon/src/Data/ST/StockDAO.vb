@@ -134,7 +134,12 @@ Namespace Data.ST
 
             Dim mapper As DTOMapper(Of StockDTO) = New DTOMapper(Of StockDTO)(GetDBHelper())
 
-            Return AdoTemplate.QueryForObject(CommandType.Text, sql, mapper)
+            ' A key with no stored item gives Nothing (IMasterRecordDAO): the item is new.
+            Try
+                Return AdoTemplate.QueryForObject(CommandType.Text, sql, mapper)
+            Catch ex As Spring.Dao.EmptyResultDataAccessException
+                Return Nothing
+            End Try
 
         End Function
 

@@ -122,11 +122,16 @@ Namespace Data.ST
             ' still counted.
             DataAccessed += 1
 
-            Return AdoTemplate.QueryForObject(
-                CommandType.Text,
-                sql,
-                New STUnitDRowMapper,
-                builder.GetParameters)
+            ' An unknown unit gives Nothing, which the stock unit check reports.
+            Try
+                Return AdoTemplate.QueryForObject(
+                    CommandType.Text,
+                    sql,
+                    New STUnitDRowMapper,
+                    builder.GetParameters)
+            Catch ex As Spring.Dao.EmptyResultDataAccessException
+                Return Nothing
+            End Try
 
         End Function
 
