@@ -56,11 +56,7 @@ Namespace IxleVoPriceListModule
                 _sheet.Sheet.Range("A" & (i + 2)).Value = products(i)
                 _sheet.Sheet.Range("B" & (i + 2)).Value = 2.4 + i
             Next
-            Dim made = _sheet.PriceListModule(licensed)
-            ' The supplier look-up of a purchase list needs a version 7 company with DA0370 installed.
-            _sheet.Factory.GetObject(Of Prilelia.IxleVo.Common.SageConfiguration.SageConfig)("SageConfig").Sage500Version = 7
-            _sheet.Execute("insert into sysdirm (system_key, key_value) select 'CODDA0370', 'YES' from dual where not exists (select 1 from sysdirm where system_key = 'CODDA0370')")
-            Return made
+            Return _sheet.PriceListModule(licensed)
         End Function
 
         <Fact>

@@ -1,22 +1,18 @@
 Imports Prilelia.IxleVo.Distribution.Types
 Imports Prilelia.IxleVo.Distribution.Types.Receipts
-Imports Prilelia.IxleVo.Common.SageConfiguration
 Imports Xunit
 Imports Tests.IxleVoModules
 
 Namespace IxleVoPOReceipts
 
     ''' <summary>
-    ''' The PO receipts module on a version 7 company with project DA0370 installed (the
-    ''' suppliers' extra details are read with the supplier; order lines carry their row stamp).
+    ''' The PO receipts module on the demo company, its order lines carrying their row stamp.
     ''' </summary>
     Public Class POReceiptsCompany
         Inherits ModuleCompany
 
         Public Sub New()
             MyBase.New("assembly://Prilelia.IxleVo.POReceipts/Prilelia.IxleVo.POReceipts/POReceiptsObjects.xml")
-            GetObject(Of SageConfig)("SageConfig").Sage500Version = 7
-            Execute("insert into sysdirm (system_key, key_value) values ('CODDA0370', 'YES')")
             Execute("update podetm set rowstamp = 0x0000000000000001")
         End Sub
     End Class

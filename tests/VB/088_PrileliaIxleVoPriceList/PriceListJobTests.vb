@@ -6,16 +6,13 @@ Imports Tests.IxleVoModules
 Namespace IxleVoPriceList
 
     ''' <summary>
-    ''' The price list module on a version 7 company with project DA0370 installed, as the
-    ''' supplier look-up of a purchase price list needs (see the supplier tests).
+    ''' The price list module on the demo company.
     ''' </summary>
     Public Class PriceListCompany
         Inherits ModuleCompany
 
         Public Sub New()
             MyBase.New("assembly://Prilelia.IxleVo.PriceList/Prilelia.IxleVo.PriceList/PriceListObjects.xml")
-            GetObject(Of Prilelia.IxleVo.Common.SageConfiguration.SageConfig)("SageConfig").Sage500Version = 7
-            Execute("insert into sysdirm (system_key, key_value) values ('CODDA0370', 'YES')")
         End Sub
     End Class
 
