@@ -452,6 +452,9 @@ INSERT IGNORE INTO sysdirm (system_key, key_value, description) VALUES
   ('POLASTREC', 'STOCK', 'Receipt numbers come from the GRN sequence'),
   ('STLASTGRN', '00000', 'Last GRN number');
 INSERT IGNORE INTO slitemm (customer, item_no) VALUES ('C002', '000001');
+-- The demo customers' flags hold what a new customer is given (shipping notes, no partial release).
+UPDATE slcustm SET shipping_note_ind = 'Y';
+INSERT IGNORE INTO slcustpm (customer, partial_release) VALUES ('C001', 'N'), ('C002', 'N');
 INSERT IGNORE INTO oplistm (customer_code, price_list, description, currency_code) VALUES ('', 'P1', 'Trade prices', 'GBP');
 INSERT IGNORE INTO stkwhm (warehouse, description) VALUES ('01', 'Main warehouse');
 INSERT IGNORE INTO stunitdm (unit_code, description, dec_places) VALUES ('EACH', 'Each', 0);

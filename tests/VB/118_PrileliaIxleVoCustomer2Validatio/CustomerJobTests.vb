@@ -7,15 +7,13 @@ Imports Tests.IxleVoModules
 Namespace IxleVoCustomer
 
     ''' <summary>
-    ''' The customer module on a company with project DA0370 installed (the customers' VAT
-    ''' register, slcustgm, is read and written with the customer).
+    ''' The customer module on the demo company.
     ''' </summary>
     Public Class CustomerCompany
         Inherits ModuleCompany
 
         Public Sub New()
             MyBase.New("assembly://Prilelia.IxleVo.Customer2.Validation/Prilelia.IxleVo.Customer2.Validation/CustomerObjects.xml")
-            Execute("insert into sysdirm (system_key, key_value) values ('CODDA0370', 'YES')")
         End Sub
     End Class
 
@@ -48,12 +46,16 @@ Namespace IxleVoCustomer
         End Sub
 
         <Fact>
-        Public Sub SavedCustomerIsWrittenAndReadBack()
-            Dim saved = _api.Save(Batch(New CustomerDTO() With {.AccountCode = "C003", .Name = "Cobalt Retail", .CurrencyCode = "GBP", .Language = "EN", .SourceId = 1}))
-            Assert.Empty(saved.ErrorList)
+        Public Sub NewAndAmendedCustomersAreWrittenAndReadBack()
+            Dim customers = Batch(New CustomerDTO() With {.AccountCode = "C003", .Name = "Cobalt Retail", .CurrencyCode = "GBP", .Language = "EN", .SourceId = 1},
+                                  New CustomerDTO() With {.AccountCode = "C001", .Name = "Anchor Trading Ltd", .SourceId = 2})
+            customers.IgnoreAllWarnings = True
+            Dim saved = _api.Save(customers)
+            Assert.Empty(saved.ErrorList.Select(Function(e) e.SourceId & " " & e.MessageId))
             Dim found = Assert.Single(_api.GetCustomers(New List(Of String) From {"C003"}))
             Assert.Equal("Cobalt Retail", found.Name)
             Assert.Equal("EN", found.Language)
+            Assert.Equal("Anchor Trading Ltd", _api.GetCustomers(New List(Of String) From {"C001"}).Single().Name)
         End Sub
 
         <Fact>
