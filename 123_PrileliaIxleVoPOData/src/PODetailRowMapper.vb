@@ -57,6 +57,8 @@ Public Class PODetailRowMapper
             .Price = row.GetDouble("cost_price_u")
             .QtyOrdered.Stock = row.GetDouble("qty_ordered")
             .QtyOrdered.Transaction = row.GetDouble("tran_order_qty")
+            .QtyOriginalOrdered.Stock = row.GetDouble("orig_qty")
+            .QtyOriginalOrdered.Transaction = row.GetDouble("tran_orig_orderq")
             .QtyReceived.Stock = row.GetDouble("qty_received")
             .QtyReceived.Transaction = row.GetDouble("tran_recd_qty")
             .QtyInvoiced.Stock = row.GetDouble("qty_invoiced")

@@ -89,6 +89,6 @@ INSERT INTO stockm (warehouse, product, alpha, description, unit_code, standard_
   ('01', 'GADGET', 'GADGET', 'Gadget', 'EACH', 7.25);
 
 INSERT INTO poheadm (order_no, supplier, status, currency, date_entered) VALUES
-  ('PO0001', 'S001', 'O', 'GBP', '2026-03-02');
-INSERT INTO podetm (order_no, order_line_no, line_type, warehouse, product, description, qty_ordered, qty_received, tran_order_qty, tran_recd_qty, cost_price_u, status, unit_operand, unit_factor) VALUES
-  ('PO0001', '   1', 'P', '01', 'WIDGET', 'Widget', 10, 4, 10, 4, 2.5, 'O', '*', 1);
+  ('PO0001', 'S001', 'P', 'GBP', '2026-03-02');
+INSERT INTO podetm (order_no, order_line_no, line_type, warehouse, product, description, qty_ordered, qty_received, tran_order_qty, tran_recd_qty, orig_qty, tran_orig_orderq, cost_price_u, status, unit_operand, unit_factor) VALUES
+  ('PO0001', '   1', 'P', '01', 'WIDGET', 'Widget', 10, 4, 10, 4, 10, 10, 2.5, 'O', '*', 1);

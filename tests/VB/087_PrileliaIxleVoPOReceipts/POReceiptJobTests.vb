@@ -61,7 +61,7 @@ Namespace IxleVoPOReceipts
         <Fact>
         Public Sub AStockLineIsReceivedAsItsStockItem()
             Dim receipts = Batch("S001", "PO0001", 1, 2)
-            Assert.DoesNotContain(_api.Validate(receipts), Function(e) e.MessageId = "stockServiceProductNotFound")
+            Assert.Empty(_api.Validate(receipts).Select(Function(e) e.MessageId))
             Dim item = receipts.POReceiptBatchList(0).POReceiptDTOList(0).BoughtItem
             Assert.Equal(("Widget", "EACH"), (item.Description.TrimEnd(), item.UnitCode.TrimEnd()))
         End Sub
