@@ -5,8 +5,10 @@ set -uo pipefail
 cd "$(dirname "$0")/.."
 scripts/install.sh || exit 1
 export MONO_IOMAP=all
-# The Sage 200 stand-in keeps its company and reports under build/, not in the user's profile.
+# The Sage 200 stand-in keeps its company and reports under build/, not in the user's profile;
+# each run starts on the demo company afresh.
 export SAGE200_DATA_FILE="$PWD/build/sage200/company.json" SAGE200_REPORT_FOLDER="$PWD/build/sage200/Reports"
+rm -rf build/sage200
 # The programs' settings (connections, options, module order) go to a profile of the tests' own under build/.
 export XDG_CONFIG_HOME="$PWD/build/test-home/config" XDG_DATA_HOME="$PWD/build/test-home/data"
 dotnet build Prilelia.slnx -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }

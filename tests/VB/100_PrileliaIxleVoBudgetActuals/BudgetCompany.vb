@@ -45,9 +45,6 @@ Namespace IxleVoBudgetActuals
             Dim provider = DirectCast(Context.GetObject("SageDBProvider"), SageDBProvider)
             provider.TargetDbProvider = Spring.Data.Common.DbProviderFactory.GetDbProvider("TSqlOnMariaDb")
             provider.ConnectionString = "Server=" & Path.Combine(root, "build", "ixlevo-db", "mysqld.sock") & ";Database=ixlevo;User ID=ixlevo;Password=ixlevo"
-            ' A version 7 company, as the demo company of the other IxleVo modules.
-            GetObject(Of SageConfig)("SageConfig").Sage500Version = 7
-            GetObject(Of SageConfig)("SageConfig").Version = "7"
         End Sub
 
         Public Function GetObject(Of T)(name As String) As T

@@ -4,7 +4,7 @@ Imports Tests.IxleVoModules
 Namespace IxleVoSupplier
 
     ''' <summary>
-    ''' The supplier module on a version 7 company with project DA0370 installed (the suppliers'
+    ''' The supplier module on the demo company with project DA0370 installed (the suppliers'
     ''' extra details, plsuppgm, are read and written with the supplier).
     ''' </summary>
     Public Class SupplierCompany
@@ -12,7 +12,6 @@ Namespace IxleVoSupplier
 
         Public Sub New()
             MyBase.New("assembly://Prilelia.IxleVo.Supplier2.Validation/Prilelia.IxleVo.Supplier2.Validation/SupplierObjects.xml")
-            GetObject(Of SageConfig)("SageConfig").Sage500Version = 7
             Execute("insert into sysdirm (system_key, key_value) values ('CODDA0370', 'YES')")
         End Sub
     End Class
