@@ -90,6 +90,15 @@ Namespace IxleVoNLJournalsModule
             Assert.Null(_sheet.Cell("F2"))
         End Sub
 
+        ''' <summary>The look-ups' API has an advice of its own, so calling it first leaves the download's licence check in force.</summary>
+        <Fact>
+        Public Sub AnUnlicensedDownloadAfterALookUpStopsAtTheLicence()
+            Dim excelerator = _sheet.JournalModule()
+            _sheet.Factory.GetObject(Of Prilelia.IxleVo.Finance.Types.GL.INLJournalsBrowseAPI)("NLJournalsBrowseAPIProxy").GetVATCodes()
+
+            Assert.Throws(Of Prilelia.API.Framework.Exceptions.PrileliaLicenceException)(Sub() excelerator.DownloadPostedJournal("00000100", False, True))
+        End Sub
+
         <Fact>
         Public Sub APostedJournalIsDownloadedWithItsSignsReversed()
             Dim excelerator = _sheet.JournalModule(licensed:=True)

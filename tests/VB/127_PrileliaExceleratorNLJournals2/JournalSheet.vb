@@ -70,6 +70,8 @@ Namespace IxleVoNLJournalsModule
         Public ReadOnly Property Excel As New Excel.Application()
         Public ReadOnly Property User As New ShownToUser()
         Public ReadOnly Property Sheet As Excel.Worksheet
+        ''' <summary>The factory that made the last module.</summary>
+        Public Property Factory As JournalFactory
 
         Public Sub New()
             Db.ConnectionService().SaveConnectionSettings(New DBConnectionParametersArgs(Db.Model("ixlevo"))).Wait()
@@ -88,10 +90,10 @@ Namespace IxleVoNLJournalsModule
             builder.RegisterType(Of Prilelia.Excelerator.ExceleratorFactoryBase.GlobalEventHandler)().AsSelf().As(Of IHandleEvent(Of IGlobalEvent))().InstancePerLifetimeScope()
             builder.RegisterInstance(User).As(Of IHandleEvent(Of DisplayConfirmationEvent), IHandleEvent(Of InformationEvent), IHandleEvent(Of ValidationResultsAlertEvent))() _
                 .As(Of IHandleEvent(Of BusinessErrorDTOEvent), IHandleEvent(Of AppExceptionEvent), IHandleEvent(Of RangeValidationResultsEvent))().As(Of IHandleEvent(Of BusinessWarningUIEvent))()
-            Dim factory As New JournalFactory()
-            Dim excelerator = CType(factory, Prilelia.Excelerator.IExceleratorFactory).CreateExcelerator(builder.Build())
+            Factory = New JournalFactory()
+            Dim excelerator = CType(Factory, Prilelia.Excelerator.IExceleratorFactory).CreateExcelerator(builder.Build())
             If licensed Then
-                factory.GetObject(Of Prilelia.IxleVo.NLJournals2.NLJournalsAPI)("NLJournalsAPI").LicenceCheck = New LicensedCheck()
+                Factory.GetObject(Of Prilelia.IxleVo.NLJournals2.NLJournalsAPI)("NLJournalsAPI").LicenceCheck = New LicensedCheck()
             End If
             Return CType(excelerator, Prilelia.Excelerator.NLJournals2.NLJournalsExcelerator)
         End Function
