@@ -23,7 +23,9 @@ Namespace Authentication
             Dim exe = Path.Combine(root, "build/ixlevo/Prilelia.EnterpriseServer.StandIn.exe")
             DataFile = Path.Combine(Path.GetTempPath(), "EnterpriseData-" & Guid.NewGuid().ToString("N") & ".json")
             File.Copy(Path.Combine(root, "stubs/EnterpriseServer/EnterpriseData.json"), DataFile)
-            Process.Start(New ProcessStartInfo("bash", "scripts/ixlevo-db.sh start") With {.WorkingDirectory = root, .UseShellExecute = False}).WaitForExit()
+            Using database = Process.Start(New ProcessStartInfo("bash", "scripts/ixlevo-db.sh start") With {.WorkingDirectory = root, .UseShellExecute = False})
+                database.WaitForExit()
+            End Using
             Dim databasePort = If(Environment.GetEnvironmentVariable("IXLEVO_DB_PORT"), "3307")
             _server = Process.Start(New ProcessStartInfo("mono", """" & exe & """ """ & DataFile & """ 8096 " & databasePort) With {
                 .UseShellExecute = False, .RedirectStandardOutput = True})
