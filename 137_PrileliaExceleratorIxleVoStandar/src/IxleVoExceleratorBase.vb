@@ -200,7 +200,7 @@ Namespace Global.Prilelia.Excelerator.IxleVo
             Protected Overrides Function OptionDefinitions() As Types.Configuration.OptionDefinitionList
                 Dim list = MyBase.OptionDefinitions()
                 For Each o In _sources.Excelerator.GetOptions()
-                    list.Add(New Types.Configuration.OptionDefinitionDTO(o.Key, o.Description, o.ValueType, o.Scope) With {.KeyValue = o.KeyValue})
+                    list.Add(New Types.Configuration.OptionDefinitionDTO(o.Key, o.Description, o.ValueType, o.Scope) With {.DefaultValue = o.KeyValue})
                 Next
                 Return list
             End Function

@@ -373,8 +373,7 @@ ALTER TABLE stockm
   ADD COLUMN IF NOT EXISTS lowest_where_used INT NOT NULL DEFAULT 0,
   ADD COLUMN IF NOT EXISTS last_where_used_ru INT NOT NULL DEFAULT 0;
 CREATE TABLE IF NOT EXISTS stockem (
-  whproduct VARCHAR(22) NOT NULL,
-  warehouse VARCHAR(2) NOT NULL DEFAULT '', product VARCHAR(20) NOT NULL DEFAULT '',
+  warehouse VARCHAR(2) NOT NULL, product VARCHAR(20) NOT NULL,
   commodity VARCHAR(40) NOT NULL DEFAULT '',
   country_orig VARCHAR(40) NOT NULL DEFAULT '',
   statind VARCHAR(40) NOT NULL DEFAULT '',
@@ -382,8 +381,7 @@ CREATE TABLE IF NOT EXISTS stockem (
   suppunitqty DOUBLE NOT NULL DEFAULT 0,
   weightkg VARCHAR(40) NOT NULL DEFAULT '',
   ssdstate VARCHAR(40) NOT NULL DEFAULT '',
-  spare VARCHAR(40) NOT NULL DEFAULT '',
-  PRIMARY KEY (whproduct)
+  PRIMARY KEY (warehouse, product)
 );
 CREATE TABLE IF NOT EXISTS stockxpgm (
   warehouse VARCHAR(2) NOT NULL, product VARCHAR(20) NOT NULL,

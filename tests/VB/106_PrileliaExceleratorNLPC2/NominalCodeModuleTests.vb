@@ -101,7 +101,12 @@ Namespace IxleVoMasterModules
         Public Sub TheSheetsAccountCodesAreSaved()
             _sheet.Row(2, "7000", "Wages", "P")
             _sheet.Row(3, "7100", "Pensions", "P")
-            _sheet.AccountCodes(licensed:=True).SaveBatch()
+            Dim excelerator = _sheet.AccountCodes(licensed:=True)
+            Dim lowContention As Boolean
+            AddHandler excelerator.AfterLoadSheet, Sub(batch) lowContention = batch.LowContention
+            excelerator.SaveBatch()
+            ' Low contention is on while the user has not turned it off; 113's DAOs then open their own transaction.
+            Assert.True(lowContention)
             Assert.True("Wages".Equals(_sheet.Scalar("select description from nlaccm where account_code = '7000'")), _sheet.User.ToString())
             Assert.Equal("Pensions", _sheet.Scalar("select description from nlaccm where account_code = '7100'"))
         End Sub

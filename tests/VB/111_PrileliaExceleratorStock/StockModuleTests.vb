@@ -48,6 +48,11 @@ Namespace IxleVoMasterModules
 
             Assert.True("Blue widget".Equals(_sheet.Scalar("select description from stockm where warehouse = '01' and product = 'WIDGET'")), _sheet.User.ToString())
             Assert.Equal("Green gadget", _sheet.Scalar("select description from stockm where warehouse = '01' and product = 'GADGET'"))
+
+            ' Amended again (low contention, the default), its rows are found and updated, not inserted twice.
+            _sheet.Row(2, "01", "WIDGET", "Navy widget")
+            excelerator.SaveBatch()
+            Assert.True("Navy widget".Equals(_sheet.Scalar("select description from stockm where warehouse = '01' and product = 'WIDGET'")), _sheet.User.ToString())
         End Sub
 
         <Fact>

@@ -78,10 +78,9 @@ Namespace Data.ST
 
                 With binding
 
-                    ' And binds tighter than Or, so this reads "stockem, or stprexm before version
-                    ' 6". Stockem takes this branch on every version. Keep this test the same as
-                    ' the one in UpdateWhereCondition.
-                    If .DBTable = StockEM Or .DBTable = STprexm AndAlso SageConfig.Sage500Version < 6 Then
+                    ' Stockem or stprexm before version 6. Keep this test the same as the one in
+                    ' UpdateWhereCondition.
+                    If (.DBTable = StockEM Or .DBTable = STprexm) AndAlso SageConfig.Sage500Version < 6 Then
 
                         ' The warehouse binding becomes the whproduct key. Warehouse is padded to
                         ' two characters and the product is appended, e.g. "A" and "P100" give "A
@@ -141,6 +140,11 @@ Namespace Data.ST
             ' Without PR_INSTAL, the whole stprexm table is ignored, not just its expense column.
             If Not SageConfig.GetBool("PR_INSTAL") Then
                 dtoToDBBindings.SpecialTableProperties.Add(STprexm, DTOBindingMode.Ignored)
+            End If
+            ' Without the projects of its columns, no stockxpgm field is read, so its row is never
+            ' found and a second save would insert it again: the table is left alone.
+            If Not (DA0512 OrElse DA0533 OrElse DA0534) Then
+                dtoToDBBindings.SpecialTableProperties.Add(StockxPGM, DTOBindingMode.Ignored)
             End If
 
             Return dtoToDBBindings
@@ -449,7 +453,7 @@ Namespace Data.ST
         ''' </summary>
         Protected Overrides Function UpdateWhereCondition(tableName As String, masterTableDTO As StockDTO, paramsForChanges As MasterTablesUpdateResults) As String
 
-            If tableName = StockEM Or tableName = STprexm AndAlso SageConfig.Sage500Version < 6 Then
+            If (tableName = StockEM Or tableName = STprexm) AndAlso SageConfig.Sage500Version < 6 Then
                 ' Not trimmed, so the trailing padding stays as it was written on insert.
                 Dim whproduct As String = masterTableDTO.Warehouse.PadRight(2) & masterTableDTO.Product
                 Return " where whproduct = '" & whproduct.Replace("'", "''") & "' "
