@@ -59,6 +59,9 @@ Namespace IxleVoNLJournals
             Dim failure = Assert.Single(errors)
             Assert.Equal("GLCodeNotFound", failure.MessageId)
             Assert.Equal(3, failure.SourceId)
+            Dim unknownVat = Journal(New Date(2026, 3, 10), ("100-4000", 100), ("200-4000", -100))
+            unknownVat.NLJournalsList(0).NLJournalDetailList(0).VATCode = "ZZ"
+            Assert.Equal(2, Assert.Single(_api.Validate(unknownVat), Function(e) e.MessageId = "VatCodeNotFound").SourceId)
 
             Dim outsideCalendar = Journal(New Date(2027, 6, 1), ("100-4000", 100), ("200-4000", -100))
             Assert.NotEmpty(_api.Save(outsideCalendar).ErrorList)

@@ -82,6 +82,12 @@ Namespace IxleVoPLInvoices
 
             Dim outsideCalendar = Batch("S001", "INV301", New Date(2027, 7, 1), ("100-6000", 10, "1"))
             Assert.NotEmpty(_api.Validate(outsideCalendar))
+            ' Given by a period the calendar lacks, the invoice is reported, not thrown on.
+            Dim unknownPeriod = Batch("S001", "INV305", New Date(2026, 3, 12), ("100-6000", 10, "1"))
+            With unknownPeriod.BatchList(0).PLInvoiceList(0)
+                .EffectiveDate = Nothing : .TransPeriod = "1" : .TransYear = "2031"
+            End With
+            Assert.Contains(_api.Validate(unknownPeriod), Function(e) e.MessageId = "ValidDatesPeriodNotFound" AndAlso e.SourceId = 1)
 
             Dim posted = Batch("S001", "INV302", New Date(2026, 3, 12), ("100-6000", 10, "1"))
             posted.BatchList(0).BatchNo = "PI0007"

@@ -47,10 +47,12 @@ Namespace IxleVoSupplier
             Dim errors = _api.Validate(Batch(
                 New SupplierDTO() With {.AccountCode = "S003", .Name = "", .SourceId = 4},
                 New SupplierDTO() With {.AccountCode = "S004", .Name = "Echo Ltd", .VATType = "XX", .SourceId = 5},
-                New SupplierDTO() With {.AccountCode = "", .Name = "No code", .SourceId = 6}))
+                New SupplierDTO() With {.AccountCode = "", .Name = "No code", .SourceId = 6},
+                New SupplierDTO() With {.AccountCode = "S007", .Name = "Hotel", .VATRegister = "ZZZ", .SourceId = 7}))
             Assert.Contains(errors, Function(e) e.SourceId = 4 AndAlso e.MessageId = "BlankAccountNameBaseValidator.NameMissing")
             Assert.Contains(errors, Function(e) e.SourceId = 5 AndAlso e.MessageId.StartsWith("VatTypeValidator"))
             Assert.Contains(errors, Function(e) e.SourceId = 6 AndAlso e.MessageId = "SupplierCodeValidatorException.SupplierCodeMissing")
+            Assert.Contains(errors, Function(e) e.SourceId = 7 AndAlso e.MessageId = "VATRegistersValidatorException:InvalidVATRegister")
             Assert.Empty(_api.GetSuppliers(New List(Of String) From {"S003", "S004"}))
         End Sub
 

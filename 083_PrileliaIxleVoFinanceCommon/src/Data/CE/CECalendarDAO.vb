@@ -49,9 +49,13 @@ Public Class CECalendarDAO
         ' padding included.
         Sql = "select * from " + FullTableName("cecaldrm") + " where calendar = '" + Replace(Trim(fincal), "'", "''") + "' and calendar_year = '" + Replace(sYear, "'", "''") + "' and calendar_period = '" + Replace(sPeriod, "'", "''") + "' order by period_date DESC"
 
-        ' QueryForObject expects exactly one row, so no match or several matches raise instead of
-        ' returning Nothing.
-        Return AdoTemplate.QueryForObject(Of CECalendarDTO)(CommandType.Text, Sql, New CECalendarDTORowMapper(Of CECalendarDTO)())
+        ' A period missing from the calendar gives Nothing, which the caller reports; several
+        ' matches raise.
+        Try
+            Return AdoTemplate.QueryForObject(Of CECalendarDTO)(CommandType.Text, Sql, New CECalendarDTORowMapper(Of CECalendarDTO)())
+        Catch ex As Spring.Dao.EmptyResultDataAccessException
+            Return Nothing
+        End Try
     End Function
     Public Function PeriodList() As List(Of String) Implements ICECalendarDAO.PeriodList
         Dim Sql As String

@@ -48,10 +48,13 @@ Public Class CERegsdDAO
         ' Only trailing spaces are trimmed here. Single quotes are doubled to keep the value
         ' inside the literal.
         DataAccessed += 1
-        ' Spring.Data's QueryForObject requires exactly one row. It throws when no register
-        ' matches or when several do, instead of returning Nothing.
-        Return AdoTemplate.QueryForObject(Of CeregsdDTO) _
-            (CommandType.Text, sql, New CeregsDDTORowMapper(Of CeregsdDTO))
+        ' An unknown register gives Nothing, which the callers report; several matches throw.
+        Try
+            Return AdoTemplate.QueryForObject(Of CeregsdDTO) _
+                (CommandType.Text, sql, New CeregsDDTORowMapper(Of CeregsdDTO))
+        Catch ex As Spring.Dao.EmptyResultDataAccessException
+            Return Nothing
+        End Try
 
     End Function
 

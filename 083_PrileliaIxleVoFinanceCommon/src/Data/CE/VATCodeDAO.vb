@@ -58,9 +58,13 @@ Public Class VATCodeDAO
         End If
 
         ' The mapper gets the same flag, so it reads the join-only columns only when they were
-        ' selected. Exactly one row must match, otherwise QueryForObject throws.
-        Return AdoTemplate.QueryForObject(Of VATCodeDTO) _
-            (CommandType.Text, Sql, New CEVatRowMapper(ProjectConfig.DA0370))
+        ' selected. An unknown code gives Nothing, which the callers report.
+        Try
+            Return AdoTemplate.QueryForObject(Of VATCodeDTO) _
+                (CommandType.Text, Sql, New CEVatRowMapper(ProjectConfig.DA0370))
+        Catch ex As Spring.Dao.EmptyResultDataAccessException
+            Return Nothing
+        End Try
 
     End Function
 
