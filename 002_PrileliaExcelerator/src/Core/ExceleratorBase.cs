@@ -264,7 +264,7 @@ namespace Prilelia.Excelerator.Core
 		}
 
 		/// <summary>
-		/// Moves the sheet selection to the error. A SourceId that is not an integer selects
+		/// Moves the sheet selection to the error. A SourceId that is missing or not an integer selects
 		/// nothing. A named property is selected only when its range is one cell. With row 0 and a
 		/// DTO type, the range named by the first parameter is selected; otherwise the row is
 		/// selected.
@@ -272,7 +272,7 @@ namespace Prilelia.Excelerator.Core
 		public virtual void SelectError(ErrorMessageDTO selectedError)
 		{
 			int rowNum;
-			if (!int.TryParse(selectedError.SourceId.ToString(), out rowNum))
+			if (!int.TryParse(selectedError.SourceId?.ToString(), out rowNum))
 			{
 				// error.SourceId might contain '#' character
 				return;

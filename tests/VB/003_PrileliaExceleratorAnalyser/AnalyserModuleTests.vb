@@ -14,10 +14,10 @@ Imports Excel = Microsoft.Office.Interop.Excel
 
 Namespace IxleVoAnalyserModule
 
-    ''' <summary>What the add-in's dialogs would show: confirmations are answered yes.</summary>
+    ''' <summary>What the add-in's dialogs would show: confirmations are answered yes, warnings with cancel.</summary>
     Public Class ShownToUser
         Implements IHandleEvent(Of DisplayConfirmationEvent), IHandleEvent(Of InformationEvent), IHandleEvent(Of ValidationResultsAlertEvent),
-            IHandleEvent(Of BusinessErrorDTOEvent), IHandleEvent(Of AppExceptionEvent), IHandleEvent(Of RangeValidationResultsEvent)
+            IHandleEvent(Of BusinessErrorDTOEvent), IHandleEvent(Of AppExceptionEvent), IHandleEvent(Of RangeValidationResultsEvent), IHandleEvent(Of BusinessWarningUIEvent)
 
         Public ReadOnly Messages As New List(Of String)
         Public ReadOnly Errors As New List(Of ErrorMessageDTO)
@@ -39,6 +39,9 @@ Namespace IxleVoAnalyserModule
         End Sub
         Public Sub Handle(e As RangeValidationResultsEvent) Implements IHandleEvent(Of RangeValidationResultsEvent).Handle
             Errors.AddRange(e.validationResults)
+        End Sub
+        Public Sub Handle(e As BusinessWarningUIEvent) Implements IHandleEvent(Of BusinessWarningUIEvent).Handle
+            Errors.Add(e.WarningArgs.WarningData)
         End Sub
     End Class
 
@@ -91,7 +94,7 @@ Namespace IxleVoAnalyserModule
             builder.RegisterInstance(Excel).As(Of Excel.Application)()
             builder.RegisterType(Of Prilelia.Excelerator.ExceleratorFactoryBase.GlobalEventHandler)().AsSelf().As(Of IHandleEvent(Of IGlobalEvent))().InstancePerLifetimeScope()
             builder.RegisterInstance(User).As(Of IHandleEvent(Of DisplayConfirmationEvent), IHandleEvent(Of InformationEvent), IHandleEvent(Of ValidationResultsAlertEvent))() _
-                .As(Of IHandleEvent(Of BusinessErrorDTOEvent), IHandleEvent(Of AppExceptionEvent), IHandleEvent(Of RangeValidationResultsEvent))()
+                .As(Of IHandleEvent(Of BusinessErrorDTOEvent), IHandleEvent(Of AppExceptionEvent), IHandleEvent(Of RangeValidationResultsEvent))().As(Of IHandleEvent(Of BusinessWarningUIEvent))()
             Dim factory As New AnalyserFactory()
             Return CType(CType(factory, Prilelia.Excelerator.IExceleratorFactory).CreateExcelerator(builder.Build()), Excelerator)
         End Function
@@ -165,30 +168,43 @@ Namespace IxleVoAnalyserModule
         ''' The adjustments of an analysis sheet as CalculateAdjustments hands them on behind the WPF
         ''' window that confirms them (the posting sheets' layout is 002's, whose fields name a WPF type,
         ''' so the calculation itself can't run here): 50 moved between 100-4000 and 100-6000. The
-        ''' journal is dated in the demo company's period 03 in its confirmation dialog, then saved.
+        ''' journal is dated in its confirmation dialog, then saved.
         ''' </summary>
-        <Fact>
-        Public Sub AnAdjustmentJournalIsBuiltAndSavedUnposted()
+        Private Function SaveAdjustments(analyser As Excelerator, dated As Date) As NLJournalBaseDTO
             Dim adjustments As New PostingTransactionBaseDTO()
             For Each line In {("100-4000", 50.0), ("100-6000", -50.0)}
                 adjustments.NewTransactionList.Add(New PostingTransactionDTO With {.PostingCode = line.Item1, .TransactionValue = line.Item2, .Description = "Adj. 100-4000"})
             Next
-            Dim analyser = _sheet.AnalyserModule()
             Dim answer As New System.Windows.Forms.Timer With {.Interval = 100}
             AddHandler answer.Tick, Sub()
                                         Dim dialog = System.Windows.Forms.Application.OpenForms.OfType(Of System.Windows.Forms.Form)().FirstOrDefault(Function(f) f.Name = "FrmConfirmSave")
                                         If dialog Is Nothing Then Return
                                         answer.Stop()
-                                        CType(dialog.Controls.Find("TDBDate", True).Single(), System.Windows.Forms.DateTimePicker).Value = New Date(2026, 3, 20)
+                                        CType(dialog.Controls.Find("TDBDate", True).Single(), System.Windows.Forms.DateTimePicker).Value = dated
                                         CType(dialog.Controls.Find("CmdOk", True).Single(), System.Windows.Forms.Button).PerformClick()
                                     End Sub
             answer.Start()
 
             Dim journal = CType(Behind(analyser, GetType(Excelerator), "AdjustmentJournal", adjustments), NLJournalBaseDTO)
             Behind(analyser, GetType(Prilelia.Excelerator.Core.ExceleratorBase), "AttemptSave", journal)
+            Return journal
+        End Function
 
+        <Fact>
+        Public Sub AnAdjustmentJournalIsBuiltAndSavedUnposted()
+            Dim analyser = _sheet.AnalyserModule()
+            Dim journal = SaveAdjustments(analyser, New Date(2026, 3, 20))
             Dim saved = analyser.BudgetActualsAPI.GetUnpostedJournals(journal.NLJournalsList(0).ItemNo)
             Assert.Equal({("100-4000", 50.0), ("100-6000", -50.0)}, saved.NLJournalDetailList.Select(Function(d) (d.NominalCode.Trim(), d.TransactionValue.Value)))
+        End Sub
+
+        <Fact>
+        Public Sub AnAdjustmentJournalDatedOutsideTheOpenPeriodsIsAWarning()
+            ' As with the dialog's default date, today, when today is outside the open periods.
+            _sheet.User.Errors.Clear()
+            Dim journal = SaveAdjustments(_sheet.AnalyserModule(), New Date(2027, 6, 1))
+            Assert.Contains(_sheet.User.Errors, Function(e) TypeOf e Is WarningMessageDTO)
+            Assert.True(String.IsNullOrWhiteSpace(journal.NLJournalsList(0).ItemNo))
         End Sub
 
         <Fact>

@@ -76,6 +76,17 @@ Namespace IxleVoPriceListModule
         End Sub
 
         <Fact>
+        Public Sub AnExistingPurchaseListIsReplacedWhole()
+            Call New BehindTheSelector(PurchaseList("Q5", True, "WIDGET", "GADGET")).SaveBatch()
+            _sheet.Sheet.Range("A3:B3").Value = Nothing
+            ' The "price list exists" warning is answered once with its default option, Replace All.
+            Call New BehindTheSelector(_sheet.PriceListModule(True)).SaveBatch()
+            Assert.Equal("PriceListValidatorException.PriceListSupplierExist", Assert.Single(_sheet.User.Errors).MessageId)
+            Assert.Equal(0, Convert.ToInt32(_sheet.Scalar("select count(*) from polistm where price_list = 'Q5' and product_code = 'GADGET'")))
+            Assert.Equal(1, Convert.ToInt32(_sheet.Scalar("select count(*) from polistm where price_list = 'Q5' and product_code = 'WIDGET'")))
+        End Sub
+
+        <Fact>
         Public Sub APurchaseListIsDownloadedBehindTheBrowse()
             Dim behind As New BehindTheSelector(PurchaseList("Q4", True, "GADGET", "WIDGET"))
             behind.SaveBatch()

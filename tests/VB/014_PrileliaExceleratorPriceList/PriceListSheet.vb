@@ -10,10 +10,10 @@ Imports Excel = Microsoft.Office.Interop.Excel
 
 Namespace IxleVoPriceListModule
 
-    ''' <summary>What the add-in's dialogs would show: confirmations are answered yes.</summary>
+    ''' <summary>What the add-in's dialogs would show: confirmations are answered yes, a warning with OK on its default option.</summary>
     Public Class ShownToUser
         Implements IHandleEvent(Of DisplayConfirmationEvent), IHandleEvent(Of InformationEvent), IHandleEvent(Of ValidationResultsAlertEvent),
-            IHandleEvent(Of BusinessErrorDTOEvent), IHandleEvent(Of AppExceptionEvent), IHandleEvent(Of RangeValidationResultsEvent)
+            IHandleEvent(Of BusinessErrorDTOEvent), IHandleEvent(Of AppExceptionEvent), IHandleEvent(Of RangeValidationResultsEvent), IHandleEvent(Of BusinessWarningUIEvent)
 
         Public ReadOnly Messages As New List(Of String)
         Public ReadOnly Errors As New List(Of ErrorMessageDTO)
@@ -35,6 +35,12 @@ Namespace IxleVoPriceListModule
         End Sub
         Public Sub Handle(e As RangeValidationResultsEvent) Implements IHandleEvent(Of RangeValidationResultsEvent).Handle
             Errors.AddRange(e.validationResults)
+        End Sub
+        Public Sub Handle(e As BusinessWarningUIEvent) Implements IHandleEvent(Of BusinessWarningUIEvent).Handle
+            Errors.Add(e.WarningArgs.WarningData)
+            e.WarningArgs.ContinueSelected = True
+            e.WarningArgs.WarningData.HasBeenHandled = True
+            e.WarningArgs.WarningData.SelectedOption = e.WarningArgs.WarningData.OptionList?.ElementAtOrDefault(e.WarningArgs.WarningData.DefaultOption)
         End Sub
     End Class
 
@@ -83,7 +89,7 @@ Namespace IxleVoPriceListModule
             builder.RegisterInstance(Excel).As(Of Excel.Application)()
             builder.RegisterType(Of Prilelia.Excelerator.ExceleratorFactoryBase.GlobalEventHandler)().AsSelf().As(Of IHandleEvent(Of IGlobalEvent))().InstancePerLifetimeScope()
             builder.RegisterInstance(User).As(Of IHandleEvent(Of DisplayConfirmationEvent), IHandleEvent(Of InformationEvent), IHandleEvent(Of ValidationResultsAlertEvent))() _
-                .As(Of IHandleEvent(Of BusinessErrorDTOEvent), IHandleEvent(Of AppExceptionEvent), IHandleEvent(Of RangeValidationResultsEvent))()
+                .As(Of IHandleEvent(Of BusinessErrorDTOEvent), IHandleEvent(Of AppExceptionEvent), IHandleEvent(Of RangeValidationResultsEvent))().As(Of IHandleEvent(Of BusinessWarningUIEvent))()
             Factory = New PriceListFactory()
             Dim excelerator = CType(Factory, Prilelia.Excelerator.IExceleratorFactory).CreateExcelerator(builder.Build())
             If licensed Then
