@@ -445,7 +445,7 @@ INSERT IGNORE INTO sysdirm (system_key, key_value, description) VALUES
   ('NLUPDMAST', 'YES', 'Posting codes take their account details'),
   ('NLFORCURR', 'GBP', 'Currency of new cost centres'),
   ('STUNITDEF', 'EACH', 'Default stock unit'),
-  ('STBINFMT', '', 'Stock bin format (any)'),
+  ('STBINFMT', '@##', 'Stock bin format: a letter, two digits'),
   ('POCOSTTYPE', 'STANDARD', 'Cost a price list line shows'),
   ('OPPLISTVAL', 'WARNING', 'Sales price list line for an unknown product'),
   ('POPLISTVAL', 'WARNING', 'Purchase price list line for an unknown product'),

@@ -5,16 +5,17 @@ Imports Tests.IxleVoModules
 
 Namespace IxleVoPOReceipts
 
-    ''' <summary>
-    ''' The PO receipts module on the demo company, its order lines carrying their row stamp.
-    ''' </summary>
+    ''' <summary>The PO receipts module on the demo company.</summary>
     Public Class POReceiptsCompany
         Inherits ModuleCompany
 
         Public Sub New()
             MyBase.New("assembly://Prilelia.IxleVo.POReceipts/Prilelia.IxleVo.POReceipts/POReceiptsObjects.xml")
-            Execute("update podetm set rowstamp = 0x0000000000000001")
         End Sub
+
+        Public Function Scalar(sql As String) As Object
+            Return GetObject(Of Spring.Data.Generic.AdoTemplate)("SageAdoTemplate").ExecuteScalar(Data.CommandType.Text, sql)
+        End Function
     End Class
 
     <Collection("IxleVo company")>
@@ -30,11 +31,13 @@ Namespace IxleVoPOReceipts
             _api = company.GetObject(Of IPOReceiptsAPI)("POReceiptsAPI")
         End Sub
 
-        Private Shared Function Batch(supplier As String, poNumber As String, line As Integer, qty As Double) As POReceiptBaseDTO
+        Friend Shared Function Batch(supplier As String, poNumber As String, line As Integer, qty As Double) As POReceiptBaseDTO
             Dim result As New POReceiptBaseDTO()
             Dim receiptBatch As New POReceiptBatchDTO() With {.Supplier = supplier, .SourceId = 3}
             result.POReceiptBatchList.Add(receiptBatch)
-            receiptBatch.POReceiptDTOList.Add(New POReceiptDTO() With {.PONumber = poNumber, .POLineNumber = line, .DeliveryQty = qty, .SourceId = 3})
+            Dim receipt As New POReceiptDTO() With {.PONumber = poNumber, .POLineNumber = line, .DeliveryQty = qty, .SourceId = 3}
+            receiptBatch.POReceiptDTOList.Add(receipt)
+            receipt.POReceiptDetailList.Add(New POReceiptDetailDTO() With {.ReceivedQty = qty})
             Return result
         End Function
 
@@ -79,6 +82,35 @@ Namespace IxleVoPOReceipts
             Assert.Contains("not licenced", ex.Message)
             _company.Licence.Licensed(True)
             Assert.Equal(6.0, _api.ValidateOrder("PO0001", {1}).PODetailDTOList(0).QtyOrdered.Transaction - 4.0)
+        End Sub
+    End Class
+
+    ''' <summary>A receipt saved, on a company of its own, so the other tests see the order as it was.</summary>
+    <Collection("IxleVo company")>
+    Public Class POReceiptSaveTests
+        Implements IClassFixture(Of POReceiptsCompany)
+
+        Private ReadOnly _company As POReceiptsCompany
+
+        Public Sub New(company As POReceiptsCompany)
+            _company = company
+            _company.Licence.Licensed(True)
+        End Sub
+
+        <Fact>
+        Public Sub AStockLineReceiptIsSavedUnderAGrnNumberWithItsStockMovements()
+            Dim receipts = POReceiptJobTests.Batch("S001", "PO0001", 1, 2)
+            _company.GetObject(Of IPOReceiptsAPI)("POReceiptsAPI").Save(receipts)
+
+            Assert.Empty(receipts.ErrorList)
+            Assert.Equal("G00001", receipts.POReceiptBatchList(0).TransactionNo)
+            Assert.Equal("S001", _company.Scalar("select supplier from porecp2m where receipt_no = 'G00001'"))
+            Assert.Equal(2.0, _company.Scalar("select qty_received from porecpm where receipt_no = 'G00001'"))
+            Assert.Equal(6.0, _company.Scalar("select tran_recd_qty from podetm where order_no = 'PO0001'"))
+            Assert.Equal("2 4", _company.Scalar("select concat(physical_qty, ' ', on_order_qty) from stockm where product = 'WIDGET'"))
+            Assert.Equal("A01 2", _company.Scalar("select concat(to_bin_number, ' ', movement_quantity) from stkhstm where movement_reference = 'G00001'"))
+            Assert.Equal("2 2", _company.Scalar("select concat(quantity, ' ', quantity_free) from stquem where batch_number = 'G00001'"))
+            Assert.Equal("5 -5", _company.Scalar("select group_concat(amount_posted order by account separator ' ') from stnlmovm where tranaction_ref = 'G00001'"))
         End Sub
     End Class
 End Namespace
