@@ -79,7 +79,7 @@ Namespace IxleVoFinance
             Assert.Equal(5.0, line.VATPercentage)
 
             line.VATCode = "9"
-            Assert.ThrowsAny(Of Spring.Dao.DataAccessException)(Sub() vat.PopulateVATData(line))
+            Assert.Throws(Of Prilelia.IxleVo.Finance.Common.Exceptions.VATCodeNotFoundException)(Sub() vat.PopulateVATData(line))
         End Sub
 
         <Fact>
