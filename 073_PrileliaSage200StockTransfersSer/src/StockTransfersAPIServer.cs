@@ -73,9 +73,11 @@ namespace Prilelia.Sage200.StockTransfers.Server
 
             try
             {
-                // The transfers are posted only when validation leaves no errors; otherwise the
-                // DTO is returned with its error list and nothing is saved or logged.
-                if (InternalValidate(dto, ValidationMode.Save).ErrorList.Count == 0)
+                // The transfers are posted only when validation leaves no errors or unanswered
+                // warnings (a warning answered on an earlier call stays on the list of a batch sent
+                // again in process, marked as ignored); otherwise the DTO is returned with its
+                // error list and nothing is saved or logged.
+                if (!InternalValidate(dto, ValidationMode.Save).HasErrorsOrCancelledWarnings)
                 {
                     _stockTransferDAO.SaveStockTransfers((StockTransferBaseDTO)businessDto);
 

@@ -70,9 +70,10 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
       try
       {
         // Validation cleanup is requested here, but in Save mode validation only cleans up on an
-        // exception, so a batch with errors falls through untouched and is discarded by the
-        // finally block.
-        if (this.SalesOrderInternalValidate(batchDTO, ValidationMode.Save, true).ErrorList.Count == 0)
+        // exception, so a batch with errors or unanswered warnings falls through untouched and is
+        // discarded by the finally block. A warning answered on an earlier call stays on the list
+        // of a batch sent again in process, marked as ignored.
+        if (!this.SalesOrderInternalValidate(batchDTO, ValidationMode.Save, true).HasErrorsOrCancelledWarnings)
         {
           using (PersistentObjectTransaction objectTransaction = new PersistentObjectTransaction(RollbackStorageType.InMemory))
           {

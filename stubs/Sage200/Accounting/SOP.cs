@@ -415,7 +415,8 @@ namespace Sage.Accounting.SOP
         }
 
         public override void Post(bool keepCancelledLines) => Post();
-        public override void Confirm() => Post();
+        /// <summary>Works out the line as validation checks it; Post saves it.</summary>
+        public override void Confirm() => RecalculateValues();
     }
 
     public partial class SOPOrderReturnLines : PersistentObjectCollection<SOPOrderReturnLine>

@@ -13,6 +13,7 @@ using Prilelia.Excelerator.Types.Interfaces;
 using Prilelia.Sage200.StockTransfers.Server;
 using Prilelia.Tests.Sage200Client;
 using Prilelia.Tests.StockServer;
+using Sage.Accounting.Exceptions;
 using Sage.Accounting.Stock;
 using Xunit;
 using StockTransfersExcelerator = Prilelia.Excelerator.Sage200.StockTransfers.Excelerator;
@@ -117,6 +118,25 @@ namespace Prilelia.Tests.StockTransfersClient
 
                 var warning = f.User.Shown.OfType<BusinessWarningUIEvent>().Single().WarningArgs.WarningData;
                 Assert.Equal(("The transfer would take the stock level of BOLT in A1 below zero.", (object)1), (warning.Parameters.Single(), warning.SourceId));
+                Assert.Equal(a1, InBin("A1"));
+            }
+        }
+
+        // Answered "Continue", the transfer is posted as the save builds it, with the stock check
+        // on: refused with the stock-level message, and nothing is said saved.
+        [Fact]
+        public void SaveBatch_OfMoreThanTheBinHolds_AnsweredContinue_IsRefusedAtPosting_AndMovesNothing()
+        {
+            using (var f = Sheet())
+            {
+                var a1 = InBin("A1");
+                f.User.ContinueOnWarning = true;
+                Row(f, 2, "BOLT", "Home", StockModule.Unique("T"), 999999);
+
+                var refused = Assert.Throws<StockLevelBelowZeroException>(() => f.Excelerator<StockTransfersExcelerator>().SaveBatch());
+
+                Assert.Equal("The transfer would take the stock level of BOLT in A1 below zero.", refused.Message);
+                Assert.Empty(f.User.Results);
                 Assert.Equal(a1, InBin("A1"));
             }
         }

@@ -27,7 +27,8 @@ Namespace SalesOrderClients
     ''' <summary>What the user answers and is shown: the add-in's UI broker would ask and show these.</summary>
     Public Class User
         Implements IHandleEvent(Of DisplayConfirmationEvent), IHandleEvent(Of AlertEvent), IHandleEvent(Of BusinessErrorEvent),
-            IHandleEvent(Of AppExceptionEvent), IHandleEvent(Of BusinessErrorDTOEvent), IHandleEvent(Of ValidationResultsAlertEvent)
+            IHandleEvent(Of AppExceptionEvent), IHandleEvent(Of BusinessErrorDTOEvent), IHandleEvent(Of ValidationResultsAlertEvent),
+            IHandleEvent(Of BusinessWarningUIEvent)
 
         Public Answer As Boolean = True
         Public ReadOnly Alerts As New List(Of String)
@@ -57,6 +58,17 @@ Namespace SalesOrderClients
 
         Public Sub Handle(e As ValidationResultsAlertEvent) Implements IHandleEvent(Of ValidationResultsAlertEvent).Handle
             Faults.AddRange(e.validationResults.Select(Function(x) x.MessageId & ":" & CStr(x.SourceId)))
+        End Sub
+
+        ''' <summary>The warnings shown, each as "message id:row of the range"; the user carries on with the default option.</summary>
+        Public ReadOnly Warnings As New List(Of String)
+
+        Public Sub Handle(e As BusinessWarningUIEvent) Implements IHandleEvent(Of BusinessWarningUIEvent).Handle
+            Dim warning = e.WarningArgs.WarningData
+            Warnings.Add(warning.MessageId & ":" & CStr(warning.SourceId))
+            warning.SelectedOption = warning.OptionList?.ElementAtOrDefault(warning.DefaultOption)
+            warning.HasBeenHandled = True
+            e.WarningArgs.ContinueSelected = True
         End Sub
     End Class
 

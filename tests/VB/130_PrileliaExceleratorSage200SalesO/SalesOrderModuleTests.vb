@@ -197,6 +197,39 @@ Namespace SalesOrderClients
             End Using
         End Sub
 
+        ''' <summary>A line without a number, added to a saved order, is saved once the user carries on past the warning.</summary>
+        <Fact>
+        Public Sub SaveBatch_ANewLineOnASavedOrder_IsSavedWhenTheWarningIsAnsweredContinue()
+            Using f = Orders()
+                Dim number = Post(f, "ABB001", "BOLT", 10, 0.1)
+                Dim excelerator = f.Module(Of SalesOrderExcelerator)()
+                excelerator.ClearAllRanges()
+                f.Set("A2", "ABB001") : f.Set("B2", number) : Line(f, 2, "WIDGET", 2, 12.5)
+
+                excelerator.SaveBatch()
+
+                Assert.Equal({"ExistingOrderWithoutLineNumbers:1"}, f.User.Warnings)
+                Assert.Equal({"BOLT:1.0", "WIDGET:25.0"}, ReadBack(f, number).SalesOrderItemList.Select(Function(l) l.Code & ":" & CDec(l.LineNet).ToString()))
+            End Using
+        End Sub
+
+        ''' <summary>A batch refused for another order's mistake leaves the saved order it amends as it was.</summary>
+        <Fact>
+        Public Sub SaveBatch_ARefusedBatch_LeavesTheSavedOrderItAmendsAsItWas()
+            Using f = Orders()
+                Dim number = Post(f, "ABB001", "BOLT", 10, 0.1)
+                Dim excelerator = f.Module(Of SalesOrderExcelerator)()
+                excelerator.ClearAllRanges()
+                f.Set("A2", "ABB001") : f.Set("B2", number) : Line(f, 2, "WIDGET", 2, 12.5) : f.Set("J2", 2)
+                f.Set("A3", "NOSUCH") : Line(f, 3, "BOLT", 1, 1)
+
+                excelerator.SaveBatch()
+
+                Assert.Equal({"InvalidCustomer:2"}, f.User.Faults)
+                Assert.Equal({"BOLT:1.0"}, ReadBack(f, number).SalesOrderItemList.Select(Function(l) l.Code & ":" & CDec(l.LineNet).ToString()))
+            End Using
+        End Sub
+
         ''' <summary>A harmless mistake comes back against its row, and nothing is saved.</summary>
         <Fact>
         Public Sub SaveBatch_AnUnknownCustomer_IsReportedAgainstItsRow()
