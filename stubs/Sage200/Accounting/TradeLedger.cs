@@ -716,8 +716,8 @@ namespace Sage.Accounting.TradeLedger
             entry.DueDate = DueDate == default(DateTime) ? InstrumentDate.AddDays(Trader.PaymentTermsDays) : DueDate;
             entry.DiscountDays = DiscountDays;
             entry.EntryType = EntryType;
-            entry.DocumentNetValue = EntrySign * NetValue;
-            entry.DocumentTaxValue = EntrySign * TaxValue;
+            entry.DocumentNetValue = NetValue;
+            entry.DocumentTaxValue = TaxValue;
             entry.DocumentGrossValue = GrossValue;
             entry.DocumentDiscountValue = EntrySign * DiscountValue;
             entry.DocumentTaxDiscountValue = EntrySign * TaxDiscountValue;

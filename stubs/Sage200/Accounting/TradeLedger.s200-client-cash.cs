@@ -1,9 +1,10 @@
 // Stand-in for the Sage 200 SDK (not the real SDK): how the allocation views of Sage.Accounting.TradeLedger
 // class an account entry. A posted entry keeps the type of its document (Invoice, CreditNote,
 // EntryTypeCashReceived for a receipt or payment), which the transaction enquiry and the duplicate
-// checks read. Its gross and allocated values are the document's size; its other values are signed
-// by the side the document takes in an allocation, in either ledger: an invoice is a debit
-// (positive), a credit note, receipt or payment a credit (negative). (The nominal postings and the
+// checks read. Its net, tax, gross and allocated values are the document's own (as the transaction
+// enquiry downloads them); its other values are signed by the side the document takes in an
+// allocation, in either ledger: an invoice is a debit (positive), a credit note, receipt or payment
+// a credit (negative). (The nominal postings and the
 // account balance keep the account's own sign.) An allocation view reads the entry as that side:
 // an invoice stays a debit (Invoice, SEntryType.SalesInvoice), a credit note is a Notification and
 // a receipt or payment an AccountEntryTran, the credit types the allocation filters pick.

@@ -77,7 +77,7 @@ namespace Prilelia.Tests.TaxSettlementClient
                 Assert.Empty(saved.ErrorList);
                 Assert.Equal(0.5m, allocated.TraderAllocationList.Single().TaxDiscountDetailsList.Single().AllocateAmount);
                 var credit = new PostedSalesAccountEntries().Cast<PostedSalesAccountEntry>().Single(e => e.InstrumentNo == "C" + reference);
-                Assert.Equal(new[] { -0.5m, 0m }, new[] { credit.DocumentTaxValue, credit.DocumentOutstandingValue });
+                Assert.Equal(new[] { 0.5m, 0m }, new[] { credit.DocumentTaxValue, credit.DocumentOutstandingValue });
             }
         }
     }

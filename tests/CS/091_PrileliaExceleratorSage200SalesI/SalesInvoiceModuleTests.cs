@@ -133,9 +133,9 @@ namespace Prilelia.Tests.Sage200Fin
         }
 
         // The invoices picked in the transaction enquiry come onto the sheet, each with its
-        // nominal lines as typed (the tax control account is no line of its own): the enquiry's
-        // reverse sign option turns the credit note's lines, posted as credits, back to its typed
-        // amounts.
+        // goods, tax and gross and its nominal lines as typed (the tax control account is no line
+        // of its own): the enquiry's reverse sign option turns the credit note's lines, posted as
+        // credits, back to its typed amounts. The sheet so downloaded saves again.
         [Fact]
         public void DownloadSalesInvoice_PutsThePickedInvoicesOnTheSheetAsTyped()
         {
@@ -150,8 +150,9 @@ namespace Prilelia.Tests.Sage200Fin
                 var issues = f.Container.Resolve<SLInvoiceExceleratorService>().DownloadInvoices(urns, f.Api<ISalesInvoiceAPI>(), true, true);
 
                 Assert.Null(issues);
-                Assert.Equal(new[] { invoice + " 4000 250 " + urns[0], " 4010 12.5 ", credit + " 4010 40 " + urns[1], "   " },
-                    Enumerable.Range(2, 4).Select(r => string.Join(" ", new[] { "B", "H", "I", "L" }.Select(c => Text(f.Get(c + r))))));
+                Assert.Equal(new[] { invoice + " 262.5 50 312.5 4000 250 " + urns[0], "    4010 12.5 ", credit + " 40 8 48 4010 40 " + urns[1], "      " },
+                    Enumerable.Range(2, 4).Select(r => string.Join(" ", new[] { "B", "E", "F", "G", "H", "I", "L" }.Select(c => Text(f.Get(c + r))))));
+                Assert.Empty(f.Save().ErrorList);
             }
         }
 

@@ -72,7 +72,7 @@ Namespace TaxSettlementServer
 
                 Assert.True(saved.ErrorList.Count = 0, SageScope.Errors(saved))
                 Dim credit = New PostedSalesAccountEntries().Cast(Of PostedSalesAccountEntry)().Single(Function(e) e.InstrumentNo = "C" & reference)
-                Assert.Equal(New Decimal() {0D, -0.5D, 0D}, {credit.DocumentNetValue, credit.DocumentTaxValue, credit.DocumentOutstandingValue})
+                Assert.Equal(New Decimal() {0D, 0.5D, 0D}, {credit.DocumentNetValue, credit.DocumentTaxValue, credit.DocumentOutstandingValue})
                 Assert.DoesNotContain(api.GetOutStandingItems(New List(Of String) From {"ABB001"}, 0).Single().TaxDiscountDetailsList, Function(d) d.Reference = reference)
             End Using
         End Sub
