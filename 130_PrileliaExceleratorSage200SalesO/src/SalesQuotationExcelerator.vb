@@ -68,6 +68,10 @@ Namespace Prilelia.Excelerator.Sage200.SalesOrder
             End Get
         End Property
 
+        Public Sub DownloadSalesOrder()
+            InternalDownload(OrderEntityBrowse)
+        End Sub
+
         Public Sub PrintSalesQuotation()
             ' The quotation layouts (SalesQuoteDocumentLayoutBrowse), the "SOPQuotation" default and
             ' the "SalesQuotationsQuotationsToPrint" pick list come with the module's item print.

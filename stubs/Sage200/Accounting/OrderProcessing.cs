@@ -262,6 +262,8 @@ namespace Sage.Accounting.OrderProcessing
                 ItemCode = value.Code;
                 if (string.IsNullOrEmpty(ItemDescription)) ItemDescription = value.Name;
                 if (TaxCodeDbKey == null || TaxCodeDbKey.IsNull) TaxCodeDbKey = value.TaxCodeDbKey;
+                // The item's first warehouse, until the caller names another (quotations name none).
+                if (WarehouseItemDbKey == null || WarehouseItemDbKey.IsNull) WarehouseItem = value.Locations.Cast<BinItem>().FirstOrDefault()?.WarehouseItem;
                 if (string.IsNullOrEmpty(NominalAccountRef))
                     NominalSpecification = value.NominalCodes[Sage.Accounting.Stock.NominalUsageTypeEnum.Revenue]?.NominalCode?.NominalSpecification;
             }

@@ -261,9 +261,6 @@ namespace Sage.Accounting.SOP
                 var copy = (SOPOrderReturnLine)Activator.CreateInstance(l.GetType());
                 foreach (var f in l.Fields)
                     if (f.Meta != null && !f.Meta.IsKey && !f.Meta.IsTransient && f.Name != "SOPOrderReturnID") copy.Fields[f.Name].Value = f.Value;
-                // A quote's lines hold no warehouse: the order's come from the item's first.
-                if (copy is SOPStandardItemLine s && (s.WarehouseItemDbKey == null || s.WarehouseItemDbKey.IsNull))
-                    s.WarehouseItem = s.Item?.Locations.Cast<BinItem>().FirstOrDefault()?.WarehouseItem;
                 order.Lines.Add(copy);
             }
             order.Post();

@@ -95,7 +95,11 @@ Namespace SalesOrderClients
                     builder.Register(Of IExcelMetaDataSource)(Function(c) New SalesQuotationExcelMetadataSource(c.Resolve(Of IOptionsConfigurationService)(), Version(c), New OpportunityMetaData()))
                     builder.RegisterType(Of SalesQuotationExceleratorService)().As(Of ExceleratorServicesBase)()
                     builder.RegisterType(Of SalesQuotationExcelerator)().AsSelf().As(Of ExceleratorBase)().InstancePerLifetimeScope()
-                    builder.RegisterInstance(New DocumentPicker(Nothing, Nothing)).As(Of IOrder)().As(Of Prilelia.Excelerator.Sage200.Browses.Order.IAdditionalChargesBrowse)().As(Of IItemPrint)()
+                    ' The quotation browse asks for the picked quotations with quotation arguments.
+                    builder.Register(Function(c)
+                                         Dim api = c.Resolve(Of ISalesQuotationAPI)()
+                                         Return New DocumentPicker(Function(a) api.GetQuotationsByDocumentNumbers(New QuotationsDataServiceArgs(a.GetTheseCodes, False)), c.Resolve(Of ISpreadsheetIOAPI)())
+                                     End Function).AsSelf().As(Of IOrder)().As(Of Prilelia.Excelerator.Sage200.Browses.Order.IAdditionalChargesBrowse)().As(Of IItemPrint)().SingleInstance()
                 End Sub)
             Ranges(sheet, "QuotationDTO", "QuotationItemDTO")
             sheet.AddRange("QuotationDTO.OpportunityID", "$L$2:$L$5")
@@ -233,6 +237,21 @@ Namespace SalesOrderClients
 
                 Assert.Equal({"InvalidOpportunityID:1"}, f.User.Faults)
                 Assert.Null(f.Get("B2"))
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub DownloadSalesOrder_PutsThePickedQuotationOnTheSheet()
+            Using f = Quotations()
+                Dim number = Post(f, "ABB001", "WIDGET", 2, 11)
+                Dim excelerator = f.Module(Of SalesQuotationExcelerator)()
+                excelerator.ClearAllRanges()
+                f.Module(Of DocumentPicker)().Numbers.Add(number)
+
+                excelerator.DownloadSalesOrder()
+
+                Assert.Equal({"ABB001", number, "WIDGET"}, {f.Get("A2"), f.Get("B2"), f.Get("D2")})
+                Assert.Equal(22.0, CDbl(f.Get("H2")))
             End Using
         End Sub
 
