@@ -25,7 +25,7 @@ Namespace IxleVoModules
     End Class
 
     ''' <summary>
-    ''' The IxleVo server modules' tests (087, 088, 113, 118, 120, 136; their props name this file):
+    ''' The IxleVo server modules' tests (079, 081, 082, 085, 086, 087, 088, 089, 099, 100, 113, 118, 120, 136; their props name this file):
     ''' the demo company's database, reset, and a module as its object definitions join it,
     ''' pointed at that database as the loader points the provider at the selected company.
     ''' </summary>
