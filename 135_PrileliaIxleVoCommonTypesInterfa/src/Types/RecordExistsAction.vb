@@ -9,7 +9,7 @@ Namespace Global.Prilelia.IxleVo.Common.Types
         ' The same actions under the names the ledgers use.
         NoChange = Reject
         InsertNew = Reject
-        Amend = Append
+        Amend = Overwrite
         UpdateExistingRecord = Append
         Replace = Overwrite
         Update = Overwrite

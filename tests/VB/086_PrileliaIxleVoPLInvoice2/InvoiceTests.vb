@@ -104,6 +104,22 @@ Namespace IxleVoPLInvoices
         End Sub
 
         <Fact>
+        Public Sub ADownloadedBatchValidatesAsAnAmendmentAndItsLinesAreChecked()
+            Dim first = Batch("S001", "INV600", New Date(2026, 3, 12), ("100-6000", 10, "1"))
+            Assert.Empty(_api.Save(first).ErrorList)
+            ' The sheet as downloaded: the saved batch's number and its own invoice, unchanged.
+            Dim sheet = Batch("S001", "INV600", New Date(2026, 3, 12), ("100-6000", 10, "1"))
+            sheet.BatchList(0).BatchNo = first.BatchList(0).BatchNo
+            Dim warning = Assert.IsType(Of Prilelia.DTO.Base.WarningMessageDTO)(Assert.Single(_api.Validate(sheet)))
+            Assert.Equal("BatchExists", warning.MessageId)
+
+            sheet.BatchList(0).PLInvoiceList(0).DetailList(0).NominalCode = "100-9999"
+            Dim errors = _api.Validate(sheet)
+            Assert.Contains(errors, Function(e) e.MessageId = "GLCodeNotFound" AndAlso e.SourceId = 2)
+            Assert.DoesNotContain(errors, Function(e) e.MessageId = "ItemExistsOnAppendToBatch")
+        End Sub
+
+        <Fact>
         Public Sub UnlicensedSaveIsRefused()
             _company.Licence.Summary.IsLicenced = False
             Dim base = Batch("S001", "INV400", New Date(2026, 3, 12), ("100-6000", 10, "1"))
