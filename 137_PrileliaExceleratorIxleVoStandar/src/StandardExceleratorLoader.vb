@@ -3,16 +3,21 @@ Imports Prilelia.Excelerator.Shared
 Imports Prilelia.Excelerator.Standard.Interfaces
 
 ''' <summary>
-''' The loader of the IxleVo Standard edition: the modules of the Standard definition files, and
-''' a Connections button that enters the database connection of the company.
+''' The loader of the IxleVo Standard edition: the modules of the Standard definition files, the
+''' Standard edition's Settings, and a Connections button that enters the database connection of the company.
 ''' </summary>
 Public Class StandardExceleratorLoader
-    Inherits ExceleratorLoader
+    Inherits StandardExceleratorLoaderBase
 
     Private _connectionsRibbonButton As ADXRibbonButton
     Private _connectionsButton As ADXCommandBarButton
 
     Public Property StandardExceleratorServicesProvider As IStandardExceleratorServicesProvider
+
+    Public Sub New(paneProvider As IPaneProvider, assemblyLoader As IAssemblyLoader, exConfiguration As Prilelia.Excelerator.Types.Configuration.IExConfiguration,
+                   moduleRibbonLoader As ModuleRibbonLoader, eventPublisher As Autofac.Events.IEventPublisher, moduleOrderProvider As IModuleOrderProvider)
+        MyBase.New(paneProvider, assemblyLoader, exConfiguration, moduleRibbonLoader, eventPublisher, moduleOrderProvider)
+    End Sub
 
     Protected Overrides ReadOnly Property TagPrefix As String
         Get

@@ -2,6 +2,8 @@ Imports AddinExpress.MSO
 Imports Prilelia.Excelerator.IxleVo.Standard
 Imports Prilelia.Excelerator.NLJournals2
 Imports Prilelia.Excelerator.Shared
+Imports Prilelia.Excelerator.Shared.UserControls
+Imports Prilelia.Excelerator.Types.Configuration
 Imports Prilelia.Excelerator.Types.Exceptions
 Imports Prilelia.Excelerator.UI.Helpers
 Imports Prilelia.Excelerator.UI.ViewModels
@@ -168,6 +170,32 @@ Namespace VelveRelAddin
                 Assert.True(journals.SpreadsheetAPI.IsMarkerAdded(journals.BrowseComponentName))
             Finally
                 book.Close()
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub TheSettingsButtonChoosesThePaneDesignShowsItsDesignerIn()
+            Dim journals = JournalsModule()
+            Dim ribbon = _started.Loader.ModuleRibbonLoader
+            Dim before = ribbon.ExConfiguration.GetExceleratorSettings()
+            Dim product = CType(Assert.Single(_started.Addin.ComponentsOf(Of ADXRibbonTab)()).Controls(0), ADXRibbonGroup)
+            Try
+                product.Controls.OfType(Of ADXRibbonButton)().Single(Function(b) b.Caption = "Settings").PerformClick()
+                Dim settingsPane = CType(_started.Loader.PaneProvider.GetPane(DisplayOptions.RightPanel), EnhancedTaskPane)
+                Dim entry = settingsPane.Controls.OfType(Of EnterExceleratorSettings)().Single()
+                entry.DisplayDesigner.SelectedItem = "LeftPanel"
+                entry.cmdSave.PerformClick()
+
+                ' Design builds the designer's view model, then shows it (WPF) in the pane the setting names.
+                Dim designer = New DesignerViewModelFactory(journals.SpreadsheetAPI, journals.RangeGroupStatusCache, ribbon.BrowseMarkerChangeHandler, ribbon.ExConfiguration,
+                                                            Function() journals.ValidateRangesNoUI().ToList(), journals.BrowseComponentName, ribbon.EventPublisher, Nothing).CreateViewModel()
+                Dim designerPane = ribbon.PaneProvider.GetPane(ribbon.ExConfiguration.GetExceleratorSettings().DisplayDesigner)
+
+                Assert.NotEmpty(designer.ChildRanges)
+                Assert.NotNull(designerPane)
+                Assert.NotSame(settingsPane, designerPane)
+            Finally
+                ribbon.ExConfiguration.SaveExceleratorSettings(before)
             End Try
         End Sub
 
