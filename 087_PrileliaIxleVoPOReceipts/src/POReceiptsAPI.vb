@@ -108,7 +108,7 @@ Public Class POReceiptsAPI
             Throw New Framework.Exceptions.PrileliaLicenceException(_licenceDataDTO.LastError)
         End If
 
-        ' ValidationMode is set on the shared validator and stays in place for later calls.
+        ' ValidationMode is set on the shared validator for each call (validate runs on past a failure).
         Me.POReceiptBatchListValidator.ValidationMode = validationMode
         Dim validbu = True
 
@@ -144,6 +144,8 @@ Public Class POReceiptsAPI
 
             CheckValidLicence(poReceiptBaseDTO, 5, 5, 5)
 
+            ' Save stops at the first failed level, so no handler writes a receipt that failed.
+            POReceiptBatchListValidator.ValidationMode = validationMode
             Dim validbu = POReceiptBatchListValidator.Validate(poReceiptBaseDTO)
             MapMessagesInList(poReceiptBaseDTO.ErrorList)
             Return validbu

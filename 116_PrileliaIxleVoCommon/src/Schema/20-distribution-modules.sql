@@ -465,3 +465,5 @@ INSERT IGNORE INTO stunitdm (unit_code, description, dec_places) VALUES ('EACH',
 INSERT IGNORE INTO stkbinm (warehouse, bin_code) VALUES ('01', 'A01');
 INSERT IGNORE INTO podetpjm (order_no, order_line_no, nominal_code, value) VALUES ('PO0001', '   1', '5000', 25);
 UPDATE stockm SET bulk_item = 'N', selling_factor = 1, purchase_factor = 1, inspection_yield = 100, pr_yield = 100;
+-- The demo items' standard cost is all material, so its parts add up to it (136 StandardAndCurrentCostValidator).
+UPDATE stockm SET standard_material = standard_cost;

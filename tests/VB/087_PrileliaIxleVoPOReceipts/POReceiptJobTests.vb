@@ -97,10 +97,22 @@ Namespace IxleVoPOReceipts
             _company.Licence.Licensed(True)
         End Sub
 
+        Private Shared Function Priced(price As Double?) As POReceiptBaseDTO
+            Dim result = POReceiptJobTests.Batch("S001", "PO0001", 1, 2)
+            result.POReceiptBatchList(0).POReceiptDTOList(0).Price = price
+            Return result
+        End Function
+
+        ''' <summary>First with the order's price that Fast Entry writes, which the demo company (POGRNVAL) refuses:
+        ''' validated, then saved, it comes back on its row and writes nothing; with the price cleared it saves.</summary>
         <Fact>
         Public Sub AStockLineReceiptIsSavedUnderAGrnNumberWithItsStockMovements()
-            Dim receipts = POReceiptJobTests.Batch("S001", "PO0001", 1, 2)
-            _company.GetObject(Of IPOReceiptsAPI)("POReceiptsAPI").Save(receipts)
+            Dim api = _company.GetObject(Of IPOReceiptsAPI)("POReceiptsAPI")
+            Assert.Contains(api.Validate(Priced(2.5)), Function(e) e.SourceId = 3 AndAlso e.MessageId = "poreceiptsNoPriceAllowed")
+            Assert.Contains(api.Save(Priced(2.5)).ErrorList, Function(e) e.SourceId = 3 AndAlso e.MessageId = "poreceiptsNoPriceAllowed")
+
+            Dim receipts = Priced(Nothing)
+            api.Save(receipts)
 
             Assert.Empty(receipts.ErrorList)
             Assert.Equal("G00001", receipts.POReceiptBatchList(0).TransactionNo)

@@ -48,6 +48,12 @@ Namespace IxleVoStock
         End Sub
 
         <Fact>
+        Public Sub AnAmendedDemoItemKeepsItsStandardCost()
+            Assert.Empty(_api.Save(Amendment(New StockDTO() With {.Warehouse = "01", .Product = "WIDGET", .Alpha = "WIDG", .SourceId = 5})).ErrorList)
+            Assert.Equal(2.5, _company.Scalar("select standard_cost from stockm where warehouse = '01' and product = 'WIDGET'"))
+        End Sub
+
+        <Fact>
         Public Sub UnknownUnitIsReportedAgainstItsRow()
             Dim saved = _api.Save(Amendment(New StockDTO() With {.Warehouse = "01", .Product = "GADGET", .UnitCode = "CRATE", .SourceId = 4}))
             Assert.Contains(saved.ErrorList, Function(e) e.SourceId = 4 AndAlso e.MessageId = "StockUnitValidatorException.InvalidStockUnit")
