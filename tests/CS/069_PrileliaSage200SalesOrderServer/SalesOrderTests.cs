@@ -2,6 +2,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using Prilelia.API.Types.Licence;
+using Prilelia.DTO.Base;
 using Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Detail;
 using Prilelia.Sage200.Finance.Server.Types.SalesOrder;
 using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Detail;
@@ -84,6 +85,39 @@ namespace Prilelia.Tests.OrderServers
                 Post(Api<ISalesOrderAPI>(container), order);
 
                 Assert.Equal(new decimal?[] { 18m, 25m }, order.SalesOrderItemList.Select(l => l.LineNet));
+            }
+        }
+
+        // An order over the customer's credit limit is put to the user as the save confirms it;
+        // the answer, carried on the order into the next save as the client carries it, saves the
+        // order on hold (No) or live (Yes).
+        [Fact]
+        public void OrdersOverTheCreditLimitAreSavedOnHoldOrLiveAsTheUserAnswers()
+        {
+            using (var container = Build(new SalesOrderStandardObjectBindings()))
+            {
+                var customer = Sage.Accounting.SalesLedger.CustomerFactory.Factory.CreateNew();
+                customer.Reference = Unique("L").Substring(0, 8);
+                customer.Name = "Limited Buyer Ltd";
+                customer.CreditLimit = 50m;
+                customer.Update();
+                var api = Api<ISalesOrderAPI>(container);
+                var held = Order(customer.Reference, Item<SalesOrderItemDTO>("WIDGET", 10, 10m));
+                var live = Order(customer.Reference, Item<SalesOrderItemDTO>("WIDGET", 10, 10m));
+                var batch = Orders(held, live);
+
+                var asked = api.Save(batch).ErrorList.OfType<WarningMessageDTO>().ToList();
+                Assert.Equal(new[] { "OverrideCreditLimitOnHold:1", "OverrideCreditLimitOnHold:3" }, asked.Select(w => w.MessageId + ":" + w.SourceId));
+                Assert.All(new[] { held, live }, o => Assert.True(string.IsNullOrEmpty(o.DocumentNo)));
+                foreach (var (order, answer) in new[] { (held, "No"), (live, "Yes") })
+                {
+                    var warning = asked.Single(w => Equals(w.SourceId, order.SourceId));
+                    warning.SelectedOption = warning.OptionList.Single(o => o.Id == answer);
+                    order.IgnoreWarnings.Add(warning);
+                }
+                api.Save(batch);
+
+                Assert.Equal(new[] { "Y", "N" }, new[] { held, live }.Select(o => ReadBack(api, o.DocumentNo).OnHold));
             }
         }
 

@@ -47,7 +47,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Groups
 
         /// <summary>
         /// Order of steps: line types, ignore check, header, analysis settings, header analysis,
-        /// line mapping, each line, the before-final hook, then confirm in Full mode only. An
+        /// line mapping, each line, the before-final hook, then confirm in Full and Save mode. An
         /// ignored order returns early, and a header failure always stops before any lines are
         /// checked.
         /// </summary>
@@ -155,8 +155,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Groups
                 success = false;
             }
 
-            // In modes other than Full, nothing is written, and the result reports validation
-            // only.
+            // A failed order is not confirmed.
             if (this.ValidationMode == Prilelia.DTO.Base.Enums.ValidationMode.Full)
             {
                 if (!success)
@@ -165,8 +164,9 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Groups
                 }
             }
 
-            //Confirm order
-            if ((this.ValidationMode == Prilelia.DTO.Base.Enums.ValidationMode.Full)
+            //Confirm order: a save confirms too, so its credit-limit warning is put to the user.
+            if ((this.ValidationMode == Prilelia.DTO.Base.Enums.ValidationMode.Full
+                 || this.ValidationMode == Prilelia.DTO.Base.Enums.ValidationMode.Save)
                 && success)
             {
                 //Write the order
