@@ -14,23 +14,23 @@ Public Class StockExcelMetaDataSource
     ''' got at that moment, so assign them before the metadata is defined. Assigning a new list to
     ''' one of these properties afterwards does not reach fields that were already built.
     ''' </summary>
-    Public Property StatisticsIndicatorBrowse() As Prilelia.Excelerator.Browses.IBrowse
-    Public Property Packages() As Prilelia.Excelerator.Browses.IBrowse
-    Public Property ProductGroup() As Prilelia.Excelerator.Browses.IBrowse
-    Public Property Alternative() As Prilelia.Excelerator.Browses.IBrowse
-    Public Property ReplenishCategories() As Prilelia.Excelerator.Browses.IBrowse
-    Public Property SalesGLCategories() As Prilelia.Excelerator.Browses.IBrowse
-    Public Property StockBin() As Prilelia.Excelerator.Browses.IBrowse
-    Public Property StockCodes() As Prilelia.Excelerator.Browses.IBrowse
-    Public Property StockGLCategories() As Prilelia.Excelerator.Browses.IBrowse
-    Public Property StockUnits() As Prilelia.Excelerator.Browses.IBrowse
-    Public Property Suppliers() As Prilelia.Excelerator.Browses.IBrowse
-    Public Property VATTypes() As Prilelia.Excelerator.Browses.IBrowse
-    Public Property DateBrowse() As Prilelia.Excelerator.Browses.IBrowse
-    Public Property Supersession() As Prilelia.Excelerator.Browses.IBrowse
-    Public Property ExpenseCodeBrowse() As Prilelia.Excelerator.Browses.IBrowse
-    Public Property StandardBuyingUnits() As Prilelia.Excelerator.Browses.IBrowse
-    Public Property StandardDespatchUnits() As Prilelia.Excelerator.Browses.IBrowse
+    Public Property StatisticsIndicatorBrowse() As Prilelia.Excelerator.Types.Interfaces.IBrowse
+    Public Property Packages() As Prilelia.Excelerator.Types.Interfaces.IBrowse
+    Public Property ProductGroup() As Prilelia.Excelerator.Types.Interfaces.IBrowse
+    Public Property Alternative() As Prilelia.Excelerator.Types.Interfaces.IBrowse
+    Public Property ReplenishCategories() As Prilelia.Excelerator.Types.Interfaces.IBrowse
+    Public Property SalesGLCategories() As Prilelia.Excelerator.Types.Interfaces.IBrowse
+    Public Property StockBin() As Prilelia.Excelerator.Types.Interfaces.IBrowse
+    Public Property StockCodes() As Prilelia.Excelerator.Types.Interfaces.IBrowse
+    Public Property StockGLCategories() As Prilelia.Excelerator.Types.Interfaces.IBrowse
+    Public Property StockUnits() As Prilelia.Excelerator.Types.Interfaces.IBrowse
+    Public Property Suppliers() As Prilelia.Excelerator.Types.Interfaces.IBrowse
+    Public Property VATTypes() As Prilelia.Excelerator.Types.Interfaces.IBrowse
+    Public Property DateBrowse() As Prilelia.Excelerator.Types.Interfaces.IBrowse
+    Public Property Supersession() As Prilelia.Excelerator.Types.Interfaces.IBrowse
+    Public Property ExpenseCodeBrowse() As Prilelia.Excelerator.Types.Interfaces.IBrowse
+    Public Property StandardBuyingUnits() As Prilelia.Excelerator.Types.Interfaces.IBrowse
+    Public Property StandardDespatchUnits() As Prilelia.Excelerator.Types.Interfaces.IBrowse
 
     ''' <summary>
     ''' Rebuilds the group list, then registers every StockDTO field, then sets the key ranges last.

@@ -1,4 +1,5 @@
 Imports AddinExpress.MSO
+Imports Prilelia.Excelerator.IxleVo.Distribution.Browse
 Imports Prilelia.Excelerator.IxleVo.Standard
 Imports Prilelia.Excelerator.NLJournals2
 Imports Prilelia.Excelerator.Shared
@@ -45,11 +46,15 @@ Namespace VelveRelAddin
             _db = db
         End Sub
 
-        ''' <summary>The NL journals module as the loader makes it, on the demo company's database.</summary>
-        Private Function JournalsModule() As NLJournalsExcelerator
+        ''' <summary>A module as the loader makes it, on the demo company's database.</summary>
+        Private Function ModuleOf(caption As String) As Object
             _db.ConnectionService().SaveConnectionSettings(New DBConnectionParametersArgs(_db.Model("ixlevo"))).Wait()
             Dim definitions = _started.Loader.AssemblyDefinitionsDAO.GetData()
-            Return CType(_started.Loader.AssemblyLoader.CreateObject(definitions.FindIndex(Function(m) m.Caption = "NL Journals")), NLJournalsExcelerator)
+            Return _started.Loader.AssemblyLoader.CreateObject(definitions.FindIndex(Function(m) m.Caption = caption))
+        End Function
+
+        Private Function JournalsModule() As NLJournalsExcelerator
+            Return CType(ModuleOf("NL Journals"), NLJournalsExcelerator)
         End Function
 
         ''' <summary>A workbook of its own with a journal in the journal ranges, marked for the module's browses.</summary>
@@ -122,6 +127,37 @@ Namespace VelveRelAddin
                 Assert.ThrowsAny(Of Exception)(Sub() _started.Loader.InvokeBrowse())
                 Assert.Equal(("NLJournalDetailDTO.TransCurrencyCode", "USD"), (currencyCode.CurrentRange.Key(), currencyCode.EnteredValue))
             Finally
+                book.Close()
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub CtrlF2AndFastEntryOnAStockUnitOrSupplierCellOpenItsBrowseOnTheCompanysList()
+            Dim stock = CType(ModuleOf("Stock"), Prilelia.Excelerator.Stock.Excelerator)
+            Dim book = _started.Excel.Workbooks.Add()
+            Dim sheet = CType(book.ActiveSheet, Excel.Worksheet)
+            Try
+                For Each range In {("StockDTO.Warehouse", "A"), ("StockDTO.Product", "B"), ("StockDTO.UnitCode", "C"), ("StockDTO.Supplier", "D")}
+                    book.Names.Add(sheet.Name & "__" & range.Item1, "=" & sheet.Name & "!$" & range.Item2 & "$2:$" & range.Item2 & "$5")
+                Next
+                stock.SpreadsheetAPI.AddMarkerToWorkbook(stock.BrowseComponentName)
+                sheet.Range("C2").Value = "EACH"
+                Dim source = CType(stock.ExcelMetaDataSource, Prilelia.Excelerator.Stock.StockExcelMetaDataSource)
+                Dim units = CType(source.StockUnits, StockUnits)
+                Dim suppliers = CType(source.Suppliers, Suppliers)
+
+                ' The browses show their windows, which are WPF and do not load here.
+                sheet.Range("C2").Select()
+                Assert.ThrowsAny(Of Exception)(Sub() _started.Loader.InvokeBrowse())
+                Assert.Equal(("StockDTO.UnitCode", "EACH"), (units.CurrentRange.Key(), units.EnteredValue))
+                stock.StartFastEntry()
+                Assert.ThrowsAny(Of Exception)(Sub() sheet.Range("D3").Value = "S00")
+                Assert.Equal(("StockDTO.Supplier", "S00", True), (suppliers.CurrentRange.Key(), suppliers.EnteredValue, suppliers.IsFastEntry))
+                ' What the windows would list: the company's units and suppliers.
+                Assert.Contains("EACH", units.DistributionBrowseAPI.GetStockUnits().Select(Function(u) u.UnitCode))
+                Assert.Contains("S001", suppliers.DistributionBrowseAPI.GetSuppliers().Select(Function(a) a.AccountCode))
+            Finally
+                stock.StopFastEntry()
                 book.Close()
             End Try
         End Sub
