@@ -41,6 +41,9 @@ Friend Module Program
             Return 2
         End If
         Application.EnableVisualStyles()
+        ' No WindowsFormsSynchronizationContext on this thread: under Mono a WCF call's continuation is
+        ' posted to it, and the UI thread, waiting for the call, would never run it.
+        WindowsFormsSynchronizationContext.AutoInstall = False
         Dim workbookFile As String = Nothing
         Dim i = 2
         If i < args.Length AndAlso Not args(i).StartsWith("--") Then workbookFile = args(i) : i += 1

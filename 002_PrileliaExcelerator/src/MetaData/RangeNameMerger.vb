@@ -64,6 +64,8 @@ Private Function MergeMetaData(exBasic As ExcelBasicMetaDataField _
 
       If exBasic IsNot Nothing Then
         .ExcelData.CopyFrom(exBasic)
+        ' Mandatory when the API or the sheet's metadata says so.
+        .IsMandatory = .IsMandatory OrElse exBasic.IsMandatory
       Else
         .ExcelData.PropertyName = New Prilelia.Excelerator.MetaData.PropertyName(.KeyRoot, .Name)
       End If

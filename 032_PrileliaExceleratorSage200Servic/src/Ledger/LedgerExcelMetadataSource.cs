@@ -71,7 +71,7 @@ namespace Prilelia.Excelerator.Sage200.Services.Ledger
             // The lines: the nominal account is the key of each line.
             fields.DefaultCanBeHeader = false;
             fields.Add<TDetail>(x => x.NominalAccountDTO.AccountReference, HeadDetailInd.Detail, TradingDetail, "Nominal Account")
-                .IsMandatory().BlankRangeExists();
+                .BlankRangeExists();
             fields.Add<TDetail>(x => x.NominalAccountDTO.CostCentre, HeadDetailInd.Detail, TradingDetail);
             fields.Add<TDetail>(x => x.NominalAccountDTO.Department, HeadDetailInd.Detail, TradingDetail);
             fields.Add<TDetail>(x => x.NominalAccountDTO.Name, HeadDetailInd.Detail, TradingDetail).IsDownloadOnly();

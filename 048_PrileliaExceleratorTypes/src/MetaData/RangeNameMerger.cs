@@ -63,6 +63,8 @@ namespace Prilelia.Excelerator.Types.MetaData
             if (exBasic != null)
             {
                 exmeta.ExcelData.CopyFrom(exBasic);
+                // Mandatory when the API or the sheet's metadata says so.
+                exmeta.IsMandatory |= exBasic.IsMandatory;
             }
             else
             {

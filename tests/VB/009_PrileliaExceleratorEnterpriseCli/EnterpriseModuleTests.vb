@@ -110,6 +110,31 @@ Namespace EnterpriseClients
             provider.Logout()
         End Sub
 
+        Private Shared ReadOnly StockRanges As (String, String)() = {("StockDTO.Warehouse", "$A$2:$A$6"), ("StockDTO.Product", "$B$2:$B$6")}
+
+        <Fact>
+        Public Sub AStockRowWithoutTheRolesMandatoryDescriptionIsStoppedOnTheSheet()
+            Dim provider = LogIn("MANAGER", "manager")
+            Dim stock = MakeModule(provider, New Prilelia.Excelerator.Enterprise.Clients.Stock.ExceleratorStockFactory(), StockRanges, {("A2", "W1"), ("B2", "WIDGET")})
+            stock.NonInteractiveMode = True
+
+            Dim stopped = stock.ValidateBatch().Single()
+
+            Assert.Equal(("MandatoryRangeMissing", "StockDTO.Description"), (stopped.MessageId, stopped.SourceId))
+            provider.Logout()
+        End Sub
+
+        <Fact>
+        Public Sub AStockRowWithADescriptionGoesOnToTheServersLicenceCheck()
+            Dim provider = LogIn("MANAGER", "manager")
+            Dim stock = MakeModule(provider, New Prilelia.Excelerator.Enterprise.Clients.Stock.ExceleratorStockFactory(),
+                                   StockRanges.Append(("StockDTO.Description", "$C$2:$C$6")).ToArray(), {("A2", "W1"), ("B2", "WIDGET"), ("C2", "Blue widget")})
+            stock.NonInteractiveMode = True
+
+            RefusedByTheServersLicenceCheck(Sub() stock.ValidateBatch())
+            provider.Logout()
+        End Sub
+
         <Fact>
         Public Sub APriceListValidatedThroughTheServerIsRefusedByItsLicenceCheck()
             Dim provider = LogIn("MANAGER", "manager")
