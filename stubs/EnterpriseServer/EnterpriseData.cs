@@ -73,19 +73,25 @@ namespace Prilelia.EnterpriseServer.StandIn
         public string DbName { get; set; }
     }
 
-    public class ApplicationRow
+    public class ApplicationRow : ServiceRow
     {
         public string Name { get; set; }
         public bool UseServerTemplate { get; set; }
-        // The module's server: its Spring definitions (assembly:// address), the API object in
-        // them, the WCF contract it is served behind at <application>/<ServiceName>, and its
+        // The module's server: its Spring definitions (assembly:// address), its API (the row's
+        // own service), the further services of the definitions (its browse APIs), and its
         // metadata source (an object of the definitions, or a type name).
         public string Definitions { get; set; }
+        public List<ServiceRow> Services { get; set; } = new List<ServiceRow>();
+        public string MetaDataSource { get; set; }
+        public List<OptionRow> Options { get; set; } = new List<OptionRow>();
+    }
+
+    /// <summary>An API object of the definitions and the WCF contract it is served behind at <application>/<ServiceName>.</summary>
+    public class ServiceRow
+    {
         public string ApiObject { get; set; }
         public string Contract { get; set; }
         public string ServiceName { get; set; }
-        public string MetaDataSource { get; set; }
-        public List<OptionRow> Options { get; set; } = new List<OptionRow>();
     }
 
     public class OptionRow

@@ -2,11 +2,13 @@
 // file that names its server definitions is served at <address>/<application>/<ServiceName>
 // behind its WCF contract by the project's own IxleVo API object, made from the server part's
 // Spring definitions, into which the program's licence check is registered as "LicenceCheck" (so
-// every validate and save checks the licence as the in-process add-in does). Before each call the
+// every validate and save checks the licence as the in-process add-in does); each further service
+// the application names (its browse APIs) is served the same way. Before each call the
 // caller's session, application and company are checked and the database provider is pointed at
 // the company's database. The module's metadata (GetCombinedMetadata) comes from the metadata
 // source the data file names.
 using System;
+using System.Collections.Generic;
 using System.Linq;
 using System.Reflection;
 using System.ServiceModel;
@@ -26,7 +28,6 @@ namespace Prilelia.EnterpriseServer.StandIn
 
         public ApplicationRow Application { get; }
         public XmlApplicationContext Context { get; }
-        public Type Contract { get; }
 
         public ModuleService(ApplicationRow application)
         {
@@ -36,7 +37,6 @@ namespace Prilelia.EnterpriseServer.StandIn
                 Spring.Objects.Factory.Xml.NamespaceParserRegistry.RegisterParser(typeof(Prilelia.API.Framework.Validation.PrileliaValidationParser));
                 _parserRegistered = true;
             }
-            Contract = Spring.Core.TypeResolution.TypeResolutionUtils.ResolveType(application.Contract);
             Context = new XmlApplicationContext(false, null, application.Definitions);
             Context.ObjectFactory.RegisterSingleton("LicenceCheck", new Prilelia.Licence.Online.StandardLicenceCheck());
             Context.Refresh();
@@ -44,15 +44,20 @@ namespace Prilelia.EnterpriseServer.StandIn
             provider.TargetDbProvider = Spring.Data.Common.DbProviderFactory.GetDbProvider("System.Data.SqlClient");
         }
 
-        public ServiceHost Open(Binding binding)
+        /// <summary>The module's API and its further services, a host each.</summary>
+        public List<ServiceHost> Open(Binding binding) =>
+            new[] { (ServiceRow)Application }.Concat(Application.Services).Select(service => Open(service, binding)).ToList();
+
+        private ServiceHost Open(ServiceRow service, Binding binding)
         {
-            var api = Context.GetObject(Application.ApiObject);
-            var host = new ServiceHost(api, new Uri(Server.BaseUrl + "/" + Application.Name + "/" + Application.ServiceName));
+            var api = Context.GetObject(service.ApiObject);
+            var host = new ServiceHost(api, new Uri(Server.BaseUrl + "/" + Application.Name + "/" + service.ServiceName));
             var behavior = host.Description.Behaviors.Find<ServiceBehaviorAttribute>();
             behavior.InstanceContextMode = InstanceContextMode.Single;
             behavior.ConcurrencyMode = ConcurrencyMode.Multiple;
             host.Description.Behaviors.Find<ServiceDebugBehavior>().HttpHelpPageEnabled = false;
-            Program.SerializeAsTheClient(host.AddServiceEndpoint(Contract, binding, "")).Behaviors.Add(this);
+            var contract = Spring.Core.TypeResolution.TypeResolutionUtils.ResolveType(service.Contract);
+            Program.SerializeAsTheClient(host.AddServiceEndpoint(contract, binding, "")).Behaviors.Add(this);
             host.Open();
             return host;
         }

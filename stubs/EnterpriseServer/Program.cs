@@ -1,7 +1,7 @@
 // Stand-in for the Enterprise central server (not in the tree): hosts the log-in service at
 // <address>/Authentication and the IP service at <address>/IPServices and
-// <address>/<application>/IPServices, and each module's API at <address>/<application>/<service>
-// (ModuleServices.cs), on this machine's loopback address.
+// <address>/<application>/IPServices, and each module's API and browse APIs at
+// <address>/<application>/<service> (ModuleServices.cs), on this machine's loopback address.
 //
 //   mono Prilelia.EnterpriseServer.StandIn.exe [DATAFILE] [PORT] [DATABASEPORT]
 //
@@ -49,7 +49,7 @@ namespace Prilelia.EnterpriseServer.StandIn
             {
                 var module = new ModuleService(app);
                 Server.Modules[app.Name] = module;
-                hosts.Add(module.Open(binding));
+                hosts.AddRange(module.Open(binding));
             }
             Console.WriteLine("Enterprise server stand-in at " + Server.BaseUrl + " (data " + dataFile + ")");
             var stop = new ManualResetEvent(false);

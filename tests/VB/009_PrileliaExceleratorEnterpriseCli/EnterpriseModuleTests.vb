@@ -5,6 +5,7 @@ Imports Prilelia.Excelerator.Authentication
 Imports Prilelia.Excelerator.Authentication.Core
 Imports Prilelia.Excelerator.Enterprise.Common.Core
 Imports Prilelia.Excelerator.Enterprise.Common.Service.Core
+Imports Prilelia.Excelerator.IxleVo.Distribution.Browse
 Imports Prilelia.Excelerator.Types.Events
 Imports Xunit
 
@@ -107,6 +108,22 @@ Namespace EnterpriseClients
             Dim description = stock.ExcelMetaDataCache.GetData()("StockDTO.Description").ExcelData
 
             Assert.Equal(("Item description", True), (description.RangeHeading, description.IsMandatory))
+            provider.Logout()
+        End Sub
+
+        <Fact>
+        Public Sub TheStockSheetsBrowsesListTheCompanysRecordsThroughTheServer()
+            Dim provider = LogIn("MANAGER", "manager")
+            Dim stock = CType(MakeModule(provider, New Prilelia.Excelerator.Enterprise.Clients.Stock.ExceleratorStockFactory(),
+                                         {("StockDTO.Warehouse", "$A$2:$A$6"), ("StockDTO.Product", "$B$2:$B$6")}, {}), Prilelia.Excelerator.Stock.Excelerator)
+            Dim enterprise = CType(stock.ExcelMetaDataSource, Prilelia.Excelerator.Enterprise.Clients.Stock.EnterpriseExcelStockMetaDataSource)
+            Dim source = CType(enterprise.CommonMetaDataSource, Prilelia.Excelerator.Stock.StockExcelMetaDataSource)
+
+            ' What the unit, supplier and buying unit browses' windows (WPF) would list,
+            ' from the stock application's browse APIs.
+            Assert.Contains("EACH", CType(source.StockUnits, StockUnits).DistributionBrowseAPI.GetStockUnits().Select(Function(u) u.UnitCode))
+            Assert.Contains("S001", CType(source.Suppliers, Suppliers).DistributionBrowseAPI.GetSuppliers().Select(Function(a) a.AccountCode))
+            Assert.Contains("EACH", CType(source.StandardBuyingUnits, Prilelia.Excelerator.PriceList.Browse.UnitBrowse).FinanceBrowseAPI.GetStockUnits().Select(Function(u) u.UnitCode))
             provider.Logout()
         End Sub
 
