@@ -90,6 +90,26 @@ CREATE TABLE ceregsm (
   normal_register VARCHAR(16) NOT NULL DEFAULT ''
 );
 
+-- Tax retention codes (read by position: code, description, five types, five percentages) and
+-- the EC states a supplier despatches from.
+CREATE TABLE cercodem (
+  retention_code VARCHAR(3) NOT NULL PRIMARY KEY,
+  description VARCHAR(40) NOT NULL DEFAULT '',
+  retention_type1 VARCHAR(3) NOT NULL DEFAULT '', retention_type2 VARCHAR(3) NOT NULL DEFAULT '',
+  retention_type3 VARCHAR(3) NOT NULL DEFAULT '', retention_type4 VARCHAR(3) NOT NULL DEFAULT '',
+  retention_type5 VARCHAR(3) NOT NULL DEFAULT '',
+  percentage1 DOUBLE NOT NULL DEFAULT 0, percentage2 DOUBLE NOT NULL DEFAULT 0,
+  percentage3 DOUBLE NOT NULL DEFAULT 0, percentage4 DOUBLE NOT NULL DEFAULT 0,
+  percentage5 DOUBLE NOT NULL DEFAULT 0
+);
+
+CREATE TABLE ecvregm (
+  ec_state VARCHAR(3) NOT NULL PRIMARY KEY,
+  ec_country VARCHAR(3) NOT NULL DEFAULT '',
+  intrastat_country VARCHAR(3) NOT NULL DEFAULT '',
+  description VARCHAR(40) NOT NULL DEFAULT ''
+);
+
 CREATE TABLE cencurm (
   currency_base VARCHAR(3) NOT NULL,
   currency_year VARCHAR(4) NOT NULL,

@@ -60,7 +60,10 @@ INSERT INTO cenatypem (kind, valid) VALUES ('006', 'Y'), ('001', 'Y'), ('082', '
 
 INSERT INTO cenacodem (kind, code, description) VALUES
   ('006', 'DOM', 'Domestic'), ('006', 'EU', 'European Union'), ('006', 'EXP', 'Export'),
-  ('001', 'EN', 'English'), ('001', 'FR', 'French');
+  ('001', 'EN', 'English'), ('001', 'FR', 'French'), ('052', 'AREA1', 'Northern suppliers');
+
+INSERT INTO cercodem (retention_code, description, retention_type1, percentage1) VALUES ('R5', 'Five per cent retention', 'T', 5);
+INSERT INTO ecvregm (ec_state, ec_country, intrastat_country, description) VALUES ('FR', 'FR', 'FR', 'France');
 
 INSERT INTO cesettm (sett_category, days1, percent1) VALUES ('S1', 10, 2.5);
 

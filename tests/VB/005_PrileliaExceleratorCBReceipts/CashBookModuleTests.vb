@@ -96,6 +96,14 @@ Namespace IxleVoCashBookModule
         End Sub
 
         <Fact>
+        Public Sub TheCustomerBrowseListsTheCompanysCustomers()
+            ' What the browse's window (WPF) would list, through the module's browse API.
+            _sheet.CashBookModule()
+            Dim source = _sheet.Factory.GetObject(Of Prilelia.Excelerator.CBReceipts.ReceiptsExcelMetaDataSource)("ReceiptsExcelMetaDataSource")
+            Assert.Contains("C001", source.CustomersBrowse.FinanceBrowseAPI.GetCustomers().Select(Function(a) a.AccountCode.Trim()))
+        End Sub
+
+        <Fact>
         Public Sub AnUnlicensedSaveStopsAtTheLicence()
             Dim excelerator = _sheet.CashBookModule()
             _sheet.Receipts(("C001", "CHQ612", 10))

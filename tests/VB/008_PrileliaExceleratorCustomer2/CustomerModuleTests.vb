@@ -66,6 +66,13 @@ Namespace IxleVoMasterModules
         End Sub
 
         <Fact>
+        Public Sub TheECVatRegistrationBrowseListsTheCompanysStates()
+            ' What the browse's window (WPF) would list, through the module's browse API.
+            Dim source = CType(_sheet.Customers().ExcelMetaDataSource, Prilelia.Excelerator.Customer2.CustomerExcelMetaDataSource)
+            Assert.Contains("FR", source.ECVatRegistrationBrowse.FinanceBrowseAPI.GetECVatRegistration().Select(Function(s) s.ECState.Trim()))
+        End Sub
+
+        <Fact>
         Public Sub AnUnlicensedSaveStopsAtTheLicence()
             _sheet.Row(2, "C014", "India Imports", "GBP")
             Assert.Throws(Of Prilelia.API.Framework.Exceptions.PrileliaLicenceException)(Sub() _sheet.Customers().SaveBatch())

@@ -175,6 +175,21 @@ Namespace EnterpriseClients
             provider.Logout()
         End Sub
 
+        <Fact>
+        Public Sub TheSupplierSheetsBrowsesListTheCompanysRecordsThroughTheServer()
+            Dim provider = LogIn("MANAGER", "manager")
+            Dim suppliers = CType(MakeModule(provider, New Prilelia.Excelerator.Enterprise.Clients.Supplier2.ExceleratorSupplierFactory(),
+                                             {("SupplierDTO.AccountCode", "$A$2:$A$6")}, {}), Prilelia.Excelerator.Supplier2.SupplierExcelerator)
+            Dim enterprise = CType(suppliers.ExcelMetaDataSource, Prilelia.Excelerator.Enterprise.Clients.Supplier2.EnterpriseExcelSupplierMetaDataSource)
+            Dim source = CType(enterprise.CommonMetaDataSource, Prilelia.Excelerator.Supplier2.SupplierExcelMetaDataSource)
+
+            ' What the supplier and retention code browses' windows (WPF) would list, from the
+            ' supplier application's browse API.
+            Assert.Contains("S001", source.SupplierBrowse.FinanceBrowseAPI.GetSuppliers().Select(Function(a) a.AccountCode.Trim()))
+            Assert.Contains("R5", source.RetentionCodeBrowse.FinanceBrowseAPI.GetRetentionCodes().Select(Function(r) r.RetentionCode.Trim()))
+            provider.Logout()
+        End Sub
+
     End Class
 
 End Namespace

@@ -103,6 +103,14 @@ Namespace IxleVoPriceListModule
         End Sub
 
         <Fact>
+        Public Sub TheSupplierAndCustomerBrowsesListTheCompanysAccounts()
+            ' What the browses' windows (WPF) would list, through the module's browse API.
+            Dim source = _sheet.PriceListModule().PriceListExcelMetaDataSource
+            Assert.Contains("S001", source.SupplierBrowse.FinanceBrowseAPI.GetSuppliers().Select(Function(a) a.AccountCode.Trim()))
+            Assert.Contains("C002", source.CustomerBrowse.FinanceBrowseAPI.GetCustomers().Select(Function(a) a.AccountCode.Trim()))
+        End Sub
+
+        <Fact>
         Public Sub AnUnlicensedSaveIsRefused()
             Dim behind As New BehindTheSelector(PurchaseList("Q3", False, "WIDGET"))
             Assert.Contains("not licenced", Assert.ThrowsAny(Of Exception)(Sub() behind.SaveBatch()).Message)

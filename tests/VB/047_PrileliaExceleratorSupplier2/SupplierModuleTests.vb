@@ -68,6 +68,17 @@ Namespace IxleVoMasterModules
         End Sub
 
         <Fact>
+        Public Sub TheSheetsBrowsesListTheCompanysSuppliersAndCodes()
+            ' What the browses' windows (WPF) would list, through the module's browse API.
+            Dim source = CType(_sheet.Suppliers().ExcelMetaDataSource, Prilelia.Excelerator.Supplier2.SupplierExcelMetaDataSource)
+            Dim analysis = CType(source.AnalysisCodesBrowse, Prilelia.Excelerator.IxleVo.Finance.Browse.PLAnalysisCodes).FinanceBrowseAPI
+            Assert.Contains("S001", source.SupplierBrowse.FinanceBrowseAPI.GetSuppliers().Select(Function(a) a.AccountCode.Trim()))
+            Assert.Contains("AREA1", analysis.GetSupplierAnalysisCodes(Prilelia.IxleVo.Finance.Types.analysisCodeType.A).Select(Function(c) c.Code.Trim()))
+            Assert.Contains("R5", source.RetentionCodeBrowse.FinanceBrowseAPI.GetRetentionCodes().Select(Function(r) r.RetentionCode.Trim()))
+            Assert.Contains("FR", source.DespatchStatusBrowse.FinanceBrowseAPI.GetECVatRegistration().Select(Function(s) s.ECState.Trim()))
+        End Sub
+
+        <Fact>
         Public Sub AnUnlicensedSaveStopsAtTheLicence()
             _sheet.Row(2, "S014", "India Imports", "GBP")
             Assert.Throws(Of Prilelia.API.Framework.Exceptions.PrileliaLicenceException)(Sub() _sheet.Suppliers().SaveBatch())
