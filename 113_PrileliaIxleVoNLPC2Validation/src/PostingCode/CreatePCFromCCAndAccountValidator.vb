@@ -105,7 +105,7 @@ Public Class BuildNLMastDescription
                 strAccount = Me.NLAccountShortDescription
             End If
 
-            Return Left(strCost, 15).Trim() + " " + Left(strAccount, 0).Trim()
+            Return Left(strCost, 15).Trim() + " " + Left(strAccount, 15).Trim()
         Else
             strDescription = DescriptionFormula
             ' Each pass replaces the first field and every identical copy of it. The loop ends

@@ -123,6 +123,7 @@ Namespace IxleVoMasterModules
             _sheet.Row(2, "", "", "", "", "", "200-2200")
             _sheet.PostingCodes(licensed:=True).SaveBatch()
             Assert.True("2200".Equals(_sheet.Scalar("select account_code from nlmastm where nominal_code = '200-2200'")), _sheet.User.ToString())
+            Assert.Equal("Branch VAT control", _sheet.Scalar("select description from nlmastm where nominal_code = '200-2200'"))
         End Sub
 
         <Fact>
