@@ -56,10 +56,11 @@ INSERT INTO cevatm (vat_code, description, percentage, input_output, control_acc
 INSERT INTO cerrulem (round_rule, description, round_method, use_trans_dp, smallest_unit) VALUES
   ('N', 'Nearest penny', 'N', 'T', 0.01);
 
-INSERT INTO cenatypem (kind, valid) VALUES ('006', 'Y'), ('001', 'Y'), ('082', 'N');
+INSERT INTO cenatypem (kind, valid) VALUES ('006', 'Y'), ('005', 'Y'), ('001', 'Y'), ('082', 'N');
 
 INSERT INTO cenacodem (kind, code, description) VALUES
   ('006', 'DOM', 'Domestic'), ('006', 'EU', 'European Union'), ('006', 'EXP', 'Export'),
+  ('005', 'STD', 'Standard rated'), ('005', 'RED', 'Reduced rate'), ('005', 'ZER', 'Zero rated'),
   ('001', 'EN', 'English'), ('001', 'FR', 'French'), ('052', 'AREA1', 'Northern suppliers');
 
 INSERT INTO cercodem (retention_code, description, retention_type1, percentage1) VALUES ('R5', 'Five per cent retention', 'T', 5);

@@ -60,6 +60,15 @@ Namespace IxleVoStock
         End Sub
 
         <Fact>
+        Public Sub AVatTypeTheBrowseListsValidatesAndAnUnknownOneIsReportedAgainstItsRow()
+            Dim vatTypes = _company.GetObject(Of IDistributionBrowseAPI)("DistributionBrowseAPI").GetVATTypes()
+            Assert.Equal({"RED", "STD", "ZER"}, vatTypes.Select(Function(t) t.Code.Trim()))
+            Assert.Empty(_api.Validate(Amendment(New StockDTO() With {.Warehouse = "01", .Product = "COG", .Description = "Cog", .UnitCode = "EACH", .StockVatType = "STD", .SourceId = 6})))
+            Assert.Contains(_api.Validate(Amendment(New StockDTO() With {.Warehouse = "01", .Product = "COG", .Description = "Cog", .UnitCode = "EACH", .StockVatType = "DOM", .SourceId = 7})),
+                            Function(e) e.SourceId = 7 AndAlso e.MessageId = "VatTypeValidatorException.InvalidVatType")
+        End Sub
+
+        <Fact>
         Public Sub NewBinIsCreatedWhenTheUserChoosesToCreateIt()
             ' The bin as the client's bin dialog sends it with the row.
             Dim item As New StockDTO() With {.Warehouse = "01", .Product = "GADGET", .BinNumber = "B07", .SourceId = 2}
