@@ -96,6 +96,7 @@ namespace Prilelia.Tests.InvoicingServer
                 var saved = Api<IInvoicingAPI>(container).Save(Batch(new InvoiceBaseDTO(), Invoice("Proforma", "ABB001", Item<InvoiceItemDTO>("WIDGET", 1))));
 
                 Assert.Equal(new[] { "InvalidDocumentType" }, saved.ErrorList.Select(e => e.MessageId));
+                Assert.Contains("Proforma", saved.ErrorList.Single().Description);
             }
 
             var licence = new OrderLicence { Summary = new LicenceDataDTO { IsLicenced = false } };

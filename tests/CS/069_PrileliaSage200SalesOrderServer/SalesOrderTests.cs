@@ -108,6 +108,7 @@ namespace Prilelia.Tests.OrderServers
 
                 var asked = api.Save(batch).ErrorList.OfType<WarningMessageDTO>().ToList();
                 Assert.Equal(new[] { "OverrideCreditLimitOnHold:1", "OverrideCreditLimitOnHold:3" }, asked.Select(w => w.MessageId + ":" + w.SourceId));
+                Assert.All(asked, w => Assert.Contains(customer.Reference, w.Description));
                 Assert.All(new[] { held, live }, o => Assert.True(string.IsNullOrEmpty(o.DocumentNo)));
                 foreach (var (order, answer) in new[] { (held, "No"), (live, "Yes") })
                 {
