@@ -103,8 +103,9 @@ Namespace Global.Prilelia.IxleVo.NLPC2.PostingCode
         Private Sub SaveSubLevels(saved As MasterRecordDTO)
             Dim postingCode = DirectCast(saved, PostingCodeDTO)
             If postingCode.SubLevels Is Nothing Then Return
+            ' A header that an earlier code of the same save has stored is not written again.
             For Each subLevel In postingCode.SubLevels
-                MasterRecordDAO.Save(subLevel)
+                If Not MasterRecordDAO.Exists(subLevel) Then MasterRecordDAO.Save(subLevel)
             Next
         End Sub
 

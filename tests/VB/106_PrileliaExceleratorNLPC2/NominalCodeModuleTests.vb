@@ -127,6 +127,20 @@ Namespace IxleVoMasterModules
         End Sub
 
         <Fact>
+        Public Sub NewPostingCodesUnderOneNewCostCentreStoreItsHeaderOnce()
+            _sheet.Row(2, "", "", "", "400", "Depot")
+            _sheet.CostCentres(licensed:=True).SaveBatch()
+            _sheet.Clear()
+            _sheet.Row(2, "", "", "", "", "", "400-4000")
+            _sheet.Row(3, "", "", "", "", "", "400-5000")
+            _sheet.Row(4, "", "", "", "", "", "200-5000")
+            _sheet.PostingCodes(licensed:=True).SaveBatch()
+            ' Both new codes list the header 400; the second finds it stored by the first.
+            Assert.Contains(_sheet.User.Messages, Function(m) m.StartsWith("No of record(s) Added : 3"))
+            Assert.Equal(4L, Convert.ToInt64(_sheet.Scalar("select count(*) from nlmastm where nominal_code in ('400', '400-4000', '400-5000', '200-5000')")))
+        End Sub
+
+        <Fact>
         Public Sub AnUnknownCostCentreFailsItsRow()
             _sheet.Row(2, "", "", "", "", "", "100-4000")
             _sheet.Row(3, "", "", "", "", "", "900-4000")
