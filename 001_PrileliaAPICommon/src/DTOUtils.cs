@@ -68,7 +68,8 @@ namespace Prilelia.API.Common
         public static Expression<Func<TDetail, object>> CreateExpression<TDetail,TElement>(Expression<Func<TDetail, object>> expr, string memName)
         {
             // memName must be a public property of TElement. The Convert is dropped, so the new
-            // lambda's body is a plain member access that GetMemberName can read.
+            // lambda's body is a member access that GetMemberName can read, boxed with a Convert
+            // only when the property is a value type.
             PropertyInfo propertyInfo = typeof(TElement).GetProperty(memName);
 
             var bdy = expr.Body;            
@@ -81,10 +82,15 @@ namespace Prilelia.API.Common
                     throw new Exception(string.Format("Cannot interpret member from {0}", bdy));
                 }
 
-                return Expression.Lambda<Func<TDetail, object>>(Expression.Property(unaryExpression.Operand, propertyInfo), expr.Parameters);
+                return Expression.Lambda<Func<TDetail, object>>(BoxIfValueType(Expression.Property(unaryExpression.Operand, propertyInfo)), expr.Parameters);
             }
 
-            return Expression.Lambda<Func<TDetail, object>>(Expression.Property(trim.Body, propertyInfo), expr.Parameters);
+            return Expression.Lambda<Func<TDetail, object>>(BoxIfValueType(Expression.Property(trim.Body, propertyInfo)), expr.Parameters);
+        }
+
+        private static Expression BoxIfValueType(Expression body)
+        {
+            return body.Type.IsValueType ? Expression.Convert(body, typeof(object)) : body;
         }
     }
 }
