@@ -416,9 +416,8 @@ namespace Prilelia.API.Common.MetaData
             var tempObjStack = new List<string>(objectStack);
             ComparePropertyValues(existingValue, newValue, propInfo, () => MissingValueFound(existingValue, newValue, propAttrInf, tempObjStack, results.Differences), () => DifferentValueFound(existingValue, newValue, propAttrInf, tempObjStack, results.Differences), () =>
             {
-                // The merge writes back the string form of the existing value, not the original
-                // object.
-                MergeValue(propAttrInf.PropInfo, dtoNew, existingValue);
+                // The merge writes back the original existing value object.
+                MergeValue(propAttrInf.PropInfo, dtoNew, propInfo.GetValue(dtoExisting, null));
                 MergedValueFound(existingValue, propAttrInf, tempObjStack, results.MergedItems);
             });
         }
@@ -476,7 +475,7 @@ namespace Prilelia.API.Common.MetaData
                         missingFoundFunc();
                     }
                 }
-                else if (existingValue != null && !string.IsNullOrWhiteSpace(existingValue.ToString()) | !string.IsNullOrWhiteSpace(newValue.ToString()) && !Operators.CompareString(existingValue.ToString() ?? "", newValue.ToString() ?? "", false).Equals(0))
+                else if ((existingValue != null && !string.IsNullOrWhiteSpace(existingValue.ToString()) || !string.IsNullOrWhiteSpace(newValue.ToString())) && !Operators.CompareString(existingValue?.ToString() ?? "", newValue.ToString() ?? "", false).Equals(0))
                 {
                     differenceFoundFunc();
                 }
@@ -758,11 +757,11 @@ namespace Prilelia.API.Common.MetaData
             ICollection existingValue = (ICollection)propInfo.GetValue(dtoExisting, null);
             ICollection newValue = (ICollection)propInfo.GetValue(dtoNew, null);
             // When the counts differ, a single CountMismatch is reported and no items are
-            // compared. This adds the name to the list passed in, not to a copy.
+            // compared. The name is added to a copy of the list passed in.
             if (existingValue.Count != newValue.Count)
             {
-                objectStack.Add(propInfo.Name);
-                DifferenceFound(DTODifferenceType.CountMismatch, existingValue.Count, newValue.Count, propAttrInf, objectStack, results.Differences);
+                var countObjStack = CreateTempStack(objectStack, propInfo.Name);
+                DifferenceFound(DTODifferenceType.CountMismatch, existingValue.Count, newValue.Count, propAttrInf, countObjStack, results.Differences);
                 return;
             }
 
@@ -796,12 +795,12 @@ namespace Prilelia.API.Common.MetaData
                         // is not removed a second time below.
                         ComparePropertyValues(childItem, actualItem, propInfo, () =>
                         {
-                            MissingValueFound(childItem, actualItem, propAttrInf, objectStack, results.Differences);
+                            MissingValueFound(childItem, actualItem, propAttrInf, new List<string>(objectStack), results.Differences);
                             found = true;
                             objectStack.RemoveAt(objectStack.Count - 1);
                         }, () =>
                         {
-                            DifferentValueFound(childItem, actualItem, propAttrInf, objectStack, results.Differences);
+                            DifferentValueFound(childItem, actualItem, propAttrInf, new List<string>(objectStack), results.Differences);
                             found = true;
                             objectStack.RemoveAt(objectStack.Count - 1);
                         }, () =>
