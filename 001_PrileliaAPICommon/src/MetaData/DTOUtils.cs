@@ -208,8 +208,8 @@ namespace Prilelia.API.Common.MetaData
 
                             // Override keys take the form "TypeKey.Property", for example
                             // "Order.Lines".
-                            if (null != modifyArraySizes)
-                                modifyArraySizes.TryGetValue(baseTypeKey + "." + propInf.Name, out aL);
+                            if (null != modifyArraySizes && modifyArraySizes.ContainsKey(baseTypeKey + "." + propInf.Name))
+                                aL = modifyArraySizes[baseTypeKey + "." + propInf.Name];
 
                             // create a metadatafield for this property and add it
                             var arrayMdf = new MetaDataField(transactionLevel,
@@ -631,7 +631,7 @@ namespace Prilelia.API.Common.MetaData
                             foreach (var existingDto in existingArray)
                             {
                                 // call recursively
-                                results.AddRange(CompareMergeDTO(existingDto, newArray.OfType<object>().FirstOrDefault(), newObjectStack, ignoreProperties));
+                                results.AddRange(CompareMergeDTO(existingDto, newArray.OfType<object>().ElementAtOrDefault(loopExisting), newObjectStack, ignoreProperties));
                                 loopExisting++;
                             }
                         }
@@ -669,11 +669,18 @@ namespace Prilelia.API.Common.MetaData
             }
             else if ((newArrayCollection != null && existingArrayCollection != null && newArrayCollection.Count != existingArrayCollection.Count))
             {
-                results.Add(new DTOCompareResultItem(existingArrayCollection.Count, 0, finalStack));
+                finalStack.Add(propInf.Name);
+                finalStack.Add("Count");
+                results.Add(new DTOCompareResultItem(existingArrayCollection.Count, newArrayCollection.Count, finalStack));
             }
             else if ((newArrayCollection != null && existingArrayCollection != null))
             {
-                results.AddRange(CompareMergeDTO(existingArrayCollection.Count, newArrayCollection, finalStack, ignoreProperties));
+                var newItems = newArrayCollection.Cast<object>().ToList();
+                var itemIndex = 0;
+                foreach (var existingItem in existingArrayCollection)
+                {
+                    results.AddRange(CompareMergeDTO(existingItem, newItems[itemIndex++], finalStack, ignoreProperties));
+                }
             }
 
 
