@@ -174,6 +174,7 @@ namespace Prilelia.API.Common.MetaData
             var item = new MetaDataField(GetLevel<T>(), 0, "", false, false, typeof(T).Name, Utils.GetKey(expression.Body), PropertyType.Array, false, false, 0);
             item.TransactionLevel = GetLevel<T>();
             item.ArrayLength = size;
+            item.DataLength = (short)dataLength;
             _metaDataDefinition.Add(item);
 
 
