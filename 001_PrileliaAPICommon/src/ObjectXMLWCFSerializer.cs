@@ -59,8 +59,8 @@ namespace Prilelia.API.Common
             switch (serializedFormat1)
             {
                 case SerializedFormat.Binary:
-                    // Binary files are opened with OpenOrCreate, so a missing path creates an
-                    // empty file and ReadObject then throws rather than returning null.
+                    // Binary files are opened read-only with Open, so a missing path throws
+                    // rather than returning null.
                     t = ObjectXMLWCFSerializer<T>.LoadFromBinaryFormat(path, null);
                     break;
                 case SerializedFormat.Document:
@@ -271,9 +271,10 @@ namespace Prilelia.API.Common
         {
             T t = null;
             
-            // OpenOrCreate is shared with the save path; on load a missing file is created empty
-            // before the read fails.
-            using (FileStream fileStream = ObjectXMLWCFSerializer<T>.CreateFileStream(isolatedStorageFolder, path))
+            // Opened read-only with Open, so a missing file throws and nothing is created on disk.
+            using (FileStream fileStream = isolatedStorageFolder == null
+                ? new FileStream(path, FileMode.Open, FileAccess.Read)
+                : new IsolatedStorageFileStream(path, FileMode.Open, FileAccess.Read, isolatedStorageFolder))
             {
                 // XmlDictionaryReaderQuotas.Max lifts all size and depth limits, so a large or
                 // deeply nested file is read in full.
