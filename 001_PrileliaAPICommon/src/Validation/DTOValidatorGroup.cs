@@ -123,6 +123,7 @@ namespace Prilelia.API.Common.Validation
             // off, the object is dirty or new, or the validator has RunIfNotDirty set.
             ValidatorBase validatorBase = null;
             bool criticalValidator = false;
+            bool validatorPassed = true;
             var validatorGroup = validator as DTOValidatorGroup;
 
             // A nested group receives the group IDs but not criticality. Its own validators decide
@@ -166,21 +167,22 @@ namespace Prilelia.API.Common.Validation
                     if (!OverrideValidator(validatorBase, objectToValidate, ref valid))
                     {
                         validator.ValidationMode = this.ValidationMode;
-                        valid = validator.Validate(objectToValidate) && valid;
-                        ValidatorsRun.Add(validatorBase.WhoAmI);
+                        validatorPassed = validator.Validate(objectToValidate);
+                        valid = validatorPassed && valid;
+                        if (validatorBase != null) ValidatorsRun.Add(validatorBase.WhoAmI);
                     }
                 }
                 //don't let the validation of a slightly less critical validator cause valid to go
                 //back to being true after it has been set to false by a more important validator
                 //validatorBase is null in the case that this validator is another group - in which case the individual validators
                 //will take on the criticality settings if necessary.
-                if ((!valid) && criticalValidator)
+                if ((!validatorPassed) && criticalValidator)
                 {
                     _criticalValidatorFailed = true;
                 }
                 // In SaveOnCriticalFail mode any failure aborts the group. Otherwise only a
                 // failing critical validator does.
-                if (!valid && (criticalValidator || ValidationMode == ValidationMode.SaveOnCriticalFail))
+                if ((!validatorPassed && criticalValidator) || (!valid && ValidationMode == ValidationMode.SaveOnCriticalFail))
                 {
                     return false;
                 }
