@@ -68,6 +68,7 @@ namespace Prilelia.API.Common.Validation
 
             IDTOValidatorGroup validator = null;
             bool valid;
+            bool result = true;
 
             // Lookup is by exact runtime type, so a registration for a base type does not match a
             // derived DTO.
@@ -78,6 +79,7 @@ namespace Prilelia.API.Common.Validation
 
                 if (!valid)
                 {
+                    result = false;
                     // In stop mode any failure counts as critical.
                     if (!ValidationMode || validator.IsCritical || validator.CriticalValidatorFailed)
                     {
@@ -101,6 +103,7 @@ namespace Prilelia.API.Common.Validation
                     // Children are validated depth first in Children order, each one level deeper.
                     // In continue mode the loop goes on past a failing child.
                     valid = ValidateGroup(child, groupIndex + 1, ref criticalFailure);
+                    result = result && valid;
                     if (!ValidationMode && !valid)
                     {
                         return valid;
@@ -134,7 +137,7 @@ namespace Prilelia.API.Common.Validation
                 }
 
             }
-            return true;
+            return result;
         }
 
         /// <summary>
