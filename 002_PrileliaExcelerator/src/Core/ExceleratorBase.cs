@@ -416,9 +416,13 @@ namespace Prilelia.Excelerator.Core
 				subBatch.AlreadyProcessed = origBatch.AlreadyProcessed;
 				subChildList.ForEach(child => subBatch.Children.AddChild(child));
 
-				// A null return here means the user cancelled at a warning; the children are then
-				// read from a null reference below.
+				// A null return here means the user cancelled at a warning; the loop then stops and
+				// returns what has been saved so far.
 				MainBusinessDTO savedBatch = AttemptSaveSubBatch(subBatch, (api, batch) => InvokeSave(api, batch));
+				if (savedBatch == null)
+				{
+					break;
+				}
 
 				// Errors are copied from the sub-batch that was sent, not from the returned DTO.
 				if (subBatch.HasErrorsOrCancelledWarnings)
