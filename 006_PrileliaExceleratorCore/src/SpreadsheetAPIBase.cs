@@ -163,6 +163,7 @@ namespace Prilelia.Excelerator.Core
             foreach (string definedName in spreadsheetDefinedNames)
             {
                 found = false;
+                bool suffixMatched = false;
                 foreach (ExcelMetaDataField detail in ExcelMetadata())
                 {
                     if (definedName.EndsWith(detail.RangeName))
@@ -180,9 +181,14 @@ namespace Prilelia.Excelerator.Core
                             break;
                         }
 
-                        unused.Add(definedName);
-                        break;
+                        suffixMatched = true;
+                        found = false;
                     }
+                }
+
+                if (suffixMatched && !found)
+                {
+                    unused.Add(definedName);
                 }
 
                 // Names pointing to an invalid range are reported whether or not they matched a
@@ -349,7 +355,7 @@ namespace Prilelia.Excelerator.Core
                 {
                     return;
                 }
-                maxLoops = 1;
+                maxLoops++;
             }
         }
         
