@@ -98,13 +98,14 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
         var typeName = parentType;
 
         var listOnThisLine = true;
-        // Cached per type path. The cache holds only fields whose range is on the sheet, so ranges
-        // that are absent are never read.
+        // Cached per type path. The cache holds fields whose range is on the sheet, plus mandatory
+        // fields so that a missing one is reported; other absent ranges are never read.
         if (!_excelMetaDataByType.ContainsKey(typeName))
             _excelMetaDataByType.Add(typeName,
                 ExcelMetadata().Where(excelMetaDataField1 =>
                     (excelMetaDataField1.KeyRoot ?? "") == (typeName ?? "") &&
-                    RangeGroupStatus().StatusList.Contains(excelMetaDataField1.PropertyName.FullName())));
+                    (excelMetaDataField1.IsMandatory ||
+                     RangeGroupStatus().StatusList.Contains(excelMetaDataField1.PropertyName.FullName()))));
 
         var metaData = _excelMetaDataByType[typeName];
 
@@ -684,6 +685,10 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
                 case var _ when useT == typeof(short):
                     result = SpreadsheetIO.GetValue<short>(lineIndex, fullRangeName);
                     break;
+                case var _ when useT.IsEnum:
+                    var s = SpreadsheetIO.GetValue<string>(lineIndex, fullRangeName);
+                    result = string.IsNullOrEmpty(s) ? null : SetStringToEnum(useT, s);
+                    break;
                 case var _ when useT == typeof(bool):
                     result = SpreadsheetIO.GetValue<bool>(lineIndex, fullRangeName);
                     break;
@@ -941,7 +946,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
     {
         foreach (var enumName in Enum.GetNames(enumType))
             if ((enumName.ToLower() ?? "") == (stringValue.ToLower() ?? ""))
-                return Enum.Parse(enumType, stringValue);
+                return Enum.Parse(enumType, enumName);
         throw new ExceleratorException("Invalid value " + stringValue + ".");
     }
 
@@ -2081,7 +2086,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
     }
 
     /// <summary>
-    /// The value array may be 1-based. The loop bound subtracts the lower bound, and the result is
+    /// The value array may be 1-based. The loop runs to the upper bound, and the result is
     /// converted to a count of rows up to the last non-null cell. Trailing blanks are not counted.
     /// </summary>
     public int GetRangeExtent(string rangeName)
@@ -2095,7 +2100,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
         var result = lowerBound - 1;
 
         var colIdx = tempValues.GetLowerBound(1);
-        for (var i = lowerBound; i <= tempValues.GetUpperBound(0) - lowerBound; i++)
+        for (var i = lowerBound; i <= tempValues.GetUpperBound(0); i++)
             if (tempValues[i, colIdx] != null)
                 result = i;
 
@@ -2150,7 +2155,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
         var result = lowerBound - 1;
 
         var colIdx = tempValues.GetLowerBound(1);
-        var upper = tempValues.GetUpperBound(0) - lowerBound;
+        var upper = tempValues.GetUpperBound(0);
         var endRowIdx = belowOffset >= 0
             ? Math.Min(upper, belowOffset)
             : upper;
@@ -2182,7 +2187,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
         var currentLine = lowerBound - 1;
 
         var colIdx = tempValues.GetLowerBound(1);
-        for (var i = lowerBound; i <= tempValues.GetUpperBound(0) - lowerBound; i++)
+        for (var i = lowerBound; i <= tempValues.GetUpperBound(0); i++)
         {
             var value = tempValues[i, colIdx];
             if (value != null)
