@@ -133,8 +133,11 @@ namespace Prilelia.Excelerator.Excel
             var corrected = CorrectRangeName(ref xls, ref shortName, ref nmName);
             // The short name is assigned first and then the original name. The name ends up as
             // nmName, and CorrectRangeName never changes that reference.
-            nm.Name = shortName;
-            nm.Name = nmName;
+            if (!corrected)
+            {
+              nm.Name = shortName;
+              nm.Name = nmName;
+            }
             return corrected;
           }
           if (!ReferenceEquals(rng, null))
@@ -158,8 +161,10 @@ namespace Prilelia.Excelerator.Excel
               if (ReferenceEquals(xls, null) || (actualsheetName ?? "") != (ExcelRangeNames.MultiTabSheetPrefix(Conversions.ToString(parent.Name)) ?? ""))
               {
                 var nmName = nm.Name;
-                CorrectRangeName(ref xls, ref oldName, ref nmName);
-                nm.Name = nmName;
+                if (!CorrectRangeName(ref xls, ref oldName, ref nmName))
+                {
+                  nm.Name = nmName;
+                }
               }
             }
           }
@@ -401,7 +406,7 @@ namespace Prilelia.Excelerator.Excel
     /// </summary>
     protected virtual void DeleteCopyRanges(string sheetName)
     {
-      foreach (Name nm in CurrentApplication.Names)
+      foreach (Name nm in CurrentApplication.Names.Cast<Name>().ToList())
       {
         try
         {
@@ -511,9 +516,9 @@ namespace Prilelia.Excelerator.Excel
             Range rng = name.RefersToRange;
             currSheetName = CheckSheetName();
             int orgSheetNameLength = Strings.Len(currSheetName);
-            // The prefix is compared case-sensitively against the first Len(sheetName) characters
-            // of the name.
-            if (Strings.StrComp(Strings.Mid(name.Name, 1, orgSheetNameLength), currSheetName, CompareMethod.Binary) == 0)
+            // The prefix and its "__" separator are compared case-sensitively against the first
+            // Len(sheetName) + 2 characters of the name.
+            if (Strings.StrComp(Strings.Mid(name.Name, 1, orgSheetNameLength + 2), currSheetName + "__", CompareMethod.Binary) == 0)
             {
               RangeDefinition rd = new RangeDefinition();
               // Mid is 1-based. Skipping sheetLen + 2 characters drops the sheet prefix and the
@@ -590,11 +595,11 @@ namespace Prilelia.Excelerator.Excel
           {
             if (replaceAll)
             {
-              foreach (Name nm in (ActiveWrkSheet.Application as dynamic).Names)
+              foreach (Name nm in ActiveWrkSheet.Application.Names.Cast<Name>().ToList())
               {
-                // The text before "__" is taken as the sheet prefix. For a name without "__",
-                // InStr returns 0 and Mid gets a length of -1.
-                if ((CheckSheetName() ?? "") == (Strings.Mid(nm.Name, 1, Strings.InStr(1, nm.Name, "__", CompareMethod.Binary) - (dynamic)1) ?? ""))
+                // The text before "__" is taken as the sheet prefix. A name without "__" is
+                // skipped before Mid is reached.
+                if (Strings.InStr(1, nm.Name, "__", CompareMethod.Binary) > 0 && (CheckSheetName() ?? "") == (Strings.Mid(nm.Name, 1, Strings.InStr(1, nm.Name, "__", CompareMethod.Binary) - (dynamic)1) ?? ""))
                 {
                   Range rng = nm.RefersToRange;
                   rng.NumberFormat = "";
@@ -605,8 +610,8 @@ namespace Prilelia.Excelerator.Excel
                   rng.Borders[XlBordersIndex.xlEdgeLeft].LineStyle = (dynamic)Constants.xlNone;
                   rng.Borders[XlBordersIndex.xlEdgeBottom].LineStyle = (dynamic)Constants.xlNone;
                   dynamic n = nm;
-                  // Deleting inside the foreach over Names mutates the collection being
-                  // enumerated.
+                  // The foreach runs over a copied list of Names, so deleting here does not
+                  // disturb the enumeration.
                   CurrentApplication.Names._Default(n.Name).Delete();
                 }
               }
@@ -868,7 +873,7 @@ namespace Prilelia.Excelerator.Excel
               // line up with negatives.
               if (metaData.DecimalPlaces == 0)
               {
-                rngSelected.NumberFormat = "0;_ ;-0";
+                rngSelected.NumberFormat = "0_ ;-0";
               }
               else
               {
@@ -1433,18 +1438,18 @@ namespace Prilelia.Excelerator.Excel
 
     protected override bool MoveCellDirection(int rows, int columns)
     {
-      if (rows > 0)
+      if (rows < 0)
       {
-        // Excel rows and columns are 1-based, so ActiveCell never reports 0. These guards never
-        // trigger, and Offset past the sheet edge throws instead.
-        if (CurrentApplication.ActiveCell.Row == 0)
+        // Excel rows and columns are 1-based, so a move before row 1 or column A returns false
+        // rather than letting Offset throw.
+        if (CurrentApplication.ActiveCell.Row + rows < 1)
         {
           return false;
         }
       }
-      if (columns > 0)
+      if (columns < 0)
       {
-        if (CurrentApplication.ActiveCell.Column == 0)
+        if (CurrentApplication.ActiveCell.Column + columns < 1)
         {
           return false;
         }
