@@ -92,11 +92,17 @@ namespace Prilelia.Excelerator.Excel
 
         public void SaveCopyAs(string newFileName)
         {
-            // Alerts are switched off so SaveAs does not block on an overwrite prompt. They are
-            // not restored if SaveAs throws.
+            // Alerts are switched off so the save does not block on an overwrite prompt. They are
+            // restored even if the save throws.
             CurrentApplication.DisplayAlerts = false;
-            Workbook.SaveAs(newFileName, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing, XlSaveAsAccessMode.xlNoChange, XlSaveConflictResolution.xlLocalSessionChanges);
-            CurrentApplication.DisplayAlerts = true;
+            try
+            {
+                Workbook.SaveCopyAs(newFileName);
+            }
+            finally
+            {
+                CurrentApplication.DisplayAlerts = true;
+            }
         }
 
         public bool ValidState()
@@ -226,7 +232,7 @@ namespace Prilelia.Excelerator.Excel
         {
             try
             {
-                if (Worksheet.ProtectContents && Convert.ToBoolean(rng.Locked))
+                if (Worksheet.ProtectContents && (rng.Locked is DBNull || Convert.ToBoolean(rng.Locked)))
                 {
                     return;
                 }
@@ -329,10 +335,9 @@ namespace Prilelia.Excelerator.Excel
                         {
                             Microsoft.Office.Interop.Excel.Range foo = vr;
 
-                            // The offset uses the area's top row, not the overlap's, so an area
-                            // starting above the range gives zero or a negative offset while the
-                            // count is the overlap's rows.
-                            var firstRowOffset = (row.Row - rng.Row) + 1;
+                            // The offset uses the overlap's top row, matching the count of the
+                            // overlap's rows.
+                            var firstRowOffset = (foo.Row - rng.Row) + 1;
                             returnList.Add((firstRowOffset, foo.Rows.Count));
                         }
                     }
@@ -351,8 +356,8 @@ namespace Prilelia.Excelerator.Excel
         public List<string> GetSheetsName()
         {
             List<string> sheetNames = new List<string>();
-            // Always reads the active workbook, even in the variant bound to a given workbook.
-            foreach (Worksheet item in CurrentApplication.ActiveWorkbook.Sheets)
+            // Reads the worksheets of this instance's workbook; chart sheets are not listed.
+            foreach (Worksheet item in Workbook.Worksheets)
             {
                 sheetNames.Add(item.Name);
             }
@@ -361,9 +366,14 @@ namespace Prilelia.Excelerator.Excel
 
         public object[,] GetRangeValues(string rangeName)
         {
-            // A single-cell range returns a scalar, not an array, so this cast fails for one-cell
-            // names.
-            return (object[,])GetExcelRange(rangeName).Value;
+            // A single-cell range returns a scalar, not an array, so it is wrapped in a 1-based
+            // one-by-one array.
+            object value = GetExcelRange(rangeName).Value;
+            if (value is object[,] values)
+                return values;
+            object[,] single = (object[,])Array.CreateInstance(typeof(object), new[] { 1, 1 }, new[] { 1, 1 });
+            single[1, 1] = value;
+            return single;
         }
 
         public bool IsValidRange(string rangeName)
