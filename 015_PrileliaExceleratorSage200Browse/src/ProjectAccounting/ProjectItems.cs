@@ -32,8 +32,8 @@ namespace Prilelia.Excelerator.Sage200.Browses.ProjectAccounting
             Expression<Func<TDetail, object>> projAccExpression) : base(browseServiceBaseParams, settingsFileName)
         {
             // The lambda reads ProjAccExpression only when it runs, so the assignment further down
-            // is in place before any call. A null cell value makes ToString throw.
-            GetProjectCode = () => SpreadsheetIOAPI.GetValue(Index, ExUtils.CreateExpression<TDetail, ProjectAccountingDTOBase>(ProjAccExpression, "ProjectCode")).ToString();
+            // is in place before any call. A null cell value gives a null code.
+            GetProjectCode = () => SpreadsheetIOAPI.GetValue(Index, ExUtils.CreateExpression<TDetail, ProjectAccountingDTOBase>(ProjAccExpression, "ProjectCode"))?.ToString();
 
             // The browse opens only when the row has a non-blank project code, and the code read
             // here is kept for the data fetch.
