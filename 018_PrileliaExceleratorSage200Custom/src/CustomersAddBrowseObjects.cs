@@ -59,7 +59,8 @@ namespace Prilelia.Excelerator.Sage200.Customers
             // directly, so each of these fields must exist in the metadata list.
             FindItem<CustomerDTO>(x => x.FinanceCharges, exMetaDataList).BrowseObjectFunc = () => _financeChargesBrowse;
             FindItem<CustomerDTO>(x => x.StatementProduction, exMetaDataList).BrowseObjectFunc = () => _statementLayoutsBrowse;
-            FindItem<CustomerDTO>(x => x.SalesCreditNoteLayout, exMetaDataList).BrowseObjectFunc = () => _saleInvoiceLayoutsBrowse;
+            FindItem<CustomerDTO>(x => x.SalesInvoiceLayout, exMetaDataList).BrowseObjectFunc = () => _saleInvoiceLayoutsBrowse;
+            FindItem<CustomerDTO>(x => x.SalesCreditNoteLayout, exMetaDataList).BrowseObjectFunc = () => _creditNoteLayoutsBrowse;
             FindItem<CustomerDTO>(x => x.PriceBand, exMetaDataList).BrowseObjectFunc = () => _priceBandsBrowse;
             FindItem<CustomerDTO>(x => x.DiscountGroup, exMetaDataList).BrowseObjectFunc = () => _discountGroupsBrowse;
             FindItem<CustomerDTO>(x => x.OrderValueDiscount, exMetaDataList).BrowseObjectFunc = () => _orderValueDiscountsBrowse;
