@@ -57,7 +57,7 @@ namespace Prilelia.Excelerator.Sage200.Finance
         /// <returns><code>true</code> if operation okay, otherwise <code>false</code>.</returns>
         protected bool ClearRangesMessage()
         {
-            // The No option clears the ranges, not Yes; the wording and the branch below must be
+            // The Yes option clears the ranges, not No; the wording and the branch below must be
             // changed together.
             var message = $"Do you want to clear sheet?{Environment.NewLine}Yes - to clear{Environment.NewLine}No - to populate in empty account reference range";
             var dispConfirmEvent = new DisplayConfirmationEvent(message, "Confirm...", ConfirmationIcons.Warning, ConfirmationOptions.Yes | ConfirmationOptions.No | ConfirmationOptions.Cancel, ConfirmationOptions.No);
@@ -67,13 +67,13 @@ namespace Prilelia.Excelerator.Sage200.Finance
             EventPublisher.Publish(dispConfirmEvent);
 
             var result = dispConfirmEvent.OptionResult;
-            // Cancel stops the caller; Yes keeps the sheet and returns true without clearing.
+            // Cancel stops the caller; No keeps the sheet and returns true without clearing.
             if (result == ConfirmationOptions.Cancel)
             {
                 return false;
             }
 
-            if (result == ConfirmationOptions.No)
+            if (result == ConfirmationOptions.Yes)
             {
                 ClearAllRanges();
             }
