@@ -128,7 +128,7 @@ namespace Prilelia.Excelerator.Sage200.Invoicing
             {
                 if (!String.IsNullOrWhiteSpace(invoice.DocumentNo))
                 {
-                    result.Add(new InvoiceFetchDTO(invoice.DocumentNo, invoice.DocumentType));
+                    result.Add(new InvoiceFetchDTO(invoice.DocumentNo, String.IsNullOrWhiteSpace(invoice.DocumentType) ? "Invoice" : invoice.DocumentType));
                 }
             }
             // An empty list means no row had a document number; the error is published and null
