@@ -243,13 +243,13 @@ namespace Prilelia.Excelerator.Sage200.Finance
                     {
                         if (!unAlloc)
                         {
-                            var availItem = GetOutstandingAmount(OffsetInBrowseRange + i);
+                            var availItem = GetOutstandingAmount(item1 + i);
 
                             if (availItem.HasValue)
-                                SpreadsheetIOAPI.PutValue(OffsetInBrowseRange + i, (TDetail x) => (object) x.AllocateAmount, availItem);
+                                SpreadsheetIOAPI.PutValue(item1 + i, (TDetail x) => (object) x.AllocateAmount, availItem);
                         }
                         else
-                            SpreadsheetIOAPI.PutValue(OffsetInBrowseRange + i, (TDetail x) => (object) x.AllocateAmount, string.Empty);
+                            SpreadsheetIOAPI.PutValue(item1 + i, (TDetail x) => (object) x.AllocateAmount, string.Empty);
                     }
                 }
 
