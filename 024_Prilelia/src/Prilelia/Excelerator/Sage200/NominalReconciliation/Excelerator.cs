@@ -218,7 +218,7 @@ namespace Prilelia.Excelerator.Sage200.NominalReconciliation
                     }
                     else
                     {
-                        string credit = SpreadsheetIOAPI.GetValue<NominalReconciliationDetailDTO>(offset, x => x.Credit).ToString();
+                        string credit = SpreadsheetIOAPI.GetValue<NominalReconciliationDetailDTO>(offset, x => x.Credit)?.ToString();
                         double parsed;
                         // The outstanding amount is written back with its sign flipped. For
                         // example, outstanding 25.50 allocates -25.50. If the value does not
