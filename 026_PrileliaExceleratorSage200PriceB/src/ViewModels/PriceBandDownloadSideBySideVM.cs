@@ -98,9 +98,10 @@ namespace Prilelia.Excelerator.Sage200.PriceBands.ViewModels
 
                     var priceBandsSideBySide = await DownloadAndPutDtoOnSideBySideSheet(downloadParameters);
 
-                    // A "No" on the clear-sheet prompt makes the download return null, and that
-                    // null is passed to the output action here, unlike the OK path.
-                    _outputFunc(priceBandsSideBySide);
+                    // A "No" on the clear-sheet prompt makes the download return null, and then
+                    // nothing is passed to the output action, as in the OK path.
+                    if (priceBandsSideBySide != null)
+                        _outputFunc(priceBandsSideBySide);
                 }
 
                 ///Setting the result forces the MessageBoxViewModel
@@ -195,7 +196,7 @@ namespace Prilelia.Excelerator.Sage200.PriceBands.ViewModels
             var dtos = priceBandsOnSheet.Select(p => new PriceBandDownloadVM()
             {
                 Name = p.Name,
-                Description = browsePriceBands.First(x => x.Name == p.Name).Description,
+                Description = browsePriceBands.FirstOrDefault(x => x.Name == p.Name)?.Description,
                 SourceId = p.GetOffset,
                 IgnoreUseStandardPrice = true,
                 IgnoreZeroPrice = true,
