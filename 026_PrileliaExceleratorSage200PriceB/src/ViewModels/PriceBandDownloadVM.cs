@@ -60,8 +60,7 @@ namespace Prilelia.Excelerator.Sage200.PriceBands.ViewModels
             get
             {
                 // The match by Name is computed once and then cached. A later change to Name does
-                // not refresh it unless the selection is reset to null, and the setter cannot
-                // accept null.
+                // not refresh it unless the selection is reset to null.
                 if (_selectedItem == null && !string.IsNullOrWhiteSpace(Name)
                     && PriceBands != null)
                     _selectedItem = PriceBands.Where(f => (f.Name ?? "") == (Name ?? "")).FirstOrDefault();
@@ -72,8 +71,11 @@ namespace Prilelia.Excelerator.Sage200.PriceBands.ViewModels
             {
                 SetPropertyValue(value, ref _selectedItem, nameof(SelectedPriceBandItem));
                 //Change the name to match the selected price band
-                Name = _selectedItem.Name;
-                Description = _selectedItem.Description;
+                if (_selectedItem != null)
+                {
+                    Name = _selectedItem.Name;
+                    Description = _selectedItem.Description;
+                }
             }
         }
 
