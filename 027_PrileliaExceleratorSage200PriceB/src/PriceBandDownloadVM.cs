@@ -35,9 +35,12 @@ namespace Prilelia.Excelerator.Sage200.PriceBands.UI
             {
                 this.SetPropertyValue(value, ref _selectedItem, nameof(SelectedPriceBandItem));
 
-                // Assigning null throws here, since the name is copied from the new item.
-                this.Name = _selectedItem.Name;
-                this.Description = _selectedItem.Description;
+                // The name is copied from the new item; a cleared selection keeps the current name.
+                if (_selectedItem != null)
+                {
+                    this.Name = _selectedItem.Name;
+                    this.Description = _selectedItem.Description;
+                }
             }
         }
     }
