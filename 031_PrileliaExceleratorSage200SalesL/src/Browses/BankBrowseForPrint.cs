@@ -19,7 +19,7 @@ namespace Prilelia.Excelerator.Sage200.SalesLedgerAllocation.Browses
     {
         private readonly ILedgerAllocationAPI _salesLedgerAllocationAPI;
 
-        private List<string> _banks;
+        private List<string> _banks = new List<string>();
 
         public BankBrowseForPrint(ILedgerAllocationAPI salesLedgerAllocationAPI, IBrowseExceleratorBaseParams browseExceleratorBaseParams) : base(browseExceleratorBaseParams)
         {
