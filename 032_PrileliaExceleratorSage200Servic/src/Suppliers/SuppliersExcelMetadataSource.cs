@@ -61,9 +61,9 @@ namespace Prilelia.Excelerator.Sage200.Services.Suppliers
             extraFields.Add<SupplierDTO>(x => x.NonUKSortCode, HeadDetailInd.Header, "Bank").BlankRangeExists(BlankRangesExist);
 
             extraFields.Add<SupplierDTO>(x => x.FactorHouseName, HeadDetailInd.Header, "Payment").BlankRangeExists(BlankRangesExist);
-            // Both the postcode and the telephone fields carry the UK postcode special property.
+            // Only the postcode field carries the UK postcode special property.
             extraFields.Add<SupplierDTO>(x => x.FactorHousePostCode, HeadDetailInd.Header, "Payment").SetSpecialProperties(ExcelSpecialProperties.UKPostCode);
-            extraFields.Add<SupplierDTO>(x => x.FactorHouseTelephone, HeadDetailInd.Header, "Payment").SetSpecialProperties(ExcelSpecialProperties.UKPostCode);
+            extraFields.Add<SupplierDTO>(x => x.FactorHouseTelephone, HeadDetailInd.Header, "Payment");
             extraFields.Add<SupplierDTO>(x => x.PaymentGroup, HeadDetailInd.Header, "Payment").Tooltip("The payment group code.  Note - this has changed from previous versions of Excelerator!");
             // Download only, so the description is written to the sheet but not read back on load.
             extraFields.Add<SupplierDTO>(x => x.PaymentGroupDescription, HeadDetailInd.Header, "Payment").IsDownloadOnly().Tooltip("The payment group description. Use with the payment group code.");
