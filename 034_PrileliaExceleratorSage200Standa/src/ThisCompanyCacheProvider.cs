@@ -53,8 +53,7 @@ namespace Prilelia.Excelerator.Sage200.Standard
 
 		public T Fetch<T>(string key, Func<T> retrieveData)
 		{
-			_companyCacheProvider[CompanyNameProvider.GetCurrentCompanyName()].Fetch(key, retrieveData);
-			return default(T);
+			return _companyCacheProvider[CompanyNameProvider.GetCurrentCompanyName()].Fetch(key, retrieveData);
 		}
 	}
 }
