@@ -148,8 +148,8 @@ namespace Prilelia.Excelerator.Sage200.StockTransfers.Browses
             }
             else
             {
-                SpreadsheetIOAPI.ClearRange(GetFreeStock);
-                SpreadsheetIOAPI.ClearRange(GetAllocatedStock);
+                SpreadsheetIOAPI.ClearRange(GetFreeStock, useIndex);
+                SpreadsheetIOAPI.ClearRange(GetAllocatedStock, useIndex);
             }
         }
 
