@@ -88,16 +88,13 @@ namespace Prilelia.Excelerator.Sage200.SupplierPriceList
                             // Without replace, rows that already hold an account reference are
                             // skipped one at a time; only a blank row receives the next supplier,
                             // so existing entries are not overwritten.
-                            if (string.IsNullOrWhiteSpace(Conversions.ToString(SpreadsheetIOAPI.GetValue<SupplierPriceListDTO>(rowIndex, x => x.AccountReference))))
+                            while (rowIndex <= numSheets && !string.IsNullOrWhiteSpace(Conversions.ToString(SpreadsheetIOAPI.GetValue<SupplierPriceListDTO>(rowIndex, x => x.AccountReference))))
                             {
-                                PopulateSupplierStockItems(supplierStockItemList, ref rowIndex);
-                            }
-                            else
-                            {
-                                // The supplier is not written here, so the next supplier in the
-                                // loop is tried against the following row.
+                                // The supplier is held back until a blank row is found, so it
+                                // is tried against the following row.
                                 rowIndex = rowIndex + 1;
                             }
+                            PopulateSupplierStockItems(supplierStockItemList, ref rowIndex);
                         }
                         else
                         {
