@@ -105,8 +105,12 @@ namespace Prilelia.Excelerator.Sage200.UI.Invoicing
                 // the same task.
                 return Task.Run(() =>
                 {
-                    ((InvoicingPrintVM) ViewModel).InvoiceLayoutList.AddRange(_invoicingAPI.GetInvoicePrintLayouts());
-                    ((InvoicingPrintVM) ViewModel).CreditNoteLayoutList.AddRange(_invoicingAPI.GetCreditNotePrintLayouts());
+                    // The layouts are loaded on the first fetch only, so a refresh neither
+                    // repeats them nor drops the layouts the user picked.
+                    if (((InvoicingPrintVM) ViewModel).InvoiceLayoutList.Count == 0)
+                        ((InvoicingPrintVM) ViewModel).InvoiceLayoutList.AddRange(_invoicingAPI.GetInvoicePrintLayouts());
+                    if (((InvoicingPrintVM) ViewModel).CreditNoteLayoutList.Count == 0)
+                        ((InvoicingPrintVM) ViewModel).CreditNoteLayoutList.AddRange(_invoicingAPI.GetCreditNotePrintLayouts());
                     return _invoicingAPI.GetInvoices(args).Cast<object>().ToList();
                 });
             };
