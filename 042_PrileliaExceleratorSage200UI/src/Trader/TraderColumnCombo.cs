@@ -18,11 +18,12 @@ namespace Prilelia.Excelerator.Sage200.UI.Trader
         }
 
         /// <summary>
-        /// Columns are added on every Loaded event, and Loaded can fire more than once, which would
-        /// duplicate them. Their order here sets the display order.
+        /// Columns are added on the first Loaded event only, since Loaded can fire more than once and
+        /// would duplicate them. Their order here sets the display order.
         /// </summary>
         private void TraderColumnCombo_Loaded(object sender, RoutedEventArgs e)
         {
+            base.Loaded -= TraderColumnCombo_Loaded;
             var t = typeof(TraderForBrowseDTO);
             PropertyInfo prop;
             // nameof ties each name to the DTO at compile time; the null check only skips a
