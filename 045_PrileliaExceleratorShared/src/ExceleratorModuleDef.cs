@@ -107,8 +107,9 @@ namespace Prilelia.Excelerator.Shared
             // This assigns the source's list reference, so both modules share one list and later
             // edits to it show in both.
             _LargeMenuItems = source.LargeMenuItems;
+            var sourceMenuItems = source.MenuItems.ToList();
             MenuItems.Clear();
-            _MenuItems = MenuItems;
+            MenuItems.AddRange(sourceMenuItems);
             CustomImageList = source.CustomImageList;
             Position = source.Position;
         }
