@@ -26,11 +26,17 @@ namespace Prilelia.Excelerator.Shared.UserControls
 		/// </summary>
 		protected void StoreRowSizes()
 		{
+			var Previous = new List<RowStyle>(_StoredRowStyles);
 			_StoredRowStyles.Clear();
 			// ReSharper disable once LoopCanBeConvertedToQuery
 			foreach (var Style in RowStyles)
 			{
-				_StoredRowStyles.Add((RowStyle)Style);
+				var Current = (RowStyle)Style;
+				int Index = _StoredRowStyles.Count;
+				// A hidden (zero height) row keeps its previously stored size.
+				if (Current.SizeType == SizeType.Absolute && Current.Height == 0 && Index < Previous.Count)
+					Current = Previous[Index];
+				_StoredRowStyles.Add(Current);
 			}
 		}
 
@@ -77,9 +83,8 @@ namespace Prilelia.Excelerator.Shared.UserControls
 			foreach (Control ctrl in controlList)
 			{
 				int row = GetRow(ctrl);
-				// Copies the stored size type and height into a new style. If a resize happened
-				// while rows were hidden, the stored value is the zero height and the row stays
-				// collapsed; a row index beyond the stored list throws.
+				// Copies the stored size type and height into a new style; a row index beyond
+				// the stored list throws.
 				RowStyles[row] = new RowStyle(_StoredRowStyles[row].SizeType, _StoredRowStyles[row].Height);
 			}
 
