@@ -285,9 +285,9 @@ namespace Prilelia.Excelerator.Types.Ranges
                 // Add throws if the same key is added twice; the Clear above makes reruns work.
                 GroupSizes.Add(i, groupSize);
 
-                // Groups of size 1, or -1 for no ranges, are never compared, but they still
-                // overwrite previousSize below. So a multi-line group that follows one of them is
-                // not checked.
+                // Groups of size 1, or -1 for no ranges, are never compared. A size-1 group does
+                // not overwrite previousSize below; -1 does, so the multi-line group that follows
+                // it is not checked.
                 if (groupSize > 1)
                 {
                     //There needs to be consistency only with multi-line ranges
@@ -308,7 +308,10 @@ namespace Prilelia.Excelerator.Types.Ranges
                     LargestRangeSize = groupSize;
                 }
 
-                previousSize = groupSize;
+                if (groupSize != 1)
+                {
+                    previousSize = groupSize;
+                }
             }
 
             return warnings;
@@ -343,7 +346,7 @@ namespace Prilelia.Excelerator.Types.Ranges
                 myList.Add(ix.RangeSize);
             }
 
-            if (myList.Count > 0)
+            if (!myList.Contains(1))
             {
                 myList.Add(1);
             }
