@@ -263,7 +263,7 @@ namespace Prilelia.Excelerator.UI.BrowseCore
                 {
                     // Fields not visible in the grid are skipped; the value is taken from the row
                     // at the field's visible column position.
-                    if (this.CurrentVisibleFields.Contains(i.Value))
+                    if (this.CurrentVisibleFields != null && this.CurrentVisibleFields.Contains(i.Value))
                     {
                         var offset = this.CurrentVisibleFields.IndexOf(i.Value);
                         this.InternalPutValue(lineIndex, i.Key, ((IList)resultSet)[offset], resultSet);
