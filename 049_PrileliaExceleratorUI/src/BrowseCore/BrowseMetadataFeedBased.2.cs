@@ -114,9 +114,9 @@ namespace Prilelia.Excelerator.UI.BrowseCore
         {
             base.InitialiseViewModel();
             ((PrileliaBaseFormViewModel)ViewModel).Caption = Caption;
-            // Reset on every initialisation so the fast delegate is the default. A value chosen by
-            // an earlier initialisation does not carry over.
-            _getSelectedDataFunc = _getFastSelDataFunc;
+            // Reset on every initialisation so the fast delegate is the default when one is
+            // supplied; otherwise the current value is kept.
+            _getSelectedDataFunc = _getFastSelDataFunc ?? _getSelectedDataFunc;
 
             //we have now finished everytihng, we want to know if there is a cross range point, if so we want to add in the whole thing 
             DeterminedOnSelectedMethodToInvoke = null;
@@ -125,7 +125,7 @@ namespace Prilelia.Excelerator.UI.BrowseCore
             // always requested, and the all-data callback is registered.
             if (AreAllRangesMappedFunc != null && !AreAllRangesMappedFunc())
             {
-                _getSelectedDataFunc = GetAllSelDataFunc;
+                _getSelectedDataFunc = GetAllSelDataFunc ?? _getSelectedDataFunc;
                 ViewModel.AlwaysGetSelectedData = true;
                 DeterminedOnSelectedMethodToInvoke = _ifAllMethodToInvoke;
             }
