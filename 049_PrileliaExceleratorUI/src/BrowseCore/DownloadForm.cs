@@ -36,14 +36,13 @@ namespace Prilelia.Excelerator.UI.BrowseCore
             var r = new RadioButton();
             r.GroupName = "DownloadOptions";
             r.Content = caption;
+            r.Checked += this.OnRadioSelectionChanged;
             // Saved setting is matched by caption text, with null treated as empty.
             r.IsChecked = (savedSetting ?? "") == (caption ?? "");
             r.Margin = new Thickness(10);
 
             r.HorizontalAlignment = System.Windows.HorizontalAlignment.Right;
             r.VerticalAlignment = System.Windows.VerticalAlignment.Center;
-
-            r.Checked += this.OnRadioSelectionChanged;
 
             return r;
         }
@@ -91,6 +90,12 @@ namespace Prilelia.Excelerator.UI.BrowseCore
             if (string.IsNullOrWhiteSpace(setting))
             {
                 setting = ClearCaption;
+            }
+            else if (int.TryParse(setting, out var savedOption))
+            {
+                setting = savedOption == (int)DownloadClearOptionEnum.Append ? AppendCaption
+                    : savedOption == (int)DownloadClearOptionEnum.AppendFromCurrent ? AppendFromCurrentCaption
+                    : ClearCaption;
             }
 
             var ch = firstPanel.Children;
