@@ -349,6 +349,7 @@ namespace Prilelia.Excelerator.UI.Helpers
                         // success the tree is rebuilt and the browse marker is added back.
                         if (results.Item1)
                         {
+                            _rangeGroupStatusCache.ResetRangeStatus();
                             SetUpTreeView(viewModel);
                             AddBrowse();
                         }
