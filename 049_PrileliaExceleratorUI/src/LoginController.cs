@@ -140,7 +140,7 @@ namespace Prilelia.Excelerator.UI
                         {
                             _userPwdSettingsService.SaveSettings(userPwdVM);
                         }
-                        res = new LoginResult() { success = true };
+                        res = new LoginResult() { success = w };
                     }
                     catch (Exception ex)
                     {
@@ -148,7 +148,7 @@ namespace Prilelia.Excelerator.UI
                         res = new LoginResult { success = false, errorMessage = ex.ToString() };
                     }
                     return res;
-                });
+                }).ConfigureAwait(false);
             };
             userPwdVM.LoginFailedHandler = (s) =>
             {
