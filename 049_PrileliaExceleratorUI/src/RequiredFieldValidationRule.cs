@@ -9,8 +9,8 @@ class RequiredFieldValidationRule : ValidationRule
     public override ValidationResult Validate(object value, CultureInfo cultureInfo)
     {
         // Any value whose string form is non-empty passes, so whitespace alone counts as filled
-        // in; a null value throws here instead of failing validation.
-        if (value.ToString().Length > 0)
+        // in; a null value fails validation.
+        if (value != null && value.ToString().Length > 0)
         {
             return (new ValidationResult(true, null));
         }
