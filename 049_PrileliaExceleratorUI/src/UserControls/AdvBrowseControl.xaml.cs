@@ -63,6 +63,11 @@ namespace Prilelia.Excelerator.UI.UserControls
 
         private void BrowseControl_DataContextChanged(object sender, DependencyPropertyChangedEventArgs eargs)
         {
+            if (ViewModel == null)
+            {
+                return;
+            }
+
             PropertyChangedSubscription.Create(ViewModel, "SelectedData", (s, e) =>
             {
                 // MinHeight only ever grows, so the selected grid keeps the tallest height it has
