@@ -64,12 +64,20 @@ namespace Prilelia.Excelerator.UI.UserControls
             style.Setters.Add(new EventSetter(Button.MouseDoubleClickEvent, new MouseButtonEventHandler(Row_DoubleClick)));
             RowStyle = style;
 
-            // All view model hooks are attached here, so every new DataContext adds another set of
-            // handlers; none are removed.
+            // Keep in sync with columns
+            ColumnReordered += (r, s) => _vm?.ColumnsReordered.Execute(r);
+            SelectionChanged += (x, y) => _vm?.SourceSelectionChanged.Execute(x);
+            // Synchronise the filtered records count
+            FilterChanged += (by, @do) => { if (_vm != null) _vm.FilteredRowCount = (by as C1DataGrid).Rows.Count; };
+
+            // View model hooks are attached here, so every new DataContext adds another set of
+            // property subscriptions; the grid event handlers above are attached once and use _vm.
             DataContextChanged += (o, e) =>
 			{
 				var vm = e.NewValue as BasicBrowseViewModel;
 				_vm = vm;
+				if (vm == null)
+					return;
 
 				// Show Column Filters work-around.  Binding directly to the CanUserFilter did not work.
 				PropertyChangedSubscription.Create(vm, nameof(vm.ShowColumnFilters),
@@ -83,16 +91,10 @@ namespace Prilelia.Excelerator.UI.UserControls
 						// largest height so far.
 						MinHeight = Math.Max(MinHeight, ActualHeight);
 					});
-				// Keep in sync with columns
-				ColumnReordered += (r, s) => vm.ColumnsReordered.Execute(r);
-                SelectionChanged += (x, y) => vm.SourceSelectionChanged.Execute(x);
                 // The view model asks the grid, not its own data, whether any rows remain visible
                 // after filtering.
                 vm.RecordsVisibleInSourceFunc = () => Rows.Count > 0;
 				C1DataGridColumnsBehavior.SetBindableColumns(this, vm.ColumnCollection);
-
-				// Synchronise the filtered records count
-				FilterChanged += (by, @do) => vm.FilteredRowCount = (by as C1DataGrid).Rows.Count;
 			};			
 		}
 
