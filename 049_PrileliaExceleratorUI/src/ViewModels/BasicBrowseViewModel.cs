@@ -85,6 +85,11 @@ namespace Prilelia.Excelerator.UI.ViewModels
                 RaisePropertyChanged(PropertyChangedEventArgsCache.Instance.Get("MultiSelectButtonsGridRowHeight"));
                 // Switching between single and multi-select drops the current selection, because
                 // the two modes keep it differently.
+                if (!ShowMultipleRecordsForSelection && IsMultiSelectionAllowed && RemoveOnSelected && _sourceData != null)
+                {
+                    _sourceData.AddRange(SelectedData.ToList());
+                    _sourceData.OnNotifyCollectionReset();
+                }
                 SelectedData.Clear();
             });
 
@@ -198,7 +203,7 @@ namespace Prilelia.Excelerator.UI.ViewModels
 
         public async Task SelectOKAsync()
         {
-            OnOkSelected();
+            await OnOkSelected();
         }
 
         public override async void SelectOK()
@@ -989,7 +994,7 @@ namespace Prilelia.Excelerator.UI.ViewModels
         public ObservableCollection<DataGridColumn> ColumnCollection { get { return _columnCollection; } }
 
         private ObservableCollection<DataGridColumn> _columnCollection;
-        private readonly ObservableCollection<DataGridColumn> _selColumnCollection;
+        private readonly ObservableCollection<DataGridColumn> _selColumnCollection = new ObservableCollection<DataGridColumn>();
 
         #endregion ' ColumnCollection '
 
@@ -1289,7 +1294,7 @@ namespace Prilelia.Excelerator.UI.ViewModels
 
         private int _filteredRowCount;
 
-        private bool IsFirstFastEntryFilter;
+        private bool IsFirstFastEntryFilter = true;
 
         #endregion ' Private Fields '
 
