@@ -40,7 +40,10 @@ namespace Prilelia.Excelerator.UI.ViewModels
 
         private void DataTypeChanged(object sender)
         {
-            var f = (RadioButton)sender;
+            if (sender is RadioButton f)
+                DataTypeChanged(f.Tag?.ToString());
+            else
+                DataTypeChanged(sender?.ToString());
         }
 
         /// <summary>
