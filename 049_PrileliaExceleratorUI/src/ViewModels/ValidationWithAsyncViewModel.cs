@@ -121,7 +121,7 @@ namespace Prilelia.Excelerator.UI.ViewModels
 
                     AsyncAdornerStatusViewModel.ShowAdorner = false;
                 }
-                catch (TaskCanceledException)
+                catch (OperationCanceledException)
                 {
                     // Holds the cancelled text on screen for one second before the overlay is
                     // hidden.
@@ -137,6 +137,7 @@ namespace Prilelia.Excelerator.UI.ViewModels
 
                 catch (Exception)
                 {
+                    AsyncAdornerStatusViewModel.ShowAdorner = false;
                     throw;
                 }
             }));
