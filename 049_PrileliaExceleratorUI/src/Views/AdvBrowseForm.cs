@@ -12,6 +12,8 @@ namespace Prilelia.Excelerator.UI.Views
 {
     public class AdvBrowseForm : ValidationFormWithAsync<AdvBrowseControl>
     {
+        private bool positionSaved;
+
         public AdvBrowseForm()
             : base()
         {
@@ -38,19 +40,24 @@ namespace Prilelia.Excelerator.UI.Views
         }
 
         /// <summary>
-        /// The save is awaited inside async void, so base.OnClosing runs after it, and setting
-        /// e.Cancel later than that has no effect on the close.
+        /// When the position must be saved, the close is cancelled, the save is awaited, and the
+        /// window is closed again so base.OnClosing runs on that second close.
         /// </summary>
         protected override async void OnClosing(CancelEventArgs e)
         {
             var vm = this.VMAsType<BasicBrowseViewModel>();
 
             // Writes only when the window has moved from the position the view model holds.
-            if (vm.TopFormPosition != Top || vm.LeftFormPosition != Left)
+            if (!positionSaved && (vm.TopFormPosition != Top || vm.LeftFormPosition != Left))
             {
+                e.Cancel = true;
                 await ((BasicBrowseViewModel)DataContext).SavePositionSettings(Left, Top);
+                positionSaved = true;
+                Close();
+                return;
             }
             base.OnClosing(e);
+            positionSaved = false;
         }
 
         private void FormLocationChanged(object sender, EventArgs e)
