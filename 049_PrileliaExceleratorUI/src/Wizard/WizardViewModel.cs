@@ -68,7 +68,7 @@ namespace Prilelia.Excelerator.UI.Wizard
 
                 // Step indexes are numbered from 1 in list order, so three steps get 1, 2 and 3.
                 // Every step is cleared first, so only the current page's step ends up marked.
-                for (int i = 1, n = _steps.Count; i <= n; i++)
+                for (int i = 1, n = _steps?.Count ?? 0; i <= n; i++)
                 {
                     WizardStep item = _steps[i-1];
                     item.Index = i;
@@ -171,7 +171,7 @@ namespace Prilelia.Excelerator.UI.Wizard
             }
             // This calls OnLeave on CurrentPage, not on the page argument; the finish path relies
             // on CurrentPage still being the page that is leaving.
-            CurrentPage.OnLeave(false);
+            CurrentPage.OnLeave(isFinish);
         }
         private async Task RunPageOnEnter(IWizardPage page)
         {
