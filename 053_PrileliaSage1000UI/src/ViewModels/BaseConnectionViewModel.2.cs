@@ -102,14 +102,14 @@ namespace Prilelia.Sage1000.UI.ViewModels
 
             result.Database = Database;
             result.Server = Server;
-            result.Password = Password;
+            result.Password = Password != null ? Password.Copy() : null;
             result.UserName = UserName;
             result.IntegratedSecurity = UseTrustedConnection;
             result.SavePassword = SavePassword;
             result.MultiSubnetFailover = MultiSubnetFailover;
-            // Makes the shared SecureString read-only, so the model and this view model hold the
-            // same instance that can no longer be changed; this fails if no password is set.
-            result.Password.MakeReadOnly();
+            // Makes the model's own copy of the SecureString read-only, so the password in this
+            // view model can still be edited; nothing is done when no password is set.
+            if (result.Password != null) result.Password.MakeReadOnly();
             return result;
         }
     }
