@@ -274,6 +274,7 @@ namespace Prilelia.Sage200.CBReceipts.Server.Validation
 
             var query = Sage.Accounting.SystemManager.CurrencyISOCodesFactory.Factory.CreateNew();
             query.Query.Filters.Add(new Sage.ObjectStore.Filter("Code", copyFrom.ChequeCurrency));
+            query.Find();
             if (query.IsEmpty)
             {
                 this.AddMessage("InvalidCurrencyCode", copyFrom.ChequeCurrency);
