@@ -40,7 +40,7 @@ namespace Prilelia.Sage200.CBReceipts.Server.Validation
             {
                 if (HasValue(cbDTO.ChequeAmount))
                 {
-                    if (!cbDTO.IsNonVatable.Value)
+                    if (!cbDTO.IsNonVatable.GetValueOrDefault())
                     {
                         // Foreign-currency vatable receipts: cheque must equal goods plus tax,
                         // with blanks taken as 0. For example, goods 100 and tax 20 need a cheque
