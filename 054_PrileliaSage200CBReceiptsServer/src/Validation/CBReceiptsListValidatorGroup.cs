@@ -94,10 +94,10 @@ namespace Prilelia.Sage200.CBReceipts.Server.Validation
 					int ccr = cBreceipt.Children.Count;
 					foreach (CBReceiptDetailDTO line in cBreceipt.Children)
 					{
-                        // The format string only uses indexes 2 and 3; the receipt values are
+                        // The format string only holds the line counters; the receipt values are
                         // already baked into baseMessage.
-                        SetProgress(String.Format(baseMessage + ". Validating line {2}/{3}", cBreceipt.ChequeNo,
-                            cBreceipt.SecondReference, cbr, ccr));
+                        SetProgress(baseMessage + String.Format(". Validating line {0}/{1}",
+                            cbr, ccr));
 
                         cbr++;
 
