@@ -260,7 +260,7 @@ namespace Prilelia.Sage200.Customers.Server.Validation
                     this.AddMessage("InvalidUseOfAssociatedHeadOffice");
                     valid = false;
                 }
-                else if (!string.Equals(customer.CustomerStatementSettings.HeadOfficeTrader.Reference, copyFrom.AssociatedHeadOffice))
+                else if (!string.Equals(customer.CustomerStatementSettings.HeadOfficeTrader?.Reference, copyFrom.AssociatedHeadOffice))
                 {
                     // Head office references are compared ignoring case, while the check above
                     // compares the current one case-sensitively, so a case-only difference still
