@@ -109,7 +109,15 @@ namespace Prilelia.Sage200.Finance.Server.LedgerInvoice
                     }
 
                     if (isCanceled)
+                    {
+                        foreach (var item in batchDTO.Children.Cast<THeader>()
+                            .Where(i => i.IsValid && !i.IsIgnored))
+                        {
+                            item.URN = null;
+                        }
+
                         return batchDTO;
+                    }
 
                     transaction.Commit();
 
