@@ -278,7 +278,12 @@ namespace Prilelia.Sage200.Finance.Server.Master
                 foreach (MasterDTO item in baseDTO.Items)
                     if (item.IsDirty & item.IsValid)
                     {
-                        SaveSingleItemWithHandle(baseDTO, (TDTO)item);
+                        if (!SaveSingleItemWithHandle(baseDTO, (TDTO)item))
+                        {
+                            // The transaction is rolled back, so no item stays marked saved.
+                            foreach (MasterDTO dto in baseDTO.Items) dto.IsSaved = false;
+                            return;
+                        }
                     }
                 trans.Commit();
                 foreach (MasterDTO dto in baseDTO.Items) CleanSingleItem(dto, true);
@@ -368,9 +373,9 @@ namespace Prilelia.Sage200.Finance.Server.Master
                 {
                     if (!InternalValidateSingleItem(item, validationMode != ValidationMode.Full))
                     {
+                        Result = false;
                         if (validationMode == ValidationMode.Full)
                             return false;
-                        Result = false;
                     }
                 }
                 return Result;
