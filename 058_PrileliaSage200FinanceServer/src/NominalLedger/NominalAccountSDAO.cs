@@ -370,7 +370,7 @@ namespace Prilelia.Sage200.Finance.Server.NominalLedger
                 int chunkSize = 100000;
 
                 var filterKey = DbKey.Null;
-                var jTypeFilter = new Filter("NLNominalAccountDbKey", FilterOperator.GreaterThan, filterKey);
+                var jTypeFilter = new Filter("NLPostedNominalTran", FilterOperator.GreaterThan, filterKey);
                 trans.Query.Filters.Add(jTypeFilter);
 
                 LargeDataSetEnumerableOperation.Op(trans, jTypeFilter,
