@@ -211,11 +211,11 @@ namespace Prilelia.Sage200.Finance.Server.NominalReconciliation
                 if (_PrileliaNLReconciliationTran_NominalReconciliationObject.IsNull)
                 {
                     // The child lines are loaded on first access by matching their
-                    // NominalReconciliation key to this record's key, then kept in the transient
+                    // NominalReconciliationDbKey to this record's key, then kept in the transient
                     // field. Later calls return the same collection without querying again, so
                     // lines saved elsewhere after the first read will not appear through this
                     // instance.
-                    _PrileliaNLReconciliationTran_NominalReconciliationObject.ValueRaw = this.GetForeignObjects(new PersistentPrileliaNLReconciliationTrans(), FIELD_NOMINALRECONCILIATION, FIELD_NOMINALRECONCILIATION);
+                    _PrileliaNLReconciliationTran_NominalReconciliationObject.ValueRaw = this.GetForeignObjects(new PersistentPrileliaNLReconciliationTrans(), FIELD_NOMINALRECONCILIATION, PersistentPrileliaNLReconciliationTran.FIELD_NOMINALRECONCILIATIONDBKEY);
                 }
                 return ((PersistentPrileliaNLReconciliationTrans)(_PrileliaNLReconciliationTran_NominalReconciliationObject.Value));
             }
