@@ -179,7 +179,7 @@ namespace Prilelia.Sage200.Finance.Server.OrderProcessing
                     if ((objectValue ?? "") != (incomingValue ?? ""))
                     {
                         // amend the value
-                        isValid = entity.SetAnalysisValueByPropertyName(string.Format(AnalysisCodeFormat, ctr), incomingValue);
+                        isValid &= entity.SetAnalysisValueByPropertyName(string.Format(AnalysisCodeFormat, ctr), incomingValue);
 
                         // if true, validate to see if still good
                         try
@@ -200,9 +200,8 @@ namespace Prilelia.Sage200.Finance.Server.OrderProcessing
                         }
                         catch (Sage.Accounting.Exceptions.SageAccountingException e)
                         {
-                            // Sage accounting failures become messages; the later isValid is
-                            // overwritten by the next slot's set result, so only the final pass
-                            // decides whether the full check runs.
+                            // Sage accounting failures become messages; a false isValid is kept
+                            // for later slots, so any failure stops the full check from running.
                             isValid = false;
                             AddMessage("Generic", e.Message);
                         }
