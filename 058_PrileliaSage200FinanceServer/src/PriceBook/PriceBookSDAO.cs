@@ -62,14 +62,15 @@ namespace Prilelia.Sage200.Finance.Server.PriceBook
         }
 
         /// <summary>
-        /// The discount object built here is never added to the query, so only the name filter
-        /// applies and any product group's discount with that name can be returned.
+        /// The discount object built here is never added to the query; the query filters on both
+        /// the given product group and the name.
         /// </summary>
         public ProductGroupDiscount GetProductGroupDiscount(ProductGroup prGroup, string name)
         {
             ProductGroupDiscounts productGroupDiscounts = new ProductGroupDiscounts();
             ProductGroupDiscount productGroupDiscount = new ProductGroupDiscount();
             productGroupDiscount.ProductGroup = prGroup;
+            productGroupDiscounts.Query.Filters.Add(new Filter("ProductGroupDbKey", prGroup));
             productGroupDiscounts.Query.Filters.Add(new Filter("Name", name));
             productGroupDiscounts.Query.Find();
             if (productGroupDiscounts.Count > 0)
@@ -83,14 +84,14 @@ namespace Prilelia.Sage200.Finance.Server.PriceBook
         }
 
         /// <summary>
-        /// As with product groups, only the name filters the result; the stock item passed in does
-        /// not narrow the search.
+        /// As with product groups, both the stock item passed in and the name filter the result.
         /// </summary>
         public StockItemDiscount GetStockItemDiscount(StockItem stItem, string name)
         {
             StockItemDiscounts stockItemDiscounts = new StockItemDiscounts();
             StockItemDiscount stockItemDiscount = new StockItemDiscount();
             stockItemDiscount.StockItem = stItem;
+            stockItemDiscounts.Query.Filters.Add(new Filter("StockItem", stItem));
             stockItemDiscounts.Query.Filters.Add(new Filter("Name", name));
             stockItemDiscounts.Query.Find();
 
