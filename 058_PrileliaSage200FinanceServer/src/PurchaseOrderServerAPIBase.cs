@@ -402,8 +402,8 @@ namespace Prilelia.Sage200.Finance.Server {
             if (!ModuleAccessCheck.CanAmend())
                 throw new Sage200AccessException("You cannot delete purchase order items.  You need access to the amend purchase order feature in Sage");
 
-            // Only validates; this method removes no line itself.
-            _deleteLineValidator.Validate(dto);
+            // Only validates, when a delete-line validator was given; this method removes no line itself.
+            _deleteLineValidator?.Validate(dto);
 
             return dto;
         }
