@@ -77,7 +77,7 @@ namespace Prilelia.Sage200.Finance.Server.SOP.Customisation
 		/// Direct index access to the [SOPOrderLineDbKey] foreign key field.
 		/// </summary>
 		[DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
-		[MetaDataField(FieldPropertyName = "_SOPOrderLine", ColumnName="SOPOrderLineID", DbType = DbType.String, LinkedFieldName = "SOPOrderLine")]
+		[MetaDataField(FieldPropertyName = "_SOPOrderLine", ColumnName="SOPOrderLineID", DbType = DbType.Int64, LinkedFieldName = "SOPOrderLine")]
 		public virtual DbKey SOPOrderLineDbKey
 		{
 			get
