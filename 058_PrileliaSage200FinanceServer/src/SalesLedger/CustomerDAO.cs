@@ -247,7 +247,7 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
             // The three mappings below read the first contact, its first telephone and its first
             // contact role; a customer with none of these cannot give these columns.
             var telephoneArea = fields.FindIndex(x => x == "Contact1.TelephoneArea");
-            if (telephoneArea >= 0)
+            if (telephoneArea >= 0 && customerView.Customer.Contacts.Count > 0 && customerView.Customer.Contacts[0].Telephones.Count > 0)
             {
                 {
                     responseObj[telephoneArea] =
@@ -255,15 +255,15 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
                 }
             }
             telephoneArea = fields.FindIndex(x => x == "Contact1.Telephone");
-            if (telephoneArea >= 0)
+            if (telephoneArea >= 0 && customerView.Customer.Contacts.Count > 0)
             {
                 {
                     responseObj[telephoneArea] =
-                        ((TraderContact)customerView.Customer.Contacts[0]).DefaultTelephone.ValueSubscriberNumber;
+                        ((TraderContact)customerView.Customer.Contacts[0]).DefaultTelephone?.ValueSubscriberNumber;
                 }
             }
             telephoneArea = fields.FindIndex(x => x == "ContactRole");
-            if (telephoneArea >= 0)
+            if (telephoneArea >= 0 && customerView.Customer.Contacts.Count > 0 && customerView.Customer.Contacts[0].ContactRoles.Count > 0)
             {
                 {
                     responseObj[telephoneArea] = ((TraderContactRole)customerView.Customer.Contacts[0].ContactRoles[0]).RoleName;
@@ -327,33 +327,33 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
                 if (offsets.Address4 >= 0) responseObj[offsets.Address4] = address.AddressLine4;
                 if (offsets.Postcode >= 0) responseObj[offsets.Postcode] = address.PostCode;
                 if (offsets.City >= 0) responseObj[offsets.City] = address.City;
+                if (offsets.County >= 0) responseObj[offsets.County] = address.County;
                 if (offsets.CountryCode >= 0) responseObj[offsets.CountryCode] = address.CountryCode.Code;
                 if (offsets.CountryName >= 0) responseObj[offsets.CountryName] = address.CountryCode.Name;
             }
 
-            // This test repeats the first, middle and last name offsets and leaves out
-            // ContactName, so a request for ContactName alone never enters this block and that
-            // column stays null.
-            if (offsets.ContactFirstName >= 0 || offsets.ContactLastName >= 0 || offsets.ContactMiddleName >= 0 || offsets.ContactTelephone >= 0 || offsets.ContactEmailAddress >= 0 || offsets.ContactFirstName >= 0 || offsets.ContactMiddleName >= 0 || offsets.ContactLastName >= 0)
+            // This test repeats the first, middle and last name offsets and includes
+            // ContactName, so a request for ContactName alone also enters this block.
+            if (offsets.ContactFirstName >= 0 || offsets.ContactLastName >= 0 || offsets.ContactMiddleName >= 0 || offsets.ContactTelephone >= 0 || offsets.ContactEmailAddress >= 0 || offsets.ContactFirstName >= 0 || offsets.ContactMiddleName >= 0 || offsets.ContactLastName >= 0 || offsets.ContactName >= 0)
             {
                 // The default contact comes from a separate view filtered to this customer's
                 // account and its default role, which costs one query per customer row.
                 var defaultv = new PersistentSLCustomerContactDefaultsVws();
                 defaultv.Query.Filters.Add(new Sage.ObjectStore.Filter("SLCustomerAccount", Sage.Common.Data.FilterOperator.Equal, customer.SLCustomerAccount));
                 defaultv.Query.Filters.Add(new Sage.ObjectStore.Filter("IsDefaultRole", Sage.Common.Data.FilterOperator.Equal, 1));
-                // The first matching default-role row is used; the members read below assume such
-                // a row exists.
+                // The first matching default-role row is used; when no such row exists the
+                // contact columns are left null.
                 var PersistentSLCustomerContactDefaultsVw = defaultv.First;
-                if (offsets.ContactTelephone >= 0) responseObj[offsets.ContactTelephone] = PersistentSLCustomerContactDefaultsVw.DefaultTelephone;
-                if (offsets.ContactEmailAddress >= 0) responseObj[offsets.ContactEmailAddress] = PersistentSLCustomerContactDefaultsVw.DefaultEmail;
-                if (offsets.ContactName >= 0) responseObj[offsets.ContactName] = PersistentSLCustomerContactDefaultsVw.Contact;
+                if (offsets.ContactTelephone >= 0) responseObj[offsets.ContactTelephone] = PersistentSLCustomerContactDefaultsVw?.DefaultTelephone;
+                if (offsets.ContactEmailAddress >= 0) responseObj[offsets.ContactEmailAddress] = PersistentSLCustomerContactDefaultsVw?.DefaultEmail;
+                if (offsets.ContactName >= 0) responseObj[offsets.ContactName] = PersistentSLCustomerContactDefaultsVw?.Contact;
 
 
 
                 // Name parts are held on the contact record rather than the defaults view, so that
                 // record is fetched only when a name part is requested, and disposed straight
                 // after.
-                if (offsets.ContactFirstName >= 0 || offsets.ContactMiddleName >= 0 || offsets.ContactLastName >= 0)
+                if (PersistentSLCustomerContactDefaultsVw != null && (offsets.ContactFirstName >= 0 || offsets.ContactMiddleName >= 0 || offsets.ContactLastName >= 0))
                 {
                     var con = CustomerContactFactory.Factory.Fetch(PersistentSLCustomerContactDefaultsVw.SLCustomerContact);
                     if (offsets.ContactFirstName >= 0) responseObj[offsets.ContactFirstName] = con.FirstName;
@@ -363,7 +363,7 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
                 }
 
 
-                PersistentSLCustomerContactDefaultsVw.Dispose();
+                PersistentSLCustomerContactDefaultsVw?.Dispose();
                 defaultv.Dispose();
 
             }
@@ -374,19 +374,19 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
                 // telephone, not the default-role contact used above.
                 var persons = customer.Contacts;
                 var person = persons.First;
-                if (offsets.Contact1FirstName >= 0) responseObj[offsets.Contact1FirstName] = person.FirstName;
-                if (offsets.Contact1LastName >= 0) responseObj[offsets.Contact1LastName] = person.LastName;
-                if (offsets.Contact1MiddleName >= 0) responseObj[offsets.Contact1MiddleName] = person.MiddleName;
+                if (offsets.Contact1FirstName >= 0) responseObj[offsets.Contact1FirstName] = person?.FirstName;
+                if (offsets.Contact1LastName >= 0) responseObj[offsets.Contact1LastName] = person?.LastName;
+                if (offsets.Contact1MiddleName >= 0) responseObj[offsets.Contact1MiddleName] = person?.MiddleName;
                 // ContactTelephone is tested here too, but it can only matter when one of the
                 // Contact1 offsets also passed the outer test.
-                if (offsets.Contact1Telephone >= 0 || offsets.Contact1TelephoneArea >= 0 || offsets.ContactTelephone >= 0)
+                if (person != null && (offsets.Contact1Telephone >= 0 || offsets.Contact1TelephoneArea >= 0 || offsets.ContactTelephone >= 0))
                 {
                     var telephones = person.Telephones;
                     var telephone = telephones.First;
                     if (offsets.Contact1Telephone >= 0)
-                        responseObj[offsets.Contact1Telephone] = telephone.ValueSubscriberNumber;
+                        responseObj[offsets.Contact1Telephone] = telephone?.ValueSubscriberNumber;
                     if (offsets.Contact1TelephoneArea >= 0)
-                        responseObj[offsets.Contact1TelephoneArea] = telephone.ValueAreaCode;
+                        responseObj[offsets.Contact1TelephoneArea] = telephone?.ValueAreaCode;
                 }
                 persons.Dispose();
             }
