@@ -91,11 +91,14 @@ namespace Prilelia.Sage200.Finance.Server.Stock
                 return new List<CategoryValueDTO>();
             }
 
-            // Only the first matching value is returned even when the category has several.
-            return new List<CategoryValueDTO>
+            // Every matching value of the category is returned.
+            List<CategoryValueDTO> categoryValues = new List<CategoryValueDTO>();
+            foreach (ProdGroupSearchValueView searchValueView in prodGroupSearchValueFromViews)
             {
-                new CategoryValueDTO { Value = prodGroupSearchValueFromViews.First.Name }
-            };
+                categoryValues.Add(new CategoryValueDTO { Value = searchValueView.Name });
+            }
+
+            return categoryValues;
         }
 
         /// <summary>
