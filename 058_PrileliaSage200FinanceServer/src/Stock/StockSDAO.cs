@@ -275,7 +275,7 @@ namespace Prilelia.Sage200.Finance.Server.Stock
 
                 // Bin quantities are queried only when at least one quantity column was requested,
                 // since each row costs a separate bin lookup.
-                if (offbinalloc > -1 || offbinfree > -1)
+                if (stkDataArgs.FromLocation != null && (offbinalloc > -1 || offbinfree > -1))
                 {
                     // If we have requested at least one type of stock, populate the result value here
                     this.PopulateStats(myObjects, stkDataArgs.FromLocation.Warehouse,
@@ -911,6 +911,10 @@ namespace Prilelia.Sage200.Finance.Server.Stock
 
             var viewStockItems = new StockItemsViews();
             viewStockItems.Query.Filters.Add(new Filter("ProductGroupCode", FilterOperator.Equal, productGroup));
+            if (ignoreInActiveProducts)
+            {
+                viewStockItems.Query.Filters.Add(new Filter("StockItemStatusName", FilterOperator.Equal, StockItemStatusEnum.Active));
+            }
             foreach (StockItemsView view in viewStockItems)
             {
                 toReturn.Add(this.PopulateBrowseDto(view));
