@@ -64,8 +64,7 @@ namespace Prilelia.Sage200.Finance.Server
             traderDTO.ShortName = trader.ShortName;	
             traderDTO.OnHold = trader.OnHold;
 
-            // The earlier groups use Groups?. so a null Groups list skips them, but Memo, Extra,
-            // AnalysisCode and SpareData index Groups directly and throw when it is null.
+            // Every group check uses Groups?. so a null Groups list skips that group.
             if (downloadOptions == null || downloadOptions.Groups?.Contains("TradingAccount") == true)
             {
                 PopulateTradingAccountRelatedFields(trader, traderDTO);
@@ -135,23 +134,23 @@ namespace Prilelia.Sage200.Finance.Server
 
             PopulateAttachment(trader, traderDTO);
 
-            // Unlike the groups above, these read downloadOptions.Groups without a null check.
-            if (downloadOptions == null || downloadOptions.Groups.Contains("Memo"))
+            // Like the groups above, a null Groups list skips these.
+            if (downloadOptions == null || downloadOptions.Groups?.Contains("Memo") == true)
             {
                 PopulateMemo(trader, traderDTO);
             }
 
-            if (downloadOptions == null || downloadOptions.Groups.Contains("Extra"))
+            if (downloadOptions == null || downloadOptions.Groups?.Contains("Extra") == true)
             {
                 PopulateExtra(trader, traderDTO);
             }
 
-            if (downloadOptions == null || downloadOptions.Groups.Contains("AnalysisCode"))
+            if (downloadOptions == null || downloadOptions.Groups?.Contains("AnalysisCode") == true)
             {
                 PopulateAnalysisCodes(trader, traderDTO);
             }
 
-            if (downloadOptions == null || downloadOptions.Groups.Contains("SpareData"))
+            if (downloadOptions == null || downloadOptions.Groups?.Contains("SpareData") == true)
             {
                 PopulateSpareData(trader, traderDTO);
             }
