@@ -12,7 +12,7 @@ namespace Prilelia.Sage200.Finance.Server
         /// <summary>
         /// Results are cached per Source type for the process lifetime. Later calls with the same
         /// Source get the first list regardless of their other arguments. A plain Dictionary is
-        /// used without locking.
+        /// used, guarded by a lock on itself.
         /// </summary>
         private static Dictionary<Type, List<EnumItemDTO>> _enumValues = new Dictionary<Type, List<EnumItemDTO>>();
 
@@ -22,6 +22,8 @@ namespace Prilelia.Sage200.Finance.Server
 
             var type = arg.Source;
 
+            lock (_enumValues)
+            {
             if (!_enumValues.TryGetValue(type, out enumData))
             {
                 //strip descriptions from enums
@@ -43,6 +45,7 @@ namespace Prilelia.Sage200.Finance.Server
                 }
 
                 _enumValues.Add(type, enumData);
+            }
             }
 
             return enumData;
