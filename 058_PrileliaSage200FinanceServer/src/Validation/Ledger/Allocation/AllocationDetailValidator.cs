@@ -156,7 +156,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger.Allocation
                 // Entries already given an amount this time are skipped, so two lines with the
                 // same reference go to different entries.
                 if (((entry.InstrumentNo ?? "") == (allocationDTO.Reference ?? "") ||
-                    (entry.SecondReferenceNo ?? "") == (allocationDTO.SecondReference ?? "")) &&
+                    (!string.IsNullOrEmpty(allocationDTO.SecondReference) && (entry.SecondReferenceNo ?? "") == allocationDTO.SecondReference)) &&
                     entry.AllocateThisTime == 0)
                 {
                     var msg = CanAllocate(entry, allocationDTO, allocationDTO.Reference);
