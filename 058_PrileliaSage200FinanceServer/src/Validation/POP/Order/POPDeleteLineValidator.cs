@@ -140,56 +140,56 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Order
                     }
                     catch (LineHasBeenFullyDespatchedException)
                     {
-                        // Blocking conditions skip the line silently and move on to the next one.
-                        break;
+                        // Blocking conditions stop the whole run before the order is saved.
+                        throw;
                     }
                     catch (LineHasBeenPartiallyDespatchedException)
                     {
-                        break;
+                        throw;
                     }
                     catch (LineHasBeenFullyReceivedException)
                     {
-                        break;
+                        throw;
                     }
                     catch (LineHasBeenPartiallyReceivedException)
                     {
-                        break;
+                        throw;
                     }
                     catch (Ex20284Exception)
                     {
-                        break;
+                        throw;
                     }
                     catch (Ex20337Exception)
                     {
-                        break;
+                        throw;
                     }
                     catch (Ex20293Exception)
                     {
-                        break;
+                        throw;
                     }
                     catch (Ex20380Exception)
                     {
-                        break;
+                        throw;
                     }
                     catch (PriceAndDiscountHaveManualValuesException)
                     {
-                        break;
+                        throw;
                     }
                     catch (Ex20470Exception)
                     {
-                        break;
+                        throw;
                     }
                     catch (Ex20469Exception)
                     {
-                        break;
+                        throw;
                     }
                     catch (Ex20499Exception)
                     {
-                        break;
+                        throw;
                     }
                     catch (Ex20242Exception)
                     {
-                        break;
+                        throw;
                     }
                     catch (Ex20473Exception ex)
                     {
@@ -213,7 +213,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Order
                     }
                     catch (SageAccountingException)
                     {
-                        break;
+                        throw;
                     }
                 }
             }
