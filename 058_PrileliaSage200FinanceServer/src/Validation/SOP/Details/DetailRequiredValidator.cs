@@ -100,10 +100,16 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Details
             if (warehouseItem == null)
             {
                 //Get the warehouse
-                warehouseItem = _warehouseSDAO.FindWarehouseByStockItem(objectToValidate.Warehouse, item);
+                warehouseItem = GetWarehouse(objectToValidate.Warehouse, item);
+                if (warehouseItem == null)
+                {
+                    AddMessage("InvalidWarehouse", new[] { objectToValidate.Code, objectToValidate.Warehouse }, c => c.Warehouse);
+                    return false;
+                }
             }
 
             standardLine.Item = item;
+            standardLine.WarehouseItem = warehouseItem;
 
             //prepare the SOPLine for with standard Sage SOP
             Application.AllowableWarnings.Add(standardLine, typeof(StockItemHoldingInsufficientException));
