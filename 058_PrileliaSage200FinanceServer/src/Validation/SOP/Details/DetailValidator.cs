@@ -381,7 +381,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Details
                 // UnitDiscountPercent 10, while "2.50" gives UnitDiscountValue 2.50.
                 var onePercent = copyFrom.UnitDiscount.Trim().EndsWith("%");
 
-                var discountString = onePercent ? copyFrom.UnitDiscount.Substring(0, copyFrom.UnitDiscount.Trim().Length - 1) : copyFrom.UnitDiscount;
+                var discountString = onePercent ? copyFrom.UnitDiscount.Trim().Substring(0, copyFrom.UnitDiscount.Trim().Length - 1) : copyFrom.UnitDiscount;
                 
                 decimal discountValue;
                 // Text that is not a number after the sign is removed fails the whole line. Price
