@@ -100,10 +100,10 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Details
                 return false;
             }
 
-            // The cost item is checked here, before the revenue item, so a line posting cost of
+            // The cost item is checked here, before the revenue item, so a cost-type line posting cost of
             // sales with no cost item reports only ProjectItemRequired and never reaches the
             // revenue lookup.
-            if (standardLine.SOPOrderReturn.StockLedger.Setting.PostCOSForSOP && string.IsNullOrWhiteSpace(copyFrom.SupplierProjectAccountingDTO.CostItem))
+            if (coordinator.IsLineCostType && standardLine.SOPOrderReturn.StockLedger.Setting.PostCOSForSOP && string.IsNullOrWhiteSpace(copyFrom.SupplierProjectAccountingDTO.CostItem))
             {
                 AddMessage("ProjectItemRequired", x => x.SupplierProjectAccountingDTO.CostItem);
                 return false;
