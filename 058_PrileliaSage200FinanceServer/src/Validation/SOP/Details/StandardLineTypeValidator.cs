@@ -445,7 +445,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Details
                 }
                 
                 if(validUnits)
-                    PopulateQuantity(standardLine, copyFrom); // now you can set the quantity
+                    validUnits = PopulateQuantity(standardLine, copyFrom); // now you can set the quantity
             }
 
             return validUnits;
