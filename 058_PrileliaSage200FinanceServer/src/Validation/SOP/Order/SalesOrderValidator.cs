@@ -116,7 +116,8 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Order
             }
 
             //Set Order Payment Type: Y = Full; N = Partial
-            if (salesOrderDto.FullPayment == "Y")
+            if (!string.IsNullOrWhiteSpace(salesOrderDto.FullPayment)
+                && salesOrderDto.FullPayment.Trim().ToUpper() == "Y")
             {
                 sopOrder.PaymentType = SOPOrderPaymentTypeEnum.Full;
             }
