@@ -361,7 +361,8 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Order
 
             // City, county, country and the country code text are copied only when segmented
             // addresses are allowed or the address came from the customer's delivery addresses.
-            // Postcode and the contact fields are copied regardless.
+            // If segmented addresses are not allowed and any of them is supplied, validation fails.
+            // Otherwise postcode and the contact fields are copied regardless.
             if (ValidateSegmentAddressUsage(salesOrderDto, sopOrder))
             {
                 if (salesOrderDto.City != null)
@@ -373,6 +374,8 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Order
                 if (salesOrderDto.CountryCode != null)
                     sopOrder.SOPDocDelAddress.CountryCode.Code = salesOrderDto.CountryCode;
             }
+            else
+                return false;
 
             if (salesOrderDto.DeliveryPostcode != null)
                 sopOrder.SOPDocDelAddress.PostCode = salesOrderDto.DeliveryPostcode;
