@@ -90,7 +90,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation
                         // from the analysis item.
                         if (!item.TaxValue.HasValue) item.TaxValue = analysisItem.TaxAmount;
                         if (!item.DiscountValue.HasValue) item.DiscountValue = analysisItem.DiscountAmount;
-                        if (!string.IsNullOrWhiteSpace(item.TaxCode))
+                        if (string.IsNullOrWhiteSpace(item.TaxCode))
                         {
                             item.TaxCode = analysisItem.TaxCode.Name;
                             item.TaxRate = analysisItem.TaxCode.Rate.ToString();
