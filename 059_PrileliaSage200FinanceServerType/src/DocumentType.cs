@@ -9,7 +9,9 @@ namespace Prilelia.Sage200.Finance.Server.Types
         /// Explicit values pin each member's number, so reordering members leaves stored values
         /// unchanged.
         /// </summary>
+        [EnumMember]
         Invoice = 0,
+        [EnumMember]
         CreditNote = 1
     }
 }
