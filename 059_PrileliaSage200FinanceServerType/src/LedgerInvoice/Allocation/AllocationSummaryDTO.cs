@@ -6,8 +6,8 @@ using System.Runtime.Serialization;
 namespace Prilelia.Sage200.Finance.Server.Types.LedgerInvoice.Allocation
 {
 	/// <summary>
-	/// Data contract with no DataMember on any property, so the data contract serializer sends none
-	/// of these values; only the binary path via Serializable carries the fields.
+	/// Data contract with a DataMember on each property, so the data contract serializer sends
+	/// these values; the binary path via Serializable carries the fields as well.
 	/// </summary>
 	[Serializable, DataContract]
 	public class AllocationSummaryDTO
@@ -22,6 +22,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.LedgerInvoice.Allocation
 		}
 
 		// Properties
+		[DataMember]
 		public string Account
 		{
 			get
@@ -34,6 +35,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.LedgerInvoice.Allocation
 			}
 		}
 
+		[DataMember]
 		public double CreditOutstandingTotal
 		{
 			get
@@ -46,6 +48,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.LedgerInvoice.Allocation
 			}
 		}
 
+		[DataMember]
 		public List<AllocationDetailDTO> Credits
 		{
 			get
@@ -58,6 +61,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.LedgerInvoice.Allocation
 			}
 		}
 
+		[DataMember]
 		public double DebitOutstandingTotal
 		{
 			get
@@ -70,6 +74,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.LedgerInvoice.Allocation
 			}
 		}
 
+		[DataMember]
 		public List<AllocationDetailDTO> Debits
 		{
 			get
