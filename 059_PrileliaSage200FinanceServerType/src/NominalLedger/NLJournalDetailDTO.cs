@@ -146,14 +146,14 @@ namespace Prilelia.Sage200.Finance.Server.Types.NominalLedger
                 if (_debitAmount.HasValue && _creditAmount.HasValue) { return _debitAmount.Value - _creditAmount.Value; } else { return null; } 
             }
             // Null is ignored. A negative value sets CreditAmount to its magnitude, so -40 gives
-            // credit 40; zero or more sets DebitAmount. The other amount is left as it was.
+            // credit 40; zero or more sets DebitAmount. The other amount is set to 0.
             set
             {
                 if (value.HasValue)
                 {
                     if (value < 0)
-                    { _creditAmount = -value.Value; }
-                    else { _debitAmount = value.Value; }
+                    { _creditAmount = -value.Value; _debitAmount = 0; }
+                    else { _debitAmount = value.Value; _creditAmount = 0; }
                 }
             }
         }
