@@ -3,18 +3,18 @@ using System.Runtime.Serialization;
 namespace Prilelia.Sage200.Finance.Server.Types.OrderProcessing.Detail
 {
     /// <summary>
-    /// Members carry DataMember rather than EnumMember.
+    /// Members carry EnumMember.
     /// </summary>
     [DataContract]
     public enum LineType
     {
-        [DataMember]
+        [EnumMember]
         Standard,
-        [DataMember]
+        [EnumMember]
         AdditionalCharges,
-        [DataMember]
+        [EnumMember]
         FreeText,
-        [DataMember]
+        [EnumMember]
         Comment,
 
         // The same kinds of line under the names that the order code uses.
