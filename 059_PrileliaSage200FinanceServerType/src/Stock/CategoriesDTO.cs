@@ -30,7 +30,7 @@ namespace Prilelia.Sage200.Finance.Server.Types.Stock
     /// <summary>
     /// A named category and its allowed values.
     /// </summary>
-    [DataContract]
+    [DataContract(IsReference = true)]
     public class CategoryDTO
     {
         public CategoryDTO()
