@@ -30,6 +30,7 @@ namespace Prilelia.Sage200.Finance.Server.Types
     /// One batch or serial line of a stock transfer. Every value is nullable, so an unset field
     /// stays distinct from zero, false or an empty date.
     /// </summary>
+    [DataContract]
     public class StockTransferDetailDTO : ExtendedMainBusinessDTO
     {
         public StockTransferDetailDTO()
