@@ -3,16 +3,16 @@ using System.Runtime.Serialization;
 namespace Prilelia.Sage200.Finance.Server.Types
 {
     /// <summary>
-    /// Members carry DataMember rather than EnumMember, unlike the other contract enums here.
+    /// Members carry EnumMember, like the other contract enums here.
     /// </summary>
     [DataContract]
     public enum TraceableType
     {
-        [DataMember]
+        [EnumMember]
         Batch,
-        [DataMember]
+        [EnumMember]
         Serial,
-        [DataMember]
+        [EnumMember]
         None,
 
         // Serial under the name the stock code uses.
