@@ -3,12 +3,14 @@ using System.Runtime.Serialization;
 namespace Prilelia.Sage200.Finance.Server.Types
 {
     /// <summary>
-    /// Members are not marked EnumMember, unlike the other contract enums here.
+    /// Members are marked EnumMember, like the other contract enums here.
     /// </summary>
     [DataContract()]
     public enum ValidInvoiceEntryDocumentTypesEnum
     {
+        [EnumMember]
         Invoice,
+        [EnumMember]
         CreditNote
     }
 }
