@@ -165,14 +165,17 @@ namespace Prilelia.Sage200.Invoicing.Server
 
                 SOPInvoiceCredits sopList = new SOPInvoiceCredits();
 
-                // Looks up the SOP-sourced transaction with this document number; First is
-                // dereferenced without a null check, so an unknown number throws.
+                // Looks up the SOP-sourced transaction with this document number; an unknown
+                // number is skipped.
                 sopList.Query.Filters.Add(new Filter("DocumentNo", doc.DocumentNo));
                 sopList.Query.Filters.Add(new Filter("Source", Sage.Accounting.LedgerNumberEnum.SOP));
 
                 sopList.Find();
 
                 var transaction = sopList.First;
+
+                if (transaction == null)
+                    continue;
 
                 ConcurrencyLockKey lockKey = new ConcurrencyLockKey("SOPInvoiceCredit", transaction.SOPInvoiceCredit.ToString());
                 // The lock carries the document's identifying fields and is used later to update
