@@ -263,9 +263,9 @@ namespace Prilelia.Sage200.NLJournals.Server
         {
             var pendingNominalBatchEntry = PendingNominalBatchEntryFactory.Factory.CreateNew();
             pendingNominalBatchEntry.PrimaryKey.Value = primaryKey;
-            pendingNominalBatchEntry.Read();
+            var found = pendingNominalBatchEntry.Read();
 
-            if (pendingNominalBatchEntry == null)
+            if (pendingNominalBatchEntry == null || !found)
             {
                 throw new Exception($"Journal number '{primaryKey}' does not exist.");
             }
