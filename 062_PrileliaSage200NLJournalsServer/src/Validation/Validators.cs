@@ -85,6 +85,7 @@ namespace Prilelia.Sage200.NLJournals.Server.Validation
             //Assign the Index No
             int i = 0;
             bool isValid = true;
+            bool batchValid = true;
 
             foreach (NLJournalDTO nlJournalDTO in nlJournalBaseDTO.NLJournalList)
             {
@@ -93,10 +94,11 @@ namespace Prilelia.Sage200.NLJournals.Server.Validation
                 i++;
             }
 
-            // The result accumulates across journals with non-short-circuit '&', so in full mode
-            // every journal is checked and one failure still makes the whole result false.
+            // Each journal's checks start afresh, so in full mode every journal is checked, and the
+            // result accumulates across journals, so one failure still makes the whole result false.
             foreach (NLJournalDTO nlJournalDTO in nlJournalBaseDTO.NLJournalList)
             {
+                isValid = true;
                 try
                 {
                     SetProgress("Validating " + nlJournalDTO.Narrative);
@@ -112,8 +114,7 @@ namespace Prilelia.Sage200.NLJournals.Server.Validation
 
                     // An existence failure ends validation at once in either mode, since the later
                     // checks rely on the journal that this step confirms.
-                    isValid = _nlJournalExistValidator.Validate(nlJournalDTO);
-                    if (!isValid)
+                    if (!_nlJournalExistValidator.Validate(nlJournalDTO))
                         return false;
 
 
@@ -172,6 +173,8 @@ namespace Prilelia.Sage200.NLJournals.Server.Validation
                 }
                 finally
                 {
+                    batchValid = batchValid & isValid;
+
                     // In full mode the pending Sage entry is disposed after each journal because
                     // validation alone does not post it; in fast mode it is kept for the caller.
                     if (!FastValidate && nlJournalDTO.SageObject != null)
@@ -183,7 +186,7 @@ namespace Prilelia.Sage200.NLJournals.Server.Validation
 
             }
 
-            return isValid;
+            return batchValid;
         }
 
         /// <summary>
