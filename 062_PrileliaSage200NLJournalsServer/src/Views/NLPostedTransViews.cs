@@ -25,9 +25,9 @@ namespace Prilelia.Sage200.NLJournals.Server.Views
 		}
 
 		/// <summary>
-		/// The reader is cast to IContainer and passed to the base constructor.
+		/// Creates an empty collection; the reader is not read here.
 		/// </summary>
-		public NLPostedTransViews(IDataReader reader) : base((IContainer)reader)
+		public NLPostedTransViews(IDataReader reader) : base()
 		{
 		}
 
