@@ -261,14 +261,12 @@ namespace Prilelia.Sage200.NominalReconciliation.Server
                     {
                         // Create new Reconciliation record
                         short newSessionID = _nominalReconciliationSDAO.CreateNominalReconciliation(nlRecon);
-                        // The new ID is always written to the first list item, whichever item
-                        // created it. When a later item is new, the first item's SessionID is
-                        // overwritten.
-                        baseDto.NominalReconciliationDTOList[0].SessionID = newSessionID;
+                        // The new ID is written to the list item that created it.
+                        nlRecon.SessionID = newSessionID;
 
                         // Each new session replaces CustomValues, so in a batch only the last
                         // outcome stays visible.
-                        baseDto.CustomValues = new Dictionary<string, object> {{ "New", baseDto.NominalReconciliationDTOList[0].SessionID } };
+                        baseDto.CustomValues = new Dictionary<string, object> {{ "New", nlRecon.SessionID } };
                         Logger.Info(LogMessage($"Nominal Reconciliation for nominal account : {nlRecon.AccountReference} has been created."));
                     }
                 }
