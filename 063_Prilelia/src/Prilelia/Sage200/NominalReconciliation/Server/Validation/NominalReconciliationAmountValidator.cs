@@ -57,10 +57,15 @@ namespace Prilelia.Sage200.NominalReconciliation.Server.Validation
             foreach (NominalReconciliationDetailDTO nominalReconciliationDetailDTO in
                 objectToValidate.NominalReconciliationItemList)
             {
-                // Find returns null when a listed transaction is not posted to this nominal code,
-                // and the next line then throws.
+                // Find returns null when no posted transaction has the listed ID, and the item is
+                // then rejected.
                 var transaction = nominalTransactions.Find(x =>
                     x.TransactionID == nominalReconciliationDetailDTO.TransactionID.Value);
+                if (transaction == null)
+                {
+                    AddMessage("NominalReconciliationDetailValidator.InvalidOutstandingAmount", nominalReconciliationDetailDTO.TransactionID.ToString());
+                    return false;
+                }
 
                 // This is the amount already allocated to the transaction in this session, as
                 // stored.
