@@ -34,6 +34,13 @@ namespace Prilelia.Sage200.NominalReconciliation.Server.Validation
                 NominalCode nominalCode = _NominalAccountSDAO.FetchNominalCodeObject(objectToValidate.AccountReference,
                     objectToValidate.CostCentre, objectToValidate.Department);
 
+                if (nominalCode == null)
+                {
+                    AddMessage("NominalReconciliationValidator.NominalReconciliationSession",
+                        objectToValidate.SessionID.ToString());
+                    return false;
+                }
+
                 PersistentPrileliaNLReconciliations persistentPrileliaNLReconciliations =
                     new PersistentPrileliaNLReconciliations();
 
