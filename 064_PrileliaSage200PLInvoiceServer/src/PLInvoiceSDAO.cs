@@ -119,9 +119,11 @@ namespace Prilelia.Sage200.PLInvoice.Server {
         public override LedgerDTO TransactionEnquiry(string accountReference, long urn) {
 
             PostedPurchaseAccountEntries postedEntries = PostedPurchaseAccountEntriesFactory.Factory.CreateNew();
-            // First is read three times below; if no entry has this URN the population calls
-            // receive no entry.
+            // First is read below; if no entry has this URN null is returned.
             postedEntries.Query.Filters.Add(new Filter("URN", urn));
+            if (postedEntries.First == null) {
+                return null;
+            }
 
             LedgerDTO ledgerDTO = PopulateLedger(postedEntries.First, null);
             PopulateDetails(postedEntries.First, ledgerDTO, GetProjectAnalysisDetails(postedEntries.First));
