@@ -194,10 +194,9 @@ namespace Prilelia.Sage200.PriceBands.Server
 
                 if (dto.PriceBandDetailList == null || dto.PriceBandDetailList.Count == 0)
                 {
-                    // This returns from the whole method rather than skipping the band, so any
-                    // DTOs after the first one with an empty or null detail list are left
-                    // unfilled.
-                    return;
+                    // A band with an empty or null detail list is skipped; later DTOs are still
+                    // filled.
+                    continue;
                 }
                 Dictionary<string, List<PriceBandsDetailDTO>> stockItemCodeOfAPriceBand = new Dictionary<string, List<PriceBandsDetailDTO>>();
                 foreach (PriceBandsDetailDTO detail in dto.PriceBandDetailList)
@@ -313,8 +312,8 @@ namespace Prilelia.Sage200.PriceBands.Server
             }
 
             // All deletes share one in-memory rollback transaction, and it is committed only if
-            // every band succeeded; a single failure leaves every band undeleted, even those
-            // already marked IsDeleted = true.
+            // every band succeeded; a single failure leaves every band undeleted, and every band
+            // is then reported with IsDeleted = false.
             using (var t = new PersistentObjectTransaction(RollbackStorageType.Memory))
             {
                 var exceptionEncountered = false;
@@ -361,6 +360,10 @@ namespace Prilelia.Sage200.PriceBands.Server
                 if (exceptionEncountered == false)
                 {
                     t.Commit();
+                }
+                else
+                {
+                    priceBands.ForEach(p => p.IsDeleted = false);
                 }
             }
 
