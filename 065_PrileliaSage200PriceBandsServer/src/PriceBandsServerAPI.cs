@@ -635,6 +635,9 @@ namespace Prilelia.Sage200.PriceBands.Server
             {
                 try
                 {
+                    AllowableWarnings.DeleteAll(stockItemPrice);
+                    stockItemPrice = new StockItemPrice();
+                    stockItemPrice.PriceBandDbKey = band.PriceBand;
                     stockItemPrice.ItemDbKey = stockItemTypeView.Item;
                     AllowableWarnings.Add(stockItemPrice, typeof(PriceStructureStockItemFreeOfChargeException));
 
@@ -659,7 +662,7 @@ namespace Prilelia.Sage200.PriceBands.Server
                             {
                                 var stockItemPriceInfo = (StockItemPriceInfo)priceHasTable[stockItemPrice.ItemDbKey];
                                 // When the source entry uses the standard price, only the flag is
-                                // copied and Price keeps whatever the shared instance last held.
+                                // copied and Price keeps the default of this item's new instance.
                                 if (stockItemPriceInfo.UseStandard)
                                 {
                                     stockItemPrice.UseStandard = true;
