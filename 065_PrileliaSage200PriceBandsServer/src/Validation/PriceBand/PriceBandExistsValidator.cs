@@ -41,11 +41,8 @@ namespace Prilelia.Sage200.PriceBands.Server.Validation.PriceBand
             // Obtaining Price Band from the database
             var sagePriceBand = _priceBandsSDAO.GetSagePriceBands(priceBandsDTO.Name);
 
-            // Marks the DTO as not new if it exists in the database
-            if (sagePriceBand != null)
-            {
-                priceBandsDTO.IsNew = false;
-            }
+            // Marks the DTO as not new if it exists in the database, and as new otherwise
+            priceBandsDTO.IsNew = sagePriceBand == null;
 
             // IsNew may arrive true from the caller. It is cleared above when the name already
             // exists, so amend permission applies to existing bands.
