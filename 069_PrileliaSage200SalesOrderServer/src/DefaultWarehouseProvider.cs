@@ -41,13 +41,12 @@ namespace Prilelia.Sage200.SalesOrder.Server
         /// <summary>
         /// Retrieves the Default Warehouse.
         /// </summary>
-        /// <param name="warehouseInCaseNull">Not used; <see cref="string.Empty"/> is passed as the fallback value.</param>
+        /// <param name="warehouseInCaseNull">Warehouse code returned when the key has no value.</param>
         /// <returns>String containing Warehouse Code.</returns>
         public string GetDefaultWarehouse(string warehouseInCaseNull)
         {
-            // The argument is ignored; when the key has no value, the fallback is always
-            // string.Empty.
-            return SystemKeyDAO.GetKeyValue(DEFAULT_WAREHOUSE_KEY, string.Empty);
+            // When the key has no value, the given warehouse is returned.
+            return SystemKeyDAO.GetKeyValue(DEFAULT_WAREHOUSE_KEY, warehouseInCaseNull);
         }
 
         /// <summary>
