@@ -121,13 +121,17 @@ namespace Prilelia.Sage200.SalesOrder.Server
             // Existing locks are cleared first so only this order's lock is taken.
             sopCoordinator.LockingCoordinator.LockedItems.Clear();
 
-            LockOrder(sopCoordinator);
+            if (!LockOrder(sopCoordinator))
+            {
+                sopCoordinator.LockingCoordinator.Clear();
+                sopCoordinator.Dispose();
+                return null;
+            }
             return sopCoordinator;
         }
 
         /// <summary>
-        /// The return value is ignored, so printing goes ahead even if some entries could not be
-        /// locked.
+        /// Returns false when some entries could not be locked, and then nothing is printed.
         /// </summary>
         private bool LockOrder(SOPPrintInvCredCoordinator coordinator)
         {
