@@ -28,9 +28,9 @@ namespace Prilelia.Sage200.SalesOrder.Server.Validation.Order
                         continue;
                     }
 
-                    // A Standard line is kept only when its quantity is set and non-zero. A Free
-                    // Text line is always ignored under this rule.
-                    if (line.LineType == LineType.Standard && line.LineQuantity.HasValue && line.LineQuantity.Value != 0)
+                    // A Standard or Free Text line is kept only when its quantity is set and
+                    // non-zero.
+                    if (line.LineQuantity.HasValue && line.LineQuantity.Value != 0)
                     {
                         continue;
                     }
