@@ -20,6 +20,7 @@ namespace Prilelia.Sage200.Server
         /// </summary>
         protected virtual string DefaultCache { get; private set; } = "DefaultCache";
         private Dictionary<CacheLevel, Dictionary<string, Dictionary<string, Object>>> _caches;
+        private readonly object _cacheLock = new object();
 		
         
 		/// <summary>
@@ -155,19 +156,25 @@ namespace Prilelia.Sage200.Server
             if (forceRefresh)
             {
                 cacheValue = await getData(key);
-                if (cache.ContainsKey(key))
+                lock (_cacheLock)
                 {
-                    cache[key] = cacheValue;
-                }
-                else
-                {
-                    cache.Add(key, cacheValue);
+                    if (cache.ContainsKey(key))
+                    {
+                        cache[key] = cacheValue;
+                    }
+                    else
+                    {
+                        cache.Add(key, cacheValue);
+                    }
                 }
             }
             else if (!cache.TryGetValue(key, out cacheValue))
             {
                 cacheValue = await getData(key);
-                cache.Add(key, cacheValue);
+                lock (_cacheLock)
+                {
+                    cache[key] = cacheValue;
+                }
             }
 
             return cacheValue;
