@@ -87,11 +87,13 @@ namespace Prilelia.Sage200.Server.Validation
                     var propMetaData = metaDataList.Where(x => x.KeyRoot == processedType);
                     // Example: baseTypeName "Order" and KeyRoot "Order.Customer" give "Customer".
                     var propName = mdf.KeyRoot.Replace(string.Concat(baseTypeName, "."), "");
-                    var propobj = (T) busObj.GetType().GetProperty(propName)?.GetValue(busObj, null);
+                    var propobj = busObj.GetType().GetProperty(propName)?.GetValue(busObj, null);
                     // An unset nested object is skipped rather than reported.
                     if (propobj == null)
                         continue;
-                    if (CheckObject(propobj, propMetaData, mdf.KeyRoot))
+                    if (propobj is T typedObj
+                        ? CheckObject(typedObj, propMetaData, mdf.KeyRoot)
+                        : CheckNestedObject(busObj, propobj, propMetaData))
                         continue;
                     return false;
                 }
@@ -109,6 +111,22 @@ namespace Prilelia.Sage200.Server.Validation
                     return false;
             }
 
+            return true;
+        }
+
+        private bool CheckNestedObject(T busObj, object nestedObj, IEnumerable<MetaDataField> metaDataList)
+        {
+            var props = GetCachedProperties(nestedObj.GetType());
+            foreach (var mdf in metaDataList)
+            {
+                var objValue = props.FirstOrDefault(pi => pi.Name == mdf.Name)?.GetValue(nestedObj, null);
+                if (!ValidateLength(busObj, objValue, mdf, busObj.SourceId))
+                    return false;
+                if (!ValidateMandatory(busObj, objValue, mdf, busObj.SourceId))
+                    return false;
+                if (!ValidateReadOnly(busObj, objValue, mdf, busObj.SourceId))
+                    return false;
+            }
             return true;
         }
 
