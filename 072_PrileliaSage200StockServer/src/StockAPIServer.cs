@@ -121,11 +121,9 @@ namespace Prilelia.Sage200.Stock.Server
 								// Add new bin
 								if (binItem.IsNew)
 								{
-									// Duplicate check looks only at the first warehouse's bins
-									// (Warehouses[0]), so a bin name already present there is
-									// skipped for every location; a null bin name matches an empty
-									// one.
-									if (!stockItem.Warehouses[0].Bins.Cast<BinItem>().Where(bi => (bi.BinName ?? "") == (binItem.Bin ?? "")).Any())
+									// Duplicate check looks only at this location's own bins; a
+									// null bin name matches an empty one.
+									if (!(locationStockDTO.SageWarehouseItem is WarehouseItem locationWarehouseItem && locationWarehouseItem.Bins.Cast<BinItem>().Where(bi => (bi.BinName ?? "") == (binItem.Bin ?? "")).Any()))
 									{
 										// AllocationPriority.Value throws if a new bin arrives
 										// without a priority.
