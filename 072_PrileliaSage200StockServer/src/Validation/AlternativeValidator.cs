@@ -60,6 +60,17 @@ namespace Prilelia.Sage200.Stock.Server.Validation
 				stockDTO.Alternative4.AlternativeStockItemCode = "";
 				stockDTO.Alternative5.AlternativeStockItemCode = "";
 
+				// Removed from the collection only, so the stored alternatives go when the item
+				// is saved and stay when validation fails or only validates.
+				if (stockItem.AlternativeItems.Count > 0)
+				{
+					stockDTO.IsDirty = true;
+				}
+				for (int i = stockItem.AlternativeItems.Count; i > 0; i--)
+				{
+					stockItem.AlternativeItems.Remove(stockItem.AlternativeItems[i - 1]);
+				}
+
 				return true;
 
 			}
