@@ -77,8 +77,8 @@ namespace Prilelia.Sage200.Stock.Server.Validation.BatchAndSerialNumber
             return true;
         }
         /// <summary>
-        /// Converts the unit name to TimeUnitEnum through the lookup. A blank unit means days, so
-        /// leaving it out on an update resets any other stored unit to days.
+        /// Converts the unit name to TimeUnitEnum through the lookup. A blank unit keeps the
+        /// stored unit, so leaving it out on an update does not change it.
         /// </summary>
         private bool PopulateShelfLifeType(StockItem stockItem, StockDto objectToValidate)
         {
@@ -86,7 +86,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation.BatchAndSerialNumber
 
             if(string.IsNullOrWhiteSpace(objectToValidate.ShelfLifeType))
             {
-                shelfLifeType = TimeUnitEnum.EnumTimeUnitDays;
+                shelfLifeType = stockItem.ShelfLifeType;
             }
             else
             {
