@@ -125,6 +125,8 @@ namespace Prilelia.Sage200.Stock.Server.Validation.BatchAndSerialNumber
                     Sage.Accounting.Application.AllowableWarnings.Add(stockItem, sageException.GetType());
                     return (false, true);
                 }
+
+                throw;
             }
             return (true, false);
         }
