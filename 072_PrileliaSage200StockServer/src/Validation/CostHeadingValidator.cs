@@ -28,6 +28,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
             {
                 var productGroupCollection = MseProductGroupCollectionFactory.Factory.CreateNew();
                 productGroupCollection.Query.Filters.Add(new Filter("ProductGroupID", FilterOperator.Equals, stock.ProductGroup));
+                productGroupCollection.Find();
 
                 if (productGroupCollection.First != null)
                 {
