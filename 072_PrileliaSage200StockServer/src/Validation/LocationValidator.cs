@@ -309,10 +309,10 @@ namespace Prilelia.Sage200.Stock.Server.Validation
 
         private bool ValidateWarehouseLevels(StockDto stockDTO, LocationStockDto locationDTO)
         {
-            // Without a linked Sage warehouse item there is nothing to compare or update, so the
-            // levels pass.
+            // An existing location without a linked Sage warehouse item has nothing to compare or
+            // update, so its levels pass.
             var warehouseItem = locationDTO.SageWarehouseItem as WarehouseItem;
-            if (warehouseItem == null)
+            if (warehouseItem == null && !locationDTO.IsNew)
                 return true;
 
             // The reorder level is applied only to existing warehouses.
