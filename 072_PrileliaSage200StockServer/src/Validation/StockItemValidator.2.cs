@@ -247,10 +247,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation
                             copyFrom.TaxCode = tc.Name;
                             copyFrom.TaxCodeShort = tc.Code;
                         }
-                        // The assignment is redundant on success, but a failed stock unit check
-                        // earlier in this method is overwritten to true here. The caller still
-                        // gets that unit's message.
-                        result = true;
+                        // A failed stock unit check earlier in this method keeps result false.
                     }
                 }
                 catch (TaxCodeMismatchException)
@@ -347,9 +344,15 @@ namespace Prilelia.Sage200.Stock.Server.Validation
             }
             else if (copyFrom.LandedCost.Trim().EndsWith("%"))
             {
-                // double.Parse throws FormatException on text that is not a number. That exception
-                // is not caught by InternalValidate.
-                var landedCostRate = Sage.Common.Helper.NumberHelper.Round(double.Parse(copyFrom.LandedCost.Trim().Replace("%", string.Empty)), 2);
+                // Text that is not a number is reported as a message.
+                double parsedRate;
+                if (!double.TryParse(copyFrom.LandedCost.Trim().Replace("%", string.Empty), out parsedRate))
+                {
+                    MessageParameters = new List<string> { "The landed cost '" + copyFrom.LandedCost + "' is not a valid number." };
+                    AddMessage("Generic");
+                    return false;
+                }
+                var landedCostRate = Sage.Common.Helper.NumberHelper.Round(parsedRate, 2);
                 if (landedCostRate > 999.99)
                 {
                     AddMessage("StockItemValidator.LandedCostPercentageOverLimit");
@@ -365,7 +368,14 @@ namespace Prilelia.Sage200.Stock.Server.Validation
             }
             else
             {
-                var landedCostValue = Sage.Common.Helper.NumberHelper.Round(double.Parse(copyFrom.LandedCost.Trim()), 2);
+                double parsedValue;
+                if (!double.TryParse(copyFrom.LandedCost.Trim(), out parsedValue))
+                {
+                    MessageParameters = new List<string> { "The landed cost '" + copyFrom.LandedCost + "' is not a valid number." };
+                    AddMessage("Generic");
+                    return false;
+                }
+                var landedCostValue = Sage.Common.Helper.NumberHelper.Round(parsedValue, 2);
                 if (landedCostValue > 999999999999.99)
                 {
                     AddMessage("StockItemValidator.LandedValueOverLimit");
