@@ -212,10 +212,13 @@ namespace Prilelia.Sage200.StockTransfers.Server.Validation
 				}
 				finally
 				{
-					// This runs on every pass, so each pass after the first hands BuildSageObject
-					// a null transfer.
-					Sage.Accounting.Application.AllowableWarnings.DeleteAll(Ltm);
-					Ltm = null;
+					// This runs only once the loop ends, so a retry keeps the transfer and its
+					// allowed warnings. The field is cleared without disposing the transfer.
+					if (!recursive)
+					{
+						Sage.Accounting.Application.AllowableWarnings.DeleteAll(Ltm);
+						_ltm = null;
+					}
 				}
 			} while (recursive);
 			return result;
