@@ -40,17 +40,19 @@ namespace Prilelia.Sage200.SupplierPriceList.Server.Validation
 
                 // With deletion on, every existing stock item link for the supplier is removed
                 // before its price list is checked.
+                var deleteValid = true;
                 if (this.DeleteStockItems)
                 {
                     if (!_deleteValidatorGroup.Validate(new ItemToDelete () {Supplier = supplierPriceListDTO.AccountReference, DeleteAllCodes = DeleteStockItems })) 
                     {
                         isValid = false;
+                        deleteValid = false;
                     }
                 }
 
                 // A failed delete stops the whole run at once, so later suppliers are neither
                 // deleted nor validated.
-                if (!isValid)
+                if (!deleteValid)
                 {
                     return isValid;
                 }
