@@ -323,9 +323,8 @@ namespace Prilelia.IxleVo.BOM
         /// </summary>
         public BOMHeaderDTO GetComponentProductDetails(BOMHeaderDTO header)
         {
-            // Takes the first stock row; an empty result throws here instead of reaching the null
-            // check.
-            var stck = this.StockDAO.GetData(header.Warehouse, header.Product)[0];
+            // Takes the first stock row, or null when no stock record matches.
+            var stck = this.StockDAO.GetData(header.Warehouse, header.Product).FirstOrDefault();
             if (stck != null && header.Description == null)
             {
                 // The BMHEADDESC setting chooses between the long and the short stock description.
@@ -351,8 +350,8 @@ namespace Prilelia.IxleVo.BOM
 
 
         /// <summary>
-        /// Deletes the header and then its lines by trailing-space-trimmed key; it always returns
-        /// true, even when either delete throws.
+        /// Deletes the header and then its lines by trailing-space-trimmed key; it returns false
+        /// when either delete throws.
         /// </summary>
         public bool Delete(string warehouse, string product)
         {
@@ -370,7 +369,7 @@ namespace Prilelia.IxleVo.BOM
             }
             catch (Exception)
             {
-
+                return false;
             }
 
             return true;
@@ -391,9 +390,9 @@ namespace Prilelia.IxleVo.BOM
             sqlCmd = ConvertParameterString(sqlCmd, keyParams);
             var detailsFromDB = AdoTemplate.QueryWithRowMapper<BOMDetailDTO>(CommandType.Text, sqlCmd, new BOMDetailMapper(), keyParams).ToList();
 
-            // The lists are compared only when the line counts differ, so a removal offset by an
-            // equal number of additions is not reported.
-            if(detailsFromDB.Count() != header.BOMDetailList.Count())
+            // Every stored line is compared, so a removal offset by an equal number of additions
+            // is still reported.
+            if(detailsFromDB.Count() > 0)
             {
                 foreach (var det in detailsFromDB)
                 {
