@@ -88,7 +88,7 @@ namespace Prilelia.IxleVo.BOM.Validation.Details
                     return false;
                 }
             }
-            else if (result.Count == 0)
+            else if (result.Count == 0 || result[0] == null)
             {
                 return true;
             }
