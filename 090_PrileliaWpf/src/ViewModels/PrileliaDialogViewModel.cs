@@ -82,7 +82,7 @@ namespace Prilelia.Wpf.ViewModels
 
 		#endregion
 
-		public PrileliaDialogViewModel(string caption, string messageText)
+		public PrileliaDialogViewModel(string caption, string messageText) : this()
 		{
 			this.Caption = caption;
 			// Assigned to the field directly, so no change notification is raised for Description
