@@ -103,7 +103,7 @@ namespace Prilelia.Excelerator.Excel
       // from the last name that did resolve. The parent-sheet lookup below depends on that
       // carried-over value.
       Range rng = null;
-      foreach (Name nm in CurrentApplication.Names)
+      foreach (Name nm in CurrentApplication.Names.Cast<Name>().ToList())
       {
         try
         {
