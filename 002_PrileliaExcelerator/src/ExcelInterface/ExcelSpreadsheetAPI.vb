@@ -110,7 +110,7 @@ Partial Public Class ExcelSpreadsheetAPI
     ''' </summary>
     Public Overrides Sub CorrectRangeNames()
         Dim rngTemp As Excel.Range = Nothing
-        For Each objRangeName As Excel.Name In CurrentApplication.Names
+        For Each objRangeName As Excel.Name In CurrentApplication.Names.Cast(Of Excel.Name)().ToList()
             Try
                 rngTemp = objRangeName.RefersToRange
             Catch ex As Exception
@@ -452,7 +452,7 @@ Partial Public Class ExcelSpreadsheetAPI
     ''' </summary>
     Protected Overridable Sub DeleteCopyRanges(sheetName As String)
 
-        For Each currrange As Excel.Name In CurrentApplication.Names
+        For Each currrange As Excel.Name In CurrentApplication.Names.Cast(Of Excel.Name)().ToList()
             On Error Resume Next
             Dim tempBool = currrange.RefersToRange
             Dim rangeNeedsDeletion As Boolean = False
@@ -524,10 +524,10 @@ Partial Public Class ExcelSpreadsheetAPI
                     rngThisRange = currrange.RefersToRange
                     Dim name = currrange.Name
                     ' Mid is 1-based. For example, sheet "Q1 Data" becomes "Q1_Data", and the name
-                    ' "Q1_Data__Qty" yields its first 7 characters, "Q1_Data", which match.
-                    sFixString = Mid(name, lcheck, Len(CheckSheetName(CurrentApplication.ActiveSheet.Name)))
-                    ' Compare the sheet names
-                    If StrComp(sFixString, CheckSheetName(CurrentApplication.ActiveSheet.Name), vbBinaryCompare) = 0 Then
+                    ' "Q1_Data__Qty" yields its first 9 characters, "Q1_Data__", which match.
+                    sFixString = Mid(name, lcheck, Len(CheckSheetName(CurrentApplication.ActiveSheet.Name)) + 2)
+                    ' Compare the sheet names with their "__" separator
+                    If StrComp(sFixString, CheckSheetName(CurrentApplication.ActiveSheet.Name) & "__", vbBinaryCompare) = 0 Then
                         rngDef = New RangeDefinition
                         With rngDef
                             ' This skips the prefix and the two-character separator: start = 7 + 3
@@ -613,11 +613,11 @@ Partial Public Class ExcelSpreadsheetAPI
                     ' Yes I know the names could long and so do not show.
                     ' Yes, the FullName of the name has the sheet within it.
                     ' So lets find them all.
-                    For Each crntName As Excel.Name In ActiveWrkSheet.Application.Names
+                    For Each crntName As Excel.Name In ActiveWrkSheet.Application.Names.Cast(Of Excel.Name)().ToList()
                         Dim sheetNM = CheckSheetName(ActiveWrkSheet.Name)
                         ' The sheet part is everything before the first "__". A name without "__"
-                        ' gives Mid a length of -1, which raises and ends the load.
-                        Dim sSheet = Mid(crntName.Name(), 1, InStr(1, crntName.Name(), "__") - 1)
+                        ' gives an empty sheet part, which matches no sheet.
+                        Dim sSheet = Mid(crntName.Name(), 1, Math.Max(0, InStr(1, crntName.Name(), "__") - 1))
                         If sheetNM = sSheet Then
                             rngThisRange = crntName.RefersToRange
                             rngThisRange.NumberFormat = ""
@@ -916,7 +916,7 @@ Partial Public Class ExcelSpreadsheetAPI
                     rngSelected.HorizontalAlignment = Excel.Constants.xlLeft
                 Case PropertyType.Integer, PropertyType.Decimal
                     If exBasicData.DecimalPlaces = 0 Then
-                        rngSelected.NumberFormat = "0" & ";" & "_ ;" & "-0"
+                        rngSelected.NumberFormat = "0_ ;" & "-0"
                     Else
                         ' For example, DecimalPlaces 2 gives "0.00_ ;-0.00".
                         lString = New String("0"c, exBasicData.DecimalPlaces)
@@ -1443,14 +1443,14 @@ Partial Public Class ExcelSpreadsheetAPI
     End Sub
 
     Protected Overrides Function MoveCellDirection(rows As Integer, columns As Integer) As Boolean
-        If rows > 0 AndAlso CurrentApplication.ActiveCell.Row = 0 Then
+        If rows < 0 AndAlso CurrentApplication.ActiveCell.Row + rows < 1 Then
             Return False
         End If
-        If columns > 0 AndAlso CurrentApplication.ActiveCell.Column = 0 Then
+        If columns < 0 AndAlso CurrentApplication.ActiveCell.Column + columns < 1 Then
             Return False
         End If
 
-        ' Negative values move up or left. An offset past the sheet edge raises from Offset.
+        ' Negative values move up or left; a move before row 1 or column A returns False.
         CurrentApplication.ActiveCell.Offset(rows, columns).Select()
         Return True
     End Function
