@@ -84,12 +84,14 @@ Namespace Prilelia.Excelerator.ExcelInterface
         End Property
 
         Public Sub SaveCopyAs(ByVal newFileName As String) Implements ISpreadsheetIO.SaveCopyAs
-            ' Alerts are off so an overwrite prompt cannot block the save. SaveAs also moves the
-            ' open workbook to the new file name.
+            ' Alerts are off so an overwrite prompt cannot block the save; the open workbook keeps
+            ' its own file name, and alerts come back even if the save throws.
             CurrentApplication.DisplayAlerts = False
-            ActiveWrkBook.SaveAs(newFileName, AccessMode:=Excel.XlSaveAsAccessMode.xlNoChange,
-                                 ConflictResolution:=Excel.XlSaveConflictResolution.xlLocalSessionChanges)
-            CurrentApplication.DisplayAlerts = True
+            Try
+                ActiveWrkBook.SaveCopyAs(newFileName)
+            Finally
+                CurrentApplication.DisplayAlerts = True
+            End Try
         End Sub
 
         Public Function ValidState() As Boolean Implements ISpreadsheetIO.ValidState
@@ -192,7 +194,7 @@ Namespace Prilelia.Excelerator.ExcelInterface
                 Dim rangeObject As Excel.Range = GetExcelRange(rangeName)
 
                 If ActiveWrkSheet.ProtectContents Then
-                    If Convert.ToBoolean(rangeObject.Locked()) Then
+                    If IsDBNull(rangeObject.Locked()) OrElse Convert.ToBoolean(rangeObject.Locked()) Then
                         Exit Sub
                     End If
                 End If
@@ -222,7 +224,7 @@ Namespace Prilelia.Excelerator.ExcelInterface
                 ' The lock and formula tests look at the whole named range, not at cell idx alone.
                 With xlRange
                     If ActiveWrkSheet.ProtectContents Then
-                        If Convert.ToBoolean(.Locked()) Then
+                        If IsDBNull(.Locked()) OrElse Convert.ToBoolean(.Locked()) Then
                             Exit Sub
                         End If
                     End If
@@ -277,9 +279,9 @@ Namespace Prilelia.Excelerator.ExcelInterface
                 For Each area As Object In activeCells.Areas
                     Dim rngCommon As Object = CurrentApplication.Intersect(rng, area)
                     If rngCommon IsNot Nothing AndAlso TypeOf (rngCommon) Is Excel.Range Then
-                        ' The offset uses the area's first row, not the overlap's. For range rows
-                        ' 5 to 10 and area rows 3 to 6, this adds (-1, 2).
-                        Dim rowCount As Integer = (area.Row - rng.Row) + 1
+                        ' The offset uses the overlap's first row. For range rows 5 to 10 and area
+                        ' rows 3 to 6, this adds (1, 2).
+                        Dim rowCount As Integer = (CType(rngCommon, Excel.Range).Row - rng.Row) + 1
                         retList.Add((rowCount, CType(rngCommon, Excel.Range).Rows.Count))
                     End If
                 Next
@@ -295,7 +297,7 @@ Namespace Prilelia.Excelerator.ExcelInterface
         Public Function GetSheetsName() As List(Of String) Implements ISpreadsheetIO.GetSheetsName
             Dim retList As New List(Of String)
 
-            For Each sheet As Excel.Worksheet In CurrentApplication.ActiveWorkbook().Sheets
+            For Each sheet As Excel.Worksheet In CurrentApplication.ActiveWorkbook().Worksheets
                 retList.Add(sheet.Name)
             Next
 
@@ -303,7 +305,12 @@ Namespace Prilelia.Excelerator.ExcelInterface
         End Function
 
         Public Function GetRangeValues(ByVal rangeName As String) As Object(,) Implements ISpreadsheetIO.GetRangeValues
-            Return GetExcelRange(rangeName).Value
+            ' A single-cell range gives a scalar, which is wrapped in a 1-based one-by-one array.
+            Dim value As Object = GetExcelRange(rangeName).Value
+            If TypeOf value Is Object(,) Then Return CType(value, Object(,))
+            Dim oneCell As Object(,) = CType(Array.CreateInstance(GetType(Object), {1, 1}, {1, 1}), Object(,))
+            oneCell(1, 1) = value
+            Return oneCell
         End Function
 
         ''' <summary>
