@@ -1061,7 +1061,7 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
 
         For Each enumName As String In enumNames
             If enumName.ToLower = stringValue.ToLower Then
-                Return [Enum].Parse(enumType, stringValue)
+                Return [Enum].Parse(enumType, enumName)
             End If
         Next
         Throw New ExceleratorException(String.Format("Invalid value {0}.", stringValue))
@@ -2359,7 +2359,7 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
         Dim startOffset As Integer = values.GetLowerBound(1)
         Dim lastValueIndex As Integer = startOffset - 1
         Dim firstCol As Integer = values.GetLowerBound(1)
-        For i As Integer = startOffset To values.GetUpperBound(0) - startOffset
+        For i As Integer = startOffset To values.GetUpperBound(0)
             If values(i, firstCol) IsNot Nothing Then lastValueIndex = i
         Next
         Return lastValueIndex + 1 - values.GetLowerBound(1)
@@ -2414,7 +2414,7 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
         Dim lastValueIndex As Integer = startOffset - 1
         Dim firstCol As Integer = values.GetLowerBound(1)
 
-        Dim loadMax As Integer = values.GetUpperBound(0) - startOffset
+        Dim loadMax As Integer = values.GetUpperBound(0)
         ' belowOffset caps the last array row scanned, and a negative value scans everything;
         ' belowOffset 5 on a 1-based array stops at row 5.
         Dim loopMax As Integer = If(belowOffset >= 0, Math.Min(loadMax, belowOffset), loadMax)
@@ -2444,7 +2444,7 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
 
         Dim firstCol As Integer = values.GetLowerBound(1)
 
-        For i As Integer = offset To values.GetUpperBound(0) - offset
+        For i As Integer = offset To values.GetUpperBound(0)
             Dim currentValue As Object = values(i, firstCol)
             If currentValue IsNot Nothing Then
                 ' Gaps before a value are padded with empty strings and trailing blanks are
