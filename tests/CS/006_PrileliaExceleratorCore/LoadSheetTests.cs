@@ -78,6 +78,19 @@ namespace Prilelia.Tests.ExceleratorCore
         }
 
         [Fact]
+        public void TheKeyRangesExtentCountsItsLastRow()
+        {
+            using (var f = OrderSheet())
+            {
+                // A download appended to the sheet starts one row past this extent.
+                f.Set("C2", "ITEM1"); f.Set("C5", "ITEM4");
+                f.RangeStatusValidator.ValidateRanges();
+
+                Assert.Equal(4, f.SpreadsheetIOAPI.GetRangeExtent(f.SpreadsheetIOAPI.GetKeyRange().RangeName));
+            }
+        }
+
+        [Fact]
         public void ClearAllRangesKeepsHeadersWhenAsked()
         {
             using (var f = OrderSheet())
