@@ -49,5 +49,18 @@ namespace Prilelia.Tests.APICommon
             Assert.True(dirtyOnly.Validate(line));
             Assert.Empty(batch.ErrorList);
         }
+
+        [Fact]
+        public void PassingCriticalValidatorAfterAMinorFailureLetsTheGroupGoOn()
+        {
+            var batch = new TestBatchDTO(1);
+            var line = batch.Lines[0];
+            line.Code = "";
+            var group = new LineGroup(new LineCodeValidator(), new PriceValidator(true), new LineCodeValidator()) { ValidationMode = ValidationMode.Validation };
+
+            Assert.False(group.Validate(line));
+            Assert.False(group.CriticalValidatorFailed);
+            Assert.Equal(new[] { "CodeRequired", "CodeRequired" }, batch.ErrorList.ConvertAll(e => e.MessageId));
+        }
     }
 }
