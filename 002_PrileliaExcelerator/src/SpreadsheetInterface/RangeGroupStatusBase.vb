@@ -187,8 +187,8 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
             ' Reset so a shrinking sheet lowers it. It stays 0 when every group is -1 or 0.
             _largestRangeSize = 0
             ' Groups are walked from the highest index down, and each is compared only with the
-            ' group checked just before it. Example: sizes 4, -1, 6 give no warning, because -1
-            ' suspends the comparison.
+            ' group checked just before it, single-cell groups left out. Example: sizes 4, -1, 6
+            ' give no warning, because -1 suspends the comparison; 4, 1, 4 give none either.
             For index = ExcelMetaData.TransactionGroups.Count - 1 To 0 Step -1
                 Dim x = ExcelMetaData.TransactionGroups.Item(index)
 
@@ -202,7 +202,7 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
                     _largestRangeSize = currentSize
                 End If
 
-                RangeSize = currentSize
+                If currentSize <> 1 Then RangeSize = currentSize
             Next
 
         End Sub
