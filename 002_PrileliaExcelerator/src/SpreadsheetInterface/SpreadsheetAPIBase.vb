@@ -100,6 +100,7 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
             Dim rangeNameToUse As String = String.Empty
             For Each definedName In SpreadsheetIO.DefinedNameList()
                 Dim foundMatchingRange = False
+                Dim suffixMatched = False
                 For Each emd In ExcelMetaData
                     If definedName.EndsWith(emd.RangeName) Then
                         rangeNameToUse = emd.RangeName
@@ -110,11 +111,14 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
                         If multiTabPrefixes.Contains(actualName) Then
                             Exit For
                         Else
-                            unusedRanges.Add(definedName)
-                            Exit For
+                            suffixMatched = True
+                            foundMatchingRange = False
                         End If
                     End If
                 Next
+                If suffixMatched AndAlso Not foundMatchingRange Then
+                    unusedRanges.Add(definedName)
+                End If
 
                 If Not SpreadsheetIO.IsValidRange(definedName) Then
                     unusedRanges.Add(definedName)
