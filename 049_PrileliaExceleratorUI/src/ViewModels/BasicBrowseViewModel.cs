@@ -993,7 +993,7 @@ namespace Prilelia.Excelerator.UI.ViewModels
 
         public ObservableCollection<DataGridColumn> ColumnCollection { get { return _columnCollection; } }
 
-        private ObservableCollection<DataGridColumn> _columnCollection;
+        private ObservableCollection<DataGridColumn> _columnCollection = new ObservableCollection<DataGridColumn>();
         private readonly ObservableCollection<DataGridColumn> _selColumnCollection = new ObservableCollection<DataGridColumn>();
 
         #endregion ' ColumnCollection '
