@@ -64,7 +64,8 @@ namespace Prilelia.IxleVo.BOM
                 {
                     // Delete must run before Insert, or the new header and lines would sit beside
                     // the stored ones for the same warehouse and product.
-                    this.BOMDAO.Delete(item.Warehouse, item.Product);
+                    if (!this.BOMDAO.Delete(item.Warehouse, item.Product))
+                        throw new Exception("Unable to delete the stored bill of materials " + item.Warehouse + " " + item.Product);
                 }                                    
                 this.BOMDAO.Insert(item);
             }
