@@ -8,6 +8,7 @@ using Prilelia.API.Types.Licence;
 using Prilelia.IxleVo.BOM;
 using Prilelia.IxleVo.Common.SageConfiguration;
 using Prilelia.IxleVo.Distribution.Types.ST;
+using Prilelia.IxleVo.Finance.Types;
 using Prilelia.IxleVo.Finance.Types.BOM;
 using Spring.Context.Support;
 using Xunit;
@@ -89,6 +90,25 @@ namespace Prilelia.Tests.IxleVoBOM
             Assert.Equal("0002", saved.RevisionNumber);
             var line = Assert.Single(saved.BOMDetailList);
             Assert.Equal(("WIDGET", 3.0), (line.ComponentCode, line.UsageQuantity.Value));
+        }
+
+        [Fact]
+        public void AComponentSwappedOutIsWarnedOfThoughTheLineCountStays()
+        {
+            // A new bill of GADGET and PAINT is stored for WIDGET; then PAINT gives way to a
+            // second GADGET line, so the bill keeps its two lines.
+            BOMBaseDTO Bill(string secondComponent, EnumLineType secondType, bool ignoreWarnings)
+            {
+                var batch = new BOMBaseDTO { IgnoreAllWarnings = ignoreWarnings };
+                var bill = new BOMHeaderDTO { Warehouse = "01", Product = "WIDGET" };
+                bill.BOMDetailList.Add(new BOMDetailDTO { AssemblyWarehouse = "01", ProductCode = "WIDGET", ComponentWarehouse = "01", ComponentCode = "GADGET", UsageQuantity = 2, SequenceNumber = "0001" });
+                bill.BOMDetailList.Add(new BOMDetailDTO { AssemblyWarehouse = "01", ProductCode = "WIDGET", ComponentWarehouse = "01", ComponentCode = secondComponent, LineType = secondType, UsageQuantity = 1, SequenceNumber = "0002" });
+                batch.BOMHeaderList.Add(bill);
+                return batch;
+            }
+            Assert.Empty(_api.Save(Bill("PAINT", EnumLineType.SM, true)).ErrorList);
+
+            Assert.Contains(_api.Validate(Bill("GADGET", EnumLineType.ST, false)), e => e.MessageId == "DetailCountWarning" && string.Join(",", e.Parameters ?? new string[0]).Contains("PAINT"));
         }
 
         [Fact]
