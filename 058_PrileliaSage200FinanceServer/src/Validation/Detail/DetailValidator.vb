@@ -504,7 +504,7 @@ Namespace Prilelia.Sage200.Finance.Server.Validation.Detail
                     Dim toParse As String
 
                     If isPercent Then
-                        toParse = copyFrom.UnitDiscount.Substring(0, copyFrom.UnitDiscount.Trim.Length - 1)
+                        toParse = copyFrom.UnitDiscount.Trim().Substring(0, copyFrom.UnitDiscount.Trim.Length - 1)
                     Else
                         toParse = copyFrom.UnitDiscount
                     End If
