@@ -98,9 +98,9 @@ Namespace Prilelia.Sage200.Finance.Server.Validation.SOP
                 Return False
             End If
 
-            ' Only an exact "Y" (no trimming, case-sensitive) gives a full payment; anything else,
+            ' Any case of "Y" with surrounding spaces gives a full payment; anything else,
             ' including null, gives a partial payment.
-            If salesOrderDto.FullPayment = "Y" Then
+            If Not String.IsNullOrWhiteSpace(salesOrderDto.FullPayment) AndAlso salesOrderDto.FullPayment.Trim().ToUpper() = "Y" Then
                 sopOrder.PaymentType = SOPOrderPaymentTypeEnum.Full
             Else
                 sopOrder.PaymentType = SOPOrderPaymentTypeEnum.Partial
