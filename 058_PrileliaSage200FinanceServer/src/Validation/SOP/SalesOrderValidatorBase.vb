@@ -451,7 +451,7 @@ Namespace Prilelia.Sage200.Finance.Server.Validation.SOP
                 sopOrder.SOPDocDelAddress.AddressLine4 = salesOrderDto.AddressLine4
             End If
 
-            ' Segmented fields are copied only when the check passes.
+            ' Segmented fields are copied only when the check passes; otherwise validation fails.
             If ValidateSegmentAddressUsage(salesOrderDto, sopOrder) Then
 
                 If Not salesOrderDto.City Is Nothing Then
@@ -470,6 +470,8 @@ Namespace Prilelia.Sage200.Finance.Server.Validation.SOP
                     sopOrder.SOPDocDelAddress.CountryCode.Code = salesOrderDto.CountryCode
                 End If
 
+            Else
+                Return False
             End If
 
             If Not salesOrderDto.DeliveryPostcode Is Nothing Then
