@@ -208,6 +208,22 @@ namespace Prilelia.Tests.OrderServers
             }
         }
 
+        // The full payment flag is read like the other Y/N fields of the sheet.
+        [Fact]
+        public void PaymentWithTheOrderIsFullWhenTheFlagIsALowercaseY()
+        {
+            using (var container = Build(new SalesOrderStandardObjectBindings()))
+            {
+                var api = Api<ISalesOrderAPI>(container);
+                var order = Order("ABB001", Item<SalesOrderItemDTO>("WIDGET", 1, 10m));
+                order.RecordPaymentWithOrder = "Y";
+                order.PaymentMethod = "Cash";
+                order.FullPayment = " y";
+
+                Assert.Equal("Y", ReadBack(api, Post(api, order)).FullPayment);
+            }
+        }
+
         [Fact]
         public void UnlicensedSaveIsRefused()
         {
