@@ -118,6 +118,23 @@ namespace Prilelia.Tests.NLJournalsServer
             }
         }
 
+        // A failing journal fails the batch even when a sound journal follows it.
+        [Fact]
+        public void SoundJournalAfterAFailingOneIsNotPosted()
+        {
+            using (var container = ServerModule.Build(new StandardObjectBindings()))
+            {
+                var api = ServerModule.Api<INLJournalAPI>(container);
+                var unknown = Journal(ServerModule.Unique("Unknown"), null, Line("8888", 10m, null), Line("1200", null, 10m));
+                var sound = Journal(ServerModule.Unique("Sound"), null, Line("4000", 10m, null), Line("1200", null, 10m));
+
+                var saved = (NLJournalBaseDTO)api.Save(Batch(unknown, sound));
+
+                Assert.NotEmpty(saved.ErrorList);
+                Assert.All(saved.NLJournalList, j => Assert.True(string.IsNullOrEmpty(j.Reference)));
+            }
+        }
+
         [Fact]
         public void UnlicencedSaveIsRefused()
         {
