@@ -493,7 +493,9 @@ namespace Prilelia.Sage200.NominalReconciliation.Server
             // NL X Ray call
             if (param.TransactionIDsToDownload != null)
             {
-                results = _nominalAccountSDAO.GetNLTransactionsByID<NominalAccountItemsDetailDTO>(param.TransactionIDsToDownload, param);
+                // An ID with no posted transaction comes back as null and is left out.
+                results = _nominalAccountSDAO.GetNLTransactionsByID<NominalAccountItemsDetailDTO>(param.TransactionIDsToDownload, param)
+                    .Where(x => x != null).ToList();
 
             }
             // NL Account Posted Transactions
