@@ -101,10 +101,12 @@ namespace Prilelia.Tests.NominalReconciliationServer
                 unknown.NominalReconciliationDTOList[0].AccountReference = "8888";
                 unknown = (NominalReconciliationBaseDTO)api.Save(unknown);
                 var over = (NominalReconciliationBaseDTO)api.Save(Session(0, (receipt, -60m, 50m), (receipt, 60m, 50m)));
+                var stranger = (NominalReconciliationBaseDTO)api.Save(Session(0, (receipt, 0m, 50m), (999999, 0m, 0m)));
 
                 Assert.Equal(new[] { "The allocations of session 0 must total zero." }, unbalanced.ErrorList.Select(e => e.Description));
                 Assert.Equal(new[] { "The nominal account 8888 does not exist." }, unknown.ErrorList.Select(e => e.Description));
                 Assert.Equal(new[] { "Transaction " + receipt + " is listed more than once in the session." }, over.ErrorList.Select(e => e.Description));
+                Assert.Equal(new[] { "The outstanding amount of transaction 999999 does not match the amount left to reconcile." }, stranger.ErrorList.Select(e => e.Description));
                 Assert.Equal(before, api.GetNLReconciliationSessions().Count);
                 Assert.Equal(50m, Outstanding(api, receipt));
             }
