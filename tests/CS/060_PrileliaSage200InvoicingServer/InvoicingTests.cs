@@ -72,6 +72,7 @@ namespace Prilelia.Tests.InvoicingServer
             }
         }
 
+        // A number with no invoice is passed over and the rest of the batch still prints.
         [Fact]
         public void PrintedInvoiceIsWrittenAsAReportAndShowsPrinted()
         {
@@ -81,7 +82,7 @@ namespace Prilelia.Tests.InvoicingServer
                 var number = Post(api, Invoice("Invoice", "BRO001", Item<InvoiceItemDTO>("BOLT", 100, 0.1m)));
                 Assert.Contains("SOP Invoice", api.GetInvoicePrintLayouts());
 
-                Assert.True(api.PrintDocument(new PrintDocumentsDTO("SOP Invoice", "SOP Credit Note", false, new List<InvoiceFetchDTO> { new InvoiceFetchDTO(number, "Invoice") })));
+                Assert.True(api.PrintDocument(new PrintDocumentsDTO("SOP Invoice", "SOP Credit Note", false, new List<InvoiceFetchDTO> { new InvoiceFetchDTO("NOSUCH", "Invoice"), new InvoiceFetchDTO(number, "Invoice") })));
 
                 Assert.Contains("DocumentNo=" + number, File.ReadAllText(Report.LastFile));
                 Assert.Equal("Printed", api.GetDocumentPrintStatus(new InvoiceDTO { DocumentNo = number, DocumentType = "Invoice" }));
