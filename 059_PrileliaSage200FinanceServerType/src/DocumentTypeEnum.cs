@@ -12,17 +12,17 @@ namespace Prilelia.Sage200.Finance.Server.Types
         /// Values are set explicitly so each document type keeps the same number even if members
         /// are reordered.
         /// </summary>
-        [DataMember]
+        [EnumMember]
         SalesOrder = 0,
-        [DataMember]
+        [EnumMember]
         SalesInvoice = 1,
-        [DataMember]
+        [EnumMember]
         PurchaseOrder = 2,
-        [DataMember]
+        [EnumMember]
         PurchaseInvoice = 3,
-        [DataMember]
+        [EnumMember]
         CustomerStatement = 4,
-        [DataMember]
+        [EnumMember]
         SalesCreditNotes = 5
     }
 }
