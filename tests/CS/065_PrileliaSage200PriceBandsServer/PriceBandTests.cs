@@ -59,6 +59,13 @@ namespace Prilelia.Tests.PriceBandsServer
                 }
                 api.PopulatePriceBandsDetails(sideBySide);
                 Assert.Equal(new decimal?[] { 10m, 8.5m }, sideBySide.MainPriceBand.PriceBands.Select(b => b.PriceBandDetailList.Single().Price));
+                // A column with no items does not stop the columns after it being filled.
+                var afterEmpty = new PriceBandsBaseDTO { PriceBandType = PriceBandType.SideBySide };
+                afterEmpty.MainPriceBand.PriceBands.Add(new PriceBandsDTO { Name = "Trade" });
+                afterEmpty.MainPriceBand.PriceBands.Add(sideBySide.MainPriceBand.PriceBands[1]);
+                afterEmpty.MainPriceBand.PriceBands[1].PriceBandDetailList.Single().Price = null;
+                api.PopulatePriceBandsDetails(afterEmpty);
+                Assert.Equal(8.5m, afterEmpty.MainPriceBand.PriceBands[1].PriceBandDetailList.Single().Price);
             }
         }
 
@@ -75,6 +82,12 @@ namespace Prilelia.Tests.PriceBandsServer
                 var standard = api.Delete(new List<PriceBandDeleteParameter> { new PriceBandDeleteParameter { Name = "Standard" } }).Single();
 
                 Assert.True(deleted.IsDeleted);
+                // A batch with a failing band deletes nothing, and says so for every band.
+                var kept = StockModule.Unique("Band ");
+                Assert.Empty(api.Save(ListBatch(kept, null, ("WIDGET", 8.5m))).ErrorList);
+                var batch = api.Delete(new List<PriceBandDeleteParameter> { new PriceBandDeleteParameter { Name = kept }, new PriceBandDeleteParameter { Name = "Standard" } });
+                Assert.False(batch[0].IsDeleted);
+                Assert.Single(Download(api, kept));
                 Assert.Empty(Download(api, name));
                 Assert.False(standard.IsDeleted);
                 Assert.Equal("The standard price band cannot be deleted.", standard.ErrorMessage);
