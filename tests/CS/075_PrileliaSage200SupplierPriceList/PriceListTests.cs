@@ -142,6 +142,13 @@ namespace Prilelia.Tests.SupplierPriceListServer
 
                 var unknownSupplier = api.Save(Batch("NOSUCH01", new StockItemSupplierDTO { StockItemCode = items[0] }));
                 Assert.Equal("PriceListSupplierValidator.InvalidSupplier", Assert.Single(unknownSupplier.ErrorList).MessageId);
+
+                // A failing line of one supplier does not stop the next supplier's lines being checked.
+                var twoSuppliers = Batch(supplier, new StockItemSupplierDTO { StockItemCode = "NOSUCHITEM" });
+                var next = new SupplierPriceListDTO { AccountReference = NewSupplierAndItems(1, 4.5m).supplier, SourceId = 2 };
+                next.StockItemSupplierList.Add(new StockItemSupplierDTO { StockItemCode = "NOSUCHITEM", SourceId = 3 });
+                twoSuppliers.SuppliersPriceList.Add(next);
+                Assert.Equal(new[] { 1, 3 }, api.Save(twoSuppliers).ErrorList.Select(e => Convert.ToInt32(e.SourceId)).OrderBy(i => i));
             }
         }
 
