@@ -49,6 +49,15 @@ namespace Prilelia.Tests.PriceBandsServer
                 Assert.Equal(0.08m, prices["BOLT"].Price);
                 Assert.False(prices["BOLT"].UseStandardPrice);
                 Assert.True(prices["GADGET"].UseStandardPrice);
+                // Seeded from the Trade band, which prices WIDGET alone: GADGET does not take
+                // WIDGET's trade price.
+                var seeded = ListBatch(StockModule.Unique("Band "), null, ("BOLT", 0.08m));
+                seeded.PriceBandDetailList[0].SetStartingPrices = "CopyPrices";
+                seeded.PriceBandDetailList[0].PricesFromPriceBand = "Trade";
+                Assert.Empty(api.Save(seeded).ErrorList);
+                var copied = Download(api, seeded.PriceBandDetailList[0].Name).Single().PriceBandDetailList.ToDictionary(d => d.StockItemCode);
+                Assert.Equal(9m, copied["WIDGET"].Price);
+                Assert.NotEqual(9m, copied["GADGET"].Price);
                 // Side by side: the bands of one item next to each other.
                 var sideBySide = new PriceBandsBaseDTO { PriceBandType = PriceBandType.SideBySide };
                 foreach (var band in new[] { "Standard", name })
