@@ -62,6 +62,28 @@ namespace Prilelia.Tests.StockServer
             }
         }
 
+        // A bin new to a second location is added there, though the first location has a bin
+        // of the same name.
+        [Fact]
+        public void AnAddedLocationGetsItsBinWhereTheFirstLocationHasOneOfThatName()
+        {
+            using (var container = StockModule.Build(new StandardObjectBindings()))
+            {
+                var api = StockModule.Api<IStockAPI>(container);
+                var item = StockModule.NewItem(StockModule.Unique("S"));
+                Assert.Empty(((IBusinessAPI)api).Save(StockModule.Batch(item)).ErrorList);
+                var amended = StockModule.NewItem(item.Code);
+                var northern = new LocationStockDto { Warehouse = "Northern", BinItems = new BinList() };
+                northern.BinItems.Add(new BinDTO { Bin = "B1" });
+                amended.Locations.Add(northern);
+
+                Assert.Empty(((IBusinessAPI)api).Save(StockModule.Batch(amended)).ErrorList);
+
+                Assert.Equal(new[] { "Home:B1", "Northern:B1" },
+                    Download(api, item.Code).Locations.SelectMany(l => l.BinItems.Select(b => l.Warehouse + ":" + b.Bin)).OrderBy(b => b));
+            }
+        }
+
         [Fact]
         public void DeleteRemovesAnItemButKeepsOneHoldingStockAndRefusesAnUnknownCode()
         {
@@ -143,6 +165,15 @@ namespace Prilelia.Tests.StockServer
                 var unknownSupplier = StockModule.NewItem(StockModule.Unique("S"));
                 unknownSupplier.Supplier1.AccountReference = "NOSUP";
                 Assert.Equal("SupplierNotValid: 'NOSUP' is not a valid supplier account code", Failure(unknownSupplier));
+                var minimumOverMaximum = StockModule.NewItem(StockModule.Unique("S"));
+                minimumOverMaximum.Locations[0].MinimumLevel = 50;
+                Assert.StartsWith("LocationValidator.MinimumStockValueGreater: ", Failure(minimumOverMaximum));
+                var unknownUnit = StockModule.NewItem(StockModule.Unique("S"));
+                unknownUnit.StockUnit = "Crate";
+                unknownUnit.TaxCode = "Standard rated";
+                ((IBusinessAPI)api).Save(StockModule.Batch(unknownUnit));
+                Assert.Null(Download(api, unknownUnit.Code));
+                Assert.Equal(new[] { "StockItemValidator.InvalidUOM", "StockValidator.InvalidStockUnitException" }, unknownUnit.ErrorList.Select(e => e.MessageId));
             }
         }
     }
