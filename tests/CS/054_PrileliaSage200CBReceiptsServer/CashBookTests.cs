@@ -65,6 +65,23 @@ namespace Prilelia.Tests.CBReceiptsServer
             }
         }
 
+        // The cheque reference goes into the progress text, which is not a format string.
+        [Fact]
+        public void ReceiptWithBracesInItsChequeReferenceIsPosted()
+        {
+            using (var container = ServerModule.Build(new CBReceiptsStandardObjectBindings()))
+            {
+                var api = ServerModule.Api<ICBReceiptsAPI>(container);
+                var receipt = Receipt("1200", ServerModule.Unique("Braces"), ("4000", 100m, "Standard rated", null));
+                receipt.ChequeNo = "CHQ{7}";
+
+                var saved = (CBReceiptBaseDTO)api.Save(Receipts(receipt));
+
+                Assert.Empty(saved.ErrorList);
+                Assert.Equal(new[] { "1200:120", "2200:-20", "4000:-100" }, Posted(receipt.URN.Value));
+            }
+        }
+
         [Fact]
         public void CalculateValuesFillsTheLinesAndTheCheque()
         {
