@@ -133,6 +133,7 @@ namespace Prilelia.Tests.CustomersServer
                     (new CustomerDTO { AccountReference = TraderModule.NewReference('N'), Currency = "GBP" }, "CompanyValidator.BlankName"),
                     (new CustomerDTO { AccountReference = "TOOLONG001", Name = "Long Ltd", Currency = "GBP" }, "InvalidLengthString"),
                     (new CustomerDTO { AccountReference = TraderModule.NewReference('B'), Name = "Band Ltd", Currency = "GBP", PriceBand = "No Such Band" }, "DocumentValidator.InvalidPriceBand"),
+                    (new CustomerDTO { AccountReference = TraderModule.NewReference('A'), Name = "Branch Ltd", Currency = "GBP", HeadOfficeStatus = "IndependentBranch", AssociatedHeadOffice = "NOHEAD" }, "Generic"),
                 };
                 foreach (var (bad, messageId) in cases)
                 {
