@@ -20,5 +20,16 @@ namespace Prilelia.Tests.PriceBandScreens
             row.SelectedPriceBandItem = bands[0];
             Assert.Equal(("Trade", "Trade prices"), (row.Name, row.Description));
         }
+
+        // A list reload clears the bound selection; the row keeps its band.
+        [Fact]
+        public void DownloadRow_ClearedSelection_KeepsTheRowsBand()
+        {
+            var row = new PriceBandDownloadVM { Name = "Trade", PriceBands = new ObservableCollection<PriceBandBrowseDTO> { new PriceBandBrowseDTO("Trade", "Trade prices", "Universal") } };
+
+            row.SelectedPriceBandItem = null;
+
+            Assert.Equal(("Trade", "Trade prices"), (row.Name, row.SelectedPriceBandItem.Description));
+        }
     }
 }
