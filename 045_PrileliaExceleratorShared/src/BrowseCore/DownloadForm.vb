@@ -33,14 +33,14 @@ Namespace Prilelia.Excelerator.Shared.BrowseCore
             Dim radio = New RadioButton() With {
                 .GroupName = "DownloadOptions",
                 .Content = caption,
-                .IsChecked = isChecked,
                 .Margin = New Windows.Thickness(10),
                 .HorizontalAlignment = Windows.HorizontalAlignment.Right,
                 .VerticalAlignment = Windows.VerticalAlignment.Center
             }
-            ' The handler is attached after IsChecked is set, so a radio that starts checked
-            ' raises no Checked here; _downloadClearOption changes only on a later selection.
+            ' The handler is attached before IsChecked is set, so a radio that starts checked
+            ' sets _downloadClearOption too.
             AddHandler radio.Checked, AddressOf OnRadioSelectionChanged
+            radio.IsChecked = isChecked
             Return radio
         End Function
 
@@ -82,6 +82,9 @@ Namespace Prilelia.Excelerator.Shared.BrowseCore
                 Dim storedValue = My.Settings.DefaultDownloadOption
                 ' A blank or missing setting starts with the clear-before-download option.
                 If String.IsNullOrWhiteSpace(storedValue) Then storedValue = ClearCaption
+                ' The setting holds the option's number; it is matched by the option's caption.
+                If storedValue = CStr(DownloadClearOption.Append) Then storedValue = AppendCaption
+                If storedValue = CStr(DownloadClearOption.AppendFromCurrent) Then storedValue = AppendFromCurrentCaption
                 With actionsPanel.Children
                     .Add(CreateOpt(ClearCaption, storedValue))
                     .Add(CreateOpt(AppendCaption, storedValue))
