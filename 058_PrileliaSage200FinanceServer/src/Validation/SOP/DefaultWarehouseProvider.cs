@@ -24,11 +24,11 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP
         }
 
         /// <summary>
-        /// The parameter is not used. A missing key returns an empty string instead.
+        /// A missing key returns the warehouse given.
         /// </summary>
         public string GetDefaultWarehouse(string warehouseInCaseNull)
         {
-            return _systemKeyDao.GetKeyValue(DEFAULT_WAREHOUSE_KEY, string.Empty);
+            return _systemKeyDao.GetKeyValue(DEFAULT_WAREHOUSE_KEY, warehouseInCaseNull);
         }
 
         /// <summary>
