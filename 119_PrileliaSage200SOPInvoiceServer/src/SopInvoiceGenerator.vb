@@ -173,7 +173,11 @@ Friend Class SopInvoiceGenerator
         coordinator.OrderNumberTo = documentNumber
         coordinator.DoPrintInvoices = True
         coordinator.ApplyFilters()
-        LockOrder(coordinator)
+        If Not LockOrder(coordinator) Then
+            coordinator.LockingCoordinator.Clear()
+            coordinator.Dispose()
+            Return Nothing
+        End If
         Return coordinator
     End Function
 
