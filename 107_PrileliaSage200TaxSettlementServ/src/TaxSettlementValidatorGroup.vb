@@ -136,7 +136,7 @@ ByVal creditNoteAmountAssignmentGroup As CreditNoteAmountAssignmentGroup
             For Each detailDTO In traderDTO.AllocationDetails
                 ' Detail progress is appended to the account message, for example "Validating
                 ' reference R (2/3). Validating detail 1/4".
-                SetProgress(String.Format(traderAllocationProgressMessage + ". Validating detail {0}/{1}", traderDetalAllocationCount, traderDetailCount))
+                SetProgress(traderAllocationProgressMessage + String.Format(". Validating detail {0}/{1}", traderDetalAllocationCount, traderDetailCount))
                 traderDetalAllocationCount += 1
 
 
