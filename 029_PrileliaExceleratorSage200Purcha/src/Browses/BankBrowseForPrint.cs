@@ -18,7 +18,7 @@ namespace Prilelia.Excelerator.Sage200.PurchaseLedgerAllocation.Browses
     {
         private readonly ILedgerAllocationAPI _purchaseLedgerAllocationAPI;
 
-        private List<string> _banks;
+        private List<string> _banks = new List<string>();
 
         public BankBrowseForPrint(ILedgerAllocationAPI purchaseLedgerAllocationAPI, IBrowseExceleratorBaseParams browseExceleratorBaseParams) : base(browseExceleratorBaseParams)
         {
