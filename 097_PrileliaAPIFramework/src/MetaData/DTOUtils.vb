@@ -151,11 +151,12 @@ Namespace MetaData
                             Dim pd As DTOFieldArrayAttribute = CType(dtoAttr, DTOFieldArrayAttribute)
 
                             Dim l As Integer = pd.ArrayLength
-                            If modifyArraySizes IsNot Nothing Then
-                                ' The lookup key is the root type name plus the property name, for
-                                ' example "Order.Lines". For a nested complex type the root
-                                ' already contains a dot, giving "Order.Address.Lines".
-                                modifyArraySizes.TryGetValue(rootTypeName & "." & pr.Name, l)
+                            ' The lookup key is the root type name plus the property name, for
+                            ' example "Order.Lines". For a nested complex type the root
+                            ' already contains a dot, giving "Order.Address.Lines". Without an
+                            ' entry the attribute's length stays.
+                            If modifyArraySizes IsNot Nothing AndAlso modifyArraySizes.ContainsKey(rootTypeName & "." & pr.Name) Then
+                                l = modifyArraySizes(rootTypeName & "." & pr.Name)
                             End If
                             Dim mddef As MetaDataField = New MetaDataField(transactionLevel, 0, "", False, False, baseName, pr.Name, PropertyType.Array, False, False, 0)
 
@@ -576,12 +577,16 @@ Namespace MetaData
                 currentStack.Add("Count")
                 results.Add(New DTOCompareResultItem(0, collNew.Count, currentStack))
             ElseIf collNew IsNot Nothing AndAlso collExisting IsNot Nothing AndAlso collNew.Count <> collExisting.Count Then
-                ' Here only the "Array type:" entry is on the path. The property name and "Count"
-                ' are not added as they are in the branches above.
+                currentStack.Add(propInf.Name)
+                currentStack.Add("Count")
                 results.Add(New DTOCompareResultItem(collExisting.Count, collNew.Count, currentStack))
             ElseIf collNew IsNot Nothing AndAlso collExisting IsNot Nothing Then
-                Dim dtoResults As List(Of DTOCompareResultItem) = DTOUtils.CompareMergeDTO(collExisting.Count, collNew, currentStack, ignoreProperties)
-                results.AddRange(dtoResults)
+                ' Arrays of one length are compared element by element.
+                Dim posCtr As Integer = 0
+                For Each objExisting In collExisting
+                    results.AddRange(DTOUtils.CompareMergeDTO(objExisting, collNew.Cast(Of Object)()(posCtr), currentStack, ignoreProperties))
+                    posCtr += 1
+                Next
             End If
 
             Return results
