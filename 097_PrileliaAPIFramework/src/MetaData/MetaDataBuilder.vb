@@ -110,6 +110,7 @@ Namespace MetaData
             Dim setter As MetaDataField = New MetaDataField(GetLevel(Of T), 0, "", False, False, GetType(T).Name, Utils.GetKey(expression.Body), PropertyType.Array, False, False, 0)
             setter.TransactionLevel = GetLevel(Of T)
             setter.ArrayLength = size
+            setter.DataLength = dataLength
             ' The array field goes into the main field list. Its ArrayMetaData is also kept in
             ' ArrayMetaDataList, where the code generator looks it up by key.
             _metaDataDefinition.Add(setter)
