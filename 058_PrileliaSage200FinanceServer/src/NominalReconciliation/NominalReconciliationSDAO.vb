@@ -337,8 +337,8 @@ Namespace Prilelia.Sage200.Finance.Server.NominalReconciliation
             ' A given set of transaction IDs takes precedence over loading every transaction for
             ' the account.
             If browseDataService.TransactionIDsToDownload IsNot Nothing Then
-                'get the transaction by the id
-                coreList = (New NominalAccountSDAO).GetNLTransactionsByID(Of NominalAccountItemsDetailDTO)(browseDataService.TransactionIDsToDownload, browseDataService)
+                'get the transaction by the id; an ID with no posted transaction comes back as Nothing and is left out
+                coreList = (New NominalAccountSDAO).GetNLTransactionsByID(Of NominalAccountItemsDetailDTO)(browseDataService.TransactionIDsToDownload, browseDataService).Where(Function(x) x IsNot Nothing).ToList()
 
             Else
                 'get the transacitons by the GL Code.
