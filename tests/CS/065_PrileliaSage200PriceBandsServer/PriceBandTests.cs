@@ -49,6 +49,15 @@ namespace Prilelia.Tests.PriceBandsServer
                 Assert.Equal(0.08m, prices["BOLT"].Price);
                 Assert.False(prices["BOLT"].UseStandardPrice);
                 Assert.True(prices["GADGET"].UseStandardPrice);
+                // Seeded from the Trade band, which prices WIDGET alone: GADGET does not take
+                // WIDGET's trade price.
+                var seeded = ListBatch(StockModule.Unique("Band "), null, ("BOLT", 0.08m));
+                seeded.PriceBandDetailList[0].SetStartingPrices = "CopyPrices";
+                seeded.PriceBandDetailList[0].PricesFromPriceBand = "Trade";
+                Assert.Empty(api.Save(seeded).ErrorList);
+                var copied = Download(api, seeded.PriceBandDetailList[0].Name).Single().PriceBandDetailList.ToDictionary(d => d.StockItemCode);
+                Assert.Equal(9m, copied["WIDGET"].Price);
+                Assert.NotEqual(9m, copied["GADGET"].Price);
                 // Side by side: the bands of one item next to each other.
                 var sideBySide = new PriceBandsBaseDTO { PriceBandType = PriceBandType.SideBySide };
                 foreach (var band in new[] { "Standard", name })
@@ -59,6 +68,13 @@ namespace Prilelia.Tests.PriceBandsServer
                 }
                 api.PopulatePriceBandsDetails(sideBySide);
                 Assert.Equal(new decimal?[] { 10m, 8.5m }, sideBySide.MainPriceBand.PriceBands.Select(b => b.PriceBandDetailList.Single().Price));
+                // A column with no items does not stop the columns after it being filled.
+                var afterEmpty = new PriceBandsBaseDTO { PriceBandType = PriceBandType.SideBySide };
+                afterEmpty.MainPriceBand.PriceBands.Add(new PriceBandsDTO { Name = "Trade" });
+                afterEmpty.MainPriceBand.PriceBands.Add(sideBySide.MainPriceBand.PriceBands[1]);
+                afterEmpty.MainPriceBand.PriceBands[1].PriceBandDetailList.Single().Price = null;
+                api.PopulatePriceBandsDetails(afterEmpty);
+                Assert.Equal(8.5m, afterEmpty.MainPriceBand.PriceBands[1].PriceBandDetailList.Single().Price);
             }
         }
 
@@ -75,6 +91,12 @@ namespace Prilelia.Tests.PriceBandsServer
                 var standard = api.Delete(new List<PriceBandDeleteParameter> { new PriceBandDeleteParameter { Name = "Standard" } }).Single();
 
                 Assert.True(deleted.IsDeleted);
+                // A batch with a failing band deletes nothing, and says so for every band.
+                var kept = StockModule.Unique("Band ");
+                Assert.Empty(api.Save(ListBatch(kept, null, ("WIDGET", 8.5m))).ErrorList);
+                var batch = api.Delete(new List<PriceBandDeleteParameter> { new PriceBandDeleteParameter { Name = kept }, new PriceBandDeleteParameter { Name = "Standard" } });
+                Assert.False(batch[0].IsDeleted);
+                Assert.Single(Download(api, kept));
                 Assert.Empty(Download(api, name));
                 Assert.False(standard.IsDeleted);
                 Assert.Equal("The standard price band cannot be deleted.", standard.ErrorMessage);
