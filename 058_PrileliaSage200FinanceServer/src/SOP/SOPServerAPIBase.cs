@@ -66,7 +66,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
     {
       // Stays false on every early return and on exceptions, so the finally block cancels and
       // discards the Sage objects; it becomes true only after a successful commit.
-      bool flag = false;
+      bool saved = false;
       try
       {
         // Validation cleanup is requested here, but in Save mode validation only cleans up on an
@@ -78,7 +78,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
           using (PersistentObjectTransaction objectTransaction = new PersistentObjectTransaction(RollbackStorageType.InMemory))
           {
             int count = ((System.Collections.ICollection) batchDTO.Children).Count;
-            int num1 = 1;
+            int position = 1;
             // Ignored children are skipped for progress and saving, but the total passed to the
             // progress message still counts them, so the message can show, for example, 3 of 5
             // when two were ignored.
@@ -87,8 +87,8 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
               if (!child.IsIgnored)
               {
                 SOPOrderReturn sageObject = (SOPOrderReturn) child.SageObject;
-                this.EventPublisher.Publish((object) new ShowProgressEvent(this.GetProgressMessage(child, num1, count)));
-                ++num1;
+                this.EventPublisher.Publish((object) new ShowProgressEvent(this.GetProgressMessage(child, position, count)));
+                ++position;
                 // A handler vetoing the save start abandons the whole batch, not just this order;
                 // every child is cancelled before returning.
                 if (!this.RaiseSaveStartEvent(this.CurrentModule, (MainBusinessDTO) child))
@@ -108,7 +108,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
                 {
                   // Returning here skips the commit, so earlier orders in the same batch are
                   // rolled back too.
-                  flag = false;
+                  saved = false;
                   return batchDTO;
                 }
                 this.InternalSaveSalesItem(sageObject, child);
@@ -131,7 +131,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
                 // now on hold or its hold flag is unknown.
                 if (!child.IsStatusChanged || child.IsOrderOnHold == false)
                 {
-                  bool flag2 = false;
+                  bool linesMoved = false;
                   foreach (SalesOrderItemDTO salesOrderItemDTO in (System.Collections.IEnumerable) child.Children)
                   {
                     if (!salesOrderItemDTO.IsDeleted && !salesOrderItemDTO.IsIgnored)
@@ -139,27 +139,27 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
                       // The sequence number is one-based while the collection index is zero-based:
                       // a line with sequence 3 belongs at index 2, so it is moved only if it
                       // currently sits elsewhere.
-                      int num2 = ((Sage.ObjectStore.PersistentObjectCollection) sageObject.Lines).IndexOf((object) salesOrderItemDTO.SageObject);
-                      if (num2 >= 0)
+                      int currentIndex = ((Sage.ObjectStore.PersistentObjectCollection) sageObject.Lines).IndexOf((object) salesOrderItemDTO.SageObject);
+                      if (currentIndex >= 0)
                       {
                         int? lineSequenceNumber = salesOrderItemDTO.LineSequenceNumber;
                         // Moves run in DTO order, so each move can shift lines already placed; the
                         // result matches the requested numbers only when they form a consistent
                         // 1..n set.
-                        if (lineSequenceNumber.HasValue && lineSequenceNumber.Value > 0 && lineSequenceNumber.Value - 1 != num2)
+                        if (lineSequenceNumber.HasValue && lineSequenceNumber.Value > 0 && lineSequenceNumber.Value - 1 != currentIndex)
                         {
                           SOPOrderReturnLines lines = sageObject.Lines;
-                          int oldIndex = num2;
+                          int oldIndex = currentIndex;
                           int newIndex = lineSequenceNumber.Value - 1;
                           ((Sage.ObjectStore.PersistentObjectCollection) lines).Move(oldIndex, newIndex);
-                          flag2 = true;
+                          linesMoved = true;
                         }
                       }
                     }
                   }
                   // The order is posted again only when at least one line moved, so the new order
                   // is persisted.
-                  if (flag2)
+                  if (linesMoved)
                     sageObject.Post();
                 }
                 this.RaiseSaveEndEvent(this.CurrentModule, (MainBusinessDTO) child);
@@ -173,7 +173,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
               if (!child.IsIgnored)
                 child.IsSaved = true;
             }
-            flag = true;
+            saved = true;
           }
         }
         return batchDTO;
@@ -183,7 +183,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
         // Runs on every exit path; after a commit it only releases locks and objects, otherwise it
         // also discards unsaved Sage changes.
         if (batchDTO != null)
-          this.CleanUp(batchDTO.Children, !flag, true);
+          this.CleanUp(batchDTO.Children, !saved, true);
       }
     }
 
@@ -384,7 +384,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
       ((ValidatorBase) this.SalesOrderValidatorGroup).ValidationMode = validationMode;
       // Invalid orders do not throw; their errors are collected in the DTO. This method cleans up
       // only when an exception occurs, and the exception is then rethrown.
-      bool flag = true;
+      bool allValid = true;
       try
       {
         ((SalesOrderBaseDTOBase) baseDto).OrderTypeDesc = this.OrderTypeDesc;
@@ -392,12 +392,12 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
         foreach (object child in (System.Collections.IEnumerable) baseDto.Children)
         {
           if (!this.ValidateSingleItem((SalesOrderDTOBase) child))
-            flag = false;
+            allValid = false;
         }
       }
       catch (Exception)
       {
-        if (doCleanup && (!flag || validationMode != ValidationMode.Save))
+        if (doCleanup && (!allValid || validationMode != ValidationMode.Save))
           this.CleanUp(baseDto.Children, true, true);
         throw;
       }
