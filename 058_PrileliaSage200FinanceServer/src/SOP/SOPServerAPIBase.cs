@@ -77,21 +77,21 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
         {
           using (PersistentObjectTransaction objectTransaction = new PersistentObjectTransaction(RollbackStorageType.InMemory))
           {
-            int count = ((System.Collections.ICollection) batchDTO.Children).Count;
+            int count = batchDTO.Children.Count;
             int position = 1;
             // Ignored children are skipped for progress and saving, but the total passed to the
             // progress message still counts them, so the message can show, for example, 3 of 5
             // when two were ignored.
-            foreach (SalesOrderDTOBase child in (System.Collections.IEnumerable) batchDTO.Children)
+            foreach (SalesOrderDTOBase child in batchDTO.Children)
             {
               if (!child.IsIgnored)
               {
                 SOPOrderReturn sageObject = (SOPOrderReturn) child.SageObject;
-                this.EventPublisher.Publish((object) new ShowProgressEvent(this.GetProgressMessage(child, position, count)));
+                this.EventPublisher.Publish(new ShowProgressEvent(this.GetProgressMessage(child, position, count)));
                 ++position;
                 // A handler vetoing the save start abandons the whole batch, not just this order;
                 // every child is cancelled before returning.
-                if (!this.RaiseSaveStartEvent(this.CurrentModule, (MainBusinessDTO) child))
+                if (!this.RaiseSaveStartEvent(this.CurrentModule, child))
                 {
                   this.CleanUp(batchDTO.Children, true, true);
                   return batchDTO;
@@ -112,19 +112,19 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
                   return batchDTO;
                 }
                 this.InternalSaveSalesItem(sageObject, child);
-                BusinessAPI.Logger.Info((object) this.LogMessage(this.OrderTypeDesc + ":" + sageObject.DocumentNo + " for account:" + sageObject.Customer.Reference + " created."));
+                BusinessAPI.Logger.Info(this.LogMessage(this.OrderTypeDesc + ":" + sageObject.DocumentNo + " for account:" + sageObject.Customer.Reference + " created."));
                 // Compares the exact runtime type name, so subclasses of SalesOrderDTO do not get
                 // their customised line data saved.
                 if (child.GetType().Name == "SalesOrderDTO")
                   this.SaveCustomisedData((SalesOrderDTO) child);
                 child.DocumentNo = sageObject.DocumentNo;
                 // Each saved line takes back the net and tax Sage worked out, for the sheet.
-                foreach (SalesOrderItemDTO salesOrderItemDTO in (System.Collections.IEnumerable) child.Children)
+                foreach (SalesOrderItemDTO salesOrderItemDTO in child.Children)
                 {
                   if (salesOrderItemDTO.SageObject is SOPOrderReturnLine line)
                   {
-                    salesOrderItemDTO.LineNet = new decimal?(line.LineTotalValue);
-                    salesOrderItemDTO.LineTaxValue = new decimal?(line.LineTaxValue);
+                    salesOrderItemDTO.LineNet = line.LineTotalValue;
+                    salesOrderItemDTO.LineTaxValue = line.LineTaxValue;
                   }
                 }
                 // Line reordering is skipped only when the hold status changed and the order is
@@ -132,7 +132,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
                 if (!child.IsStatusChanged || child.IsOrderOnHold == false)
                 {
                   bool linesMoved = false;
-                  foreach (SalesOrderItemDTO salesOrderItemDTO in (System.Collections.IEnumerable) child.Children)
+                  foreach (SalesOrderItemDTO salesOrderItemDTO in child.Children)
                   {
                     if (!salesOrderItemDTO.IsDeleted && !salesOrderItemDTO.IsIgnored)
                     {
@@ -148,10 +148,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
                         // 1..n set.
                         if (lineSequenceNumber.HasValue && lineSequenceNumber.Value > 0 && lineSequenceNumber.Value - 1 != currentIndex)
                         {
-                          SOPOrderReturnLines lines = sageObject.Lines;
-                          int oldIndex = currentIndex;
-                          int newIndex = lineSequenceNumber.Value - 1;
-                          ((Sage.ObjectStore.PersistentObjectCollection) lines).Move(oldIndex, newIndex);
+                          ((Sage.ObjectStore.PersistentObjectCollection) sageObject.Lines).Move(currentIndex, lineSequenceNumber.Value - 1);
                           linesMoved = true;
                         }
                       }
@@ -162,13 +159,13 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
                   if (linesMoved)
                     sageObject.Post();
                 }
-                this.RaiseSaveEndEvent(this.CurrentModule, (MainBusinessDTO) child);
+                this.RaiseSaveEndEvent(this.CurrentModule, child);
               }
             }
             // Nothing is written until this commit; any return or exception before it leaves the
             // transaction uncommitted and the finally block discards every order in the batch.
             objectTransaction.Commit();
-            foreach (SalesOrderDTOBase child in (System.Collections.IEnumerable) batchDTO.Children)
+            foreach (SalesOrderDTOBase child in batchDTO.Children)
             {
               if (!child.IsIgnored)
                 child.IsSaved = true;
@@ -197,7 +194,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
       {
         if (salesOrderItemDto.LineType == LineType.StandardItem && salesOrderItemDto.PluginSageObjects != null && salesOrderItemDto.PluginSageObjects.Count != 0)
         {
-          object obj = salesOrderItemDto.PluginSageObjects.FirstOrDefault<object>((Func<object, bool>) (p => p is CustomerCode));
+          object obj = salesOrderItemDto.PluginSageObjects.FirstOrDefault(p => p is CustomerCode);
           if (obj == null)
             return;
           // The custom stock code table may not exist, so the save is silently skipped in that
@@ -219,7 +216,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
     /// </summary>
     protected virtual bool CallTraceabilityValidator(SalesOrderDTOBase item)
     {
-      return this._traceableWarningValidator.Validate((BusinessDTO) item);
+      return this._traceableWarningValidator.Validate(item);
     }
 
     /// <summary>
@@ -231,11 +228,11 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
       try
       {
         this.SaveLines(sopOrder);
-        if (((object) sopOrder).GetType() == typeof (SOPOrder))
+        if (sopOrder.GetType() == typeof (SOPOrder))
           ((SOPOrder) sopOrder).Post(true, true);
-        if (((object) sopOrder).GetType() == typeof (SOPQuote))
+        if (sopOrder.GetType() == typeof (SOPQuote))
           ((SOPQuote) sopOrder).Post(true);
-        if (((object) sopOrder).GetType() == typeof (SOPReturn))
+        if (sopOrder.GetType() == typeof (SOPReturn))
           ((SOPReturn) sopOrder).Post(true);
         // The status is changed only after posting and only from Live to OnHold or OnHold to Live;
         // other statuses are left unchanged. OnHold must be non-null here or ToUpper throws.
@@ -250,7 +247,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
       }
       catch (CustomerHasExceededCreditLimitException)
       {
-        salesOrderDto.IsOrderOnHold = new bool?(true);
+        salesOrderDto.IsOrderOnHold = true;
       }
     }
 
@@ -309,7 +306,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
           sageObject.IsDirty = false;
           if (sageObject.IsNew)
             sageObject.Discard();
-          foreach (SalesOrderItemDTO child in (System.Collections.IEnumerable) salesOrder.Children)
+          foreach (SalesOrderItemDTO child in salesOrder.Children)
           {
             if (child.SageObject != null)
             {
@@ -355,7 +352,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
         {
         }
         sageObject.Dispose();
-        salesOrder.SageObject = (object) null;
+        salesOrder.SageObject = null;
       }
     }
     /// <summary>
@@ -363,7 +360,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
     /// </summary>
     protected bool ValidateSingleItem(SalesOrderDTOBase orderDto)
     {
-      if (!this.RaiseValidationStartEvent(this.CurrentModule, (MainBusinessDTO) orderDto))
+      if (!this.RaiseValidationStartEvent(this.CurrentModule, orderDto))
         return false;
       // Prefixes each message with the context of the order's document number.
       this.SalesOrderValidatorGroup.GroupMessageID = "OrderBaseContext";
@@ -371,8 +368,8 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
       {
         orderDto.DocumentNo
       };
-      bool val = this.SalesOrderValidatorGroup.Validate((BusinessDTO) orderDto);
-      this.RaiseValidationEndEvent(this.CurrentModule, (MainBusinessDTO) orderDto);
+      bool val = this.SalesOrderValidatorGroup.Validate(orderDto);
+      this.RaiseValidationEndEvent(this.CurrentModule, orderDto);
       return val;
     }
 
@@ -381,15 +378,15 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
       ValidationMode validationMode,
       bool doCleanup)
     {
-      ((ValidatorBase) this.SalesOrderValidatorGroup).ValidationMode = validationMode;
+      this.SalesOrderValidatorGroup.ValidationMode = validationMode;
       // Invalid orders do not throw; their errors are collected in the DTO. This method cleans up
       // only when an exception occurs, and the exception is then rethrown.
       bool allValid = true;
       try
       {
         ((SalesOrderBaseDTOBase) baseDto).OrderTypeDesc = this.OrderTypeDesc;
-        ((ValidatorBase) this.SalesOrderValidatorGroup).ValidationMode = validationMode;
-        foreach (object child in (System.Collections.IEnumerable) baseDto.Children)
+        this.SalesOrderValidatorGroup.ValidationMode = validationMode;
+        foreach (object child in baseDto.Children)
         {
           if (!this.ValidateSingleItem((SalesOrderDTOBase) child))
             allValid = false;
@@ -419,7 +416,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
     {
       if (!this.Save((MainBusinessDTO) batchDTO).HasErrorsOrCancelledWarnings)
       {
-        foreach (SalesOrderDTOBase child in (System.Collections.IEnumerable) ((SalesOrderBaseDTOBase) batchDTO).Children)
+        foreach (SalesOrderDTOBase child in ((SalesOrderBaseDTOBase) batchDTO).Children)
         {
           SOPOrders sopOrders = new SOPOrders();
           ((Sage.ObjectStore.PersistentObjectCollection) sopOrders).Query.Filters.Add(new Filter("DocumentNo", (object) child.DocumentNo));
@@ -458,10 +455,10 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
     public virtual SalesOrderBaseDTOBase CalculatePricesOnly(
       SalesOrderBaseDTOBase batchDTO)
     {
-      foreach (SalesOrderDTOBase child in (System.Collections.IEnumerable) batchDTO.Children)
+      foreach (SalesOrderDTOBase child in batchDTO.Children)
       {
-        SOPOrderReturn sopOrderReturn = this.GetSageObjectForCalculatePrices((OrderDTO) child);
-        foreach (SalesOrderItemDTO salesOrderItemDto in (System.Collections.IEnumerable) child.Children)
+        SOPOrderReturn sopOrderReturn = this.GetSageObjectForCalculatePrices(child);
+        foreach (SalesOrderItemDTO salesOrderItemDto in child.Children)
         {
           SOPOrderReturnLine sageObject = (SOPOrderReturnLine) salesOrderItemDto.SageObject;
           ((Sage.ObjectStore.PersistentObjectCollection) sopOrderReturn.Lines).Add((object) sageObject);
@@ -470,20 +467,20 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
         AllowableWarnings.Add((object) sopOrderReturn, typeof (Ex20235Exception));
         AllowableWarnings.Add((object) sopOrderReturn, typeof (Ex20301Exception));
         this.ConfirmForCalculatePrices(sopOrderReturn);
-        foreach (SalesOrderItemDTO salesOrderItemDto in (System.Collections.IEnumerable) child.Children)
+        foreach (SalesOrderItemDTO salesOrderItemDto in child.Children)
         {
           SOPOrderReturnLine sageObject = (SOPOrderReturnLine) salesOrderItemDto.SageObject;
-          ((OrderStandardItemDTO) salesOrderItemDto).LineTaxValue = new decimal?(sageObject.LineTaxValue);
-          ((OrderStandardItemDTO) salesOrderItemDto).LineNet = new decimal?(sageObject.LineTotalValue);
-          ((OrderStandardItemDTO) salesOrderItemDto).LineGross = new decimal?(sageObject.LineTotalValue + sageObject.LineTaxValue);
+          ((OrderStandardItemDTO) salesOrderItemDto).LineTaxValue = sageObject.LineTaxValue;
+          ((OrderStandardItemDTO) salesOrderItemDto).LineNet = sageObject.LineTotalValue;
+          ((OrderStandardItemDTO) salesOrderItemDto).LineGross = sageObject.LineTotalValue + sageObject.LineTaxValue;
           ((OrderFreeTextDTO) salesOrderItemDto).UnitDiscount = Conversions.ToString(
             !string.IsNullOrWhiteSpace(((OrderFreeTextDTO) salesOrderItemDto).UnitDiscount) && ((OrderFreeTextDTO) salesOrderItemDto).UnitDiscount.EndsWith("%") ? 
               (object) ((OrderFreeTextDTO) salesOrderItemDto).UnitDiscount : (object)sageObject.UnitDiscountValue);
-          ((OrderFreeTextDTO) salesOrderItemDto).UnitCost = new decimal?(sageObject.CostPrice);
-          ((OrderFreeTextDTO) salesOrderItemDto).UnitPrice = new decimal?(sageObject.UnitSellingPrice);
+          ((OrderFreeTextDTO) salesOrderItemDto).UnitCost = sageObject.CostPrice;
+          ((OrderFreeTextDTO) salesOrderItemDto).UnitPrice = sageObject.UnitSellingPrice;
           ((OrderFreeTextDTO) salesOrderItemDto).Unit = sageObject.SellingUnitDescription;
           ((OrderFreeTextDTO) salesOrderItemDto).SellingPriceUnit = sageObject.PricingUnitDescription;
-          ((OrderStandardItemDTO) salesOrderItemDto).SellingUnitWeight = new decimal?(sageObject.SellingUnitWeight);
+          ((OrderStandardItemDTO) salesOrderItemDto).SellingUnitWeight = sageObject.SellingUnitWeight;
         }
       }
       return batchDTO;
@@ -506,10 +503,10 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
           IgnoreById = true
         });
         // Validation does not clean up here because the finally block always does it.
-        if (this.SalesOrderInternalValidate((MainBusinessDTO) baseDto, ValidationMode.Calculate, false).ErrorList.Count == 0)
+        if (this.SalesOrderInternalValidate(baseDto, ValidationMode.Calculate, false).ErrorList.Count == 0)
           baseDto = this.CalculatePricesOnly(baseDto);
-        this.MapMessagesInBatch((MainBusinessDTO) baseDto);
-        return (MainBusinessDTO) baseDto;
+        this.MapMessagesInBatch(baseDto);
+        return baseDto;
       }
       finally
       {
@@ -522,7 +519,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
       // The access check comes first, so validation never runs for a user without amend rights.
       if (!this.ModuleAccessCheck.CanAmend())
         throw new Sage200AccessException("You cannot delete lines from sales order..");
-      this._sopDeleteLineValidator.Validate((BusinessDTO) dto);
+      this._sopDeleteLineValidator.Validate(dto);
       return dto;
     }
     public override List<StockBrowseDTO> GetAdditionalCharges()
@@ -599,7 +596,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
       this.RegisterInstancesAndReset();
       // A null code list returns null rather than an empty list.
       if (dataArgs.GetTheseCodes == null)
-        return (List<OrderDTO>) null;
+        return null;
       // A plain OrderDataServiceArgs gives a null here and fails on the next assignment, unlike
       // the sibling method, which rejects it explicitly.
       QuotationsDataServiceArgs serviceArgs = dataArgs as QuotationsDataServiceArgs;
@@ -614,7 +611,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
     {
       this.RegisterInstancesAndReset();
       if (dataArgs.GetTheseCodes == null)
-        return (List<OrderDTO>) null;
+        return null;
       if (!(dataArgs is QuotationsDataServiceArgs serviceArgs))
         throw new Exception("Invalid type dataArgs passed to GetQuotationsAsSalesOrdersByDocumentNumbers");
       if (!this.ModuleAccessCheck.CanEnquire())
