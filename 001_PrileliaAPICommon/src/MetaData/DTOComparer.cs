@@ -318,14 +318,14 @@ namespace Prilelia.API.Common.MetaData
                 {
                     continue;
                 }
-                DTOFieldAttribute dTOFieldAttr = propAttrInf.DTOFieldAttr;
+                DTOFieldAttribute dtoFieldAttribute = propAttrInf.DTOFieldAttr;
                 // This copy lets the Class branch add its property name without changing the path
                 // seen by later sibling properties.
-                var objectStack2 = new List<string>(objectStack);
-                bool isArray = dTOFieldAttr is DTOFieldArrayAttribute;
+                var childObjectStack = new List<string>(objectStack);
+                bool isArray = dtoFieldAttribute is DTOFieldArrayAttribute;
                 // A property flagged Deleted skips the value comparison. Unless it also carries
                 // Class, IsCollection or Id, it is not compared at all.
-                if (ProcessThisAttr(dTOFieldAttr, isArray) && !dTOFieldAttr.SpecialProperties.HasFlag(SpecialProperties.Deleted))
+                if (ProcessThisAttr(dtoFieldAttribute, isArray) && !dtoFieldAttribute.SpecialProperties.HasFlag(SpecialProperties.Deleted))
                 {
                     CompareProperty(compareResults, dtoExisting, dtoNew, objectStack, propAttrInf);
                 }
@@ -333,33 +333,33 @@ namespace Prilelia.API.Common.MetaData
                 {
                     CompareArray(compareResults, dtoExisting, dtoNew, objectStack, propAttrInf);
                 }
-                else if (dTOFieldAttr.SpecialProperties.HasFlag(SpecialProperties.Class))
+                else if (dtoFieldAttribute.SpecialProperties.HasFlag(SpecialProperties.Class))
                 {
-                    object obj2 = propInfo.GetValue(dtoExisting, null);
-                    object obj3 = propInfo.GetValue(dtoNew, null);
-                    objectStack2.Add(propInfo.Name);
+                    object existingValue = propInfo.GetValue(dtoExisting, null);
+                    object newValue = propInfo.GetValue(dtoNew, null);
+                    childObjectStack.Add(propInfo.Name);
                     // Only one side being null is reported with the placeholder text "Not
                     // nothing", and nothing is compared below it. Both null is not a difference.
-                    if (obj2 == null && obj3 != null)
+                    if (existingValue == null && newValue != null)
                     {
-                        DifferentValueFound(null, "Not nothing", propAttrInf, objectStack2, compareResults.Differences);
+                        DifferentValueFound(null, "Not nothing", propAttrInf, childObjectStack, compareResults.Differences);
                     }
-                    if (obj2 != null && obj3 == null)
+                    if (existingValue != null && newValue == null)
                     {
-                        DifferentValueFound("Not nothing", null, propAttrInf, objectStack2, compareResults.Differences);
+                        DifferentValueFound("Not nothing", null, propAttrInf, childObjectStack, compareResults.Differences);
                     }
-                    if (obj2 != null && obj3 != null)
+                    if (existingValue != null && newValue != null)
                     {
                         // This recurses with the extended path. Differences in nested objects go
                         // into the same results.
-                        InternalCompareDTO(compareResults, obj2, obj3, objectStack2);
+                        InternalCompareDTO(compareResults, existingValue, newValue, childObjectStack);
                     }
                 }
-                else if (dTOFieldAttr.SpecialProperties.HasFlag(SpecialProperties.IsCollection))
+                else if (dtoFieldAttribute.SpecialProperties.HasFlag(SpecialProperties.IsCollection))
                 {
                     CompareList(compareResults, dtoExisting, dtoNew, objectStack, propAttrInf);
                 }
-                else if (dTOFieldAttr.SpecialProperties.HasFlag(SpecialProperties.Id))
+                else if (dtoFieldAttribute.SpecialProperties.HasFlag(SpecialProperties.Id))
                 {
                     // A property flagged Id goes through the same list comparison as a collection,
                     // so it must hold an ICollection.
@@ -526,15 +526,15 @@ namespace Prilelia.API.Common.MetaData
             else
             {
                 // A null existing value is compared as "".
-                string text = ((existingValue != null) ? existingValue.ToString() : null);
-                if (text == null)
+                string existingText = ((existingValue != null) ? existingValue.ToString() : null);
+                if (existingText == null)
                 {
-                    text = "";
+                    existingText = "";
                 }
                 // For DateTime?, a null existing value and a new value whose text equals
                 // DateTime.FromOADate(0) (30 Dec 1899, midnight) are treated as equal and not
                 // reported.
-                if (!Operators.CompareString(text, newValue.ToString() ?? "", false).Equals(0) && (!propInf.PropertyType.Equals(typeof(DateTime?)) || existingValue != null || Operators.CompareString(newValue.ToString() ?? "", DateTime.FromOADate(0.0).ToString() ?? "", false) != 0))
+                if (!Operators.CompareString(existingText, newValue.ToString() ?? "", false).Equals(0) && (!propInf.PropertyType.Equals(typeof(DateTime?)) || existingValue != null || Operators.CompareString(newValue.ToString() ?? "", DateTime.FromOADate(0.0).ToString() ?? "", false) != 0))
                 {
                     differenceFoundFunc();
                 }
@@ -765,18 +765,18 @@ namespace Prilelia.API.Common.MetaData
                 return;
             }
 
-            var num = 0;
+            var index = 0;
             foreach (object childItem in existingValue)
             {
-                if (num < newValue.Count)
+                if (index < newValue.Count)
                 {
                     // Items are paired by position. Re-enumerating with Skip makes this quadratic
                     // in the list length.
-                    object actualItem = newValue.OfType<object>().Skip(num).FirstOrDefault();
+                    object actualItem = newValue.OfType<object>().Skip(index).FirstOrDefault();
                     bool found = false;
                     // The suffix is 1-based. For example, the second item of Lines becomes
                     // "Lines_2".
-                    objectStack.Add($"{propInfo.Name}_{(num + 1).ToString()}");
+                    objectStack.Add($"{propInfo.Name}_{(index + 1).ToString()}");
                     if (childItem.GetType().IsClass)
                     {
                         var count = objectStack.Count;
@@ -814,7 +814,7 @@ namespace Prilelia.API.Common.MetaData
                         objectStack.RemoveAt(objectStack.Count - 1);
                     } 
                 }
-                num++;
+                index++;
             }
         }
 
@@ -880,7 +880,7 @@ namespace Prilelia.API.Common.MetaData
             }
             else if (newValue != null && existingValue != null)
             {
-                var num = 0;
+                var index = 0;
                 
                 // Elements are matched by ArrayOffset, not by position. If several new elements
                 // share an offset, the last one wins.
@@ -910,11 +910,11 @@ namespace Prilelia.API.Common.MetaData
                     {
                         // The "Line:n" label is the 1-based position in the existing list, not the
                         // ArrayOffset.
-                        InternalCompareDTO(results, childItem, actualItem, CreateTempStack(tempObjStack, "Line:" + (num + 1).ToString()));
+                        InternalCompareDTO(results, childItem, actualItem, CreateTempStack(tempObjStack, "Line:" + (index + 1).ToString()));
                     }
-                    num++;
+                    index++;
                 }
-                num = 0;
+                index = 0;
 
                 // The second pass reports elements whose offset appears only in the new list.
                 foreach (IArrayElement childItem in newValue)
@@ -930,7 +930,7 @@ namespace Prilelia.API.Common.MetaData
                     {
                         ExtraNewArrayElement(childItem, propInfAttr, tempObjStack, results.Differences);
                     }
-                    num++;
+                    index++;
                 }
             }
         }
@@ -1031,13 +1031,13 @@ namespace Prilelia.API.Common.MetaData
         private static string JoinedPropName(DTOCompareResultItem item)
         {
             var joinedPropName = string.Empty;
-            var num = 1;
-            var num2 = item.ObjectStack.Count - 1;
-            while (num <= num2)
+            var index = 1;
+            var lastIndex = item.ObjectStack.Count - 1;
+            while (index <= lastIndex)
             {
-                var text = item.ObjectStack[num];
-                joinedPropName = joinedPropName + ((num > 1) ? "." : "") + text;
-                num++;
+                var segment = item.ObjectStack[index];
+                joinedPropName = joinedPropName + ((index > 1) ? "." : "") + segment;
+                index++;
             }
             return joinedPropName;
         }
