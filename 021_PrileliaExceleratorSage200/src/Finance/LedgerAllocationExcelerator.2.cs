@@ -182,15 +182,15 @@ namespace Prilelia.Excelerator.Sage200.Finance
             // item is added.
             if (rngStat[ExUtils.GetFullPropertyName<TDetail>(x => (object) x.AllocateAmount)].RangeSize <= 1) return;
 
-            foreach (var (item1, item2) in offsets)
+            foreach (var (offset, rowCount) in offsets)
             {
-                for (var i = 0; i < item2; i++)
+                for (var i = 0; i < rowCount; i++)
                 {
                     // Rows with no numeric outstanding value are skipped. The first row that has
                     // one decides the label, and break gives one menu item per selected block.
-                    if (!GetOutstandingAmount(item1 + i).HasValue) continue;
+                    if (!GetOutstandingAmount(offset + i).HasValue) continue;
 
-                    var val = SpreadsheetIOAPI.GetValue(item1 + i, (TDetail x) => (object) x.AllocateAmount);
+                    var val = SpreadsheetIOAPI.GetValue(offset + i, (TDetail x) => (object) x.AllocateAmount);
 
                     // A blank or zero amount offers Allocate; any other value offers Unallocate.
                     // double.Parse throws on non-numeric text.
@@ -237,19 +237,19 @@ namespace Prilelia.Excelerator.Sage200.Finance
             // and rows without one are left alone. Unallocate blanks the cell.
             if (CurrentExcelMeta.TransactionLevel == 3)
             {
-                foreach (var (item1, item2) in OffsetsAndRowsSelected)
+                foreach (var (offset, rowCount) in OffsetsAndRowsSelected)
                 {
-                    for (var i = 0; i < item2; i++)
+                    for (var i = 0; i < rowCount; i++)
                     {
                         if (!unAlloc)
                         {
-                            var availItem = GetOutstandingAmount(item1 + i);
+                            var availItem = GetOutstandingAmount(offset + i);
 
                             if (availItem.HasValue)
-                                SpreadsheetIOAPI.PutValue(item1 + i, (TDetail x) => (object) x.AllocateAmount, availItem);
+                                SpreadsheetIOAPI.PutValue(offset + i, (TDetail x) => (object) x.AllocateAmount, availItem);
                         }
                         else
-                            SpreadsheetIOAPI.PutValue(item1 + i, (TDetail x) => (object) x.AllocateAmount, string.Empty);
+                            SpreadsheetIOAPI.PutValue(offset + i, (TDetail x) => (object) x.AllocateAmount, string.Empty);
                     }
                 }
 
