@@ -154,10 +154,10 @@ namespace Prilelia.Excelerator.Sage200.StockTransfers.Browses
             FromWarehouse = warehouse != null ? warehouse.ToString() : null;
             var bin = SpreadsheetIOAPI.GetValue<StockTransferDTO>(1, x => x.StockLocation.BinDTO.Bin);
             FromBin = bin != null ? bin.ToString() : null;
-            var value = SpreadsheetIOAPI.GetValue<StockTransferDTO>(1, x => x.TransferredTo.Warehouse);
-            ToLocation = value != null ? value.ToString() : null;
-            var value2 = SpreadsheetIOAPI.GetValue<StockTransferDTO>(1, x => x.TransferredTo.BinDTO.Bin);
-            ToBin = value2 != null ? value2.ToString() : null;
+            var toWarehouse = SpreadsheetIOAPI.GetValue<StockTransferDTO>(1, x => x.TransferredTo.Warehouse);
+            ToLocation = toWarehouse != null ? toWarehouse.ToString() : null;
+            var toBin = SpreadsheetIOAPI.GetValue<StockTransferDTO>(1, x => x.TransferredTo.BinDTO.Bin);
+            ToBin = toBin != null ? toBin.ToString() : null;
 
             // Only the source warehouse and bin are required; the destination may stay blank.
             if (string.IsNullOrWhiteSpace(FromWarehouse) == false && string.IsNullOrWhiteSpace(FromBin) == false)
