@@ -941,16 +941,16 @@ Partial Public Class Excelerator
 
     ''' <summary>The NL journal of the adjustments, dated and numbered as the user confirms it.</summary>
     Private Function AdjustmentJournal(basePostingTransDTO As PostingTransactionBaseDTO) As IMainBusinessObject
-            Dim nLJournalBaseDTO As New NLJournalBaseDTO
-            Dim nLJournalDTO As New NLJournalDTO
-            nLJournalDTO.Description = "Adjustment Journal "
+            Dim nlJournalBaseDTO As New NLJournalBaseDTO
+            Dim nlJournalDTO As New NLJournalDTO
+            nlJournalDTO.Description = "Adjustment Journal "
 
             Dim FrmConfirmSave As New FrmConfirmSave With {
                 .DateFormat = DateTimePickerFormat.Long,
                 .IsInputEffectiveDate = GetBooleanSystemKey("NLEFFDATE"),
                 .AdjustmentJournalAllowed = GetBooleanSystemKey("NLADJOPEN"),
                 .OpeningBalanceJournalAllowed = GetBooleanSystemKey("NLOPENPOST"),
-                .NLJrnDTO = nLJournalDTO
+                .NLJrnDTO = nlJournalDTO
             }
 
             Dim CompanyName As String = CompanyNameProvider.GetCurrentCompanyName
@@ -959,20 +959,20 @@ Partial Public Class Excelerator
             If FrmConfirmSave.OKSelected = False Then Return Nothing
 
             For Each pTransDTO In basePostingTransDTO.NewTransactionList
-                Dim nLJournalDetailDTO As New NLJournalDetailDTO
-                nLJournalDetailDTO.TransactionValue = pTransDTO.TransactionValue
-                nLJournalDetailDTO.Description = pTransDTO.Description
-                nLJournalDetailDTO.AnalysisCodes.Code1 = pTransDTO.ActualTransactionDTO.Analysis1
-                nLJournalDetailDTO.AnalysisCodes.Code2 = pTransDTO.ActualTransactionDTO.Analysis2
-                nLJournalDetailDTO.AnalysisCodes.Code3 = pTransDTO.ActualTransactionDTO.Analysis3
-                nLJournalDetailDTO.NominalCode = pTransDTO.PostingCode
-                nLJournalDTO.NLJournalDetailList.Add(nLJournalDetailDTO)
+                Dim nlJournalDetailDTO As New NLJournalDetailDTO
+                nlJournalDetailDTO.TransactionValue = pTransDTO.TransactionValue
+                nlJournalDetailDTO.Description = pTransDTO.Description
+                nlJournalDetailDTO.AnalysisCodes.Code1 = pTransDTO.ActualTransactionDTO.Analysis1
+                nlJournalDetailDTO.AnalysisCodes.Code2 = pTransDTO.ActualTransactionDTO.Analysis2
+                nlJournalDetailDTO.AnalysisCodes.Code3 = pTransDTO.ActualTransactionDTO.Analysis3
+                nlJournalDetailDTO.NominalCode = pTransDTO.PostingCode
+                nlJournalDTO.NLJournalDetailList.Add(nlJournalDetailDTO)
             Next pTransDTO
 
-            nLJournalBaseDTO.NLJournalsList.Add(nLJournalDTO)
+            nlJournalBaseDTO.NLJournalsList.Add(nlJournalDTO)
 
-            BusinessDTO = nLJournalBaseDTO
-            Return nLJournalBaseDTO
+            BusinessDTO = nlJournalBaseDTO
+            Return nlJournalBaseDTO
     End Function
 
     Public Sub New(budgetActualsApi As IBudgetActualsAPI, excelMetaData As ExcelMetaData)
