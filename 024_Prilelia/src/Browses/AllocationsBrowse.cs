@@ -22,7 +22,7 @@ namespace Browses
 
         public NominalCodeDTO _nominalCodeDTO = null;
         public List<Int64> TransactionIDs = null;
-        private NLReconAllocationsVM nLReconAllocationsVM = null;
+        private NLReconAllocationsVM nlReconAllocationsVM = null;
 
         public AllocationsBrowse(IBrowseExceleratorBaseParams browseExceleratorBaseParams, string settingsFileName)
             : base(browseExceleratorBaseParams, settingsFileName) { }
@@ -58,8 +58,8 @@ namespace Browses
 
         protected override BasicBrowseViewModel ViewModelFactory()
         {
-            nLReconAllocationsVM = new NLReconAllocationsVM(this, EventPublisher);
-            return nLReconAllocationsVM;
+            nlReconAllocationsVM = new NLReconAllocationsVM(this, EventPublisher);
+            return nlReconAllocationsVM;
         }
 
         protected override void InitialiseViewModel()
