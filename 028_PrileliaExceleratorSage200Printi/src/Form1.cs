@@ -101,12 +101,12 @@ namespace Prilelia.Excelerator.Sage200.Printing
                 host = await Dns.GetHostEntryAsync(localhost);
                 handler = new Socket(host.AddressList[0].AddressFamily, SocketType.Stream, ProtocolType.Tcp);
 
-                var iPEndPoint = new IPEndPoint(IPAddress.Parse("127.0.0.1"), port);
+                var endPoint = new IPEndPoint(IPAddress.Parse("127.0.0.1"), port);
 
                 if (handler != null)
                 {
                     logger.Info("Printing Process Started on Port " + port);
-                    handler.Bind(iPEndPoint);
+                    handler.Bind(endPoint);
                     handler.Listen(100);
                     // The printing service connects anew for each print.
                     while (true)
@@ -525,8 +525,8 @@ namespace Prilelia.Excelerator.Sage200.Printing
             ConnectToS200(companyName);
 
             container.Resolve<ICacheManager>().Reset();
-            var nLJournalAPI = container.Resolve<Prilelia.Sage200.Finance.Types.NominalLedger.INLJournalAPI>();
-            return nLJournalAPI.PrintItems(accountNos, useLayout);
+            var nlJournalAPI = container.Resolve<Prilelia.Sage200.Finance.Types.NominalLedger.INLJournalAPI>();
+            return nlJournalAPI.PrintItems(accountNos, useLayout);
         }
 
         private bool PrintInvoicing(string companyName, PrintDocumentsDTO documents)
@@ -563,8 +563,8 @@ namespace Prilelia.Excelerator.Sage200.Printing
             ConnectToS200(companyName);
 
             container.Resolve<ICacheManager>().Reset();
-            var pLInvoiceAPI = container.Resolve<Prilelia.Sage200.Finance.Types.IPLInvoiceAPI>();
-            return pLInvoiceAPI.PrintItems(items, useLayout);
+            var plInvoiceAPI = container.Resolve<Prilelia.Sage200.Finance.Types.IPLInvoiceAPI>();
+            return plInvoiceAPI.PrintItems(items, useLayout);
         }
 
         private bool PrintSLInvoice(string companyName, List<string> items, string useLayout)
@@ -582,8 +582,8 @@ namespace Prilelia.Excelerator.Sage200.Printing
             ConnectToS200(companyName);
 
             container.Resolve<ICacheManager>().Reset();
-            var sLInvoiceAPI = container.Resolve<Prilelia.Sage200.Finance.Types.ISalesInvoiceAPI>();
-            return sLInvoiceAPI.PrintItems(items, useLayout);
+            var slInvoiceAPI = container.Resolve<Prilelia.Sage200.Finance.Types.ISalesInvoiceAPI>();
+            return slInvoiceAPI.PrintItems(items, useLayout);
         }
 
         private bool PrintPriceBands(string companyName, List<string> bankCodes, string useLayout)
