@@ -10,7 +10,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation.Manufacturing
     {
         public ManufacturingValidatorsGroup(StockItemManufacturingValidator stockItemManufacturingValidator,
             CostHeadingValidator costHeadingValidator, ProcessingValidator processingValidator, MinimumOrderBatchQuantityValidator minimumOrderBatchQuantityValidator,
-            DefaultWarehouseValidator defaultWarehouseValidator, BOMOptionValidator bOMOptionValidator, 
+            DefaultWarehouseValidator defaultWarehouseValidator, BOMOptionValidator bomOptionValidator, 
             IStockSystemValuesProvider stockSystemValuesProvider) : base(stockSystemValuesProvider)
         {
             StockItemManufacturingValidator = stockItemManufacturingValidator;
@@ -18,7 +18,7 @@ namespace Prilelia.Sage200.Stock.Server.Validation.Manufacturing
             ProcessingValidator = processingValidator;
             MinimumOrderBatchQuantityValidator = minimumOrderBatchQuantityValidator;
             DefaultWarehouseValidator = defaultWarehouseValidator;
-            BOMOptionValidator = bOMOptionValidator;
+            BOMOptionValidator = bomOptionValidator;
         }
 
         public StockItemManufacturingValidator StockItemManufacturingValidator { get; set; }
