@@ -29,19 +29,19 @@ Namespace Validation.Item
             ' Base defaults are applied first, so the PL values below sit on top of them.
             MyBase.SetInvoice(invoiceBaseDTO)
 
-            Dim pLInvoiceDTO As PLInvoiceDTO = CType(invoiceBaseDTO, PLInvoiceDTO)
+            Dim plInvoiceDTO As PLInvoiceDTO = CType(invoiceBaseDTO, PLInvoiceDTO)
             Dim accountDTO As SupplierDTO = CType(invoiceBaseDTO.AccountDTO, SupplierDTO)
 
             ' Only Nothing triggers defaulting; an empty string counts as set and is kept.
             ' CODPLRET is treated as false when it is missing.
-            If Me.ProjectConfig.DA0370 AndAlso pLInvoiceDTO.DefaultRetentionCode Is Nothing Then
+            If Me.ProjectConfig.DA0370 AndAlso plInvoiceDTO.DefaultRetentionCode Is Nothing Then
                 If Me.SageConfig.GetBool("CODPLRET", False) Then
                     If accountDTO IsNot Nothing Then
-                        pLInvoiceDTO.DefaultRetentionCode = accountDTO.RetentionCode
+                        plInvoiceDTO.DefaultRetentionCode = accountDTO.RetentionCode
                     Else
                         ' With no supplier the code is set to a non-Nothing value, so a later pass
                         ' will not default it again.
-                        pLInvoiceDTO.DefaultRetentionCode = ""
+                        plInvoiceDTO.DefaultRetentionCode = ""
                     End If
                 End If
             End If
