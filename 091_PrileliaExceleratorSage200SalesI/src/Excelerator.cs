@@ -17,14 +17,14 @@ namespace Prilelia.Excelerator.Sage200.SalesInvoice
     public class Excelerator : LedgerExcelerator<SalesInvoiceDTO, SalesInvoiceDetailDTO, SalesInvoiceBaseDTO>,
         IExClientPluginApi
     {
-        private readonly ISalesInvoiceAPI _sLInvoiceAPI;
+        private readonly ISalesInvoiceAPI _slInvoiceAPI;
 
         public Excelerator(IS200ExceleratorBaseServiceAggregate serviceAggregate,
             TransactionEnquiryBrowse transactionEnquiryBrowse) : base(serviceAggregate, transactionEnquiryBrowse)
         {
             // The "as" cast leaves the field null when the aggregate's business API is not an
             // ISalesInvoiceAPI, and DownloadSalesInvoice would then throw.
-            _sLInvoiceAPI = serviceAggregate.BusinessAPI as ISalesInvoiceAPI;
+            _slInvoiceAPI = serviceAggregate.BusinessAPI as ISalesInvoiceAPI;
         }
 
         protected override string HelpFileName => "https://help.vendor.example/articles/#!sage-200-excelerator-online-help-publication/sales-invoices-introduction";
@@ -62,7 +62,7 @@ namespace Prilelia.Excelerator.Sage200.SalesInvoice
         {
             // Enquiry permission is checked before any download, and a refusal is reported as a
             // business error event rather than an exception.
-            if (_sLInvoiceAPI.CanEnquire())
+            if (_slInvoiceAPI.CanEnquire())
             {
                 DownloadInvoice();
             }
