@@ -21,8 +21,8 @@ Public Class PostingCodeActualsDAO(Of TResult As {PostingCodeActualsDTO, New})
     End Function
 
     Public Overridable Function Download(params As PostingCodeActualsParams) As List(Of TResult) Implements IPostingCodeActualsDAO(Of TResult).Download
-        Dim dBHelper As DBHelper(Of TResult) = GetDBHelper()
-        Dim dtoToDBBindings As DTOToDBBindings = dBHelper.GetDTOToDBBindings()
+        Dim dbHelper As DBHelper(Of TResult) = GetDBHelper()
+        Dim dtoToDBBindings As DTOToDBBindings = dbHelper.GetDTOToDBBindings()
         Dim output As String = String.Empty
         DataAccessed += 1
         Dim actualsQueryBuilder As PostingCodeActualsQueryBuilder = CreateQueryBuilder(Of PostingCodeActualsQueryBuilder)()
