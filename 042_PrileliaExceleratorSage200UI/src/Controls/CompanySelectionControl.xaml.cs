@@ -64,9 +64,9 @@ namespace Prilelia.Excelerator.Sage200.UI.Controls
         private void CatchControlKey(object sender, KeyEventArgs e)
         {
             if (e.Key == Key.Return)
-                ButtonClickHandler((object)this.btnOk, (RoutedEventArgs)null);
+                ButtonClickHandler(this.btnOk, null);
             else if (e.Key == Key.Escape)
-                ButtonClickHandler((object)this.btnCancel, (RoutedEventArgs)null);
+                ButtonClickHandler(this.btnCancel, null);
         }
 
         /// <summary>
@@ -75,7 +75,7 @@ namespace Prilelia.Excelerator.Sage200.UI.Controls
         /// </summary>
         private void ButtonClickHandler(object sender, RoutedEventArgs e)
         {
-            this._isOk = Conversions.ToBoolean(Operators.ConditionalCompareObjectEqual(((Button)sender).Content, (object)"OK", false));
+            this._isOk = Conversions.ToBoolean(Operators.ConditionalCompareObjectEqual(((Button)sender).Content, "OK", false));
             if (this._isOk && this.lstCompanies.SelectedItem == null)
                 CustomMessage.ShowMessage("Please select company from the list.", "Select company...", System.Windows.Forms.MessageBoxIcon.Asterisk, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxDefaultButton.Button1);
             else
@@ -89,7 +89,7 @@ namespace Prilelia.Excelerator.Sage200.UI.Controls
         {
             if (this.lstCompanies.SelectedItem == null)
                 return;
-            this.ButtonClickHandler((object)this.btnOk, (RoutedEventArgs)null);
+            this.ButtonClickHandler(this.btnOk, null);
         }
     }
 }
