@@ -416,7 +416,7 @@ namespace Prilelia.Sage200.Finance.Server.OrderPayAllocHistory
         private SOPOrderPayAllocHistory FilterById(string externalId)
         {
             var collection = new SOPOrderPayAllocHistories();
-            collection.Query.Filters.Add(new Filter("External", externalId));
+            collection.Query.Filters.Add(new Filter(PersistentSOPOrderPayAllocHistory.FIELD_EXTERNAL, externalId));
             return collection.First;
         }
 
