@@ -1,74 +1,29 @@
-Imports Prilelia.Excelerator.Shared
-Imports Prilelia.Excelerator.Shared.BrowseCore
 Imports Prilelia.IxleVo.Finance.Types.GL
 
 Namespace GL
 
-
     ''' <summary>
-    ''' Base for posting code browses showing code and description. ConfigureBrowse leaves
-    ''' ItemSource as the only entry in Itemsources.
+    ''' Base for the nominal codes browse: the posting codes and the short codes, each in a list of
+    ''' its own, with code and description. GetData fills the two lists.
     ''' </summary>
-    Public MustInherit Class SimpleNominalCodesBase
+    Public MustInherit Class NominalCodesBase
 
-        Inherits SimpleBrowseBase(Of PostingCodeDownloadDTO)
+        Inherits MultipleBrowseBase(Of PostingCodeDownloadDTO, NLShortCodeDTO)
 
-        Protected Sub New(browseParams As IBrowseExceleratorBaseParams)
-            MyBase.New(browseParams)
-        End Sub
+        Protected ReadOnly Property NlitemSource As New ItemSource(Of PostingCodeDownloadDTO)
+        Protected ReadOnly Property ShortcodeItemSource As New ItemSource(Of NLShortCodeDTO)
 
         Protected Overrides Sub ConfigureBrowse()
-            Dim Propertylist As New List(Of ColumnDetails)
-            Dim proprs As New List(Of ColumnDetails)
-            ' NameOf keeps the bound property name in step with a rename of the property.
-            Propertylist.Add(New ColumnDetails("Nominal Code", NameOf(AccountCodeCommonDownloadDTO.Code)))
-            Propertylist.Add(New ColumnDetails("Description", NameOf(AccountCodeCommonDownloadDTO.Description)))
-            ItemSource.PropertiesToDisplay = Propertylist
-            ItemSource.Caption = "G /L Codes"
-            ' Clearing first means a repeated ConfigureBrowse call does not add the same source a
-            ' second time.
-            Itemsources.Clear()
-            Itemsources.Add(ItemSource)
+            NlitemSource.Caption = "G /L Codes"
+            NlitemSource.PropertiesToDisplay = New List(Of ColumnDetails) From {
+                ColumnFactoryT1.Create("Nominal Code", Function(x) x.Code),
+                ColumnFactoryT1.Create("Description", Function(x) x.Description)}
+            ShortcodeItemSource.Caption = "Short Codes"
+            ShortcodeItemSource.PropertiesToDisplay = New List(Of ColumnDetails) From {
+                ColumnFactoryT2.Create("Short Code", Function(x) x.ShortCode),
+                ColumnFactoryT2.Create("Description", Function(x) x.Description)}
         End Sub
 
     End Class
-
-    Public MustInherit Class SimpleNominalCodesToRange
-
-        Inherits SimpleNominalCodesBase
-
-        Protected Sub New(browseParams As IBrowseExceleratorBaseParams)
-            MyBase.New(browseParams)
-        End Sub
-
-        ''' <summary>
-        ''' Only the code is written, not the description, into line lineIndex of CurrentRange.
-        ''' </summary>
-        Protected Overrides Sub CopyResults(lineIndex As Integer, resultSet As PostingCodeDownloadDTO)
-            SpreadsheetIOAPI.PutValue(lineIndex, CurrentRange, resultSet.Code)
-        End Sub
-    End Class
-
-    Public MustInherit Class NominalAndShortCodesToRangeBase
-
-        Inherits NominalCodesBase
-
-        Sub New()
-            ' Multi-selection is off for this browse.
-            IsMultiSelectionAllowed = False
-
-        End Sub
-        Public Overrides Sub CopyResult(useIndex As Integer, resultSet As PostingCodeDownloadDTO)
-            SpreadsheetIOAPI.PutValue(useIndex, CurrentRange, resultSet.Code)
-        End Sub
-        ''' <summary>
-        ''' This overload writes ShortCode rather than Code, so the cell receives the kind of code
-        ''' the picked row holds.
-        ''' </summary>
-        Public Overrides Sub CopyResult(useIndex As Integer, resultSet As NLShortCodeDTO)
-            SpreadsheetIOAPI.PutValue(useIndex, CurrentRange, resultSet.ShortCode)
-        End Sub
-    End Class
-
 
 End Namespace
