@@ -12,7 +12,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
         [STAThread]
         private static void Main(string[] args)
         {
-            Application.Run(new Form1(args));
+            Application.Run(new PrintServerForm(args));
         }
     }
 }

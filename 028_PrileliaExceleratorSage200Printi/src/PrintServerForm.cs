@@ -21,7 +21,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
     /// Hidden window that hosts a loopback print server; each job received on the socket is printed
     /// through Sage 200 on this form's UI thread.
     /// </summary>
-    public class Form1 : Form
+    public class PrintServerForm : Form
     {
         private readonly Dictionary<ModuleTypeEnum, IContainer> _containers = new Dictionary<ModuleTypeEnum, IContainer>();
         private Sage.Accounting.Application _application;
@@ -32,7 +32,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
         /// Expects exactly one argument, the port number. Any argument error is logged and
         /// rethrown, so the form is never created and no server starts.
         /// </summary>
-        public Form1(string[] args)
+        public PrintServerForm(string[] args)
         {
             InitializeComponent();
 
@@ -61,7 +61,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
                 FormBorderStyle = FormBorderStyle.None;
                 ShowInTaskbar = false;
 
-                Load += Form1_Load;
+                Load += PrintServerForm_Load;
             }
             catch (Exception ex)
             {
@@ -70,7 +70,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
             }
         }
 
-        private void Form1_Load(object sender, EventArgs e)
+        private void PrintServerForm_Load(object sender, EventArgs e)
         {
             // Applied in Load rather than the constructor so it overrides the 800x450 ClientSize
             // set by InitializeComponent.
