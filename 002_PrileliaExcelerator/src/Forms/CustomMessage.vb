@@ -21,6 +21,7 @@ Public Partial Class CustomMessage
     Private WithEvents CmdIgnore As Button
     Private ReadOnly _standardFont As Font = New Font("Tahoma", 9.5F, FontStyle.Regular)
     Private _isDone As Boolean = False
+    Private ReadOnly _buttons As New System.Collections.Generic.List(Of Button)
 #End Region
 
 #Region " Constructor "
@@ -61,6 +62,7 @@ Public Partial Class CustomMessage
             lblTitle.Text = _title
             _lblMessage.Text = message
 
+            _lblMessage.MaximumSize = New Size(_msgSize.Width, 0)
             _lblMessage.AutoSize = True
             _lblMessage.Refresh()
             CreateMessageIcon(msgIcon)
@@ -75,6 +77,8 @@ Public Partial Class CustomMessage
             ' Buttons must be created after Width and Height are final, because their positions
             ' are computed from the form size.
             CreateMessageButtons(msgButtons)
+            Dim defaultIndex As Integer = If(msgDefault = MessageBoxDefaultButton.Button3, 2, If(msgDefault = MessageBoxDefaultButton.Button2, 1, 0))
+            If defaultIndex < _buttons.Count Then ActiveControl = _buttons(defaultIndex)
             AddToBaseScreen()
             Text = lblTitle.Text 'title
             Icon = CustomDraw.SetFormIcon()
@@ -160,6 +164,7 @@ Public Partial Class CustomMessage
             .Visible = True
         End With
         Controls.Add(btn)
+        _buttons.Add(btn)
     End Sub
 
     ''' <summary>
@@ -257,7 +262,7 @@ Public Partial Class CustomMessage
         End If
     End Sub
     Private Sub Panel1MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Panel1.MouseUp, lblTitle.MouseUp
-        If String.Compare(Control.MouseButtons.ToString(), "Left") = 0 Then
+        If e.Button = System.Windows.Forms.MouseButtons.Left Then
             CustomDraw.MouseUp(Me, e)
         End If
     End Sub
@@ -314,6 +319,7 @@ Public Partial Class CustomMessage
             ' clean up will be done in finally block
         Finally
             msgForm.Dispose()
+            msgForm._standardFont.Dispose()
             msgForm = Nothing
         End Try
 
