@@ -46,9 +46,9 @@ Partial Public Class ErrorMessageDisplay
         ' 30-pixel heading panel.
         Me.Size = New Size(pnlContents.Size.Width + 2, pnlContents.Size.Height + 30)
 
-        Me.ShowDialog()
+        Me.ActiveControl = ErrorDisplay1.btnClose
 
-        ErrorDisplay1.btnClose.Select()
+        Me.ShowDialog()
 
     End Sub
 
