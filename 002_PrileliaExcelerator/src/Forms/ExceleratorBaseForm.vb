@@ -56,7 +56,6 @@ Namespace Prilelia.Excelerator.Forms
                         themeColour = Threading.Thread.GetData(Threading.Thread.GetNamedDataSlot("ThemeColour"))
                     End If
                 End If
-                themeColour = Color.FromArgb(65, 169, 64)
             Catch ex As Exception
                 ' A customColour that cannot convert to Color ends up here and falls back to
                 ' LightBlue.
@@ -68,16 +67,24 @@ Namespace Prilelia.Excelerator.Forms
 
             If drawOnlyBorder = False Then
                 fillBrush = New Drawing2D.LinearGradientBrush(rect, themeColour, shadeColour, Drawing2D.LinearGradientMode.Vertical)
-                g.FillPath(fillBrush, GetRoundedRectPath(rect, radius))
+                Using fillPath As Drawing2D.GraphicsPath = GetRoundedRectPath(rect, radius)
+                    g.FillPath(fillBrush, fillPath)
+                End Using
+                fillBrush.Dispose()
             End If
 
             ' Inset keeps the one-pixel border inside the path instead of straddling its edge.
             borderPen = New Pen(borderColour, 1) With {.Alignment = Drawing2D.PenAlignment.Inset}
             g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
-            g.DrawPath(borderPen, GetRoundedRectPath(rect, radius))
+            Using borderPath As Drawing2D.GraphicsPath = GetRoundedRectPath(rect, radius)
+                g.DrawPath(borderPen, borderPath)
+            End Using
+            borderPen.Dispose()
 
             Try
+                Dim oldImage As Image = controlToDraw.BackgroundImage
                 controlToDraw.BackgroundImage = bm
+                If oldImage IsNot Nothing Then oldImage.Dispose()
             Catch ex As Exception
                 ' If a back-forth resize happens, the background can become to 0 and trying to change the background image gives an Parameter Error
             Finally
@@ -293,7 +300,9 @@ Namespace Prilelia.Excelerator.Forms
         ''' cursor leaves the button area.
         ''' </summary>
         Private Sub GrpCloseMouseLeave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pnlCloseSurround.MouseLeave, picClose.MouseLeave
+            Dim oldImage As Image = Me.pnlCloseSurround.BackgroundImage
             Me.pnlCloseSurround.BackgroundImage = Nothing
+            If oldImage IsNot Nothing Then oldImage.Dispose()
             Me.pnlCloseSurround.BackColor = Color.Transparent
         End Sub
 
