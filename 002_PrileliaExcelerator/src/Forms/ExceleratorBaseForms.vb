@@ -75,10 +75,16 @@ Public Class CustomDraw
         If Not DrawOnlyBorder Then
             'First, Draw the gradient panel
             GradBrush = New Drawing2D.LinearGradientBrush(ReqRect, _FillColour, ShadeColour, Drawing2D.LinearGradientMode.Vertical)
-            DrawingArea.FillPath(GradBrush, GetRoundedRectPath(ReqRect, Radius))
+            Using GradPath As Drawing2D.GraphicsPath = GetRoundedRectPath(ReqRect, Radius)
+                DrawingArea.FillPath(GradBrush, GradPath)
+            End Using
+            GradBrush.Dispose()
         End If
         'Now add the border - its easier like that
-        DrawingArea.DrawPath(Pen, GetRoundedRectPath(ReqRect, Radius))
+        Using BorderPath As Drawing2D.GraphicsPath = GetRoundedRectPath(ReqRect, Radius)
+            DrawingArea.DrawPath(Pen, BorderPath)
+        End Using
+        Pen.Dispose()
 
         Try
             ControlToDraw.BackgroundImage = Bmpx
@@ -120,8 +126,6 @@ Public Class CustomDraw
             Else
                 _FillColour = DirectCast(Thread.GetData(Thread.GetNamedDataSlot("ThemeColour")), Color)
             End If
-
-            _FillColour = Color.LightBlue
 
             Return GetShadeColour(_FillColour)
 
