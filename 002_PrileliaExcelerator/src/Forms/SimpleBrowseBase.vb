@@ -159,6 +159,10 @@ Public Class SimpleBrowseOfT(Of TDto) : Inherits SimpleBrowseBase
         _selectedRecord = Nothing
         ' The title is copied once at load. Setting Title afterwards does not update the label.
         Me.lblTitle.Text = Me.Title
+        If Not String.IsNullOrEmpty(_initialValue) Then
+            Dim index As Integer = C1List1.FindStringExact(_initialValue)
+            If index >= 0 Then C1List1.SelectedIndex = index
+        End If
 
     End Sub
 End Class

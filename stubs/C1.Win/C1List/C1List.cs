@@ -104,6 +104,17 @@ namespace C1.Win.C1List
             }
         }
 
+        /// <summary>The first row whose display (first) column text is the given text, ignoring case; -1 when none is.</summary>
+        public int FindStringExact(string text)
+        {
+            for (int i = 0; i < _rows.Count; i++)
+            {
+                if (string.Equals(Convert.ToString(ListRows.Cell(_rows[i], _columns, 0)), text, StringComparison.CurrentCultureIgnoreCase))
+                    return i;
+            }
+            return -1;
+        }
+
         /// <summary>Row height; never less than the text of the list's font needs.</summary>
         public int ItemHeight
         {
