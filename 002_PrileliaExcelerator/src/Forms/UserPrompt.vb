@@ -194,7 +194,7 @@ Partial Public Class UserPrompt
 
     End Sub
 
-    Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
 
         m_bOKSelected = True
         ' The checkbox is read only here, so cancelling keeps the previous choice.
@@ -274,9 +274,9 @@ Partial Public Class UserPrompt
 
             'Source bug 5111 - alternate cancel string
             If Me.CancelButtonCaption.Trim = String.Empty Then
-                cmdCancel.Text = "Cancel"
+                cmdYesAllCancel.Text = "Cancel"
             Else
-                cmdCancel.Text = Me.CancelButtonCaption
+                cmdYesAllCancel.Text = Me.CancelButtonCaption
             End If
 
             bShow = False
@@ -289,6 +289,10 @@ Partial Public Class UserPrompt
 
     Private Sub frmProgress_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
         m_bIsLoaded = False
+        If _Graphics IsNot Nothing Then
+            _Graphics.Dispose()
+            _Graphics = Nothing
+        End If
     End Sub
 
 
@@ -335,6 +339,7 @@ Partial Public Class UserPrompt
 
             ' Created before the label text changes so the Resize handler can measure the new
             ' text. Until then, label resizes leave the form width alone.
+            If _Graphics IsNot Nothing Then _Graphics.Dispose()
             _Graphics = Me.CreateGraphics()
 
             ' Captured before m_bIsModal changes. Whether the form was already open decides
