@@ -48,7 +48,7 @@ Public Class ItemPrint
                 If selectionExists Then
                     questionAboutPrint = $"You have selected {selectedItems.Item(0)} to print. Continue?"
                 Else
-                    questionAboutPrint = $"Are you sure you want to print the selected {selectedItems.Item(0)}?"
+                    questionAboutPrint = $"Are you sure you want to print {selectedItems.Item(0)}?"
                 End If
 
                 Dim m As New Prilelia.Wpf.ViewModels.MessageBoxViewModel With {.Caption = "Confirmation...",
