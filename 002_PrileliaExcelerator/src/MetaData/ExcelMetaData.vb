@@ -495,7 +495,10 @@ Public Class ExcelMetaData
             ' Read-only ranges move into the download group tree only when at least one of their
             ' groups was found. Writable flagged ranges get a separate download copy instead.
             For Each meta In isReadonly
-                meta.ExcelData.DisplayGroup = ExcelMetaDataField.DownloadOnlyGroupName(meta.ExcelData.DisplayGroup)
+                Dim downloadGroupName As String = ExcelMetaDataField.DownloadOnlyGroupName(meta.ExcelData.DisplayGroup)
+                If ExcelGroupHeadingsList.Any(Function(g) g.ID = downloadGroupName) Then
+                    meta.ExcelData.DisplayGroup = downloadGroupName
+                End If
             Next
         End If
 
