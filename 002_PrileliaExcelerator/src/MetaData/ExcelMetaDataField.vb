@@ -60,8 +60,8 @@ Namespace Prilelia.Excelerator.MetaData
     ''' </summary>
     Public ReadOnly Property Length As Integer
       Get
-        If _excelData.Length > 0 Then
-          Length = _excelData.Length
+        If ExcelData.Length > 0 Then
+          Length = ExcelData.Length
         Else
           Length = DataLength
         End If
