@@ -120,7 +120,7 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
                     unusedRanges.Add(definedName)
                 End If
 
-                If Not SpreadsheetIO.IsValidRange(definedName) Then
+                If Not SpreadsheetIO.IsValidRange(definedName) AndAlso Not unusedRanges.Contains(definedName) Then
                     unusedRanges.Add(definedName)
                 End If
             Next
