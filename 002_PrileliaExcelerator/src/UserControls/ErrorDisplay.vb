@@ -112,6 +112,7 @@ Public Class ErrorDisplay
         ' high.
         Size = New Size(452, TableLayoutPanel1.Size.Height + 3)
         txtMainMessage.SelectionLength = 0
+        ResumeLayout(False)
         ResumeLayout()
 
     End Sub
