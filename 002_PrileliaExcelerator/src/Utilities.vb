@@ -46,8 +46,8 @@ Namespace Prilelia.Excelerator
 
             Dim process = New System.Diagnostics.Process()
             Dim reg As CancellationTokenRegistration = cancelToken.Register(Sub()
+                                                                                tcs.TrySetCanceled()
                                                                                 process.Kill()
-                                                                                process.Dispose()
                                                                             End Sub)
             process.StartInfo.FileName = fileName
             ' This must be True before Start, or Exited never fires and the task never completes.
@@ -59,7 +59,7 @@ Namespace Prilelia.Excelerator
                                            reg.Dispose()
                                            ' ExitCode is read before Dispose because it cannot be
                                            ' read from a disposed process.
-                                           tcs.SetResult(process.ExitCode)
+                                           tcs.TrySetResult(process.ExitCode)
                                            process.Dispose()
                                        End Sub
 
