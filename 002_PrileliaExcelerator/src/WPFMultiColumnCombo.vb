@@ -147,12 +147,14 @@ Namespace Prilelia.Excelerator
             If e.AddedRanges.Count > 0 Then
 
                 Dim value As Object = ColumnGrid.SelectedItem
-                If value IsNot Nothing Then
+                If value IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(DisplayProp) Then
                     Dim strVal As String = CType(GetType(T).GetProperty(DisplayProp).GetValue(value, Nothing), String)
                     ' Suppress the search so that writing the chosen value does not reopen and
                     ' refilter the grid.
+                    Dim tmpDoSearch As Boolean = _doSearch
                     _doSearch = False
                     _txtKey.Text = strVal
+                    _doSearch = tmpDoSearch
                 End If
                 Me.IsDropDownOpen = False
 
