@@ -421,14 +421,14 @@ Friend Class AnalyseSheet
                 Adjustments.Copy(.OriginalTransaction, .NewTransaction)
 
 
+                .NewTransaction = SpreadSheetIOAPI.LoadSheet(Of PostingTransactionDTO)().ActualTransactionDTO
+
                 ' CurrentRow is used directly as a zero-based index into the adjust post code
                 ' values, so it must lie within that list or the lookup throws.
                 If String.IsNullOrEmpty(PostCodes.Item(CurrentRow)) = False Then
                     .NewTransaction.PostingCode = PostCodes.Item(CurrentRow)
                     HaveAdjustment = True
                 End If
-
-                .NewTransaction = SpreadSheetIOAPI.LoadSheet(Of PostingTransactionDTO)().ActualTransactionDTO
                 ' A posting code change on its own is recorded with a zero adjustment amount.
                 If HaveAdjustment = True Then
                     dblAdjust = 0.0
