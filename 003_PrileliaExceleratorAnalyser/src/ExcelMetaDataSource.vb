@@ -129,7 +129,7 @@ Public Class ExcelMetaDataSource
 
                 ' The budget period fields are added to the array's own field list, not to the
                 ' top-level list. This makes them repeat once for each entry in Budgets.
-                AddPeriods("ActualsBudgetDTO", ExcelMetaDataSource.FYA, .ExcelBasicMetaDataList, ExcelMetaDataSource.PeriodType.Budget)
+                AddPeriods("ActualsBudgetDTO", ExcelMetaDataSource.BUDGETS, .ExcelBasicMetaDataList, ExcelMetaDataSource.PeriodType.Budget)
 
             End With
 
@@ -159,7 +159,7 @@ Public Class ExcelMetaDataSource
             .Add(Of TDTO)(Function(t) t.ActualTransactionDTO.JournalNumber, 1, "AdjustmentGroup", "Original Journal No").ShowInDesigner = False
             .Add(Of TDTO)(Function(t) t.ActualTransactionDTO.TransactionGroup, 1, "AdjustmentGroup", "Orig Trans Group").ShowInDesigner = False
             .Add(Of TDTO)(Function(t) t.ActualTransactionDTO.TransactionValue, 1, "AdjustmentGroup", "Orig Amount").ShowInDesigner = False
-            .Add(Of TDTO)(Function(t) t.ActualTransactionDTO.Description, 1, "TransactionGroup", "Orig Description").ShowInDesigner = False
+            .Add(Of TDTO)(Function(t) t.ActualTransactionDTO.Description, 1, "AdjustmentGroup", "Orig Description").ShowInDesigner = False
             .Add(Of TDTO)(Function(t) t.ActualTransactionDTO.Origin, 1, "AdjustmentGroup", "Orig Origin").ShowInDesigner = False
         End With
 
