@@ -112,7 +112,6 @@ Friend Class frmDownload
 
 
     Private Sub frmDownload_Activated(sender As Object, e As EventArgs) Handles MyBase.Activated
-        Me._MultiSheetMode = False
     End Sub
 
 
@@ -188,7 +187,7 @@ Friend Class frmDownload
 
             ' Setting Checked from code raises no Click event, so the range visibility is
             ' re-synced here after SetDefaults may have changed the checkbox.
-            fraRanges.Visible = Not Me.chkUsePCsOnSpreadsheet.Checked
+            EnabledRangeInput()
 
             Me.LoadRangeDropDowns()
 
@@ -468,8 +467,8 @@ Friend Class frmDownload
 
 
             If TypeOf ctl Is C1NumericEdit Then
-                ' CInt rounds half to even, so a saved "12.5" restores as 12 and "1.7" as 2.
-                DirectCast(ctl, C1NumericEdit).Value = CInt(setting.Value)
+                ' The saved text is read back as a Double, so a saved "12.5" restores as 12.5.
+                DirectCast(ctl, C1NumericEdit).Value = CDbl(setting.Value)
             ElseIf TypeOf ctl Is CheckBox OrElse TypeOf ctl Is TextBox OrElse TypeOf ctl Is C1Combo OrElse TypeOf ctl Is C1List Then
                 ' Only direct children of these two boxes are skipped. In practice the cost centre
                 ' and account code fields are not restored, while the nominal code and condition
@@ -477,7 +476,7 @@ Friend Class frmDownload
                 If ctl.Parent.Name <> "fraRanges" And ctl.Parent.Name <> "fraCostCentreRanges" Then
 
                     If TypeOf ctl Is C1List Then
-                        DirectCast(ctl, C1List).SelectedIndex = CInt(setting.Value)
+                        DirectCast(ctl, C1List).SelectedIndex = DirectCast(ctl, C1List).FindStringExact(setting.Value)
                     ElseIf TypeOf ctl Is TextBox OrElse TypeOf ctl Is C1Combo Then
 
                         Select Case ctl.GetType.FullName
