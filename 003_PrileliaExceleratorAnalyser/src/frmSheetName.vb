@@ -15,11 +15,9 @@ Partial Public Class frmSheetName
         CmdCancel.PerformClick()
     End Sub
 
-    Private result As Boolean = False
-
     Public Function InternalShowMe() As Boolean
         ShowDialog()
-        Return result
+        Return m_bOKSelected
     End Function
 
     Private _CreateSepSheet As Boolean = False
