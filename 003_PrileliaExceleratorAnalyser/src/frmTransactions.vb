@@ -585,7 +585,7 @@ Friend Class frmTransactions
 
 
     Private Sub CreateSheet(code As String, sheetName As String, afterSheetName As String, transBaseDto As PostingTransactionBaseDTO, adjuestmentOptions As AdjustmentOptions)
-        Dim n As Short
+        Dim n As Integer
 
         Dim oObjRng As Excel.Range
 
@@ -640,7 +640,7 @@ Friend Class frmTransactions
             Next
 
             ' Autofit each column
-            For n = 0 To transBaseDto.NewTransactionList.Count - 1
+            For n = 0 To analyseSheet.AnalysisSheet.UsedRange.Columns.Count - 1
                 oObjRng.Offset(0, n).EntireColumn.AutoFit()
             Next
         Finally
@@ -787,17 +787,18 @@ Friend Class frmTransactions
         ' year and period columns and hides the group column, and only BudgetActualsAPI is passed
         ' to it.
         Dim transRange As New Prilelia.IxleVo.Finance.Types.BudgetActuals.TransactionRange
-        Dim transFrm As New frmTransactions
+        Using transFrm As New frmTransactions
 
-        For Each c As C1.Win.C1TrueDBGrid.C1DataColumn In TDBGridTrans.Columns
-            If c.Caption = "Trans Group" Then
-                transRange.TransactionGroup = c.Value
-                transFrm.BudgetActualsAPI = BudgetActualsAPI
-                transFrm.TransactionRange = transRange
-                transFrm.ShowTransactions(Me, False)
-                Return
-            End If
-        Next
+            For Each c As C1.Win.C1TrueDBGrid.C1DataColumn In TDBGridTrans.Columns
+                If c.Caption = "Trans Group" Then
+                    transRange.TransactionGroup = c.Value
+                    transFrm.BudgetActualsAPI = BudgetActualsAPI
+                    transFrm.TransactionRange = transRange
+                    transFrm.ShowTransactions(Me, False)
+                    Return
+                End If
+            Next
+        End Using
 
     End Sub
 
