@@ -68,7 +68,7 @@ Public Class ExceleratorCashBook
                 paymentsString.Append("Payments Batches:")
 
                 For Each batch As FinancialBatchDTO In BatchList.Batches
-                    If batch.ModuleLedger = ModuleLedgerEnum.PL Then
+                    If batch.ModuleLedger = ModuleLedgerEnum.SL Then
                         receiptsString.AppendLine(batch.BatchNo)
                     Else
                         paymentsString.AppendLine(batch.BatchNo)
