@@ -64,26 +64,21 @@ Public Class DownloadForm
     VM.ValidationText = String.Empty
 
     ' CanExecuteOK reruns whenever WPF requeries the command, so each run rebuilds AgedParameters
-    ' and writes the user settings through PopulateValues. When a check box is indeterminate
-    ' (Nothing) the block is entered but the inner test skips validation.
-    If UserControlToShow.chkReverseNormalDateOrder.IsChecked OrElse UserControlToShow.chkReverseNormalDateOrder.IsChecked Is Nothing Then
+    ' and writes the user settings through PopulateValues. Debtors' period dates run in reverse
+    ' order and creditors' in ascending order, as SetDefaultDates counts them; the reverse box
+    ' swaps the two.
+    If (UserControlToShow.ModuleType = ModuleType.DR) Xor UserControlToShow.chkReverseNormalDateOrder.IsChecked.Value Then
       ' Check period dates are in reverse order
-      If ValidatePeriodDates(AgedParameters, True) = False AndAlso UserControlToShow.chkReverseNormalDateOrder.IsChecked IsNot Nothing Then
+      If ValidatePeriodDates(AgedParameters, True) = False Then
         VM.ValidationText = "Period dates should be in reverse order."
         AgedParameters = Nothing
         VM.IsValid = False
       End If
-    End If
-
-    If UserControlToShow.chkUpdPeriodDates.IsChecked OrElse UserControlToShow.chkUpdPeriodDates.IsChecked Is Nothing Then
+    ElseIf ValidatePeriodDates(AgedParameters, False) = False Then
       ' Check period dates are in acending order
-      If ValidatePeriodDates(AgedParameters, False) = False AndAlso UserControlToShow.chkUpdPeriodDates.IsChecked IsNot Nothing Then
-        ' Appends to the reverse-order message so both messages show when both options are
-        ' checked.
-        VM.ValidationText = If(String.IsNullOrWhiteSpace(VM.ValidationText), "Period dates should be in ascending order.", VM.ValidationText & Environment.NewLine & "Period dates should be in ascending order.")
-        AgedParameters = Nothing
-        VM.IsValid = False
-      End If
+      VM.ValidationText = "Period dates should be in ascending order."
+      AgedParameters = Nothing
+      VM.IsValid = False
     End If
 
     Return VM.IsValid
@@ -153,7 +148,9 @@ Public Class DownloadForm
     End If
     My.Settings.AsOfTodayDate = control.rdbTodayDate.IsChecked.Value
     My.Settings.UseRetrospectiveDate = control.rdbRetrospectinveDate.IsChecked.Value
-    My.Settings.RetrospectiveDate = control.cldRetrospective.SelectedDate.Value
+    If control.cldRetrospective.SelectedDate.HasValue Then
+      My.Settings.RetrospectiveDate = control.cldRetrospective.SelectedDate.Value
+    End If
     My.Settings.IsInvoiceDate = control.rdbInvoiceDate.IsChecked.Value
     My.Settings.IsDueDate = control.rdbDueDate.IsChecked.Value
 
