@@ -85,7 +85,7 @@ Public Class DownloadCurrencyDetails
     End Sub
 
     Private Sub Panel1MouseUp(sender As Object, e As MouseEventArgs) Handles pnlHeading.MouseUp, lblTitle.MouseUp
-        If String.Compare(Control.MouseButtons.ToString(), "Left") = 0 Then
+        If e.Button = MouseButtons.Left Then
             CustomDraw.MouseUp(Me, e)
         End If
     End Sub
