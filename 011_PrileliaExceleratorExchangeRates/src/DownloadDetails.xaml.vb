@@ -60,8 +60,8 @@ Public Class DownloadDetails
         ToYear.SetDefault(My.Settings.DownloadToYear)
         FromPeriod.SetDefault(My.Settings.DownloadFromPeriod)
         ToPeriod.SetDefault(My.Settings.DownloadToPeriod)
-        FromSpotDate.Text = My.Settings.DownloadFromPeriod
-        ToSpotDate.Text = My.Settings.DownloadToPeriod
+        FromSpotDate.Text = My.Settings.DownloadFromSpotDate
+        ToSpotDate.Text = My.Settings.DownloadToSpotDate
 
         ' Only the To side is disabled; SaveSelections copies the From value into To for each
         ' Single flag.
@@ -89,7 +89,10 @@ Public Class DownloadDetails
                 .FromBase = CStr(ToBaseCurrency.SelectedValue)
                 .ToBase = CStr(FromBaseCurrency.SelectedValue)
             End If
-            If SingleBaseOnly Then .ToBase = .FromBase
+            If SingleBaseOnly Then
+                .FromBase = CStr(FromBaseCurrency.SelectedValue)
+                .ToBase = .FromBase
+            End If
 
             .FromCode = CStr(FromCurrency.SelectedValue)
             If SingleCodeOnly Then
