@@ -44,7 +44,7 @@ Public Class Download
     End Sub
 
     Private Sub Panel1MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles pnlHeading.MouseUp, lblTitle.MouseUp
-        If String.Compare(Control.MouseButtons.ToString, "Left") = 0 Then
+        If e.Button = System.Windows.Forms.MouseButtons.Left Then
             Forms.CustomDraw.MouseUp(Me, e)
         End If
     End Sub
