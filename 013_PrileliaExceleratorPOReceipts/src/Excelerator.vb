@@ -142,7 +142,7 @@ Public Class Excelerator
         With Me.SpreadsheetIOAPI
             .ClearRange(Of PODetailDTO)(Function(x) x.Warehouse, row)
             .ClearRange(Of PODetailDTO)(Function(x) x.Product, row)
-            .ClearRange(Of PODetailDTO)(Function(x) x.QtyInvoiced, row)
+            .ClearRange(Of POReceiptDetailDTO)(Function(x) x.OutStandingQty, row)
             .ClearRange(Of PODetailDTO)(Function(x) x.UnitCode, row)
             .ClearRange(Of PODetailDTO)(Function(x) x.Description, row)
             .ClearRange(Of PODetailDTO)(Function(x) x.Price, row)
