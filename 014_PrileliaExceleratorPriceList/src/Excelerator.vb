@@ -291,7 +291,7 @@ Public Class Excelerator
     Public ReadOnly Property VersionDescription As String
         Get
             Return My.Application.Info.AssemblyName & ": " & My.Application.Info.Version.Major & "." & My.Application.Info.Version.Minor & "." &
-                   My.Application.Info.Version.Revision
+                   My.Application.Info.Version.Build
         End Get
     End Property
 
