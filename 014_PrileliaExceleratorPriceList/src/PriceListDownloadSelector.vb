@@ -124,7 +124,7 @@ Public Class PriceListDownload
         End Get
         Set(value As PriceListBrowseDTO)
             _selectedItem = value
-            Account = _selectedItem.Account
+            If _selectedItem IsNot Nothing Then Account = _selectedItem.Account
             OnPropertyChanged("SelectedPriceListItem")
             OnPropertyChanged("Description")
         End Set
