@@ -60,7 +60,7 @@ Public Class PriceListExcelMetaDataSource : Implements IExcelMetaDataSource
             Next
         End With
         With viewModel.MetaDataFields
-            .Add(Of PriceListArrayMainDTO)(Function(x) x.PriceListPOP.PriceListPOPList, HeadDetailInd.Both, "SOPGroup")
+            .Add(Of PriceListArrayMainDTO)(Function(x) x.PriceListPOP.PriceListPOPList, HeadDetailInd.Both, "POPGroup")
             ' The name bc is reused to hold whichever field was added last, so its properties can
             ' be set over several lines.
             Dim bc = .Add(Of PriceListArrayMainDTO)(Function(x) x.ProductServiceCode, HeadDetailInd.Both, String.Empty)
