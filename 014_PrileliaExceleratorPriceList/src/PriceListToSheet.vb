@@ -103,7 +103,7 @@ Friend Class PriceListToSheet
         Dim groupByProduct As Dictionary(Of String, List(Of RangeStatus)) = GetProductRange()
         Dim groupByPriceList As Dictionary(Of String, List(Of RangeStatus)) = _
             GetPriceListRangeByDtoName(String.Format("PriceListSOP_{0}", priceListIndex))
-        ' No range group on the sheet starts with this name, so this list has nowhere to go.
+        ' No range group on the sheet has this name, so this list has nowhere to go.
         If groupByPriceList.Count = 0 Then
             Throw New Exception(String.Format("SOP Price list with index {0} is not defined on the sheet", priceListIndex.ToString))
         End If
@@ -138,12 +138,12 @@ Friend Class PriceListToSheet
     End Function
 
     ''' <summary>
-    ''' Prefix match, so "PriceListSOP_1" also picks up groups such as "PriceListSOP_10".
+    ''' Exact match, so "PriceListSOP_1" does not pick up groups such as "PriceListSOP_10".
     ''' </summary>
     Private Function GetPriceListRangeByDtoName(ByVal name As String) As Dictionary(Of String, List(Of RangeStatus))
         Return RangeGroupStatus.StatusList _
             .GroupBy(Function(r) r.PropertyName.Name.Split("."c).First) _
-            .Where(Function(g) g.Key.StartsWith(name)) _
+            .Where(Function(g) g.Key = name) _
             .ToDictionary(Function(g) g.Key, Function(g) g.ToList)
     End Function
 
@@ -157,11 +157,11 @@ Friend Class PriceListToSheet
 
         'merge 2 ranges of SOP/POP
         For Each kvp As KeyValuePair(Of String, List(Of RangeStatus)) In groupBySingleRange
-            ' Adds the per-item ranges to each price list group's list, so the size split
-            ' below sorts them together with the list's own ranges. These lists are built
-            ' fresh for this call.
+            ' Adds the per-item ranges, except one-cell ranges with no dot in their name, to
+            ' each price list group's list, so the size split below sorts them together with
+            ' the list's own ranges. These lists are built fresh for this call.
             For Each kvp2 As KeyValuePair(Of String, List(Of RangeStatus)) In groupByDetail
-                kvp2.Value.AddRange(kvp.Value)
+                kvp2.Value.AddRange(kvp.Value.Where(Function(r) r.RangeSize > 1 OrElse _splitByDot(r).Length > 1))
             Next
         Next
 
@@ -178,8 +178,7 @@ Friend Class PriceListToSheet
 
         singleItemRangeValues.Clear()
         multiRowRangeValuess.Clear()
-        ' A group named exactly groupToUse must exist; if the prefix matched only a name like
-        ' "PriceListSOP_10", this lookup throws.
+        ' A group named exactly groupToUse must exist; the callers check this before calling.
         For Each rangeStatus As RangeStatus In groupByDetail(groupToUse)
             ' One-cell ranges take price list header values, and larger ranges take one value
             ' per item row.
@@ -190,8 +189,8 @@ Friend Class PriceListToSheet
             End If
         Next
 
-        ' With no one-cell range or no key range, nothing is written and no error is raised.
-        If singleItemRangeValues.Count > 0 AndAlso keyRangeStatus IsNot Nothing Then
+        ' With no key range, nothing is written and no error is raised.
+        If keyRangeStatus IsNot Nothing Then
             PutPriceListOnSheet(dto, 1, singleItemRangeValues, multiRowRangeValuess, keyRangeStatus, accountRangeStatus, productRangeStatus)
         End If
 
@@ -217,18 +216,16 @@ Friend Class PriceListToSheet
         For Each detail As PriceListDetailDTO In parentObject.Children
             ' The row comes from the SourceID set by MergedItems, not from the loop position.
             index = CType(detail.SourceID, Integer)
+            ' Checked before the row is written, so no value lands past the key range.
+            If (index > maxIndex) Then
+                Throw New Exception("Not enough range size")
+            End If
             If accountRangeStatus IsNot Nothing Then PutValue(detail, accountRangeStatus, index)
             If productServiceCodeRangeStatus IsNot Nothing Then PutValue(detail, productServiceCodeRangeStatus, index)
             For Each rangeStatus As RangeStatus In multiRowRangeValues
                 PutValue(detail, rangeStatus, index)
             Next
             index += 1
-            ' Checked after the row is written, against SourceID + 1. With a key range of 10
-            ' rows, SourceID 9 passes, but SourceID 10 throws after its values are already on
-            ' the sheet.
-            If (index > maxIndex) Then
-                Throw New Exception("Not enough range size")
-            End If
         Next
     End Sub
 
