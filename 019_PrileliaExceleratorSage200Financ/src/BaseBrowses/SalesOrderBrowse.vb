@@ -84,7 +84,7 @@ Namespace Prilelia.Excelerator.Sage200.Finance.BaseBrowses
             End Get
         End Property
 
-        Private _CaptionText As String
+        Private _CaptionText As String = "Sales Orders"
     End Class
 
     ''' <summary>
