@@ -75,7 +75,7 @@ Namespace Prilelia.Excelerator.Sage200.Finance.SOP
                     ' A Nothing IsOrderOnHold counts as not held. Held orders are listed even with
                     ' a blank DocumentNo, while saved orders are listed only when DocumentNo is
                     ' filled in.
-                    If item.IsOrderOnHold.HasValue AndAlso item.IsOrderOnHold.Value Then
+                    If item.IsOrderOnHold IsNot Nothing AndAlso CBool(item.IsOrderOnHold) Then
 
                         ' Shows OrderReplacementString with only its first letter upper case, e.g.
                         ' "SALES" gives "Sales order 'X' saved as held."
