@@ -44,7 +44,7 @@ Public Class TransactionEnquiryVM
         ' transactions.
         PropertyChangedSubscription.Create(Me, NameOf(SelectedTrader),
             Sub()
-                Me.Trader = SelectedTrader.AccountName
+                Me.Trader = SelectedTrader?.AccountName
                 Me.ChangeTrader(SelectedTrader)
             End Sub)
 
