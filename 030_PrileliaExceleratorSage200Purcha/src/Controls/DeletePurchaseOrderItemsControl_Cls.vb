@@ -91,8 +91,8 @@ Partial Public Class DeletePurchaseOrderItemsControl
     ''' here.
     ''' </summary>
     Public Sub SetDisplayBindings()
-        SetDisplayProperties()
         MergeColumns()
+        SetDisplayProperties()
     End Sub
 
     ''' <summary>
@@ -107,7 +107,7 @@ Partial Public Class DeletePurchaseOrderItemsControl
                 Continue For
             End If
 
-            If prop.DeclaringType.IsPrimitive OrElse prop.PropertyType Is GetType(String) Then
+            If prop.PropertyType.IsPrimitive OrElse prop.PropertyType Is GetType(String) Then
                 DefaultBindProperties.Add(prop.Name)
             End If
         Next
