@@ -31,7 +31,7 @@ Namespace Prilelia.Excelerator.Sage200.Shared.Browse
 		Private ReadOnly _BrowseFieldBackupService As IConfigurationBackupService(Of BrowseFieldsSettingsSection)
 
 		''' <summary>
-		''' SaveConfig relies on the backup service, which only this constructor creates.
+		''' SaveConfig relies on the backup service, which is created for file-based services.
 		''' </summary>
 		Public Sub New(sectionName As String)
 			Me.New(New AvailableBrowseConfigService(sectionName))
@@ -40,6 +40,10 @@ Namespace Prilelia.Excelerator.Sage200.Shared.Browse
 
 		Public Sub New(service As IConfigurationService(Of BrowseFieldsSettingsSection))
 			_AvailableBrowseConfigService = service
+			Dim fileService As AvailableBrowseConfigService = TryCast(service, AvailableBrowseConfigService)
+			If fileService IsNot Nothing Then
+				_BrowseFieldBackupService = New AvailableBrowseFieldConfigBackupService(fileService.SectionName)
+			End If
 
 		End Sub
 
