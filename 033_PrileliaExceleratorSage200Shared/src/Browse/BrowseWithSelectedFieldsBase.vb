@@ -104,6 +104,7 @@ Namespace Prilelia.Excelerator.Sage200.Shared.Browse
             _itemSource = Nothing
 
             _isFiltered = False
+            Me.IsCancel = False
 
             SetDataSources()
 
