@@ -307,6 +307,10 @@ Namespace Prilelia.Excelerator.Sage200.Shared.Controls
         End Sub
 
         Private Sub OnWorkCompleted(sender As Object, e As RunWorkerCompletedEventArgs)
+            If e.Error IsNot Nothing Then
+                _isLoginFinished = False
+                LoginFailed()
+            End If
             If _isLoginFinished Then
                 FinishedHandler.Invoke()
                 _isLoginFinished = False
