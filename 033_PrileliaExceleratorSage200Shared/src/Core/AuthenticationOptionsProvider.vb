@@ -51,13 +51,17 @@ Public Class AuthenticationOptionsProvider
 
     Public Sub Save(item As ApplicationOptionsSection)
         Dim config = New OptionsConfigurationService(Of ApplicationOptionsSection)(ApplicationName)
+        Dim wasEncrypted = GetBooleanValue("RememberMe")
+        Dim storedPassword = Me.Options.Keys("Password").KeyValue
         config.SaveConfig(item)
 
         If GetBooleanValue("RememberMe") Then
             Dim crypt = New Prilelia.Excelerator.Sage200.Shared.Security.clsDES(SaveEncryptKey)
             Dim section = Me.Options
-            section.Keys("Password").KeyValue = crypt.StringEncrypt(section.Keys("Password").KeyValue)
-            config.SaveConfig(section)
+            If Not (wasEncrypted AndAlso String.Equals(section.Keys("Password").KeyValue, storedPassword)) Then
+                section.Keys("Password").KeyValue = crypt.StringEncrypt(section.Keys("Password").KeyValue)
+                config.SaveConfig(section)
+            End If
         End If
     End Sub
 
