@@ -23,9 +23,9 @@ Public Class CacheResultByCompanyInterceptor
     Public Function Invoke(ByVal invocation As AopAlliance.Intercept.IMethodInvocation) As Object Implements AopAlliance.Intercept.IMethodInterceptor.Invoke
         Dim result As Object = Nothing
         If CheckForAttribute(invocation.Method) Then
-            ' The key joins type name, method name, any builder part and each argument's ToString
-            ' with no separators. For example, "Proxy-GetItems", "A" and 1 give
-            ' "Proxy-GetItemsA1".
+            ' The key joins type name, method name, any builder part and each argument, written as
+            ' "|", the length of its ToString, ":" and that text, or "|-" for Nothing. For example,
+            ' "Proxy-GetItems", "A" and 1 give "Proxy-GetItems|1:A|1:1".
             Dim cachekey As String = invocation.TargetType.Name & "-" & invocation.Method.Name
             Dim existing As Object
             If Me.CacheKeyBuilder IsNot Nothing Then
@@ -35,11 +35,12 @@ Public Class CacheResultByCompanyInterceptor
 
             If invocation.Arguments IsNot Nothing AndAlso invocation.Arguments.Count > 0 Then
                 For i = 0 To invocation.Arguments.Count - 1
-                    ' Nothing arguments add nothing to the key.
+                    ' Nothing arguments add a marker of their own to the key.
                     If invocation.Arguments(i) Is Nothing Then
-                        cachekey &= String.Empty
+                        cachekey &= "|-"
                     Else
-                        cachekey &= invocation.Arguments(i).ToString()
+                        Dim argtext As String = If(invocation.Arguments(i).ToString(), String.Empty)
+                        cachekey &= "|" & argtext.Length & ":" & argtext
                     End If
                 Next
             End If
