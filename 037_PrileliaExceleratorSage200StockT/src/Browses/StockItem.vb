@@ -119,10 +119,21 @@ Public Class StockItem
 
     Private Sub AddCol(caption As String, expression As System.Linq.Expressions.Expression(Of Func(Of StockItemBrowseDTO, Object)), Optional widthType As DataGridUnitType = DataGridUnitType.Pixel, Optional alignment As System.Nullable(Of System.Windows.HorizontalAlignment) = Nothing)
         Dim col = ColumnFactory.Create(caption, expression).SetColumnWidthType(widthType)
-        If alignment IsNot Nothing Then col.Alignment = CType(alignment.Value, System.Windows.Forms.HorizontalAlignment)
+        If alignment IsNot Nothing Then col.Alignment = ToFormsAlignment(alignment.Value)
 
         ItemSource.PropertiesToDisplay.Add(col)
     End Sub
+
+    Private Shared Function ToFormsAlignment(value As System.Windows.HorizontalAlignment) As System.Windows.Forms.HorizontalAlignment
+        Select Case value
+            Case System.Windows.HorizontalAlignment.Right
+                Return System.Windows.Forms.HorizontalAlignment.Right
+            Case System.Windows.HorizontalAlignment.Center
+                Return System.Windows.Forms.HorizontalAlignment.Center
+            Case Else
+                Return System.Windows.Forms.HorizontalAlignment.Left
+        End Select
+    End Function
 
     ''' <summary>
     ''' Sets the ItemSource
