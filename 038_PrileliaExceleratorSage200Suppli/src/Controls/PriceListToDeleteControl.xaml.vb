@@ -268,6 +268,8 @@ Public Class PriceListToDeleteControl
 
                 drpSuppliers.IsDropDownOpen = False
                 grdItems.ItemsSource = Nothing
+                numberOfPriceListItemsSelected.Text = "Number of selected price list item(s) : 0"
+                btnOk.IsEnabled = False
                 ' This must be set before BoundGrid, which reads it.
                 Me.SelectedSupplier = supplier.AccountReference
                 BoundGrid()
