@@ -175,7 +175,7 @@ Namespace Prilelia.Excelerator.Shared
                 'Load all Customisation Startup - i.e., User Extension 
                 Dim l As IList(Of TCustomisationPlugin) = (New PluginLoader(Of TCustomisationPlugin)).GetPluginsFromFolder(Me.PluginsPath.GetCustomisationPluginPath)
                 For Each customPlugin In l
-                    If customPlugin.AssemblyTypes.Count = 0 OrElse String.IsNullOrWhiteSpace(customPlugin.AssemblyTypes(0)) Then
+                    If customPlugin.AssemblyTypes Is Nothing OrElse customPlugin.AssemblyTypes.Count = 0 OrElse String.IsNullOrWhiteSpace(customPlugin.AssemblyTypes(0)) Then
                         Logger.Error("Plugin does not have a group or an assembly type")
                         Continue For
                     End If
