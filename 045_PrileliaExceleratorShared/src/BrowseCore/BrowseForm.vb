@@ -25,6 +25,7 @@ Public Class BrowseForm
     Private _FieldsToShow As IEnumerable(Of ExtendedBrowseFieldMetadata)
     Private _overrideHeight As Int32 = -1
     Private _isOk As Boolean
+    Private _handlersAttached As Boolean
 
 
     Public Sub New()
@@ -179,6 +180,8 @@ Public Class BrowseForm
         Me.BrowseControl.filterTextBox.Text = FilterTextSearch
         ViewModel.Caption = MyBase.Title
 
+        If _handlersAttached Then Return
+        _handlersAttached = True
         ' Control events are passed on to callers through the IBrowseForm events.
         AddHandler BrowseControl.VisibleFieldListChanged, Sub(fields, item) RaiseEvent OnFieldsSelectionChange(fields, item)
         AddHandler BrowseControl.OrderChanged, Sub(fields) RaiseEvent OnOrderChanged(fields)
