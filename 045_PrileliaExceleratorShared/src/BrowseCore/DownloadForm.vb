@@ -83,6 +83,7 @@ Namespace Prilelia.Excelerator.Shared.BrowseCore
                 ' A blank or missing setting starts with the clear-before-download option.
                 If String.IsNullOrWhiteSpace(storedValue) Then storedValue = ClearCaption
                 ' The setting holds the option's number; it is matched by the option's caption.
+                If storedValue = CStr(DownloadClearOption.ClearAll) Then storedValue = ClearCaption
                 If storedValue = CStr(DownloadClearOption.Append) Then storedValue = AppendCaption
                 If storedValue = CStr(DownloadClearOption.AppendFromCurrent) Then storedValue = AppendFromCurrentCaption
                 With actionsPanel.Children
