@@ -172,9 +172,17 @@ Namespace Prilelia.Excelerator.[Shared].BrowseCore
 
         Protected Overridable Sub InternalCopyResults()
             If OnSelectedMethodToInvoke IsNot Nothing Then
-                ' The delegate receives only ItemSource.SelectedData, not selections from sources
-                ' returned by GetData, and AfterCopyResult is not raised.
-                OnSelectedMethodToInvoke.Invoke(ItemSource.SelectedData, Index)
+                ' The delegate receives the T1 selections of every confirmed source, and
+                ' AfterCopyResult is not raised.
+                Dim selectedItems As New List(Of T1)
+                For Each data In Itemsources
+                    If data.IsOk Then
+                        For Each s In data.SelectedData
+                            If TypeOf s Is T1 Then selectedItems.Add(DirectCast(s, T1))
+                        Next
+                    End If
+                Next
+                OnSelectedMethodToInvoke.Invoke(selectedItems, Index)
             Else
                 ' Rows advance across all confirmed sources. For example, Index 5 with two picks
                 ' in the first source and one in the second writes rows 5, 6 and 7.
@@ -246,15 +254,20 @@ Namespace Prilelia.Excelerator.[Shared].BrowseCore
         End Function
 
         ''' <summary>
-        ''' This version ignores OnSelectedMethodToInvoke and raises no AfterCopyResult, while the
-        ''' T3 and T4 versions raise it again.
+        ''' When OnSelectedMethodToInvoke is set the base version is used; otherwise rows are
+        ''' copied and AfterCopyResult is raised, as in the T3 and T4 versions.
         ''' </summary>
         Protected Overrides Sub InternalCopyResults()
+            If OnSelectedMethodToInvoke IsNot Nothing Then
+                MyBase.InternalCopyResults()
+                Exit Sub
+            End If
             Dim currentIndex = Index
             For Each data In Itemsources
                 If data.IsOk Then
                     For Each s In data.SelectedData
                         CopyResult(currentIndex, s)
+                        RaiseAfterCopyResultSet(currentIndex, s)
                         currentIndex += 1
                     Next
                 End If
