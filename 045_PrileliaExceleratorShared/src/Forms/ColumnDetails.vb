@@ -44,7 +44,14 @@ Namespace Prilelia.Excelerator.Shared.Forms
 
         Sub New(caption As String, boundProperty As String, columnWidth As Integer, alignment As System.Windows.HorizontalAlignment)
             Me.New(caption, boundProperty, columnWidth)
-            Me.Alignment = alignment
+            Select Case alignment
+                Case System.Windows.HorizontalAlignment.Center
+                    Me.Alignment = System.Windows.Forms.HorizontalAlignment.Center
+                Case System.Windows.HorizontalAlignment.Right
+                    Me.Alignment = System.Windows.Forms.HorizontalAlignment.Right
+                Case Else
+                    Me.Alignment = CType(alignment, System.Windows.Forms.HorizontalAlignment)
+            End Select
         End Sub
 
         Public Property Caption As String
