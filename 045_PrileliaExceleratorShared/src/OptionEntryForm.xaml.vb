@@ -18,6 +18,7 @@ Namespace Prilelia.Excelerator.Shared
                 ' Setting the provider reloads the control's data from it.
                 MyBase.UserControlToShow.OptionsConfigurationProvider = value
                 MyBase.UserControlToShow.SetDataSource()
+                MyBase.ViewModel.Caption = "Options" & If(value IsNot Nothing, " - " & value.ApplicationName, String.Empty)
             End Set
         End Property
 
@@ -27,8 +28,8 @@ Namespace Prilelia.Excelerator.Shared
             Dim vm As New ValidationViewModel With {.Caption = "User Options", .Buttons = Enums.MessageBoxWindowButtons.OKCancel, .OKCommand = New RelayCommand(AddressOf OKExecute)}
             MyBase.ViewModel = vm
 
-            ' Through OptionsEntry the provider is set only after this constructor, so the caption
-            ' stays plain "Options".
+            ' Through OptionsEntry the provider is set only after this constructor; the property
+            ' setter then updates the caption.
             MyBase.ViewModel.Caption = "Options" & If(OptionsConfigurationProvider IsNot Nothing, " - " & OptionsConfigurationProvider.ApplicationName, String.Empty)
         End Sub
         Private Sub OKExecute(obj As Object)
