@@ -29,7 +29,7 @@ Public Class OptionsConfiguration
             ' Reset on every load, so a save from an earlier showing doesn't count.
             _changesSaved = False
         Catch ex As Exception
-
+            System.Windows.MessageBox.Show(ex.Message, "Option loading error")
         End Try
     End Sub
 
