@@ -41,11 +41,13 @@ Namespace Prilelia.Excelerator.Shared
                                                     ' beyond Int32. The catch turns both into "Invalid
                                                     ' Value".
                                                     Try
-                                                        IsValid = CBool(Not CInt(TextResize))
-                                                        ' This range check is what decides validity. For
+                                                        IsValid = (CDbl(TextResize) = CInt(TextResize))
+                                                        ' This range check, with the whole-number check
+                                                        ' above, decides validity. For
                                                         ' example, 0 and 1000000 both fail, while 1 and
                                                         ' 999999 pass.
-                                                        IsValid = Not (CInt(TextResize) < 1 Or CInt(TextResize) > 999999)
+                                                        IsValid = IsValid AndAlso Not (CInt(TextResize) < 1 Or CInt(TextResize) > 999999)
+                                                        ValidationText = If(IsValid, String.Empty, "Invalid Value")
                                                     Catch ex As Exception
                                                         IsValid = False
                                                         ValidationText = "Invalid Value"
