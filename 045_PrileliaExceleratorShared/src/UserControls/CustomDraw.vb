@@ -55,11 +55,15 @@ Public Class CustomDraw
             If Not DrawOnlyBorder Then
                 'fill the control
                 fillBrush = New LinearGradientBrush(offsetRect, _FillColour, shadeColour, LinearGradientMode.Vertical)
-                .FillPath(fillBrush, GetRoundedRectPath(offsetRect, Radius))
+                Using fillPath As GraphicsPath = GetRoundedRectPath(offsetRect, Radius)
+                    .FillPath(fillBrush, fillPath)
+                End Using
             End If
 
             'draw the border
-            .DrawPath(framePen, GetRoundedRectPath(offsetRect, Radius))
+            Using borderPath As GraphicsPath = GetRoundedRectPath(offsetRect, Radius)
+                .DrawPath(framePen, borderPath)
+            End Using
         End With
 
         'assign the image to the control background
@@ -68,7 +72,9 @@ Public Class CustomDraw
         Catch ex As Exception
             ' This will stop the program from crashing. The Control - NVChecker is too big -> whatever!
         Finally
+            If fillBrush IsNot Nothing Then fillBrush.Dispose()
             fillBrush = Nothing
+            framePen.Dispose()
             brushGraphic.Dispose()
             buttonImage = Nothing
 
