@@ -58,7 +58,7 @@ Namespace Prilelia.Excelerator.Shared.UserControls.Helper
             Get
                 If ExcelMetaDataField Is Nothing Then Return String.Empty
                 If IsHeader Then Return _excelMetaDataField.Description
-                Return If(String.IsNullOrWhiteSpace(_excelMetaDataField.Description), _excelMetaDataField.Description, _excelMetaDataField.ExcelData.Description)
+                Return If(String.IsNullOrWhiteSpace(_excelMetaDataField.ExcelData.Description), _excelMetaDataField.Description, _excelMetaDataField.ExcelData.Description)
             End Get
         End Property
 
