@@ -190,9 +190,10 @@ Partial Public Class DesignerViewModelFactory
                         data.TextResize = textSize
                         _designerDataContext.OnRangeSizeChanged()
                     End If
-                    If addin Then _spreadsheetAPI.StartFastEntry()
                 Catch ex As Exception
                     _appExceptionHandler(ex)
+                Finally
+                    If addin Then _spreadsheetAPI.StartFastEntry()
                 End Try
             End Sub
 
@@ -422,7 +423,7 @@ Partial Public Class DesignerViewModelFactory
 
     Private Sub PopulateRangeDetailsFromMetadata(rvm As RangeVM, excelMetaDataField As MetaData.ExcelMetaDataField, Optional isGroupHeading As Boolean = False)
         rvm.BeginLoading()
-        rvm.Description = If(String.IsNullOrWhiteSpace(excelMetaDataField.Description), excelMetaDataField.Description, excelMetaDataField.ExcelData.Description)
+        rvm.Description = If(String.IsNullOrWhiteSpace(excelMetaDataField.ExcelData.Description), excelMetaDataField.Description, excelMetaDataField.ExcelData.Description)
         rvm.IsOnSheet = _rangeGroupStatus.PropertyExists(excelMetaDataField.PropertyName)
 
         ' RefersTo is read only for ranges on the sheet, because the status list is indexed by
