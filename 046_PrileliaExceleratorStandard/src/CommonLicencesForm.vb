@@ -138,7 +138,7 @@ Public Class CommonLicencesForm
     ''' <param name="e">Event Args: Provides information about which mouse button opr combination is pressed</param>
     ''' <remarks>Ends movement operation and resets the form on screen location</remarks>
     Private Sub Panel1_MouseUp(sender As Object, e As MouseEventArgs) Handles Panel1.MouseUp, lblTitle.MouseUp
-        If (String.Compare(Control.MouseButtons.ToString, "Left") = 0) Then
+        If (String.Compare(e.Button.ToString, "Left") = 0) Then
             Forms.CustomDraw.MouseUp(Me, e)
         End If
     End Sub
