@@ -158,7 +158,7 @@ Namespace UserControls.Licence
 					Dim prd As ProductDTO
 					' Modules without a matching licence still get a row, with a null licence.
 					If lic Is Nothing Then
-						prd = New ProductDTO(_existingModules(kvp.Key), lic)
+						prd = New ProductDTO(kvp.Key, lic)
 					Else
 						prd = New ProductDTO(kvp.Key, lic)
 					End If
