@@ -146,9 +146,9 @@ Public Class NameValidation
 	''' <returns>The result of the validation</returns>
 	Public Overrides Function Validate(value As Object, cultureInfo As CultureInfo) As ValidationResult
 		Dim result As ValidationResult
-		' CStr(Nothing) gives an empty string, so Nothing is rejected here. Whitespace-only text
+		' String.IsNullOrEmpty treats Nothing as empty, so Nothing is rejected here. Whitespace-only text
 		' still passes.
-		If CStr(value).Length = 0 Then
+		If String.IsNullOrEmpty(CStr(value)) Then
 			result = New ValidationResult(False, "Please enter")
 		Else
 			result = New ValidationResult(True, Nothing)
