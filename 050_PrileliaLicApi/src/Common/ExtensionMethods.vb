@@ -20,6 +20,7 @@ Namespace Common
             Dim tcs As New TaskCompletionSource(Of Object)
             process.EnableRaisingEvents = True
             AddHandler process.Exited, Sub(sender, args) tcs.TrySetResult(Nothing)
+            If process.HasExited Then tcs.TrySetResult(Nothing)
             If cancellationToken <> Nothing Then _
             cancellationToken.Register(Sub() tcs.TrySetCanceled())
             Return tcs.Task
