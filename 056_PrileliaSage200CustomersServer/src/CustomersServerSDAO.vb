@@ -151,6 +151,7 @@ Public Class CustomersServerSDAO
     Public Function FindOrderValueDiscount(name As String) As OrderValueDiscount
         Dim orderValueDiscounts As New OrderValueDiscounts
         orderValueDiscounts.Query.Filters.Add(New Sage.ObjectStore.Filter("Name", name))
+        orderValueDiscounts.Find()
 
         Return orderValueDiscounts.First
     End Function
