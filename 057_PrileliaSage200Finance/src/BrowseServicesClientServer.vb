@@ -44,7 +44,7 @@ Public Class BrowseServicesClientServer(Of TLicenceService As {New, API.Framewor
 			' compiler does not check it against BusinessServerAPI. CType passes a Nothing
 			' result through as Nothing and throws InvalidCastException if the portal returns
 			' another type.
-			Return CType(GetPortalObject().CallMethod(BusinessServerAPI, "CustomerByFieldsAsObjects", dataArgs), List(Of Object))
+			Return CType(GetPortalObject().CallMethod(BusinessServerAPI, "CustomersByFieldsAsObjects", dataArgs), List(Of Object))
 		Else
 			Return BusinessServerAPI.CustomersByFieldsAsObjects(dataArgs)
 		End If
@@ -131,7 +131,7 @@ Public Class BrowseServicesClientServer(Of TLicenceService As {New, API.Framewor
 	End Function
 	Public Function GetNominalTransactionAnalyses() As List(Of DTO.Base.CodeAndNameDTO) Implements IBrowseServicesServer.GetNominalTransactionAnalyses
 		If SageDetailsProvider.IsSageOnline() Then
-			Return CType(GetPortalObject().CallMethod(BusinessServerAPI, "GetNominalTransactionAnalysises"), List(Of DTO.Base.CodeAndNameDTO))
+			Return CType(GetPortalObject().CallMethod(BusinessServerAPI, "GetNominalTransactionAnalyses"), List(Of DTO.Base.CodeAndNameDTO))
 		Else
 			Return BusinessServerAPI.GetNominalTransactionAnalyses()
 		End If
