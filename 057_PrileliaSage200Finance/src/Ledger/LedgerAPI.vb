@@ -153,7 +153,7 @@ Namespace Ledger
             ' An empty or missing list counts as a successful print, and no report is started.
             If items Is Nothing OrElse items.Count = 0 Then _
                 Return True
-            If String.IsNullOrWhiteSpace(useLayout) Then Throw New ArgumentNullException(useLayout)
+            If String.IsNullOrWhiteSpace(useLayout) Then Throw New ArgumentNullException(NameOf(useLayout))
             ' Every '#' is removed, not only a leading one: "#Invoice#2" becomes "Invoice2".
             If useLayout.StartsWith("#") Then useLayout = useLayout.Replace("#", String.Empty)
 
