@@ -45,9 +45,8 @@ Public MustInherit Class PurchaseOrderBaseAPI(Of T As PurchaseOrderServerAPIBase
             ' The exact type is compared, so a subclass of WarningMessageDTO counts as an
             ' error. A list of only warnings does not throw.
             If batchDTO.ErrorList.Where(Function(x) x.GetType IsNot GetType(WarningMessageDTO)).Count > 0 Then
-                ' The text comes from ErrorList(0), which may be a warning when warnings come
-                ' before the error.
-                Throw New Exception(batchDTO.ErrorList(0).Description)
+                ' The text comes from the first entry in ErrorList that is not a warning.
+                Throw New Exception(batchDTO.ErrorList.First(Function(x) x.GetType IsNot GetType(WarningMessageDTO)).Description)
             End If
         End If
 
