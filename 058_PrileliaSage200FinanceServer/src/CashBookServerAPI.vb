@@ -160,6 +160,7 @@ Namespace Prilelia.Sage200.Finance.Server
         End Function
         Public Function GetTaxCode(ByVal code As String) As TaxCodeDTO
             ' Only Code and Rate are copied into the DTO.
+            RegisterInstancesAndReset()
             Dim dto As New TaxCodeDTO
             Dim info As Sage.Accounting.TaxModule.TaxCode = TaxAndTypeCodesSDAO.GetTaxCode(code)
             dto.Code = info.Code
