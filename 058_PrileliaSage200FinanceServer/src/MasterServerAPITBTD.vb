@@ -119,6 +119,7 @@ Namespace Prilelia.Sage200.Finance.Server
                         If validationMode Then
                             allValid = False
                         Else
+                            allValid = False
                             Return False
                         End If
                     End If
