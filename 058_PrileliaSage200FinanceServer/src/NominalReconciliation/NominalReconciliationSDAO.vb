@@ -430,7 +430,7 @@ Namespace Prilelia.Sage200.Finance.Server.NominalReconciliation
             Dim returnDTO As New List(Of NLReconciliationAllocationsDTO)
 
             Dim nominalCode = browseDataService.NominalCode
-            Dim transactionID = browseDataService.TransactionIDsToDownload(0)
+            Dim transactionID = If(browseDataService.TransactionIDsToDownload IsNot Nothing, browseDataService.TransactionIDsToDownload(0), Nothing)
             Dim nominalAccount As Sage.Accounting.NominalLedger.NominalCode = (New NominalAccountSDAO).FetchNominalCodeObject(nominalCode)
             Dim allocatedTransactions As List(Of NLTransactionDTO)
 
@@ -442,25 +442,26 @@ Namespace Prilelia.Sage200.Finance.Server.NominalReconciliation
 
             End If
 
-            Dim nlreconciliations As New PrileliaNLReconciliations
-            nlreconciliations.Query.Filters.Clear()
-            ' All reconciliation sessions for the account are gathered, then matched against a
-            ' single transaction.
-            nlreconciliations.Query.Filters.Add(New Filter("NLNominalAccountID", FilterOperator.Equals, nominalAccount.NLNominalAccount))
+            Using nlreconciliations As New PrileliaNLReconciliations
+                nlreconciliations.Query.Filters.Clear()
+                ' All reconciliation sessions for the account are gathered, then matched against a
+                ' single transaction.
+                nlreconciliations.Query.Filters.Add(New Filter("NLNominalAccountID", FilterOperator.Equals, nominalAccount.NLNominalAccount))
 
-            nlreconciliations.Find()
+                nlreconciliations.Find()
 
-            For Each nlre As PrileliaNLReconciliation In nlreconciliations
-                Try
-                    ' Only this transaction's allocations are taken from each session. An
-                    ' exception in one session is swallowed, and that session contributes nothing.
-                    returnDTO.AddRange((From st As PrileliaNLReconciliationTran In nlre.PrileliaNLReconciliationTrans.GetList
-                                        Where st.NominalReconciliationDbKey = nlre.NominalReconciliation And st.NLPostedNominalTranDbKey = transactionID
-                                        Select New NLReconciliationAllocationsDTO With {.SessionID = nlre.Session, .AllocatedAmount = CDec(st.AllocatedAmount), .DateCreated = nlre.DateCreated, .User = nlre.CreatedBy}).ToList)
-                Catch ex As Exception
+                For Each nlre As PrileliaNLReconciliation In nlreconciliations
+                    Try
+                        ' Only this transaction's allocations are taken from each session. An
+                        ' exception in one session is swallowed, and that session contributes nothing.
+                        returnDTO.AddRange((From st As PrileliaNLReconciliationTran In nlre.PrileliaNLReconciliationTrans.GetList
+                                            Where st.NominalReconciliationDbKey = nlre.NominalReconciliation And st.NLPostedNominalTranDbKey = transactionID
+                                            Select New NLReconciliationAllocationsDTO With {.SessionID = nlre.Session, .AllocatedAmount = CDec(st.AllocatedAmount), .DateCreated = nlre.DateCreated, .User = nlre.CreatedBy}).ToList)
+                    Catch ex As Exception
 
-                End Try
-            Next
+                    End Try
+                Next
+            End Using
 
             Return returnDTO
 
