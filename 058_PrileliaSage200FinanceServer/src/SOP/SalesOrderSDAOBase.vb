@@ -573,11 +573,11 @@ Namespace Prilelia.Sage200.Finance.Server.SOP
                 Case Types.OrderFetch.None
                     views.Query.Filters.Add(New Sage.ObjectStore.Filter("DocumentStatus", Sage.Common.Data.FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusCancelled))
                 Case Types.OrderFetch.OnOrderOnlyExcludehold
-                    views.Query.Filters.Add(New Sage.ObjectStore.Filter("DocumentStatus", DocumentStatusEnum.EnumDocumentStatusCancelled))
+                    views.Query.Filters.Add(New Sage.ObjectStore.Filter("DocumentStatus", Sage.Common.Data.FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusCancelled))
                     views.Query.Filters.Add(New Sage.ObjectStore.Filter("DocumentStatus", Sage.Common.Data.FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusOnHold))
                 Case Types.OrderFetch.OnHoldOnly
-                    views.Query.Filters.Add(New Sage.ObjectStore.Filter("DocumentStatus", DocumentStatusEnum.EnumDocumentStatusLive))
-                    views.Query.Filters.Add(New Sage.ObjectStore.Filter("DocumentStatus", Sage.Common.Data.FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusOnHold))
+                    views.Query.Filters.Add(New Sage.ObjectStore.Filter("DocumentStatus", Sage.Common.Data.FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusCancelled))
+                    views.Query.Filters.Add(New Sage.ObjectStore.Filter("DocumentStatus", DocumentStatusEnum.EnumDocumentStatusOnHold))
                 ' All adds no status filter.
                 Case Types.OrderFetch.All
 
@@ -634,6 +634,7 @@ Namespace Prilelia.Sage200.Finance.Server.SOP
 
             ' A reference with no matching customer throws instead of returning an empty list.
             If matchedCustomer Is Nothing Then
+                customerRecords.Dispose()
                 Throw New Exception("Invalid customer name.")
             End If
 
@@ -641,6 +642,7 @@ Namespace Prilelia.Sage200.Finance.Server.SOP
             ' Addresses are selected by the customer's database key. A customer with no delivery
             ' addresses gives an empty list.
             sopDeliveryAddresses.Query.Filters.Add(New Sage.ObjectStore.Filter("CustomerDbKey", FilterOperator.Equal, CType(matchedCustomer, Sage.Common.DataAccess.PersistableBusinessObject).PrimaryKey.GetDbKey))
+            customerRecords.Dispose()
             sopDeliveryAddresses.Find()
 
             Dim customerAddressList As New List(Of DeliveryAddressDTO)
@@ -667,6 +669,7 @@ Namespace Prilelia.Sage200.Finance.Server.SOP
                 customerAddressList.Add(addressDto)
             Next
 
+            sopDeliveryAddresses.Dispose()
             Return customerAddressList
         End Function
 
@@ -767,11 +770,11 @@ Namespace Prilelia.Sage200.Finance.Server.SOP
                     Case OrderFetch.None
                         orders.Query.Filters.Add(New Sage.ObjectStore.Filter("DocumentStatusID", Sage.Common.Data.FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusCancelled))
                     Case OrderFetch.OnOrderOnlyExcludehold
-                        orders.Query.Filters.Add(New Sage.ObjectStore.Filter("DocumentStatusID", DocumentStatusEnum.EnumDocumentStatusCancelled))
+                        orders.Query.Filters.Add(New Sage.ObjectStore.Filter("DocumentStatusID", Sage.Common.Data.FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusCancelled))
                         orders.Query.Filters.Add(New Sage.ObjectStore.Filter("DocumentStatusID", Sage.Common.Data.FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusOnHold))
                     Case OrderFetch.OnHoldOnly
-                        orders.Query.Filters.Add(New Sage.ObjectStore.Filter("DocumentStatusID", DocumentStatusEnum.EnumDocumentStatusLive))
-                        orders.Query.Filters.Add(New Sage.ObjectStore.Filter("DocumentStatusID", Sage.Common.Data.FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusOnHold))
+                        orders.Query.Filters.Add(New Sage.ObjectStore.Filter("DocumentStatusID", Sage.Common.Data.FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusCancelled))
+                        orders.Query.Filters.Add(New Sage.ObjectStore.Filter("DocumentStatusID", DocumentStatusEnum.EnumDocumentStatusOnHold))
                     Case OrderFetch.All
 
                 End Select
@@ -822,7 +825,7 @@ Namespace Prilelia.Sage200.Finance.Server.SOP
 
         Private Function CreateResultSet(view As Object, fields As List(Of String), dataArgs As Prilelia.DTO.Base.Models.BrowseGetDataArgs) As List(Of Object)
             Dim mdo = CType(view, Sage.ObjectStore.MetaDataObject)
-            Dim objs As Object() = New Object(fields.Count) {}
+            Dim objs As Object() = New Object(fields.Count - 1) {}
 
             For Each f In mdo.Fields
 
