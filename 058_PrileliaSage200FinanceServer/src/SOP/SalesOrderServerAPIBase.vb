@@ -271,7 +271,7 @@ Namespace Prilelia.Sage200.Finance.Server.SOP
                     ' Only the first CustomerCode plugin object on a line is used.
                     Dim stkCodeSageObject = line.PluginSageObjects.Where(Function(x) TypeOf (x) Is CustomerCode).FirstOrDefault()
                     If stkCodeSageObject Is Nothing Then
-                        Exit For
+                        Continue For
                     End If
 
                     Dim codeDao = New SOPStandardCustomisationDAO()
@@ -567,7 +567,7 @@ Namespace Prilelia.Sage200.Finance.Server.SOP
                 Dim sopBackToBack As New SOPBackToBackCoordinator()
                 Try
 
-                    CType(dtoSo.SageObject, SOPOrder).Read()
+                    sopOrder.Read()
 
                     sopBackToBack.SOPOrdersForGeneration.Add(sopOrder)
                     sopBackToBack.GenerateOrders()
