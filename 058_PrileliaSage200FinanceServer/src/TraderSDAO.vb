@@ -221,24 +221,34 @@ Namespace Prilelia.Sage200.Finance.Server
 
         ''' <summary>
         ''' Only the first entry of each telephone, mobile, fax, email and website collection is
-        ''' copied. Indexing (0) needs each collection to have at least one entry.
+        ''' copied. An empty collection leaves its fields with their DTO defaults.
         ''' </summary>
         Private Sub PopulateContact(ByVal contactDTO As ContactDTO, ByVal contact As TraderContact)
             contactDTO.Salutation = contact.Salutation.Description
             contactDTO.FirstName = contact.FirstName
             contactDTO.MiddleName = contact.MiddleName
             contactDTO.LastName = contact.LastName
-            contactDTO.TelephoneCountry = contact.Telephones(0).ValueCountryCode
-            contactDTO.TelephoneArea = contact.Telephones(0).ValueAreaCode
-            contactDTO.TelephoneNumber = contact.Telephones(0).ValueSubscriberNumber
-            contactDTO.MobileCountry = contact.Mobiles(0).ValueCountryCode
-            contactDTO.MobileArea = contact.Mobiles(0).ValueAreaCode
-            contactDTO.MobileNumber = contact.Mobiles(0).ValueSubscriberNumber
-            contactDTO.FaxCountry = contact.Faxes(0).ValueCountryCode
-            contactDTO.FaxArea = contact.Faxes(0).ValueAreaCode
-            contactDTO.FaxNumber = contact.Faxes(0).ValueSubscriberNumber
-            contactDTO.Email = contact.Emails(0).Value
-            contactDTO.Website = contact.Websites(0).Value
+            If contact.Telephones.Count > 0 Then
+                contactDTO.TelephoneCountry = contact.Telephones(0).ValueCountryCode
+                contactDTO.TelephoneArea = contact.Telephones(0).ValueAreaCode
+                contactDTO.TelephoneNumber = contact.Telephones(0).ValueSubscriberNumber
+            End If
+            If contact.Mobiles.Count > 0 Then
+                contactDTO.MobileCountry = contact.Mobiles(0).ValueCountryCode
+                contactDTO.MobileArea = contact.Mobiles(0).ValueAreaCode
+                contactDTO.MobileNumber = contact.Mobiles(0).ValueSubscriberNumber
+            End If
+            If contact.Faxes.Count > 0 Then
+                contactDTO.FaxCountry = contact.Faxes(0).ValueCountryCode
+                contactDTO.FaxArea = contact.Faxes(0).ValueAreaCode
+                contactDTO.FaxNumber = contact.Faxes(0).ValueSubscriberNumber
+            End If
+            If contact.Emails.Count > 0 Then
+                contactDTO.Email = contact.Emails(0).Value
+            End If
+            If contact.Websites.Count > 0 Then
+                contactDTO.Website = contact.Websites(0).Value
+            End If
             contactDTO.IsDefault = contact.IsDefaultContact
 
             ' At most five roles are copied and the rest are dropped. With no roles the loop runs
