@@ -50,9 +50,9 @@ Namespace Prilelia.Sage200.Finance.Server.Validation.Detail
                 MessageParameters = {MessageIndex}.ToList()
 
 
-                ' An entry with a date and the full line quantity ends the loop before it is
-                ' counted or written.
-                If deliveryDate.Quantity = copyFrom.LineQuantity And (deliveryDate.DeliveryDate.HasValue AndAlso deliveryDate.Quantity.HasValue) Then
+                ' An entry with a date and the full line quantity, after earlier entries have been
+                ' counted, ends the loop before it is counted or written.
+                If runningTotal > 0 AndAlso deliveryDate.Quantity = copyFrom.LineQuantity And (deliveryDate.DeliveryDate.HasValue AndAlso deliveryDate.Quantity.HasValue) Then
                     Exit For
                 End If
 
