@@ -318,10 +318,10 @@ ValidationDone:
       Private Function ValidateAndPopulateCurrency(ByVal tradingBankInstrument As TradingBankInstrument, ByVal cashItem As T) As Boolean
 
          Dim tradingBankHasBaseCurrency As Boolean = tradingBankInstrument.TraderCurrency.ThisIsBaseCurrency
-         ' A blank cheque currency defaults to the trader currency name, but only for a non-base
+         ' A blank cheque currency defaults to the trader currency ISO code, but only for a non-base
          ' trader currency.
          If (String.IsNullOrWhiteSpace(cashItem.ChequeCurrency) AndAlso tradingBankHasBaseCurrency = False) Then
-            cashItem.ChequeCurrency = tradingBankInstrument.TraderCurrency.Name
+            cashItem.ChequeCurrency = tradingBankInstrument.TraderCurrency.CurrencyISOCode.Code
          End If
 
          If tradingBankInstrument.ChequeCurrency.ThisIsBaseCurrency Then
@@ -339,11 +339,13 @@ ValidationDone:
                   'Check that the currency rate has been provided
                   If (Not cashItem.ExchangeRate.HasValue) Then
                      ' A missing rate is filled from the instrument so the caller sees the rate
-                     ' used. A supplied rate goes to the derived class, and its result is not
-                     ' checked.
+                     ' used. A supplied rate goes to the derived class, and a rejected rate fails
+                     ' validation.
                      cashItem.ExchangeRate = tradingBankInstrument.ChequeToAccountCurrencyRate.ExchangeRate
                   Else
-                     SetBankInstrumentExchangeRate(tradingBankInstrument, cashItem)
+                     If (Not SetBankInstrumentExchangeRate(tradingBankInstrument, cashItem)) Then
+                        Return False
+                     End If
                   End If
                   If (Not cashItem.TraderChequeValue.HasValue) Then
                      ' A missing trader cheque value fails validation, but the DTO is first given
