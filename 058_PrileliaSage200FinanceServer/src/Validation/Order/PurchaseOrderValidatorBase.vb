@@ -293,7 +293,9 @@ Namespace Prilelia.Sage200.Finance.Server.Validation.Order
 
                     ' change the status to onhold or outstanding
                     If (returnOrder IsNot Nothing) Then
-                        SetDocumentStatus(objectToValidate, returnOrder)
+                        If Not SetDocumentStatus(objectToValidate, returnOrder) Then
+                            Return False
+                        End If
                     End If
 
                     ' Status change is the only change allowed
@@ -371,6 +373,9 @@ Namespace Prilelia.Sage200.Finance.Server.Validation.Order
                                 returnOrder = Nothing
                                 returnOrder = Me.CreatePOPObject(objectToValidate)
                             End If
+                        Else
+                            CType(objectToValidate, CompanyBusinessDTO).IsIgnored = True
+                            Return False
                         End If
                     End If
                 End If
