@@ -102,7 +102,10 @@ Namespace Prilelia.Sage200.Finance.Server.Validation.SOP
                 ' as new lines. Deleted placeholders are skipped here.
                 For Each child In objectToValidate.Children
                     If Not child.IsDeleted AndAlso Not child.IsDirty Then
-                        child.SageObject = CreateSOPLine(child, sopOrder)
+                        Dim sageLine As SOPOrderReturnLine = CreateSOPLine(child, sopOrder)
+                        child.SageObject = sageLine
+                        ' New lines on an existing order also start with the header's analysis codes.
+                        If sageLine IsNot Nothing Then SetupAnalysisCodes(sopOrder, sageLine)
                         child.IsNew = True
                     End If
                 Next
