@@ -111,8 +111,8 @@ Namespace Prilelia.Sage200.Finance.Server.Validation.SOP
             End If
 
             Dim setting As PersistentStockSetting = standardLine.SOPOrderReturn.StockLedger.Setting
-            ' When cost of sales is posted for SOP, a cost item must be supplied.
-            If setting.PostCOSForSOP AndAlso String.IsNullOrWhiteSpace(copyFrom.SupplierProjectAccountingDTO.CostItem) Then
+            ' When cost of sales is posted for SOP, a cost-type line must supply a cost item.
+            If projectCoordinator.IsLineCostType AndAlso setting.PostCOSForSOP AndAlso String.IsNullOrWhiteSpace(copyFrom.SupplierProjectAccountingDTO.CostItem) Then
                 Me.AddMessage("ProjectItemRequired")
                 Return False
             End If
