@@ -96,6 +96,7 @@ deleteLine:
                 Catch ex As Sage.Accounting.Exceptions.LineHasBeenPartiallyReceivedException
                     Continue For
                 Catch ex As Sage.Accounting.Exceptions.Ex20284Exception
+                    Sage.Accounting.Application.AllowableWarnings.Add(line, GetType(Sage.Accounting.Exceptions.Ex20284Exception))
                     line.RemoveLine(True)
                     Continue For
                 Catch ex As Sage.Accounting.Exceptions.Ex20337Exception
