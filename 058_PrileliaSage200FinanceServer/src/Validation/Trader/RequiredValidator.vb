@@ -124,7 +124,8 @@ Public MustInherit Class RequiredValidator
 
         'Sage Trading Account
         If (SageVersionProvider.SageVersion > 19) Then
-            ' Lacking the right to amend status throws an exception instead of adding a message.
+            ' Lacking the right to amend status throws an exception instead of adding a message,
+            ' but only when a status or reason is supplied.
             If (CheckActiveStatus()) Then
                 If (objectToValidate.Reason IsNot Nothing) Then
                     If Account.TradingAccount.Fields("StatusReason").Value.ToString <> objectToValidate.Reason.TrimEnd Then
@@ -145,7 +146,7 @@ Public MustInherit Class RequiredValidator
                         End If
                     End If
                 End If
-            Else
+            ElseIf (objectToValidate.Reason IsNot Nothing) OrElse Not String.IsNullOrWhiteSpace(objectToValidate.ActiveStatus) Then
                 Throw New Exception(String.Format("Access denied to amend account {0} status.", objectToValidate.AccountReference))
             End If
         End If
