@@ -41,10 +41,6 @@ Public Class SOPOrderLinesViews
         container.Add(Me)
     End Sub
 
-    Public Sub New(ByVal reader As System.Data.IDataReader)
-        MyBase.New(CType(reader, IContainer))
-    End Sub
-
     ''' <summary>
     ''' The cast throws for an element that is only the generated type.
     ''' </summary>
