@@ -4,6 +4,7 @@ Namespace Prilelia.Sage200.SalesOrder.Server.Validation.Order
 		Inherits Finance.Server.ItemByExternalId(Of Sage.Accounting.SOP.SOPOrder)
 
 		Private Shared _instance As SalesOrderByExternalId
+		Private Shared ReadOnly _instanceLock As New Object()
 
 
 		Public Overrides ReadOnly Property KeyName() As String
@@ -28,13 +29,15 @@ Namespace Prilelia.Sage200.SalesOrder.Server.Validation.Order
 		''' </summary>
 		Shared ReadOnly Property GetInstance(validationRequire As Boolean) As SalesOrderByExternalId
 			Get
-				If _instance Is Nothing Then
-					_instance = New SalesOrderByExternalId()
-					_instance.ValidationRequire = validationRequire
+				SyncLock _instanceLock
+					If _instance Is Nothing Then
+						_instance = New SalesOrderByExternalId()
+						_instance.ValidationRequire = validationRequire
 
-				End If
+					End If
 
-				Return _instance
+					Return _instance
+				End SyncLock
 			End Get
 		End Property
 	End Class
