@@ -199,9 +199,12 @@ Namespace Prilelia.Sage200.Server.Core
 
 
                                                                                          End Function)
-            enumop.Evaluate()
-            ' The collection is disposed here, so callers must not reuse it afterwards.
-            views.Dispose()
+            Try
+                enumop.Evaluate()
+            Finally
+                ' The collection is disposed here, so callers must not reuse it afterwards.
+                views.Dispose()
+            End Try
 
 
             If needOrder Then
@@ -223,8 +226,8 @@ Namespace Prilelia.Sage200.Server.Core
 
 
         ''' <summary>
-        ''' Result index i holds the value of fields(i). ReDim fields.Count allocates Count + 1
-        ''' slots, so 3 fields give 4 entries, with the last always Nothing. Requested fields absent
+        ''' Result index i holds the value of fields(i). ReDim takes an upper bound, so
+        ''' fields.Count - 1 gives one entry per requested field. Requested fields absent
         ''' from the view also stay Nothing. If a name is requested twice, only its first index is
         ''' filled.
         ''' </summary>
@@ -234,7 +237,7 @@ Namespace Prilelia.Sage200.Server.Core
             Dim unboundFields As Object()
 
             mdo = view
-            ReDim unboundFields(fields.Count)
+            ReDim unboundFields(fields.Count - 1)
 
             For Each fld As Sage.ObjectStore.Field In mdo.Fields
                 Dim pos As Integer
