@@ -146,7 +146,7 @@ Public Class SupplierPriceListSDAO
             ' A request entry with a blank StockCode matches every item. Otherwise it matches on
             ' either the stock item code or the supplier's own stock code.
             ' StockOrSupplierStockCodes must not be Nothing.
-            Dim filteredStockCodes = supplierStockItemsFetchDTO.StockOrSupplierStockCodes.AsParallel.Where(Function(x As StockItemFetchDTO) String.IsNullOrWhiteSpace(x.StockCode) OrElse x.StockCode = itemSupplierCode OrElse x.StockCode = supplierStockCode)
+            Dim filteredStockCodes = supplierStockItemsFetchDTO.StockOrSupplierStockCodes.AsParallel.AsOrdered.Where(Function(x As StockItemFetchDTO) String.IsNullOrWhiteSpace(x.StockCode) OrElse x.StockCode = itemSupplierCode OrElse x.StockCode = supplierStockCode)
             ' An item is kept when any request entry matches, or when no codes were requested at
             ' all, which returns every item for the supplier.
             If filteredStockCodes.Count > 0 OrElse supplierStockItemsFetchDTO.StockOrSupplierStockCodes.Count = 0 Then
