@@ -130,7 +130,7 @@ Public MustInherit Class StockAPIBase(Of TApi As Sage200.Stock.Server.StockAPISe
     Public Function GetStockSearchCategories(productCode As String, productGroup As String) As CategoriesDTO Implements IStockAPI.GetStockSearchCategories
         Dim result As CategoriesDTO
         If SageDetailsProvider.IsSageOnline() Then
-            result = GetPortalObject.CallMethod(BusinessServerAPI, "GetStockSearchCategories", Nothing)
+            result = GetPortalObject.CallMethod(BusinessServerAPI, "GetStockSearchCategories", New Object() {productCode, productGroup})
         Else
             result = BusinessServerAPI.GetStockSearchCategories(productCode, productGroup)
         End If
