@@ -35,7 +35,6 @@ Namespace Validation.Batch
                 cbBatchDTO.Account = SageConfig.GetString("CBDEFBANK")
             End If
 
-            cbBatchDTO.OriginalAccount = cbBatchDTO.Account
             If (String.IsNullOrWhiteSpace(cbBatchDTO.Account)) Then
                 cbBatchDTO.Account = SageConfig.GetString("CBDEFBANK")
             End If
