@@ -12,10 +12,12 @@ Namespace Validation.PostDetails
             Dim item = DirectCast(transItem, CBItemDTO)
 
             ' Only when DA0370 is on does each detail's BankCurrencyValue get overwritten from its
-            ' CurrencyValue. This check never fails validation.
+            ' CurrencyValue, and only where a bank currency conversion is set. This check never fails validation.
             If ProjectConfig.DA0370 Then
                 For Each detail In item.CBDetailDTOList
-                    detail.BankCurrencyValue = detail.CBItemDTO.BankBaseCurrConv.Convert(detail.CurrencyValue)
+                    If detail.CBItemDTO.BankBaseCurrConv IsNot Nothing Then
+                        detail.BankCurrencyValue = detail.CBItemDTO.BankBaseCurrConv.Convert(detail.CurrencyValue)
+                    End If
                 Next
             End If
             Return ok
