@@ -85,6 +85,7 @@ Public Class ExchangeRatesDAO
                 currencyTypeDTOsWithoutBlank.AddRange(ctDTOs)
             End If
         Next
+        currencyTypeDTOs.RemoveAll(Function(x As CurrencyTypeDTO) currencyTypeDTOsWithoutBlank.Contains(x))
         Return currencyTypeDTOs
     End Function
 
