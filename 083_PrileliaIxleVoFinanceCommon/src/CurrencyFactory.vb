@@ -240,7 +240,7 @@ Public MustInherit Class CurrencyFactory : Inherits SageBusinessObject : Impleme
     'EA 7174 sagedb switches Year to ww  (week of year in Calendar dates style yy-ww
     'Wrong year & character for the Year except 14 weeks of type WW need yy-ww
 
-    If [base].TrimEnd() = currency.TrimEnd() Or String.IsNullOrWhiteSpace(currency) Then
+    If String.IsNullOrWhiteSpace(currency) OrElse [base].TrimEnd() = currency.TrimEnd() Then
       ' Identical codes (ignoring trailing spaces) or a blank currency need no rate lookup.
       Return CreateNoConversion([base], year, currency, type, spotDate, period, isReverse)
     End If
@@ -297,7 +297,7 @@ Public MustInherit Class CurrencyFactory : Inherits SageBusinessObject : Impleme
       End Select
 
       If rate Is Nothing Then
-        If isReverse Then
+        If Not isReverse AndAlso CECurrencyDAO.GetData(currency, year, [base], type) IsNot Nothing Then
           Return Me.Create(currency, year, [base], type, spotDate, period, True) ' so try with reversed currency bug 3686
         Else
           Throw New CurrencyRateMissingException(curr)
