@@ -171,7 +171,7 @@ Namespace DAO
         ''' <remarks></remarks>
         Public Sub UpdateRow(ByVal accountCode As String, ByVal contacts As List(Of ContactDTO)) Implements IContactsBaseDAO.UpdateRow
             Dim dbparams As IDbParameters = CreateParameters()
-            Dim sql As String = String.Concat("update ", TableName, "([", FieldName.TrimEnd(), "],[contact_name1],[contact_name2],[contact_name3],[contact_name4],[contact_name5],[position1],[position2],[position3],[position4],[position5],[telephone1],[telephone2],[telephone3],[telephone4],[telephone5]) VALUES(@", FieldName.TrimEnd(), ",@contact_name1,@contact_name2,@contact_name3,@contact_name4,@contact_name5 ,@position1,@position2,@position3,@position4,@position5,@telephone1,@telephone2,@telephone3,@telephone4,@telephone5)")
+            Dim sql As String = String.Format("update {0} set [contact_name1]=@contact_name1,[contact_name2]=@contact_name2,[contact_name3]=@contact_name3,[contact_name4]=@contact_name4,[contact_name5]=@contact_name5,[position1]=@position1,[position2]=@position2,[position3]=@position3,[position4]=@position4,[position5]=@position5,[telephone1]=@telephone1,[telephone2]=@telephone2,[telephone3]=@telephone3,[telephone4]=@telephone4,[telephone5]=@telephone5 where [{1}]=@{1}", TableName, FieldName.TrimEnd())
 
             dbparams("@" & FieldName.TrimEnd()).Value = (accountCode.TrimEnd)
             For i = 1 To 5
@@ -189,6 +189,8 @@ Namespace DAO
                 dbparams("@" & "telephone" & offSet).Value = contact.Telephone.GetValueOrDefault()
 
             Next
+
+            Me.AdoTemplate.ExecuteScalar(CommandType.Text, sql, dbparams)
 
         End Sub
 
