@@ -24,10 +24,10 @@ Public Class CECenacodeDAO
     ''' only misses. The key uses the untrimmed arguments while the query trims them, so padded and
     ''' unpadded inputs get separate entries.
     ''' </summary>
-    <CacheResult("SageCompanyCache", "#kind + #code")>
+    <CacheResult("SageCompanyCache", "'CECenacodeDAO.Exist:' + #kind.Length.ToString() + ':' + #kind + ':' + #code")>
     Function Exist(kind As String, code As String) As Boolean Implements ICECenacodeDAO.Exist
         DataAccessed = DataAccessed + 1
-        Dim querystr As String = String.Format("select count(*) from " + FullTableName("cenacodem") + " where kind = '" + kind.Trim.Replace("'", "''") + "' and code = '" + code.Trim.Replace("'", "''") + "'")
+        Dim querystr As String = "select count(*) from " + FullTableName("cenacodem") + " where kind = '" + kind.Trim.Replace("'", "''") + "' and code = '" + code.Trim.Replace("'", "''") + "'"
         Return CType(AdoTemplate.ExecuteScalar(CommandType.Text, querystr), Integer) > 0
     End Function
 
