@@ -119,8 +119,18 @@ Public Class CECurrencyDAO
             If nullMappedReader.FieldCount > 13 Then
                 With retObj
                     .CrossCurrency = String.Empty
-                    .CrossDate = nullMappedReader.GetDate("cross_date")
-                    .FixedDate = nullMappedReader.GetDate("fixed_date")
+                    Dim crossDate = nullMappedReader.GetDate("cross_date")
+                    If crossDate = ZeroJulianDate Then
+                        .CrossDate = Nothing
+                    Else
+                        .CrossDate = crossDate
+                    End If
+                    Dim fixedDate = nullMappedReader.GetDate("fixed_date")
+                    If fixedDate = ZeroJulianDate Then
+                        .FixedDate = Nothing
+                    Else
+                        .FixedDate = fixedDate
+                    End If
                     .FixedIndicator = nullMappedReader.GetString("fixed_indicator")
                     .ObsoleteIndicator = nullMappedReader.GetString("obsolete_indicator")
                     .PairCurrencyBase = String.Empty
