@@ -90,6 +90,7 @@ Public Class CERateDBHelper
             If value IsNot Nothing Then
                 Dim JDate As Integer = value
                 Dim Date1 = APIUtils.FromJulianDate(JDate)
+                Return Date1
             End If
             Return Nothing
         End Function
