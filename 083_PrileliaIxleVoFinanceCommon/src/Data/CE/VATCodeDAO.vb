@@ -141,6 +141,7 @@ Public Class VATCodeDAO
             VATCodeDTO.ControlAcct = nullMappingReader.GetString("control_acct")
             VATCodeDTO.AuthSettDisc = nullMappingReader.GetString("auth_sett_disc")
             VATCodeDTO.DiscountAcct = nullMappingReader.GetString("discount_acct")
+            VATCodeDTO.ContraAcct = nullMappingReader.GetString("contra_acct")
 
             ' These columns exist only in the DA0370 join. Looking them up by name in the
             ' single-table query would fail.
@@ -153,7 +154,6 @@ Public Class VATCodeDAO
                 VATCodeDTO.Ledger = nullMappingReader.GetString("ledger")
                 ' ContraAcct comes from cevatm's contra_acct, and ContraAccount comes from
                 ' cevatgm's contra_account.
-                VATCodeDTO.ContraAcct = nullMappingReader.GetString("contra_acct")
                 VATCodeDTO.ContraAccount = nullMappingReader.GetString("contra_account")
             End If
 
