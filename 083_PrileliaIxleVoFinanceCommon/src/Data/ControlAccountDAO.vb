@@ -36,7 +36,7 @@ Namespace Data
 
             Try
                 ' A missing method key returns an empty DTO, not the configured default account.
-                contMeth = Trim(IIf(type = "R", SageConfig.GetString("SLCONTMETH"), SageConfig.GetString("PLCONTMETH")))
+                contMeth = Trim(If(type = "R", SageConfig.GetString("SLCONTMETH"), SageConfig.GetString("PLCONTMETH")))
             Catch mex As SystemKeyMissingException
                 Return rowCont
             End Try
