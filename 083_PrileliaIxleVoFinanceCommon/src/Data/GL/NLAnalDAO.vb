@@ -57,7 +57,7 @@ Namespace Data.GL
                         myDTO.Journal = .Item(0).Item("journal").ToString()
                         myDTO.Line = CType(.Item(0).Item("line"), Integer)
                         ' add 1 to cope with db format
-                        myDTO.PageNo = CType(.Item(0).Item("page_no") + 1, Integer)
+                        myDTO.PageNo = CInt(Val(.Item(0).Item("page_no").ToString().Trim().TrimStart("/"c))) + 1
                         myDTO.Code1 = .Item(0).Item("analysis1").ToString()
                         myDTO.Code2 = .Item(0).Item("analysis2").ToString()
                         myDTO.Code3 = .Item(0).Item("analysis3").ToString()
