@@ -113,8 +113,8 @@ Namespace Data.GL
 
                     nlQuery = Nothing
 
-                    ' Here the code parameter is declared as 10 characters.
-                    Dim dbObjects As IList(Of NLShortCodeDTO) = MyBase.AdoTemplate.QueryWithRowMapper(Of NLShortCodeDTO)(CommandType.Text, theSQL, New NLShortCodeMapper, "code", DbType.String, 10, code)
+                    ' Here the code parameter is declared as 16 characters, as in Exist.
+                    Dim dbObjects As IList(Of NLShortCodeDTO) = MyBase.AdoTemplate.QueryWithRowMapper(Of NLShortCodeDTO)(CommandType.Text, theSQL, New NLShortCodeMapper, "code", DbType.String, 16, code)
 
                     Dim dto As NLShortCodeDTO = Nothing
                     If dbObjects IsNot Nothing Then
