@@ -59,7 +59,7 @@ Namespace Data.PL
                 .Account = row.Item("supplier").ToString.TrimEnd
                 .Item = row.Item("item").ToString.TrimEnd
                 .PaymentReference = row.Item("payment_reference").ToString.TrimEnd
-                .InvoiceReceivedDate = CType(row.Item("invoice_received_d"), Date?)
+                .InvoiceReceivedDate = If(IsDBNull(row.Item("invoice_received_d")), CType(Nothing, Date?), CType(row.Item("invoice_received_d"), Date?))
                 ' InvoiceExtra1 to InvoiceExtra5 must already exist on a new InvoiceExtraDTO,
                 ' because they are written into here without being created.
                 .InvoiceExtra1.ExtraDesc = row.Item("extra_desc01").ToString.TrimEnd
@@ -82,11 +82,11 @@ Namespace Data.PL
                 .InvoiceExtra3.ExtraNumber = CType(row.Item("extra_num03"), Double?)
                 .InvoiceExtra4.ExtraNumber = CType(row.Item("extra_num04"), Double?)
                 .InvoiceExtra5.ExtraNumber = CType(row.Item("extra_num05"), Double?)
-                .InvoiceExtra1.ExtraDate = CType(row.Item("extra_date01"), Date?)
-                .InvoiceExtra2.ExtraDate = CType(row.Item("extra_date02"), Date?)
-                .InvoiceExtra3.ExtraDate = CType(row.Item("extra_date03"), Date?)
-                .InvoiceExtra4.ExtraDate = CType(row.Item("extra_date04"), Date?)
-                .InvoiceExtra5.ExtraDate = CType(row.Item("extra_date05"), Date?)
+                .InvoiceExtra1.ExtraDate = If(IsDBNull(row.Item("extra_date01")), CType(Nothing, Date?), CType(row.Item("extra_date01"), Date?))
+                .InvoiceExtra2.ExtraDate = If(IsDBNull(row.Item("extra_date02")), CType(Nothing, Date?), CType(row.Item("extra_date02"), Date?))
+                .InvoiceExtra3.ExtraDate = If(IsDBNull(row.Item("extra_date03")), CType(Nothing, Date?), CType(row.Item("extra_date03"), Date?))
+                .InvoiceExtra4.ExtraDate = If(IsDBNull(row.Item("extra_date04")), CType(Nothing, Date?), CType(row.Item("extra_date04"), Date?))
+                .InvoiceExtra5.ExtraDate = If(IsDBNull(row.Item("extra_date05")), CType(Nothing, Date?), CType(row.Item("extra_date05"), Date?))
             End With
             Return plitemext
         End Function
@@ -105,7 +105,7 @@ Namespace Data.PL
                 If plitemext.InvoiceExtra1.ExtraAnal IsNot Nothing Then
                     .Create.Name("extra_anal01").Type(DbType.String).Value(plitemext.InvoiceExtra1.ExtraAnal.TrimEnd)
                 Else
-                    .Create.Name("extra_anal01").Type(DbType.String).Size(10)
+                    .Create.Name("extra_anal01").Type(DbType.String).Size(10).Value("          ")
                 End If
                 ' A missing analysis value for sets 2 to 5 is sent as ten spaces, not NULL.
                 If plitemext.InvoiceExtra2.ExtraAnal IsNot Nothing Then
@@ -128,32 +128,32 @@ Namespace Data.PL
                 Else
                     .Create.Name("extra_anal05").Type(DbType.String).Value("          ")
                 End If
-                ' A missing date still adds the parameter, without a value, so that every @name in
+                ' A missing date still adds the parameter, with a null value, so that every @name in
                 ' InsertSQL has a matching parameter.
                 If plitemext.InvoiceExtra1.ExtraDate.HasValue Then
                     .Create.Name("extra_date01").Type(DbType.Date).Value(plitemext.InvoiceExtra1.ExtraDate)
                 Else
-                    .Create.Name("extra_date01").Type(DbType.Date)
+                    .Create.Name("extra_date01").Type(DbType.Date).Value(DBNull.Value)
                 End If
                 If plitemext.InvoiceExtra2.ExtraDate.HasValue Then
                     .Create.Name("extra_date02").Type(DbType.Date).Value(plitemext.InvoiceExtra2.ExtraDate)
                 Else
-                    .Create.Name("extra_date02").Type(DbType.Date)
+                    .Create.Name("extra_date02").Type(DbType.Date).Value(DBNull.Value)
                 End If
                 If plitemext.InvoiceExtra3.ExtraDate.HasValue Then
                     .Create.Name("extra_date03").Type(DbType.Date).Value(plitemext.InvoiceExtra3.ExtraDate)
                 Else
-                    .Create.Name("extra_date03").Type(DbType.Date)
+                    .Create.Name("extra_date03").Type(DbType.Date).Value(DBNull.Value)
                 End If
                 If plitemext.InvoiceExtra4.ExtraDate.HasValue Then
                     .Create.Name("extra_date04").Type(DbType.Date).Value(plitemext.InvoiceExtra4.ExtraDate)
                 Else
-                    .Create.Name("extra_date04").Type(DbType.Date)
+                    .Create.Name("extra_date04").Type(DbType.Date).Value(DBNull.Value)
                 End If
                 If plitemext.InvoiceExtra5.ExtraDate.HasValue Then
                     .Create.Name("extra_date05").Type(DbType.Date).Value(plitemext.InvoiceExtra5.ExtraDate)
                 Else
-                    .Create.Name("extra_date05").Type(DbType.Date)
+                    .Create.Name("extra_date05").Type(DbType.Date).Value(DBNull.Value)
                 End If
                 ' A missing description or flag is stored as a single space. GetData trims it back
                 ' to an empty string, so Nothing does not survive a save and reload.
@@ -217,7 +217,7 @@ Namespace Data.PL
                 If plitemext.InvoiceReceivedDate.HasValue Then
                     .Create.Name("invoice_received_d").Type(DbType.Date).Value(plitemext.InvoiceReceivedDate)
                 Else
-                    .Create.Name("invoice_received_d").Type(DbType.Date)
+                    .Create.Name("invoice_received_d").Type(DbType.Date).Value(DBNull.Value)
                 End If
                 ' These three are not guarded; a Nothing value here throws NullReferenceException
                 ' before any SQL runs.
