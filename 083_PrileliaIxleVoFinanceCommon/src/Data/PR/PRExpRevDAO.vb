@@ -194,7 +194,7 @@ Namespace Data.PR
                 .Create().Name("item_code_1").Type(DbType.String).Value(itemcode1.TrimEnd)
                 ' The item_code_2 parameter is created under the same condition that adds its
                 ' clause to the SQL, which keeps parameters and placeholders in step.
-                If itemcode1.TrimEnd <> "" Then
+                If itemcode2.TrimEnd <> "" Then
                     .Create().Name("item_code_2").Type(DbType.String).Value(itemcode2.TrimEnd)
                 End If
             End With
@@ -202,7 +202,7 @@ Namespace Data.PR
             Dim sql As String = "select * from " & FullTableName("pridm") & " where integration_code = @integration_code" _
                    & " and component = @component" _
                    & " and item_code_1 = @item_code_1" _
-                   & IIf(itemcode1.TrimEnd <> "", " and item_code_2 = @item_code_2", "")
+                   & IIf(itemcode2.TrimEnd <> "", " and item_code_2 = @item_code_2", "")
             ' Exactly one row is expected, as in PRExpRevDAO.GetData.
             Return AdoTemplate.QueryForObject(Of PRIntDDTo)(CommandType.Text, sql, _
                                                           New PRIntDRowMapper, builder.GetParameters())
