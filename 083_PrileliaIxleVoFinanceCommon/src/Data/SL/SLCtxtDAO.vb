@@ -40,16 +40,17 @@ Namespace Data.SL
         Public Sub DeleteAllForCustomer()
             Try
                 Dim sql As String = "delete from " & FullTableName("slctxtm") & " where account_code=@account_code"
-                ' Trim strips leading as well as trailing spaces. Any error is ignored, so the
-                ' caller gets no sign the delete failed.
+                ' Trim strips leading as well as trailing spaces. Any error is passed on to the
+                ' caller.
                 AdoTemplate.ExecuteScalar(CommandType.Text, sql, "account_code", DbType.String, 8, Trim(SLctxtD.AccountCode))
 
             Catch ex As Exception
+                Throw
             End Try
         End Sub
 
         Public Function ReadIntoSingleLine(ByVal accountCode As String) As SLctxtDTO
-            Dim sql As String = "select * from " & FullTableName("slctxtm") & " where account_code = @account_code"
+            Dim sql As String = "select * from " & FullTableName("slctxtm") & " where account_code = @account_code order by line_number"
             Dim dbparameters = CreateDbParametersBuilder()
             dbparameters.Create.Name("account_code").Type(DbType.String).Size(8).Value(accountCode.TrimEnd())
             Dim refdatatable As DataTable = AdoTemplate.ClassicAdoTemplate.DataTableCreateWithParams(CommandType.Text, sql, dbparameters.GetParameters())
@@ -61,7 +62,7 @@ Namespace Data.SL
             Else
                 Dim slctxt As New SLctxtDTO
 
-                ' No ORDER BY is given, so lines join in whatever order the database returns them.
+                ' Lines join in line_number order.
                 ' StatementPos ends up holding the value from the last row read.
                 For Each row As DataRow In rows
                     slctxt.SingleTextLine = slctxt.SingleTextLine & row("text")
