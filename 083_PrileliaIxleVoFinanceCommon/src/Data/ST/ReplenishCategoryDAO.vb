@@ -36,7 +36,7 @@ Namespace Data.ST
 
         Public Function GetData() As List(Of Types.ReplenishCategoryDTO) Implements IReplenishCategoryDAO.GetData
             Dim sql As String
-            sql = "select replenish_category from " & FullTableName(("strpctm"))
+            sql = "select replenish_category, description from " & FullTableName(("strpctm"))
             Return MyBase.AdoTemplate.QueryWithRowMapper(Of Types.ReplenishCategoryDTO)(CommandType.Text, sql, New ReplenishCategoryDTORowMapper(Of Types.ReplenishCategoryDTO)())
         End Function
 
