@@ -152,7 +152,7 @@ Public MustInherit Class FinanceAPI
         ' Errors from an earlier call are cleared here, so each Save or Validate reports only
         ' its own errors.
         ResetValidationErrors()
-        Return ValidateBatchList(financialBatchList.Batches, validationMode)
+        Return ValidateBatchList(financialBatchList, validationMode)
     End Function
 
 
