@@ -32,7 +32,7 @@ Public Class MergeAddressLine : Inherits Global.Prilelia.IxleVo.Common.Core.Sage
                 If iCountyLength + iPCodeLength < fieldWidth - 1 Then
                     sSpaces = Space(fieldWidth - 1 - (iCountyLength + iPCodeLength))
                 End If
-                Return .County & " " & sSpaces & .PostCode
+                Return .County.TrimEnd() & " " & sSpaces & .PostCode.TrimEnd()
             End If
         End With
 
