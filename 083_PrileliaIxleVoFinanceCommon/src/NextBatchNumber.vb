@@ -129,8 +129,8 @@ Public MustInherit Class NextBatchNumber : Inherits Global.Prilelia.IxleVo.Commo
         Dim item As String = SageConfig.GetString(SystemKey.TrimEnd())
         Dim sLastNumber As String
         ' GetNextNumber passes "0000" here to restart the search from the bottom instead of
-        ' from the stored last number.
-        sLastNumber = If(overrideSysKeyVal Is Nothing, item.TrimEnd(), overrideSysKeyVal)
+        ' from the stored last number. A formatted key keeps its stored text and zeroes the digit span.
+        sLastNumber = If(overrideSysKeyVal Is Nothing, item.TrimEnd(), If(bForm, InsertFormatNewNum(item.TrimEnd(), _zeros), overrideSysKeyVal))
         Dim sTryNumber As String = ""
         sTryNumber = NextNumberToTry(sLastNumber, bForm)
 
@@ -140,7 +140,7 @@ Public MustInherit Class NextBatchNumber : Inherits Global.Prilelia.IxleVo.Commo
             ' The cap applies only to numeric sequences with MaximumValue above zero. Hitting
             ' it returns an empty string without updating the system key.
             If Not _alphaNumericUsed And MaximumValue > 0 Then
-                If sTryNumber > MaximumValue Then
+                If CLng(If(bForm, NumFromFormatted(sTryNumber), sTryNumber)) > MaximumValue Then
                     _MaxValueReached = True
                     Return String.Empty
                 End If
