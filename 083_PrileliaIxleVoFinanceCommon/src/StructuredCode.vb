@@ -335,8 +335,8 @@ Public Class StructuredCode : Inherits SageBusinessObject : Implements IStructur
     Next
 
     ExtractSegments(normalisedCode)
-    ' True only when the normalised code has the full dashed length.
-    _IsDetail = normalisedCode.Length = CodeLength
+    ' True only when the normalised code, trailing spaces aside, has the full dashed length.
+    _IsDetail = normalisedCode.TrimEnd().Length = CodeLength
     Return normalisedCode
   End Function
 
@@ -389,8 +389,8 @@ Public Class StructuredCode : Inherits SageBusinessObject : Implements IStructur
   End Sub
 
   Public Function GetCodeElement(code As String, elementNo As Integer) As String Implements IStructuredCode.GetCodeElement
-    If (elementNo > Me.ElementsUsed) Then Throw New ArgumentException("Invalid elementNo argument - higher than elements available")
-    Return code.Substring(0, CInt(Me.ElementLengths(0)))
+    If (elementNo >= Me.ElementsUsed) Then Throw New ArgumentException("Invalid elementNo argument - higher than elements available")
+    Return code.Substring(If(elementNo = 0, 0, Me.LeadSectionLengths(CShort(elementNo - 1)) + 1), CInt(Me.ElementLengths(CShort(elementNo))))
   End Function
 
   ''' <summary>
