@@ -579,7 +579,7 @@ Public Class VATAllocationService
                         If vatItemOriginal.VatCode = vatCode _
                         Or vatCode = Nothing Then
                             ' Add Goods/(Goods * vat Percentage)
-                            totalVATDivider = totalVATDivider + CDbl(vatItemOriginal.CurrVATAmount) _
+                            totalVATDivider = totalVATDivider + If(AllocateToZeroRated, CDbl(vatItemOriginal.CurrVatableAmount) * CDbl(vatItemOriginal.PercentageUsed) / 100, CDbl(vatItemOriginal.CurrVATAmount)) _
                                                 / CDbl(goodsCurrVATAmount * percentTotalUsed)
                         End If
                     Next
@@ -595,7 +595,7 @@ Public Class VATAllocationService
                             ' then turn to base and let that round to 2dp as usual
                             ' This will be sure to give whole numbers
                             .CurrVATAmount = CDbl(forceCurrTotalVAT) _
-                                                * CDbl(.CurrVATAmount) _
+                                                * If(AllocateToZeroRated, CDbl(.CurrVatableAmount) * CDbl(.PercentageUsed) / 100, CDbl(.CurrVATAmount)) _
                                                 / CDbl(totalVATDivider * CDbl(goodsCurrVATAmount) _
                                                 * CDbl(percentTotalUsed))
 
@@ -629,7 +629,7 @@ Public Class VATAllocationService
                                 .RoundLocalVatAmount = vatItemNonRounded.RoundLocalVatAmount
 
                             Else
-                                .RoundCurrVatAmount = NewRound(vatItem.RoundCurrVatAmount, AccountBaseCurrConv.DecimalPlaces)
+                                .RoundCurrVatAmount = NewRound(vatItem.CurrVATAmount, AccountBaseCurrConv.DecimalPlaces)
                                 .RoundLocalVatAmount = AccountBaseCurrConv.Convert(vatItem.RoundCurrVatAmount)
                             End If
 
@@ -876,10 +876,9 @@ Public Class VATAllocationService
                                 End If
                             End If
                         End With
-                        ' j counts every VAT item across all details, not only items with this
-                        ' code.
-                        j += 1
                     Next
+                    ' j counts the details, so it indexes transItem.Details.
+                    j += 1
                 Next
 
 
