@@ -45,7 +45,14 @@ Namespace Validation.Account.Utility
                         ' The text is trimmed here because a space is prefixed even before the
                         ' first word.
                         If Trim(noteSpace).Length > maxLength Then
-                            noteSpace = previousNoteSpace
+                            If j > i Then
+                                noteSpace = previousNoteSpace
+                            Else
+                                ' A single word longer than a line is cut at maxLength, and the
+                                ' rest of it starts the next line.
+                                noteSpace = arrayNotes(j).Substring(0, maxLength)
+                                arrayNotes(j) = arrayNotes(j).Substring(maxLength)
+                            End If
                             parsedNotes.Add(New NotesDTO() With {.AccountCode = accountCode.Trim(),
                                                                      .ArrayOffset = lineNumber,
                                                                      .NoteText = Trim(noteSpace),
