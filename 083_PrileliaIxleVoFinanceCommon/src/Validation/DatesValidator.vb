@@ -52,6 +52,10 @@ Public MustInherit Class DatesValidator(Of T As {IFinancialTransEffectiveDate, I
         ' calendar's.
         If nlJournalDTO.EffectiveDate.HasValue OrElse _
             (String.IsNullOrWhiteSpace(nlJournalDTO.TransPeriod) Or String.IsNullOrWhiteSpace(nlJournalDTO.TransYear)) Then
+            If Not nlJournalDTO.EffectiveDate.HasValue Then
+                MyBase.AddMessage("ValidDatesPeriodNotFound", "TransPeriod", "TransYear")
+                Return False
+            End If
             ' The FINPERCAL calendar must have an entry after the date. The period then comes from
             ' the latest entry before it.
             If CeCalendarDAO.ExistsAfterDate(nlJournalDTO.EffectiveDate.Value, _
@@ -72,13 +76,14 @@ Public MustInherit Class DatesValidator(Of T As {IFinancialTransEffectiveDate, I
             End If
         Else
             nlJournalDTO.TransYear = CInt(PeriodDates.ValidPeriod.ConvertToCentury(nlJournalDTO.TransYear))
-            nlJournalDTO.TransPeriod = String.Format(nlJournalDTO.TransPeriod, "00")
+            nlJournalDTO.TransPeriod = nlJournalDTO.TransPeriod.PadLeft(2, "0"c)
             Try
                 nlJournalDTO.EffectiveDate = _
                     ValidPeriod.FindPeriodDate( _
                         New PeriodDates.FinancialPeriod(nlJournalDTO.TransPeriod, nlJournalDTO.TransYear))
             Catch pmex As ValidPeriodMissingException
                 MyBase.AddMessage("ValidDatesPeriodNotFound", "TransPeriod", "TransYear")
+                Return False
             Catch ex As Exception
                 Throw
             End Try
