@@ -25,12 +25,12 @@ Namespace Validation.FinancialTransaction.Detail
                 'Default to the base currency, hence this sets the local value to the base reporting value. 
                 'Since this is calculated elsewhere, save a reference to whether or not we should be touching this
                 Dim baseRepValueExists = .ReportingValue.HasValue
-                ' The flag above must be read before ReportingValue is overwritten on the next
+                ' The flag above must be read before ReportingValue is defaulted on the next
                 ' line. Afterwards it would only reflect LocalValue.
                 .ReportingCurrencyCode = SageConfig.GetString("NLBASECURR")
-                .ReportingValue = .LocalValue
+                If Not baseRepValueExists Then .ReportingValue = .LocalValue
                 ' Without posting code data, the line stays in base currency with reporting value
-                ' equal to local value, and no rate or operator is set.
+                ' defaulted to local value, and no rate or operator is set.
                 If Not .PostingCodeData Is Nothing Then
                     '     Otherwise it defaults to the cost currency for the posting code. 
                     Dim reportingCurrency As String = .PostingCodeData.CurrencyCode
@@ -44,8 +44,8 @@ Namespace Validation.FinancialTransaction.Detail
                         '     for the curreny, and no further changes nedd be made to the objet. 
                         .ReportingCurrencyCode = reportingCurrency
                         If reportingCurrency = .TransCurrencyCode Then
-                            ' ReportingValue was copied from LocalValue above, so this path runs
-                            ' only when LocalValue is empty. The transaction value is then used
+                            ' ReportingValue defaults to LocalValue above, so this path runs
+                            ' only when neither is set. The transaction value is then used
                             ' unchanged, and no rate is stored.
                             If (Not .BaseRepExcRate.HasValue) AndAlso (Not .ReportingValue.HasValue) Then
                                 .ReportingValue = .TransactionValue
@@ -58,7 +58,7 @@ Namespace Validation.FinancialTransaction.Detail
                         If .BaseRepExcRate.HasValue Then
                             currencyConv.ExchangeRate = .BaseRepExcRate
                         Else
-                            If baseRepValueExists Then
+                            If baseRepValueExists AndAlso .LocalValue <> 0 AndAlso .ReportingValue <> 0 Then
                                 ' The rate is local ÷ reporting for "/" and reporting ÷ local
                                 ' otherwise, rounded to 5 decimals. For example, 100 and 80 give
                                 ' 1.25 with "/" and 0.8 otherwise.
@@ -115,7 +115,7 @@ Namespace Validation.FinancialTransaction.Detail
                 ' Must follow the flag above, which records whether a reporting value was supplied
                 ' before this overwrite.
                 .ReportingCurrencyCode = SageConfig.GetString("NLBASECURR")
-                .ReportingValue = .LocalValue
+                If Not baseRepValueExists Then .ReportingValue = .LocalValue
                 If Not .PostingCodeData Is Nothing Then
                     '     Otherwise it defaults to the cost currency for the posting code. 
                     Dim reportingCurrency As String = .PostingCodeData.CurrencyCode
