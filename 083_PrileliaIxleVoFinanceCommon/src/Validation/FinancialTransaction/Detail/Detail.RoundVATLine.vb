@@ -29,7 +29,7 @@ Namespace Validation.FinancialTransaction.Detail
                     itemVatData.LocalNonRecVAT = financialTransDetail.LocalNonRecoverableVat.Value
                 End If
 
-                RoundVATItem(itemVatData)
+                RoundVATItem(itemVatData, financialTransDetail)
 
                 ' The line's VAT amount and local value both become the rounded local VAT.
                 financialTransDetail.VatAmount = itemVatData.RoundLocalVatAmount
@@ -44,18 +44,23 @@ Namespace Validation.FinancialTransaction.Detail
         Public Sub RoundVATItem(ByVal financialTransDetail As IFinancialTransDetail)
 
             For Each oItem As VATItemDTO In financialTransDetail.VATData
-                ' Under the DA0370 rounding, both rounded amounts come from the currency VAT
-                ' amount. Otherwise each amount is rounded to its own decimal places.
-                If DoDA0370Round(financialTransDetail) Then
-                    oItem.RoundCurrVatAmount = DA0370RoundCurr(oItem.CurrVATAmount, financialTransDetail)
-                    oItem.RoundLocalVatAmount = DA0370RoundLocal(oItem.CurrVATAmount, financialTransDetail)
-
-                Else
-                    oItem.RoundCurrVatAmount = APIUtils.NewRound(oItem.CurrVATAmount, financialTransDetail.ItemDTO.AccountBaseCurrConv.DecimalPlaces)
-                    oItem.RoundLocalVatAmount = APIUtils.NewRound(oItem.LocalVATAmount, SageConfig.LocDp)
-
-                End If
+                RoundVATItem(oItem, financialTransDetail)
             Next
+
+        End Sub
+
+        Private Sub RoundVATItem(ByVal oItem As VATItemDTO, ByVal financialTransDetail As IFinancialTransDetail)
+            ' Under the DA0370 rounding, both rounded amounts come from the currency VAT
+            ' amount. Otherwise each amount is rounded to its own decimal places.
+            If DoDA0370Round(financialTransDetail) Then
+                oItem.RoundCurrVatAmount = DA0370RoundCurr(oItem.CurrVATAmount, financialTransDetail)
+                oItem.RoundLocalVatAmount = DA0370RoundLocal(oItem.CurrVATAmount, financialTransDetail)
+
+            Else
+                oItem.RoundCurrVatAmount = APIUtils.NewRound(oItem.CurrVATAmount, financialTransDetail.ItemDTO.AccountBaseCurrConv.DecimalPlaces)
+                oItem.RoundLocalVatAmount = APIUtils.NewRound(oItem.LocalVATAmount, SageConfig.LocDp)
+
+            End If
 
         End Sub
 
