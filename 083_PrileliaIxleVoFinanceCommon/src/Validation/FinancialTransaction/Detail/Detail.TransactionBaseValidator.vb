@@ -78,7 +78,7 @@ Namespace Validation.FinancialTransaction.Detail
 
                         ' The local value wins when present; only the missing value is derived.
                         If .LocalValue IsNot Nothing Then
-                            .TransactionValue = .TransBaseCurrConv.Convert(.LocalValue)
+                            .TransactionValue = .TransBaseCurrConv.ConvertTo(.LocalValue)
                         Else
                             .LocalValue = .TransBaseCurrConv.Convert(.TransactionValue)
                         End If
@@ -108,7 +108,11 @@ Namespace Validation.FinancialTransaction.Detail
                         .TransBaseOperator = "/"
                     End If
                     ' In the base currency, local equals transaction at a rate of exactly 1.
-                    .LocalValue = .TransactionValue
+                    If .TransactionValue Is Nothing Then
+                        .TransactionValue = .LocalValue
+                    Else
+                        .LocalValue = .TransactionValue
+                    End If
                     baseDetail_.TransBaseExcRate = 1D
                     baseDetail_.TransBaseFreqInd = .TransBaseCurrConv.Frequency
                 End If
