@@ -84,7 +84,7 @@ Namespace Validation.FinancialTransaction.Detail
                     End If
 
                     '' Validate the rate
-                    If .TransBaseExcRate < 0 Then
+                    If .TransBaseExcRate <= 0 Then
                         AddMessage("InvalidTransBaseExcRate")
                         Return False
                     End If
@@ -108,7 +108,11 @@ Namespace Validation.FinancialTransaction.Detail
                     End If
 
                     ' A base currency line always has local equal to transaction and a rate of 1.
-                    .LocalValue = .TransactionValue
+                    If .TransactionValue Is Nothing Then
+                        .TransactionValue = .LocalValue
+                    Else
+                        .LocalValue = .TransactionValue
+                    End If
                     .TransBaseExcRate = 1
                     .TransBaseFreqInd = .TransBaseCurrConv.Frequency
                 End If
