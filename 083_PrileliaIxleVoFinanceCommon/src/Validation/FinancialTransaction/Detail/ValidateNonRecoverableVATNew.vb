@@ -30,6 +30,10 @@ Namespace Validation.FinancialTransaction.Detail
                 Else
                     'if value is entered validate and copy to local if necessary
                     If .CurrNonRecoverableVat IsNot Nothing Then
+                        If .CurrNonRecoverableVat > 100 Then
+                            AddMessage("InvalidNonRecoverableVAT")
+                            Return False
+                        End If
                         If .LocalNonRecoverableVAT Is Nothing Then
                             ' Derived through the item's account base converter only when no local
                             ' amount is supplied.
