@@ -31,9 +31,8 @@ Namespace Validation.FinancialTransaction.Detail
                     financialTransDetail.TransactionValue = APIUtils.NewRound(financialTransDetail.TransactionValue.Value, financialTransDetail.CurrDecPlaces())
                 End If
 
-                If financialTransDetail.LocalValue IsNot Nothing Then
-                    ' Here AccountBaseCurrConv must be set whenever LocalValue is present, because
-                    ' this path has no null check.
+                If financialTransDetail.LocalValue IsNot Nothing AndAlso financialTransDetail.ItemDTO.AccountBaseCurrConv IsNot Nothing Then
+                    ' With no AccountBaseCurrConv, LocalValue is left unrounded.
                     financialTransDetail.LocalValue = APIUtils.NewRound(financialTransDetail.LocalValue.Value, financialTransDetail.ItemDTO.AccountBaseCurrConv.DecimalPlaces)
                 End If
             Else
