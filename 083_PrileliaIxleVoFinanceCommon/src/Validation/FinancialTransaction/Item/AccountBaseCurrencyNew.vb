@@ -27,7 +27,7 @@ Namespace Validation.FinancialTransaction.Item
                 ' CurrencyConversionException gives "CurrencyConversion". The arguments are the
                 ' values used for the rate lookup.
                 Dim messageName = Replace(ex.GetType().Name, "Exception", "")
-                AddMessage(messageName, financialTransItem.AccountCurrency, CStr(financialTransItem.EffectiveDate.Value), financialTransItem.TransPeriod, financialTransItem.TransYear)
+                AddMessage(messageName, financialTransItem.AccountCurrency, If(financialTransItem.EffectiveDate.HasValue, CStr(financialTransItem.EffectiveDate.Value), String.Empty), financialTransItem.TransPeriod, financialTransItem.TransYear)
                 Return False
             Catch ex As Exception
                 Throw
