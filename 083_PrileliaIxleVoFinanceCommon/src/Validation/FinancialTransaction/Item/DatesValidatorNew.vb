@@ -64,7 +64,7 @@ Namespace Validation.FinancialTransaction.Item
                     ' The year is expanded to its century form before the period date is looked
                     ' up.
                     .TransYear = CStr(CInt(PeriodDates.ValidPeriod.ConvertToCentury(CShort(.TransYear))))
-                    .TransPeriod = String.Format(.TransPeriod, "00")
+                    .TransPeriod = CShort(.TransPeriod).ToString("00")
 
                     ' NR: 833361 - N57809 but was never correct in the original code.
                     Try
