@@ -175,10 +175,10 @@ Namespace Validation.FinancialTransaction.Item
                         AddMessage("NotEnteredBothDatesDiscounts")
                         Return False
                     ElseIf .SettleByDate < invoiceBaseDTO.Dated Then
-                        AddMessage("InvalidSettlementDiscountDate", "SettlementDiscount1.SettleByDate")
+                        AddMessage("InvalidSettlementDiscountDate", SettleByDateProperty(settlementDiscount, invoiceBaseDTO))
                         Return False
                     ElseIf .SettleByDate > invoiceBaseDTO.DueDate Then
-                        AddMessage("InvalidSettlementDiscountDateAfterDueDate", "SettlementDiscount1.SettleByDate")
+                        AddMessage("InvalidSettlementDiscountDateAfterDueDate", SettleByDateProperty(settlementDiscount, invoiceBaseDTO))
                         Return False
                     End If
                 Else
@@ -247,6 +247,13 @@ Namespace Validation.FinancialTransaction.Item
                 Return New String() {"SettlementDiscount1.SettleByDate", "SettlementCategory"}
             End Get
         End Property
+
+        Private Function SettleByDateProperty(ByVal settlementDiscount As SettlementDiscountDTO, ByVal invoiceBaseDTO As InvoiceBaseDTO) As String
+            If settlementDiscount Is invoiceBaseDTO.SettlementDiscount2 Then Return "SettlementDiscount2.SettleByDate"
+            If settlementDiscount Is invoiceBaseDTO.SettlementDiscount3 Then Return "SettlementDiscount3.SettleByDate"
+            If settlementDiscount Is invoiceBaseDTO.SettlementDiscount4 Then Return "SettlementDiscount4.SettleByDate"
+            Return "SettlementDiscount1.SettleByDate"
+        End Function
 
         Private Sub SetToNothing(ByVal invoiceBaseDTO As InvoiceBaseDTO)
             With invoiceBaseDTO
