@@ -35,8 +35,8 @@ Namespace Validation.FinancialTransaction.Item
                     'Amount given by percentage
                     .DiscountValue = APIUtils.NewRound(.Percentage.GetValueOrDefault(0) * itemTotal / 100, dp)
 
-                ElseIf .DiscountValue = 0 Then
-                    'Amount given by other value and zero has been entered
+                ElseIf .DiscountValue = 0 OrElse itemTotal = 0 Then
+                    'Amount given by other value and zero has been entered, or there is no item total
                     .Percentage = 0
 
                 Else
