@@ -34,6 +34,8 @@ Namespace Validation.FinancialTransaction.Item
                 ' An explicit zero value forces the percentage to 0, whatever was entered.
                 ElseIf .DiscountValue.Value = 0 Then
                     .Percentage = 0
+                ElseIf itemTotal = 0 Then
+                    .Percentage = 0
                 Else
                     ' Set by value
                     .Percentage = APIUtils.NewRound(.DiscountValue.Value * 100 / itemTotal, 5)
