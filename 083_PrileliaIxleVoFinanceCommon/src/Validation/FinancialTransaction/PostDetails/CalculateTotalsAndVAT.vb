@@ -297,7 +297,9 @@ Namespace Validation.FinancialTransaction.PostDetails
 				End If
 
 
-				.NominalCode = nlCode
+				If SageConfig.GetBool("NL_INSTAL") Then
+					.NominalCode = nlCode
+				End If
 				.VATPercentage = vatItem.PercentageUsed
 			End With
 			Return True
