@@ -94,8 +94,8 @@ Namespace Validation.GL
 
 
         ''' <summary>
-        ''' Set to True when a short code matches and never reset here, so once True it stays True
-        ''' for every later call on the same instance.
+        ''' Set to True when a short code matches; cleared at the start of each Validate call and
+        ''' restored after the short code's own posting codes have been validated.
         ''' </summary>
         Private _isShortCode As Boolean
         ''' <summary>
@@ -116,6 +116,7 @@ Namespace Validation.GL
         ''' structure's values, and PostingCodeData or ShortCodeData is filled in.
         ''' </summary>
         Public Function Validate(ByVal glCodeDTO As Types.GL.IGLCodeDetails, ByVal options As ValidGLCodeOptions) As ValidGLCodeResultDTO Implements IValidGLCode.Validate
+            _isShortCode = False
             Dim myPostingCodeStructure As PostingCodeStructure = Me.CodeStructureProvider.GetPostingCode()
 
             ' False means the text does not fit the posting-code structure. That is not yet a
@@ -185,7 +186,9 @@ Namespace Validation.GL
                 Else
                     ' A matched short code is valid only if every posting code it lists passes
                     ' Validate with the same options.
-                    Return ValidateShortCodePostingCodes(glCodeDTO.ShortCodeData, options)
+                    Dim shortCodeResult As ValidGLCodeResultDTO = ValidateShortCodePostingCodes(glCodeDTO.ShortCodeData, options)
+                    _isShortCode = True
+                    Return shortCodeResult
                 End If
 
             Else
