@@ -265,8 +265,9 @@ Namespace Validation.PeriodDates
                     .StartPeriod = CurrentPeriod
                     .EndPeriod = CurrentPeriod
                 Else
-                    ' "TO" is matched case-sensitively and must have text before it.
-                    dotIndex = stringRange.IndexOf("TO")
+                    ' "TO" is matched in any case and must have text before it; a single value
+                    ' without it gives that one period.
+                    dotIndex = CType(stringRange.IndexOf("TO", StringComparison.OrdinalIgnoreCase), Int16)
                     If dotIndex > 0 Then
                         sRange = stringRange.Substring(0, dotIndex).Trim()
                         eRange = stringRange.Substring(dotIndex + 2).Trim()
@@ -281,6 +282,9 @@ Namespace Validation.PeriodDates
                         Else
                             .EndPeriod = CurrentPeriod
                         End If
+                    Else
+                        .StartPeriod = New FinancialPeriod(AdjustPeriod(CurrentPeriod.Period, stringRange), CurrentPeriod.FinancialYear)
+                        .EndPeriod = New FinancialPeriod(AdjustPeriod(CurrentPeriod.Period, stringRange), CurrentPeriod.FinancialYear)
                     End If
                     CorrectForEndofYear(.StartPeriod)
                     CorrectForEndofYear(.EndPeriod)
