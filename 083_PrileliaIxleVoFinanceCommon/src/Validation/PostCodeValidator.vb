@@ -143,9 +143,9 @@ Namespace Validation
         Me.FullCode = fullCode.TrimEnd()
       End If
 
-      If codeStructure Is Nothing Then codeStructure = Me.CodeStructure
-      If accountCodeStructure Is Nothing Then accountCodeStructure = Me.AccountCodeStructure
-      If costCodeStructure Is Nothing Then costCodeStructure = CostCentre
+      If codeStructure Is Nothing Then codeStructure = Me.CodeStructure Else Me.CodeStructure = CType(codeStructure, StructuredCode)
+      If accountCodeStructure Is Nothing Then accountCodeStructure = Me.AccountCodeStructure Else Me.AccountCodeStructure = CType(accountCodeStructure, StructuredCode)
+      If costCodeStructure Is Nothing Then costCodeStructure = CostCentre Else CostCentre = CType(costCodeStructure, StructuredCode)
 
       ' A structure with no elements counts as not configured.
       If Me.CodeStructure.ElementsUsed = 0 Then
