@@ -220,6 +220,10 @@ Namespace BudgetActuals
         Public Sub New()
 
         End Sub
+        Public Sub New(ByVal owner As BudgetActualBaseDTO)
+            MyBase.New()
+            Me.SetParent(owner)
+        End Sub
 
     End Class
 
