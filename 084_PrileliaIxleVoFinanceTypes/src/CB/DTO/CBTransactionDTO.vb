@@ -22,7 +22,7 @@ Namespace CB.DTO
 
         ''' <summary>
         ''' Children and Items both return CBItemDTOList, so base class code sees the same items.
-        ''' The setter always throws; replace the items through CBItemDTOList instead.
+        ''' The setter assigns through CBItemDTOList, so value must be a CBItemDTOList.
         ''' </summary>
         <DataMember()> _
         Public Overrides Property Children() As IChildrenList
@@ -30,7 +30,7 @@ Namespace CB.DTO
                 Return Me.CBItemDTOList
             End Get
             Set(ByVal value As IChildrenList)
-                Throw New NotImplementedException
+                Me.CBItemDTOList = DirectCast(value, CBItemDTOList)
             End Set
         End Property
 
