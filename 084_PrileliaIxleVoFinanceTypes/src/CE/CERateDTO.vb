@@ -56,7 +56,7 @@ Namespace CE
                 ' A lifted comparison with a null side gives Nothing, which If treats as False, so
                 ' a missing SpotDate or ExchangeRate never fails the match.
                 If .SpotDate <> SpotDate Then Return False
-                If .[Base] <> [Base] Then Return False
+                If .[Type] <> [Type] Then Return False
                 If .ExchangeRate <> ExchangeRate Then Return False
             End With
             Return True
