@@ -231,9 +231,9 @@ Namespace CE
         Public Property DiscountAcct As String
 
         ''' <summary>
-        ''' Only the fields compared below decide equality. Spare, Tolerance, UnauthSettDisc,
-        ''' VatCode, VatExpiryDate and ContraAcct are not checked, so two codes that differ only in
-        ''' those are equal. The first field that differs returns False.
+        ''' Only the fields compared below decide equality. Spare, VatExpiryDate and ContraAcct
+        ''' are not checked, so two codes that differ only in those are equal. The first field that
+        ''' differs returns False.
         ''' </summary>
         Public Overrides Function Equals(obj As Object) As Boolean
             Dim myObj As VATCodeDTO = TryCast(obj, VATCodeDTO)
@@ -315,6 +315,18 @@ Namespace CE
             End If
 
             If myObj.ServiceCode <> Me.ServiceCode Then
+                Return False
+            End If
+
+            If myObj.VatCode <> Me.VatCode Then
+                Return False
+            End If
+
+            If myObj.Tolerance <> Me.Tolerance Then
+                Return False
+            End If
+
+            If myObj.UnauthSettDisc <> Me.UnauthSettDisc Then
                 Return False
             End If
 
