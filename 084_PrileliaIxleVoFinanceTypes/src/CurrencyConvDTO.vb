@@ -104,12 +104,15 @@ Public Class CurrencyConvDTO
         With source
             Me.Base = .Base
             Me.Currency = .Currency
+            Me.Year = .Year
+            Me.CurrencyType = .CurrencyType
             Me.Period = .Period
             Me.SpotDate = .SpotDate
             Me.Frequency = .Frequency
             Me.IsReversed = .IsReversed
             Me.ConversionOperator = .ConversionOperator
             Me.DecimalPlaces = .DecimalPlaces
+            Me.BaseDp = .BaseDp
             Me.ExchangeRate = .ExchangeRate
         End With
     End Sub
