@@ -104,7 +104,7 @@ Namespace Data.GL
 
         Public ReadOnly Property AnyRequired As Boolean
             Get
-                Dim bRequired As Boolean = CBool(AdjustmentPeriod <> 0 Or OpeningBalance.HasValue Or String.IsNullOrWhiteSpace(Description) Or YearTotal().Equals(0.0))
+                Dim bRequired As Boolean = CBool(AdjustmentPeriod.GetValueOrDefault() <> 0 Or OpeningBalance.HasValue Or Not String.IsNullOrWhiteSpace(Description) Or Not YearTotal().Equals(0.0))
                 If Not bRequired Then
                     For i As Integer = 0 To 17
                         If Not PeriodAmounts(i).Equals(0.0) Then
