@@ -21,7 +21,7 @@ Public Class ExtendedTextDTO
     ''' </summary>
     <Prilelia.DTO.Base.Attributes.DTOField("Dispute Date")> Public Property DisputeDate As Date?
     <Prilelia.DTO.Base.Attributes.DTOField("Dispute time", 8)> Public Property DisputeTime As String
-    <Prilelia.DTO.Base.Attributes.DTOField("Key_Field3", 46)> Public Property KeyField1 As String
+    <Prilelia.DTO.Base.Attributes.DTOField("Key_Field1", 46)> Public Property KeyField1 As String
     <Prilelia.DTO.Base.Attributes.DTOField("Key_Field2", 26)> Public Property KeyField2 As String
     <Prilelia.DTO.Base.Attributes.DTOField("Key_Field3", 19)> Public Property KeyField3 As String
 
