@@ -255,22 +255,22 @@ Namespace Financial
                     If .AnalysisCodes.Code1 <> AnalysisCodes.Code1 Then Return False
                     If .AnalysisCodes.Code2 <> AnalysisCodes.Code2 Then Return False
                     If .AnalysisCodes.Code3 <> AnalysisCodes.Code3 Then Return False
-                    ' For Double? fields, a Nothing on either side makes <> yield Nothing, which
-                    ' If treats as False, so a null value never makes two lines differ. For
-                    ' example, Nothing against 12.5 passes. Values that are set are compared
+                    ' For Double? fields, Nothing on both sides counts as equal, while Nothing
+                    ' against a set value makes two lines differ. For example, Nothing against
+                    ' 12.5 does not pass. Values that are set are compared
                     ' exactly, with no rounding tolerance.
-                    If .CurrNonRecoverableVat <> CurrNonRecoverableVat Then Return False
-                    If .CurrencyValue <> CurrencyValue Then Return False
-                    If .TransactionValue <> TransactionValue Then Return False
+                    If Not Nullable.Equals(.CurrNonRecoverableVat, CurrNonRecoverableVat) Then Return False
+                    If Not Nullable.Equals(.CurrencyValue, CurrencyValue) Then Return False
+                    If Not Nullable.Equals(.TransactionValue, TransactionValue) Then Return False
                     If .ExpRevCode <> ExpRevCode Then Return False
                     If .ExpenseType <> ExpenseType Then Return False
                     If .GoodsVATIndicator <> GoodsVATIndicator Then Return False
-                    If .GrossValue <> GrossValue Then Return False
+                    If Not Nullable.Equals(.GrossValue, GrossValue) Then Return False
                     ' The line number is part of the key, so identical content at different
                     ' positions counts as different.
                     If .LineNumber <> LineNumber Then Return False
-                    If .LocalNonRecoverableVAT <> LocalNonRecoverableVAT Then Return False
-                    If .LocalValue <> LocalValue Then Return False
+                    If Not Nullable.Equals(.LocalNonRecoverableVAT, LocalNonRecoverableVAT) Then Return False
+                    If Not Nullable.Equals(.LocalValue, LocalValue) Then Return False
                     If .ProjectCode <> ProjectCode Then Return False
                     ' SourceID is compared too, so lines from different sources differ even when
                     ' every amount matches.
@@ -278,14 +278,12 @@ Namespace Financial
                     If .TransPeriod <> TransPeriod Then Return False
                     If .TransYear <> TransYear Then Return False
                     If .VATCode <> VATCode Then Return False
-                    If .VATPercentage <> VATPercentage Then Return False
+                    If Not Nullable.Equals(.VATPercentage, VATPercentage) Then Return False
                 End With
                 Return True
             Else
-                ' Any other type, including Nothing, throws instead of returning False. These
-                ' objects must not be compared against mixed types or Nothing, for example in
-                ' collections or lookups that call Equals.
-                Throw New Exception("Equals called on FinancialTransDetailDTO with wrong object type")
+                ' Any other type, including Nothing, is never equal to this object.
+                Return False
             End If
         End Function
 
