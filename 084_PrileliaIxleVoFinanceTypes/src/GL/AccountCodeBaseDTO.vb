@@ -33,10 +33,10 @@ Public Class AccountCodeBaseDTO
     Inherits MasterRecordBaseDTO(Of AccountCodeDTO, AccountCodeList)
 
     ''' <summary>
-    ''' Replaces the whole child list. This constructor leaves the new list's parent unset.
+    ''' Replaces the whole child list. The new list is linked to this record as its parent.
     ''' </summary>
     Public Overrides Sub SetItems(ByVal value As IList(Of AccountCodeDTO))
-        InternalChildList = New AccountCodeList(value)
+        InternalChildList = New AccountCodeList(value, Me)
     End Sub
 
 End Class
