@@ -140,6 +140,7 @@ Public Class AccountCodeCommonDTO
             Me.Memo = .Memo
             Me.SummaryPosting = .SummaryPosting
             Me.LastPeriod = .LastPeriod
+            Me.Adjustments = .Adjustments
         End With
     End Sub
 
