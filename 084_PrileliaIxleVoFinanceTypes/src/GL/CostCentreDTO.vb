@@ -45,13 +45,14 @@ Public Class CostCentreDTO
     Public Property ShortDescription As String
 
     ''' <summary>
-    ''' The base fields are copied first, then AllowCreate. A call made through a
+    ''' The base fields are copied first, then AllowCreate and ShortDescription. A call made through a
     ''' BaseFinancialCodeDTO reference runs only the base overload.
     ''' </summary>
     Public Overloads Sub CopyFrom(ByRef costCentreDTO As CostCentreDTO)
         MyBase.CopyFrom(costCentreDTO)
         With costCentreDTO
             Me.AllowCreate = .AllowCreate
+            Me.ShortDescription = .ShortDescription
         End With
     End Sub
 
