@@ -59,9 +59,9 @@ Namespace GL
 
         Public Overrides ReadOnly Property Details As IEnumerable(Of IFinancialTransDetail)
             Get
-                ' Reads the field directly, so this is Nothing until NLJournalDetailList has been
-                ' read or set.
-                Return _nlJournalDetailList
+                ' Reads through NLJournalDetailList, so the list is built on first use and never
+                ' Nothing.
+                Return NLJournalDetailList
             End Get
         End Property
 
@@ -149,7 +149,7 @@ Namespace GL
 
             If Not ActionIndicator = other.ActionIndicator Then Return False
             If Not GroupIndicator = other.GroupIndicator Then Return False
-            If ExpiryDate <> other.ExpiryDate Then Return False
+            If Not Nullable.Equals(ExpiryDate, other.ExpiryDate) Then Return False
             If Not JournalType = other.JournalType Then Return False
             If Not Description = other.Description Then Return False
             If Not IntercompanyFlag = other.IntercompanyFlag Then Return False
