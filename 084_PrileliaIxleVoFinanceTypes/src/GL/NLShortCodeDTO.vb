@@ -27,14 +27,13 @@ Namespace GL
         ''' <summary>
         ''' Nominal Codes list
         ''' </summary>
-        <DataMember()>
+        <DataMember(Name:="NominalCodeList")>
         Private _nominalCodeList As List(Of NLShortCodeDetailDTO)
 
         ''' <summary>
         ''' Built on first read, so it is never Nothing, even when deserialization left the field
         ''' unset.
         ''' </summary>
-        <DataMember()>
         Public ReadOnly Property NominalCodeList As List(Of NLShortCodeDetailDTO)
             Get
                 If _nominalCodeList Is Nothing Then _nominalCodeList = New List(Of NLShortCodeDetailDTO)()
