@@ -290,7 +290,7 @@ Namespace PL
 						Return False
 					ElseIf cbBatchDTO.SourceID <> Me.SourceID Then
 						Return False
-					ElseIf cbBatchDTO.Items.Count() <> Me.Items.Count() Then
+					ElseIf cbBatchDTO.PLInvoiceList.Count() <> Me.PLInvoiceList.Count() Then
 						Return False
 					Else
 						Dim i As Integer = 0
