@@ -155,14 +155,14 @@ Namespace PL
                     ' VB string comparison treats Nothing as "", so a Nothing string equals an
                     ' empty one.
                     If .Authoriser <> Authoriser Then Return False
-                    ' For nullables, <> yields Nothing when either side is Nothing, and If treats
-                    ' that as False. So a null on either side never makes the invoices unequal.
-                    If .AuthoriserDate <> AuthoriserDate Then Return False
+                    ' Nullables are compared with Nullable.Equals, so two nulls are equal and a
+                    ' null on one side only makes the invoices unequal.
+                    If Not System.Nullable.Equals(.AuthoriserDate, AuthoriserDate) Then Return False
                     If .SecondReference <> SecondReference Then Return False
                     If .OurReference <> OurReference Then Return False
                     If .RegisteredStatus <> RegisteredStatus Then Return False
-                    If .RetentionAmount <> RetentionAmount Then Return False
-                    If .CurrencyRate <> CurrencyRate Then Return False
+                    If Not System.Nullable.Equals(.RetentionAmount, RetentionAmount) Then Return False
+                    If Not System.Nullable.Equals(.CurrencyRate, CurrencyRate) Then Return False
                     If .ControlAccount <> ControlAccount Then Return False
                     If .NormalRegister <> NormalRegister Then Return False
                 End With
