@@ -11,10 +11,12 @@ Public MustInherit Class PriceListDetailDTO
     Dim _priceListDTO As PriceListBaseDTO
 
     ''' <summary>
-    ''' Resolved through the owning list. The line must belong to a list whose parent is set.
+    ''' Returns the assigned header when set; otherwise resolved through the owning list, or Nothing when there is none.
     ''' </summary>
     Public Property PriceListDTO() As PriceListBaseDTO
         Get
+            If _priceListDTO IsNot Nothing Then Return _priceListDTO
+            If Me.ParentList Is Nothing Then Return Nothing
             Dim parent = CType(Me.ParentList.Parent, PriceListBaseDTO)
             Return parent
         End Get
