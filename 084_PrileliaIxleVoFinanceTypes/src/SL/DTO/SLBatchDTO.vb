@@ -32,7 +32,8 @@ Namespace SL.DTO
                 Return SLInvoiceList
             End Get
             Set(value As IChildrenList)
-                Throw New NotImplementedException()
+                Dim list = TryCast(value, SLInvoiceList)
+                If list IsNot Nothing Then SLInvoiceList = list
             End Set
         End Property
         ''' <summary>
@@ -106,7 +107,7 @@ Namespace SL.DTO
                     If Not .Account = Account Then Return False
                     If Not .BankAccountNo = BankAccountNo Then Return False
                     If Not .BankBranch = BankBranch Then Return False
-                    If Not .BankBranch = BankBranch Then Return False
+                    If Not .SortCode = SortCode Then Return False
                     If Not .BankName = BankName Then Return False
                     If Not .Status = Status Then Return False
                     If Not .SourceID = SourceID Then Return False
