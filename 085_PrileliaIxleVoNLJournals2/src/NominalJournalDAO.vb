@@ -797,7 +797,7 @@ Partial Public Class NominalJournalDAO
                     sql &= " on nle.journal_no = nlj.journal_no and nle.page_no = nlj.page_no "
                 Else
                     sql = String.Concat(sql, " left join ", DA0659Table, " nle ")
-                    sql &= " on nle.journal_key = nlj.journal_no "
+                    sql &= " on nle.journal_key = right(space(10) + rtrim(nlj.journal_no), 10) + rtrim(nlj.slash) + rtrim(nlj.page_no) "
                 End If
 
             End If
@@ -907,13 +907,13 @@ Partial Public Class NominalJournalDAO
 
             nlJournalDetail.TransBaseExcRate = .ExchangeRate
             nlJournalDetail.TransBaseFixRateInd = IIf(FixRateIndicator.TransBaseFixRateInd, "Y", "N")
-            nlJournalDetail.LocalValue = .CurrencyAmount
+            nlJournalDetail.LocalValue = .JournalAmount
             nlJournalDetail.VATCode = .VatCode
             nlJournalDetail.ProjectCode = .ProjectCode
             nlJournalDetail.ExpRevCode = .ExpRevCode
             If ProjectConfig.DA1170 Then
-                .ProjectCode = StrBlkIfNull(nlTranDTO.ProjectCode)
-                .ExpRevCode = StrBlkIfNull(nlTranDTO.ExpRevCode)
+                nlJournalDetail.ProjectCode = StrBlkIfNull(nlTranDTO.ProjectCode)
+                nlJournalDetail.ExpRevCode = StrBlkIfNull(nlTranDTO.ExpRevCode)
             End If
 
             'Calculate value for debit and credit
