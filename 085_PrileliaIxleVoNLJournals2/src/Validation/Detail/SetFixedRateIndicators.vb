@@ -33,8 +33,8 @@ Public Class SetFixedRateIndicators
             End If
 
             'SGE-8904 Update NLJournalDetail with value from CE system option
-            fixRateIndSystemOption.BaseReptFixRateInd = CType(IIf(.BaseReptFixRateInd = "Y", True, False), Boolean)
-            fixRateIndSystemOption.TransBaseFixRateInd = CType(IIf(.TransBaseFixRateInd = "Y", True, False), Boolean)
+            fixRateIndSystemOption.BaseReptFixRateInd = CType(IIf(.BaseReptFixRateInd.ToUpper() = "Y", True, False), Boolean)
+            fixRateIndSystemOption.TransBaseFixRateInd = CType(IIf(.TransBaseFixRateInd.ToUpper() = "Y", True, False), Boolean)
             ' FixRateInd is rebuilt from the two per-field flags, so the combined indicator
             ' matches the line's own settings rather than the system option.
             .FixRateInd = fixRateIndSystemOption.FixRateInd
