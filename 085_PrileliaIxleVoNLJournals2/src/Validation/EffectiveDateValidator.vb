@@ -67,7 +67,7 @@ Namespace Validation
                         End If
 
                         'Check that entered period number is valid
-                        If .TransPeriod < "01" OrElse CDbl(.TransPeriod) > NLValidPeriod.GetDefaultLastPeriod Then
+                        If .TransPeriod < "01" OrElse Not IsNumeric(.TransPeriod) OrElse CDbl(.TransPeriod) > NLValidPeriod.GetDefaultLastPeriod Then
                             AddMessage("InvalidPeriod", nlJournalDTO.TransPeriod)
                             valid = False
                         End If
