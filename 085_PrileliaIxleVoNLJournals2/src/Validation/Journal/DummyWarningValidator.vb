@@ -7,8 +7,8 @@ Namespace Validation.Journal
 
         Protected Overrides Function InternalValidate(ByVal nlJournalDTO As NLJournalDTO) As Boolean
             ' Each journal passes through the DummyMessageID warning, and the result is the
-            ' negation of IgnoreWarning.
-            Return Not IgnoreWarning(nlJournalDTO, "DummyMessageID")
+            ' value of IgnoreWarning.
+            Return IgnoreWarning(nlJournalDTO, "DummyMessageID")
         End Function
 
         Private Function ValidateIt(ByVal nlJournalDTO As NLJournalDTO) As DTOErrorMessage
