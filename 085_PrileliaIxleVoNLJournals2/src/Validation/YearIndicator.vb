@@ -114,9 +114,9 @@ Namespace Validation
                         Return False
                 End Select
             End With
-            ' Every valid action indicator reaches here non-blank, so any year indicator at all
-            ' rejects the journal.
-            If Not String.IsNullOrWhiteSpace(nlJournalDTO.ActionIndicator) AndAlso Not String.IsNullOrWhiteSpace(nlJournalDTO.YearIndicator) Then
+            ' Reversing and recurring journals must have a blank year indicator; any year
+            ' indicator on them rejects the journal.
+            If (nlJournalDTO.ActionIndicator = "REC" OrElse nlJournalDTO.ActionIndicator = "REV") AndAlso Not String.IsNullOrWhiteSpace(nlJournalDTO.YearIndicator) Then
                 AddMessage("YearBlankForRevRec", nlJournalDTO.YearIndicator)
                 Return False
             End If
