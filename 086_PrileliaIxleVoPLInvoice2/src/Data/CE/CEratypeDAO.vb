@@ -23,8 +23,10 @@ Public Class CEratypeDAO
         ' Trailing spaces are trimmed and single quotes doubled so the value stays one string
         ' literal. A Nothing type throws on TrimEnd.
         query = "select * from " & Me.FullTableName("certypem") & " where retention_type = '" & type.TrimEnd().Replace("'", "''") & "'"
-        ' Spring's QueryForObject expects exactly one matching row.
-        Return AdoTemplate.QueryForObject(CommandType.Text, query, New CeraTypeDTORowMapper(Of CEraTypeDTO))
+        ' A retention type with no matching row, or with more than one, yields Nothing.
+        Dim rows As System.Collections.Generic.IList(Of CEraTypeDTO) = AdoTemplate.QueryWithRowMapper(CommandType.Text, query, New CeraTypeDTORowMapper(Of CEraTypeDTO))
+        If rows Is Nothing OrElse rows.Count <> 1 Then Return Nothing
+        Return rows(0)
 
     End Function
 
