@@ -173,6 +173,7 @@ Public Class PLInvoiceBatchDAO : Inherits FinanceBatchDAO : Implements IPLInvoic
         ' start of every save because the constructor does not set them.
         InsSQL1173 = InsertSQLDA1173()
         Params1173 = CreateParametersDA1173()
+        lastLine = 0
         ' Extension rows for DA0904 are written before the main batch rows.
         If ProjectConfig.DA0904 Then
             SaveDA0904(plInvoiceBatch)
@@ -1091,8 +1092,8 @@ Public Class PLInvoiceBatchDAO : Inherits FinanceBatchDAO : Implements IPLInvoic
                 ParamsBat("@last_line_key").Value = item.DetailList.Count
             End If
 
-            ' lastLine is a running total of detail lines across all items passed through this
-            ' instance. It is then written to every plinvm row carrying this batch number. For
+            ' lastLine is a running total of detail lines across all items in the current
+            ' save. It is then written to every plinvm row carrying this batch number. For
             ' example, two items of 3 and 4 lines leave 7.
             lastLine += item.DetailList.Count
 
