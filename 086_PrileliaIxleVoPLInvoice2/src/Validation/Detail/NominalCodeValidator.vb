@@ -39,14 +39,17 @@ Namespace Validation.Detail
 
             ' ValidNominalCode keeps the result of the last Validate call, so it is read right
             ' after the call. The entered code is replaced by the resolved posting code.
+            Dim enteredCode As String = objectToValidate.NominalCode
             If Not ValidNominalCode.PostingCodeData Is Nothing Then
                 objectToValidate.NominalCode = ValidNominalCode.PostingCodeData.Code
             End If
 
             ' When the code resolved through a short code, ShortCodeData.ShortCode is set from the
-            ' replaced nominal code before ShortCodeValidator runs.
+            ' entered nominal code before ShortCodeValidator runs.
             If Not ValidNominalCode.ShortCodeData Is Nothing Then
-                objectToValidate.ShortCodeData.ShortCode = objectToValidate.NominalCode
+                If Not objectToValidate.ShortCodeData Is Nothing Then
+                    objectToValidate.ShortCodeData.ShortCode = enteredCode
+                End If
 
                 If Not ShortCodeValidator.Validate(objectToValidate) Then
                     AddMessage("NominalCodeValidator.ShortCodeNotFound")
