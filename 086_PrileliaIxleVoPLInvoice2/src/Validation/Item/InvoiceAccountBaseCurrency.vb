@@ -16,7 +16,8 @@ Namespace Validation.Item
                     ' The base check runs first. The invoice's own rate replaces the converted
                     ' exchange rate only when that check passes and the rate is above zero.
                     ' Otherwise the base conversion stands.
-                    If MyBase.InternalValidate(finItem) AndAlso .CurrencyRate > 0 AndAlso .CurrencyRate IsNot Nothing Then
+                    If Not MyBase.InternalValidate(finItem) Then Return False
+                    If .CurrencyRate > 0 AndAlso .CurrencyRate IsNot Nothing Then
                         .AccountBaseCurrConv.ExchangeRate = .CurrencyRate
 
                     End If
