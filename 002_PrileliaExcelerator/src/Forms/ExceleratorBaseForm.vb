@@ -322,7 +322,7 @@ Namespace Prilelia.Excelerator.Forms
         End Sub
 
         Private Sub Panel1MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pnlHeading.MouseUp, lblTitle.MouseUp
-            If String.Compare(Control.MouseButtons.ToString, "Left") = 0 Then
+            If e.Button = System.Windows.Forms.MouseButtons.Left Then
                 MouseUp(Me, e)
             End If
         End Sub
