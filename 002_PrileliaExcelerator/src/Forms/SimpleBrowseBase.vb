@@ -60,7 +60,7 @@ Public MustInherit Class SimpleBrowseBase
                                ByVal e As System.Windows.Forms.MouseEventArgs) _
         Handles lblTitle.MouseUp, Panel1.MouseUp
 
-        If String.Compare(MouseButtons.ToString, "Left") = 0 Then
+        If e.Button = MouseButtons.Left Then
             CustomDraw.MouseUp(Me, e)
         End If
 
