@@ -87,7 +87,9 @@ Public Class CustomDraw
         Pen.Dispose()
 
         Try
+            Dim OldImage As Image = ControlToDraw.BackgroundImage
             ControlToDraw.BackgroundImage = Bmpx
+            If OldImage IsNot Nothing Then OldImage.Dispose()
 
         Catch ex As Exception
 
