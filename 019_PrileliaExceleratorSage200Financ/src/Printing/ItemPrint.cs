@@ -85,7 +85,7 @@ namespace Prilelia.Excelerator.Sage200.Finance.Printing
                     }
                     else
                     {
-                        message = "Are you sure you want to print the selected " + sheetValues[0] + "?";
+                        message = "Are you sure you want to print " + sheetValues[0] + "?";
                     }
 
                     message = message + Environment.NewLine + "Please save any changes before printing. ";
