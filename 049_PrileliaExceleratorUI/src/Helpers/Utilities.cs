@@ -28,7 +28,7 @@ namespace Prilelia.Excelerator.UI.Helpers
 
         /// <summary>
         /// The task completes with the process exit code when the process exits on its own; on
-        /// cancellation the process is killed rather than the task being cancelled.
+        /// cancellation the task is cancelled and the process killed.
         /// </summary>
         public static Task<int> RunProcessAsync(string fileName, CancellationToken cancelToken)
         {
@@ -39,8 +39,8 @@ namespace Prilelia.Excelerator.UI.Helpers
             // immediately on an unstarted process.
             var tokenRegistration = cancelToken.Register(() =>
             {
+                tcs.TrySetCanceled();
                 process.Kill();
-                process.Dispose();
             });
 
             process.StartInfo.FileName = fileName;
@@ -53,7 +53,7 @@ namespace Prilelia.Excelerator.UI.Helpers
                 tokenRegistration.Dispose();
                 // Read the exit code before disposing, since the process object can no longer
                 // report it afterwards.
-                tcs.SetResult(process.ExitCode);
+                tcs.TrySetResult(process.ExitCode);
                 process.Dispose();
             };
 
