@@ -292,7 +292,7 @@ Public MustInherit Class MasterExceleratorBase(Of TAPI As IMasterRecordAPI(Of TD
 
     Public Overridable ReadOnly Property VersionDescription As String
         Get
-            Return My.Application.Info.AssemblyName & ": " & My.Application.Info.Version.Major & "." & My.Application.Info.Version.Minor & "." & My.Application.Info.Version.Revision
+            Return My.Application.Info.AssemblyName & ": " & My.Application.Info.Version.Major & "." & My.Application.Info.Version.Minor & "." & My.Application.Info.Version.Build
         End Get
     End Property
 
