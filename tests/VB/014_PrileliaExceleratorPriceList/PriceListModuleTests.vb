@@ -103,6 +103,20 @@ Namespace IxleVoPriceListModule
         End Sub
 
         <Fact>
+        Public Sub AListThatFillsItsRangeIsDownloadedWhole()
+            Call New BehindTheSelector(PurchaseList("Q6", True, "GADGET", "WIDGET")).SaveBatch()
+            _sheet.Sheet.Range("A1:K6").Value = Nothing
+            Dim download = PurchaseList("Q0", True)
+            _sheet.Name("PriceListArrayMainDTO.ProductServiceCode", "$A$2:$A$3")
+            _sheet.Name("PriceListArrayMainDTO.PriceListPOP.PriceListPOP_1.Price", "$B$2:$B$3")
+            Assert.Empty(download.ValidateRanges())
+            GetType(Prilelia.Excelerator.PriceList.Excelerator).GetMethod("PutPricelistItemsOnTheSheet", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+                .Invoke(download, {New List(Of PriceListSOPDTO)(), New List(Of PriceListPOPDTO) From {download.FinanceBrowseAPI.GetPOPData("S001", "Q6")}})
+            Assert.Equal({"GADGET", "WIDGET"}, {CStr(_sheet.Cell("A2")).Trim(), CStr(_sheet.Cell("A3")).Trim()})
+            Assert.Equal(3.4, CDbl(_sheet.Cell("B3")), 5)
+        End Sub
+
+        <Fact>
         Public Sub TheSupplierAndCustomerBrowsesListTheCompanysAccounts()
             ' What the browses' windows (WPF) would list, through the module's browse API.
             Dim source = _sheet.PriceListModule().PriceListExcelMetaDataSource
