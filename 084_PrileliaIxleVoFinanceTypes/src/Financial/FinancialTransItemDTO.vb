@@ -99,9 +99,8 @@ Public MustInherit Class FinancialTransItemDTO
         If other Is Nothing Then Return MyBase.Equals(obj)
 
         With other
-            ' With VB string <>, Nothing and "" are equal. With nullable <>, a Nothing on either
-            ' side gives Nothing, which If treats as False. So a null total or date on one side is
-            ' not counted as a difference.
+            ' With VB string <>, Nothing and "" are equal. Nullable totals and dates go through
+            ' Nullable.Equals, so a null on one side only is counted as a difference.
             If .Account <> Account _
                OrElse (.AccountBaseCurrConv Is Nothing And AccountBaseCurrConv IsNot Nothing) _
                OrElse (.AccountBaseCurrConv IsNot Nothing And AccountBaseCurrConv Is Nothing) _
@@ -110,16 +109,16 @@ Public MustInherit Class FinancialTransItemDTO
                OrElse .AnalysisCodes.Code1 <> AnalysisCodes.Code1 _
                OrElse .AnalysisCodes.Code2 <> AnalysisCodes.Code2 _
                OrElse .AnalysisCodes.Code3 <> AnalysisCodes.Code3 _
-               OrElse .CurrItemVATTotal <> CurrItemVATTotal _
+               OrElse Not Nullable.Equals(.CurrItemVATTotal, CurrItemVATTotal) _
                OrElse .CurrencyItemTotal <> CurrencyItemTotal _
-               OrElse .Dated <> Dated _
-               OrElse .EffectiveDate <> EffectiveDate _
+               OrElse Not Nullable.Equals(.Dated, Dated) _
+               OrElse Not Nullable.Equals(.EffectiveDate, EffectiveDate) _
                OrElse .ItemNo <> ItemNo _
                OrElse .SourceID <> SourceID _
                OrElse .TransPeriod <> TransPeriod _
                OrElse .TransYear <> TransYear _
-               OrElse .UserItemTotal <> UserItemTotal _
-               OrElse .UserItemVATTotal <> UserItemVATTotal _
+               OrElse Not Nullable.Equals(.UserItemTotal, UserItemTotal) _
+               OrElse Not Nullable.Equals(.UserItemVATTotal, UserItemVATTotal) _
                OrElse .VATTotal <> VATTotal _
                OrElse .VatRegister <> VatRegister _
         Then
