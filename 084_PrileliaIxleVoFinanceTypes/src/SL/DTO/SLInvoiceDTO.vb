@@ -359,10 +359,8 @@ Public Class SLInvoiceDTO
                 If .DueDate <> Me.DueDate Then Return False
                 If .FixedRate <> Me.FixedRate Then Return False
                 If .UserTime <> Me.UserTime Then Return False
-                ' With Decimal? the <> yields Nothing when either side has no value, and If treats
-                ' that as False. For example, 1.25 against Nothing does not make the invoices
-                ' unequal.
-                If .ExchangeRate <> Me.ExchangeRate Then Return False
+                ' Nullable.Equals counts 1.25 against Nothing as a difference; two Nothings match.
+                If Not Nullable.Equals(.ExchangeRate, Me.ExchangeRate) Then Return False
                 ' Checked only when obj has a date. If obj has none, any date on this invoice
                 ' still counts as equal, so the comparison is not symmetric.
                 If .RegisteredDate.HasValue Then
