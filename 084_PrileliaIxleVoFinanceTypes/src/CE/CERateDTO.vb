@@ -53,11 +53,11 @@ Namespace CE
                 If .Code <> Code Then Return False
                 If .Year <> Year Then Return False
                 If .Period <> Period Then Return False
-                ' A lifted comparison with a null side gives Nothing, which If treats as False, so
-                ' a missing SpotDate or ExchangeRate never fails the match.
-                If .SpotDate <> SpotDate Then Return False
+                ' Nullable.Equals makes a SpotDate or ExchangeRate missing on one side only fail the
+                ' match.
+                If Not Nullable.Equals(.SpotDate, SpotDate) Then Return False
                 If .[Type] <> [Type] Then Return False
-                If .ExchangeRate <> ExchangeRate Then Return False
+                If Not Nullable.Equals(.ExchangeRate, ExchangeRate) Then Return False
             End With
             Return True
         End Function
