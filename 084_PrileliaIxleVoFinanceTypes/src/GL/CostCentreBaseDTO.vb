@@ -33,10 +33,10 @@ Public Class CostCentreBaseDTO
     Inherits MasterRecordBaseDTO(Of CostCentreDTO, CostCentreList)
 
     ''' <summary>
-    ''' Replaces the whole child list. This constructor leaves the new list's parent unset.
+    ''' Replaces the whole child list. The new list is linked to this record as its parent.
     ''' </summary>
     Public Overrides Sub SetItems(ByVal value As IList(Of CostCentreDTO))
-        InternalChildList = New CostCentreList(value)
+        InternalChildList = New CostCentreList(value, Me)
     End Sub
 
 End Class
