@@ -10,7 +10,7 @@ Namespace Validation.Item
 
             Dim slinvDTO As SL.DTO.SLInvoiceDTO = CType(transItem, SL.DTO.SLInvoiceDTO)
 
-            ' The exchange rate is copied only when the base check returns True.
+            ' The exchange rate is copied only when the base check returns True; otherwise the item fails.
             If MyBase.InternalValidate(transItem) Then
 
                 ' Only a positive rate is copied. A rate that is Nothing or zero leaves the
@@ -19,9 +19,10 @@ Namespace Validation.Item
                     slinvDTO.AccountBaseCurrConv.ExchangeRate = slinvDTO.ExchangeRate.Value
                 End If
 
+            Else
+                Return False
             End If
 
-            ' Always returns True.
             Return True
         End Function
     End Class
