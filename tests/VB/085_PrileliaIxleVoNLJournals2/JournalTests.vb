@@ -63,6 +63,10 @@ Namespace IxleVoNLJournals
             unknownVat.NLJournalsList(0).NLJournalDetailList(0).VATCode = "ZZ"
             Assert.Equal(2, Assert.Single(_api.Validate(unknownVat), Function(e) e.MessageId = "VatCodeNotFound").SourceId)
 
+            Dim lettersForPeriod = Journal(New Date(2026, 3, 10), ("100-4000", 100), ("200-4000", -100))
+            lettersForPeriod.NLJournalsList(0).TransPeriod = "AB"
+            Assert.Contains(_api.Validate(lettersForPeriod), Function(e) e.MessageId = "InvalidPeriod" AndAlso e.SourceId = 1)
+
             Dim outsideCalendar = Journal(New Date(2027, 6, 1), ("100-4000", 100), ("200-4000", -100))
             Assert.NotEmpty(_api.Save(outsideCalendar).ErrorList)
             Assert.True(String.IsNullOrWhiteSpace(outsideCalendar.NLJournalsList(0).ItemNo))
