@@ -50,6 +50,14 @@ Namespace IxleVoNLJournals
             Assert.Equal("Rent accrual", posted.Description.Trim())
             Dim journal = _api.GetPostedJournal("00000100", False)
             Assert.Equal({"100-5000", "100-4000"}, journal.NLJournalDetailList.Select(Function(d) d.NominalCode.Trim()))
+
+            ' A journal posted in euros keeps its base (local) amounts apart from its currency amounts.
+            _company.Execute("INSERT INTO nltranm (journal_number, journal_desc, trans_period, nlyear, transaction_group, seq, posting_code, journal_amount, currency_amount, currency_code, exchange_rate, journal_date, transaction_date, post_date, origin, vat_code, source1, source2) VALUES " &
+                "('00000101', 'Euro accrual', '02', '2026', 'TG0002', '000001', '100-5000', 100, 117, 'EUR', 1.17, '2026-02-28', '2026-02-28', '2026-02-28', 'NL', '', '', ''), " &
+                "('00000101', 'Euro accrual', '02', '2026', 'TG0002', '000002', '100-4000', -100, -117, 'EUR', 1.17, '2026-02-28', '2026-02-28', '2026-02-28', 'NL', '', '', '')")
+            Dim euro = _api.GetPostedJournal("00000101", False)
+            Assert.Equal({100.0, -100.0}, euro.NLJournalDetailList.Select(Function(d) d.LocalValue.Value))
+            Assert.Equal({117.0, -117.0}, euro.NLJournalDetailList.Select(Function(d) d.TransactionValue.Value))
         End Sub
 
         <Fact>
