@@ -86,6 +86,18 @@ Namespace IxleVoNLJournals
         End Sub
 
         <Fact>
+        Public Sub AStandardJournalMayCarryAYearIndicatorButAReversingOneMayNot()
+            Dim standard = Journal(New Date(2026, 3, 10), ("100-4000", 60), ("200-4000", -60))
+            With standard.NLJournalsList(0) : .ActionIndicator = "STD" : .ItemNo = "555" : .YearIndicator = "N" : End With
+            Dim errors = _api.Validate(standard)
+            Assert.True(errors.Count = 0, String.Join(", ", errors.Select(Function(e) e.MessageId)))
+
+            Dim reversing = Journal(New Date(2026, 3, 10), ("100-4000", 60), ("200-4000", -60))
+            With reversing.NLJournalsList(0) : .ActionIndicator = "REV" : .YearIndicator = "N" : End With
+            Assert.Contains(_api.Validate(reversing), Function(e) e.MessageId = "YearBlankForRevRec")
+        End Sub
+
+        <Fact>
         Public Sub UnlicensedSaveIsRefused()
             _company.Licence.Summary.IsLicenced = False
             Dim batch = Journal(New Date(2026, 3, 10), ("100-4000", 50), ("200-4000", -50))
