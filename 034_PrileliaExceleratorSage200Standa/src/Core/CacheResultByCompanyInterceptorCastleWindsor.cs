@@ -38,9 +38,12 @@ namespace Prilelia.Excelerator.Sage200.Standard.Core
             }
 
             var cacheKey = (invocation.TargetType ?? method.DeclaringType).Name + "-" + method.Name + _cacheKeyBuilder?.Build(invocation);
+            // Each argument adds "|", the length of its text, ":" and the text, or "|-" for null,
+            // so different arguments never join to the same key.
             foreach (var argument in invocation.Arguments)
             {
-                cacheKey += argument?.ToString();
+                var text = argument?.ToString() ?? string.Empty;
+                cacheKey += argument == null ? "|-" : "|" + text.Length + ":" + text;
             }
 
             var existing = _thisCompanyCacheProvider.GetIfExists(cacheKey);
