@@ -143,7 +143,7 @@ Namespace Forms.Licence
         End Sub
 
         Private Sub Panel1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Panel1.MouseUp, lblTitle.MouseUp
-            If Control.MouseButtons.ToString() = "Left" Then
+            If e.Button.ToString() = "Left" Then
                 CustomDraw.MouseUp(Me, e)
             End If
         End Sub
