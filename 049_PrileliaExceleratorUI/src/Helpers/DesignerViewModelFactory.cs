@@ -256,8 +256,8 @@ namespace Prilelia.Excelerator.UI.Helpers
         {
             viewModel.ResizeDetailRangesDelegate = _ =>
             {
-                // Fast entry is paused around the resize and restarted afterwards. If the resize
-                // throws, the restart is skipped and fast entry stays off.
+                // Fast entry is paused around the resize and restarted afterwards, even if the
+                // resize throws.
                 bool wasFastEntryOn = _spreadsheetAPI.CheckFastEntry;
                 try
                 {
@@ -278,15 +278,17 @@ namespace Prilelia.Excelerator.UI.Helpers
                         _rangeGroupStatusCache.ResetRangeStatus();
                         SetUpTreeView(_designerDataContext);
                     }
-
-                    if (wasFastEntryOn)
-                    {
-                        _spreadsheetAPI.StartFastEntry();
-                    }
                 }
                 catch (Exception exception)
                 {
                     _eventPublisher.Publish(new AppExceptionEvent(exception));
+                }
+                finally
+                {
+                    if (wasFastEntryOn)
+                    {
+                        _spreadsheetAPI.StartFastEntry();
+                    }
                 }
             };
             viewModel.SaveRangeDefinitionsDelegate = x =>
@@ -607,9 +609,8 @@ namespace Prilelia.Excelerator.UI.Helpers
             RangeGroupStatusDTO rngData, RangeVM rvm, ExcelMetaDataField excelMetaDataField, bool isGroupHeading = false)
         {
             rvm.BeginLoading();
-            // Uses the field's own description only when it is blank, and the Excel description
-            // otherwise.
-            rvm.Description = string.IsNullOrWhiteSpace(excelMetaDataField.Description)
+            // Uses the Excel description, or the field's own one when that is blank.
+            rvm.Description = string.IsNullOrWhiteSpace(excelMetaDataField.ExcelData.Description)
                 ? excelMetaDataField.Description
                 : excelMetaDataField.ExcelData.Description;
             rvm.IsOnSheet = rngData.PropertyExists(excelMetaDataField.PropertyName);
