@@ -40,17 +40,16 @@ namespace Prilelia.Excelerator.UI.ViewModels
                 {
                     try
                     {
-                        // Conversions.ToInteger accepts text such as "12.6" and rounds it, so a
-                        // decimal entry can pass; non-numeric or overflowing text throws and is
-                        // caught below. Valid range is 1 to 999999, so "0" or "1000000" gives
-                        // false.
-                        IsValid = !(Conversions.ToInteger(TextResize) < 1 | Conversions.ToInteger(TextResize) > 999999);
+                        // A decimal such as "12.6" fails; non-numeric or overflowing text throws
+                        // and is caught below. Valid range is 1 to 999999, so "0" or "1000000"
+                        // gives false.
+                        IsValid = Conversions.ToDouble(TextResize) == Conversions.ToInteger(TextResize);
+                        IsValid = IsValid && !(Conversions.ToInteger(TextResize) < 1 | Conversions.ToInteger(TextResize) > 999999);
+                        ValidationText = IsValid ? string.Empty : "Invalid Value";
 
                     }
                     catch (Exception)
                     {
-                        // When the number is out of range without throwing, ValidationText is left
-                        // unchanged, so an earlier message may still show.
                         IsValid = false;
                         ValidationText = "Invalid Value";
 
