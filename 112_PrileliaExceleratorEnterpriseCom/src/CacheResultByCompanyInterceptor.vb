@@ -29,11 +29,15 @@ Public Class CacheResultByCompanyInterceptor
 
             'add any arguments.
             If (invocation.Arguments IsNot Nothing) AndAlso (invocation.Arguments.Count > 0) Then
-                ' Argument strings are appended with no separator. Type Foo, method Get and
-                ' arguments 1 and 23 give "Foo-Get123", the same key as the single argument
-                ' 123. A Nothing argument throws here.
+                ' Each argument adds "|", the length of its text, ":" and the text, or "|-" for
+                ' Nothing. Type Foo, method Get and arguments 1 and 23 give "Foo-Get|1:1|2:23".
                 For i = 0 To invocation.Arguments.Count - 1
-                    key = key & invocation.Arguments(i).ToString
+                    If invocation.Arguments(i) Is Nothing Then
+                        key &= "|-"
+                    Else
+                        Dim argtext As String = If(invocation.Arguments(i).ToString, String.Empty)
+                        key &= "|" & argtext.Length & ":" & argtext
+                    End If
                 Next
             End If
 
