@@ -64,7 +64,7 @@ Public Class GeneralSettings
     End Sub
 
     Private Sub Panel1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Panel1.MouseUp, lblTitle.MouseUp
-        If String.Compare(System.Windows.Forms.Control.MouseButtons.ToString, "Left") = 0 Then
+        If String.Compare(e.Button.ToString, "Left") = 0 Then
             CustomDraw.MouseUp(Me, e)
         End If
     End Sub
