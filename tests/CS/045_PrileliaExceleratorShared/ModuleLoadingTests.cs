@@ -122,6 +122,14 @@ namespace Prilelia.Tests.ExceleratorShared
             Assert.Contains("Error creating ExceleratorFactory class:Prilelia.Tests.NoSuchFactory", _shown[0].Exception.InnerException.Message);
         }
 
+        // An extension in the same file that names no module; it is passed over, not the end of
+        // loading.
+        public class UnplacedCustomisation : ICustomisationStartup
+        {
+            public List<string> AssemblyTypes => null;
+            public void Initialise(object excelerator) { }
+        }
+
         // A user's extension in the customisation plug-in folder, for the orders module.
         public class OrdersCustomisation : ICustomisationStartup
         {
