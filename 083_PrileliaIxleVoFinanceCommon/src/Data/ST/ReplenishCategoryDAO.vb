@@ -27,7 +27,7 @@ Namespace Data.ST
             Try
                 If String.IsNullOrWhiteSpace(repCategory) Then Return False
 
-                Dim existSQL As String = String.Format("select count(*) from " & FullTableName(("strpctm")) & " where replenish_category = '" & repCategory.Trim().Replace("'", "''") & "'")
+                Dim existSQL As String = "select count(*) from " & FullTableName(("strpctm")) & " where replenish_category = '" & repCategory.Trim().Replace("'", "''") & "'"
                 Return (CInt(MyBase.AdoTemplate.ExecuteScalar(CommandType.Text, existSQL)) > 0)
             Catch ex As Exception
                 Throw
