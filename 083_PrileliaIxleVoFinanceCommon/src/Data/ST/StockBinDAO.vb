@@ -46,7 +46,7 @@ Namespace Data.ST
                 ' leading spaces stay part of the key.
                 If String.IsNullOrWhiteSpace(warehouse) OrElse String.IsNullOrWhiteSpace(bin) Then Return False
 
-                Dim existSQL As String = String.Format("select count(*) from " & FullTableName(("stkbinm")) & " where warehouse = '" & warehouse.TrimEnd().Replace("'", "''") & "' and bin_code = '" & bin.TrimEnd().Replace("'", "''") & "'")
+                Dim existSQL As String = "select count(*) from " & FullTableName(("stkbinm")) & " where warehouse = '" & warehouse.TrimEnd().Replace("'", "''") & "' and bin_code = '" & bin.TrimEnd().Replace("'", "''") & "'"
                 Return (CInt(MyBase.AdoTemplate.ExecuteScalar(CommandType.Text, existSQL)) > 0)
             Catch ex As Exception
                 Throw
@@ -59,7 +59,7 @@ Namespace Data.ST
             ' A blank warehouse returns Nothing without querying.
             If String.IsNullOrWhiteSpace(warehouse) Then Return Nothing
             Dim sql As String
-            sql = String.Format("select bin_code,alpha_code,bin_priority,bin_status,comments from " & FullTableName(("stkbinm")) & " where warehouse = '" & warehouse.TrimEnd().Replace("'", "''") & "'")
+            sql = "select bin_code,alpha_code,bin_priority,bin_status,comments from " & FullTableName(("stkbinm")) & " where warehouse = '" & warehouse.TrimEnd().Replace("'", "''") & "'"
             ' Spring's QueryForObject expects exactly one result row for this warehouse.
             Return MyBase.AdoTemplate.QueryForObject(Of StockBinBrowseDTO)(CommandType.Text, sql, New STKbinmDTORowMapper(Of StockBinBrowseDTO)())
         End Function
