@@ -78,6 +78,20 @@ Namespace IxleVoFinance
             Assert.Equal(4.02, item.RoundCurrVatAmount, 6)
             Assert.Equal(5.0, line.VATPercentage)
 
+            ' An entered VAT total of 6.00 is shared over the lines in proportion to their VAT.
+            Dim second = invoice.CreateDetail()
+            second.VATCode = "3"
+            second.CurrencyValue = 19.65
+            second.GoodsVATIndicator = "G"
+            vat.PopulateVATData(second)
+            vat.RoundVATItem(second.VATData(0))
+            invoice.VATSummaryList = New ListVatItemsByVatCode()
+            For Each detail In invoice.Details
+                invoice.VATSummaryList.Add(CType(detail.VATData(0).Clone(), VATItemDTO))
+            Next
+            vat.ApportionVATCodeTotals(invoice, 6.0)
+            Assert.Equal({4.82, 1.18}, invoice.Details.Select(Function(d) Math.Round(d.VATData(0).RoundCurrVatAmount, 2)))
+
             line.VATCode = "9"
             Assert.Throws(Of Prilelia.IxleVo.Finance.Common.Exceptions.VATCodeNotFoundException)(Sub() vat.PopulateVATData(line))
         End Sub
