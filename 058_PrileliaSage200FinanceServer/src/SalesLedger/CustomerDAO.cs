@@ -686,6 +686,7 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
             // The name is matched as given, without trimming or a blank check, unlike the discount
             // group and price band lookups.
             orderView.Query.Filters.Add(new Sage.ObjectStore.Filter("Name", name));
+            orderView.Find();
             return orderView.First;
         }
 
