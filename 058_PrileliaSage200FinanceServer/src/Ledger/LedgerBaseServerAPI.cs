@@ -90,7 +90,7 @@ namespace Prilelia.Sage200.Finance.Server.Ledger
         public bool PrintItems(List<string> items, string useLayout)
         {
             if (items == null || items.Count == 0) return true;
-            if (string.IsNullOrWhiteSpace(useLayout)) throw new ArgumentNullException(useLayout);
+            if (string.IsNullOrWhiteSpace(useLayout)) throw new ArgumentNullException(nameof(useLayout));
             // A leading "#" marker is stripped, and any other "#" in the layout name is removed
             // with it.
             if (useLayout.StartsWith("#"))
