@@ -15,9 +15,8 @@ namespace Prilelia.Sage200.Finance.Server.Helper
         {
             if (items == null || items.Count == 0)
                 return true;
-            // The exception carries the layout value as its parameter name.
             if (string.IsNullOrWhiteSpace(useLayout))
-                throw new ArgumentNullException(useLayout);
+                throw new ArgumentNullException(nameof(useLayout));
             // Every "#" is removed, not just the leading one, when the layout starts with "#".
             if (useLayout.StartsWith("#"))
                 useLayout = useLayout.Replace("#", string.Empty);
