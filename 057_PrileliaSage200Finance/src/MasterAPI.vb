@@ -61,7 +61,7 @@ Public MustInherit Class MasterAPI(Of TServerAPI As Server.MasterServerAPI(Of TD
         Implements Prilelia.Sage200.Types.Interfaces.IMasterAPI(Of TDTO).PrintItems
         If items Is Nothing OrElse items.Count = 0 Then _
             Return True
-        If String.IsNullOrWhiteSpace(useLayout) Then Throw New ArgumentNullException(useLayout)
+        If String.IsNullOrWhiteSpace(useLayout) Then Throw New ArgumentNullException(NameOf(useLayout))
         If useLayout.StartsWith("#") Then useLayout = useLayout.Replace("#", String.Empty)
         ' Without a configured report name nothing is printed and False is returned, before
         ' any records are loaded.
