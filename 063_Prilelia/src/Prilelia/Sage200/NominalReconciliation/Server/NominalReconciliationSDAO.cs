@@ -587,9 +587,8 @@ namespace Prilelia.Sage200.NominalReconciliation.Server
             var reconciliations = new List<NLReconciliationAllocationsDTO>();
             NLTransactionsDataServiceArgs param = (NLTransactionsDataServiceArgs)dataArgs;
             var nominalCode = param.NominalCode;
-            // Only the first ID is used, and it is read before the null check below, so a null
-            // list throws here.
-            var transactionID = param.TransactionIDsToDownload[0];
+            // Only the first ID is used; without a list no transaction is matched.
+            var transactionID = param.TransactionIDsToDownload != null ? param.TransactionIDsToDownload[0] : 0;
             var nominalCodes = _nominalAccountSDAO.FetchNominalCodeObject(nominalCode);
 
             // NL X Ray call
@@ -604,7 +603,7 @@ namespace Prilelia.Sage200.NominalReconciliation.Server
                 _nominalAccountSDAO.GetNLTransactionsByCode<NLTransactionDTO>(nominalCodes.NLNominalAccount, param);
             }
 
-            var allocations = new PrileliaNLReconciliations();
+            using var allocations = new PrileliaNLReconciliations();
 
             // Clear All filters
             allocations.Query.Filters.Clear();
