@@ -185,8 +185,8 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
     }
 
     /// <summary>
-    /// Only the first CustomerCode plugin object is considered per line, and the first standard
-    /// line with plugin objects but no CustomerCode stops processing of all later lines.
+    /// Only the first CustomerCode plugin object is considered per line; a standard line with
+    /// plugin objects but no CustomerCode is skipped.
     /// </summary>
     private void SaveCustomisedData(SalesOrderDTO salesOrder)
     {
@@ -196,7 +196,7 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
         {
           object obj = salesOrderItemDto.PluginSageObjects.FirstOrDefault(p => p is CustomerCode);
           if (obj == null)
-            return;
+            continue;
           // The custom stock code table may not exist, so the save is silently skipped in that
           // case.
           if (new SOPStandardCustomisationDAO().IsSOPLineCustStkTableExists())
