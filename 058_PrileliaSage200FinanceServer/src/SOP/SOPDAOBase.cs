@@ -1202,9 +1202,7 @@ namespace Prilelia.Sage200.Finance.Server.SOP
                     }
                     catch (Ex20284Exception)
                     {
-                        // On this exception RemoveLine is called a second time, outside the try.
-                        // If it throws again, the exception leaves the method, the remaining lines
-                        // are not processed and the order is not updated.
+                        AllowableWarnings.Add(line, typeof(Ex20284Exception));
                         line.RemoveLine(true);
                         break;
                     }
@@ -1362,6 +1360,7 @@ namespace Prilelia.Sage200.Finance.Server.SOP
                     }
                     catch (Ex20284Exception)
                     {
+                        AllowableWarnings.Add(line, typeof(Ex20284Exception));
                         line.RemoveLine(true);
                         break;
                     }
