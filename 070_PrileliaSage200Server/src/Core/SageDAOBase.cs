@@ -155,6 +155,8 @@ namespace Prilelia.Sage200.Server.Core
             if (hasCodes)
                 results = new object[codeList.Count];
 
+            // The collection is disposed however the loop ends.
+            using (views)
             foreach (View view in views)
             {
                 if (dataArgs.Token.IsCancellationRequested)
@@ -181,8 +183,7 @@ namespace Prilelia.Sage200.Server.Core
                         }
                     }
 
-                    // A row whose key is not among the codes aborts the read; the collection is
-                    // not disposed on that path.
+                    // A row whose key is not among the codes aborts the read.
                     if (!found)
                         throw new Exception("Browse sort mapping code to result failed!");
                 }
@@ -191,7 +192,6 @@ namespace Prilelia.Sage200.Server.Core
                 view.Dispose();
             }
 
-            views.Dispose();
             if (hasCodes)
                 return results.ToList();
 
