@@ -23,9 +23,9 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Detail
                 // Messages get the 1-based position of the entry.
                 MessageParameters = new List<string> { (index + 1).ToString() };
 
-                // An entry with a date and the full line quantity ends the loop before it is
-                // counted or written.
-                if (deliveryDate.Quantity == copyFrom.LineQuantity && deliveryDate.DeliveryDate.HasValue && deliveryDate.Quantity.HasValue)
+                // An entry with a date and the full line quantity, after earlier entries have been
+                // counted, ends the loop before it is counted or written.
+                if (runningTotal > 0 && deliveryDate.Quantity == copyFrom.LineQuantity && deliveryDate.DeliveryDate.HasValue && deliveryDate.Quantity.HasValue)
                 {
                     break;
                 }
