@@ -69,7 +69,10 @@ namespace Prilelia.Tests.PurchaseOrderServer
             {
                 var api = Api<IPurchaseOrderAPI>(container);
 
-                var number = Post(api, Line("WIDGET", 10, 5.5m));
+                // One requested delivery date that carries the line's whole quantity.
+                var posted = Line("WIDGET", 10, 5.5m);
+                posted.MultipleDeliveryDates.Add(new MultipleDatesDTO { DeliveryDate = DateTime.Today.AddDays(3), Quantity = 10 });
+                var number = Post(api, posted);
 
                 var line = (PurchaseOrderDetailDTO)ReadBack(api, number).Children[0];
                 Assert.Equal(new object[] { "WIDGET", 10d, 55m }, new object[] { line.Code, line.LineQuantity, line.LineNet });
