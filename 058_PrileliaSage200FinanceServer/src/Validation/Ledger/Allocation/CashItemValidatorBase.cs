@@ -410,11 +410,11 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger.Allocation
         {
             bool baseCurrency = tradingBankInstrument.TraderCurrency.ThisIsBaseCurrency;
             
-            // For a foreign currency trader with no cheque currency, the trader's currency symbol
+            // For a foreign currency trader with no cheque currency, the trader's currency ISO code
             // is used.
             if (string.IsNullOrWhiteSpace(cashItem.ChequeCurrency) && !baseCurrency)
             {
-                cashItem.ChequeCurrency = tradingBankInstrument.TraderCurrency.Symbol;
+                cashItem.ChequeCurrency = tradingBankInstrument.TraderCurrency.CurrencyISOCode.Code;
             }
 
             // For a base currency trader, a null cheque currency takes the instrument's ISO code,
