@@ -9,6 +9,7 @@ using Prilelia.Sage200.Finance.Types.SalesLedger.Allocation;
 using Prilelia.Sage200.SalesLedgerAllocation.Server;
 using Prilelia.Tests.Sage200Modules;
 using Sage.Accounting.Common;
+using Sage.Accounting.SystemManager;
 using Sage.Accounting.SalesLedger;
 using Sage.Accounting.TradeLedger;
 using Xunit;
@@ -72,6 +73,26 @@ namespace Prilelia.Tests.SalesLedgerAllocationServer
                 var cashItem = new SalesAllocationDTO { Account = "BRO001", Reference = receipt, CashAmount = 40, CashDate = DateTime.Today, TransactionDate = DateTime.Today };
 
                 var saved = api.Save(Batch("1200", cashItem));
+
+                Assert.Empty(saved.ErrorList);
+                Assert.Equal(-40m, Entry(receipt).DocumentOutstandingValue);
+            }
+        }
+
+        [Fact]
+        public void CashFromADollarCustomerWithoutAChequeCurrencyIsSaved()
+        {
+            using (var container = ServerModule.Build(new SalesLedgerAllocationStandardObjectBindings()))
+            {
+                var customer = CustomerFactory.Factory.CreateNew();
+                customer.Reference = ServerModule.Unique("U").Replace(" ", "");
+                customer.Name = "Dollar Buyer Inc";
+                customer.Currency = new FinancialCurrencies().Single(c => c.CurrencyISOCode.Code == "USD");
+                customer.Update();
+                var receipt = ServerModule.Unique("RC").Replace(" ", "");
+                var cashItem = new SalesAllocationDTO { Account = customer.Reference, Reference = receipt, CashAmount = 40, TraderChequeValue = 50.8m, CashDate = DateTime.Today, TransactionDate = DateTime.Today };
+
+                var saved = ServerModule.Api<ISalesLedgerAllocationAPI>(container).Save(Batch("1200", cashItem));
 
                 Assert.Empty(saved.ErrorList);
                 Assert.Equal(-40m, Entry(receipt).DocumentOutstandingValue);
