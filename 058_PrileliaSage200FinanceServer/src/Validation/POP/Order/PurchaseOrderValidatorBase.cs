@@ -227,7 +227,8 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Order
                     if (popOrder != null)
                     {
                         objectToValidate.IsNew = false;
-                        SetDocumentStatus(objectToValidate,popOrder);
+                        if (!SetDocumentStatus(objectToValidate,popOrder))
+                            return false;
                     }
 
                     // An on-hold order that was just switched to hold is handed back as is, so
@@ -299,9 +300,13 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Order
 
                     if (!ModuleAccessCheck.CanAmend())
                         throw new Sage200AccessException("You cannot amend purchase order..");
-                    if (popOrder.DocumentStatus == DocumentStatusEnum.EnumDocumentStatusComplete &&
-                        IgnoreWarning(objectToValidate, "CompletedOrder", new string[] { objectToValidate.DocumentNo }))
+                    if (popOrder.DocumentStatus == DocumentStatusEnum.EnumDocumentStatusComplete)
                     {
+                        if (!IgnoreWarning(objectToValidate, "CompletedOrder", new string[] { objectToValidate.DocumentNo }))
+                        {
+                            objectToValidate.IsIgnored = true;
+                            return false;
+                        }
                         // Only the first ignore-warning entry is looked at. A "No" answer stops
                         // the run, and any other answer starts a new order in place of the
                         // completed one.
