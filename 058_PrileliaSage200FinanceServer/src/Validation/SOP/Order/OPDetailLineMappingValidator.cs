@@ -107,7 +107,10 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Order
                     // new lines. This also covers children that have no line number.
                     if (!salesOrderItemDTO.IsDeleted && !salesOrderItemDTO.IsDirty)
                     {
-                        salesOrderItemDTO.SageObject = CreateSOPLine(salesOrderItemDTO, sopOrder);
+                        SOPOrderReturnLine sopLine = CreateSOPLine(salesOrderItemDTO, sopOrder);
+                        salesOrderItemDTO.SageObject = sopLine;
+                        // New lines on an existing order also start with the header's analysis codes.
+                        if (sopLine != null) SetupAnalysisCodes(sopOrder, sopLine);
                         salesOrderItemDTO.IsNew = true;
                     }
                 }
