@@ -76,6 +76,8 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Detail
                     if (!dto.IsDeleted && !dto.IsDirty)
                     {
                         dto.SageObject = CreatePOPLine(dto, popOrder);
+                        // New lines on an existing order also start with the header's analysis codes.
+                        if (dto.SageObject != null) SetupAnalysisCodes(popOrder, (POPOrderReturnLine)dto.SageObject);
                         dto.IsNew = true;
                     }
                 }
