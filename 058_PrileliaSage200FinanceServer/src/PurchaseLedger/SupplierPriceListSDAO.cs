@@ -119,7 +119,7 @@ namespace Prilelia.Sage200.Finance.Server.PurchaseLedger
                 StockItemFetchDTO stockItemSupplierSourceId;
 
                 //filter for the requested stock codes
-                stockItemSupplierSourceId = supplierStockItemsFetchDTO.StockOrSupplierStockCodes.AsParallel().Where(x =>
+                stockItemSupplierSourceId = supplierStockItemsFetchDTO.StockOrSupplierStockCodes.AsParallel().AsOrdered().Where(x =>
                         string.IsNullOrWhiteSpace(x.StockCode) || (x.StockCode ?? "") == (tempItemcode ?? "") || (x.StockCode ?? "") == (tempSupplierStockCode ?? ""))
                     .FirstOrDefault();
 
