@@ -180,9 +180,7 @@ Public Class BrowseServicesClientServer(Of TLicenceService As {New, API.Framewor
 
 	Public Function OrderProcessingStockByFieldsAsObjects(dataArgs As BrowseGetDataArgs) As List(Of Object) Implements IBrowseServicesServer.OrderProcessingStockByFieldsAsObjects
 		If SageDetailsProvider.IsSageOnline() Then
-			' The portal call names a different server method from the local branch, so
-			' changing one path leaves the other unaffected.
-			Return CType(GetPortalObject().CallMethod(BusinessServerAPI, "SOPStockByFieldsAsObjects", dataArgs), List(Of Object))
+			Return CType(GetPortalObject().CallMethod(BusinessServerAPI, "OrderProcessingStockByFieldsAsObjects", dataArgs), List(Of Object))
 		Else
 			Return BusinessServerAPI.OrderProcessingStockByFieldsAsObjects(dataArgs)
 		End If
