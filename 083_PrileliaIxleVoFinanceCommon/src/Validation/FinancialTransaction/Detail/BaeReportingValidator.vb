@@ -138,7 +138,7 @@ Namespace Validation.FinancialTransaction.Detail
                         If .BaseRepExcRate.HasValue Then
                             currencyConv.ExchangeRate = .BaseRepExcRate
                         Else
-                            If baseRepValueExists Then
+                            If baseRepValueExists AndAlso .LocalValue <> 0 AndAlso .ReportingValue <> 0 Then
                                 If (currencyConv.ConversionOperator = "/") Then
                                     currencyConv.ExchangeRate = APIUtils.NewRound(.LocalValue / .ReportingValue, 5)
                                 Else
