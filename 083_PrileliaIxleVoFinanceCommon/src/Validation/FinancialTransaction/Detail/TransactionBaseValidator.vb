@@ -77,7 +77,7 @@ Namespace Validation.FinancialTransaction.Detail
                         End If
 
                         If .LocalValue IsNot Nothing Then
-                            .TransactionValue = .TransBaseCurrConv.Convert(.LocalValue)
+                            .TransactionValue = .TransBaseCurrConv.ConvertTo(.LocalValue)
                         Else
                             .LocalValue = .TransBaseCurrConv.Convert(.TransactionValue)
                         End If
