@@ -84,8 +84,8 @@ Namespace Validation.FinancialTransaction.Detail
                         End If
                     End If
 
-                    ' A rate of zero passes; only negative rates fail.
-                    If baseDetail_.TransBaseExcRate < 0 Then
+                    ' A rate of zero or below fails.
+                    If baseDetail_.TransBaseExcRate <= 0 Then
                         AddMessage("InvalidTransBaseExcRate")
                         Return False
                     End If
