@@ -26,8 +26,8 @@ Namespace Validation.FinancialTransaction.Detail
                     transDetail.TransactionValue = APIUtils.NewRound(transDetail.TransactionValue.Value, transDetail.CurrDecPlaces())
                 End If
 
-                If transDetail.LocalValue IsNot Nothing Then
-                    ' Here AccountBaseCurrConv must be set whenever LocalValue is present.
+                If transDetail.LocalValue IsNot Nothing AndAlso transDetail.ItemDTO.AccountBaseCurrConv IsNot Nothing Then
+                    ' With no AccountBaseCurrConv, LocalValue is left unrounded.
                     transDetail.LocalValue = APIUtils.NewRound(transDetail.LocalValue.Value, transDetail.ItemDTO.AccountBaseCurrConv.DecimalPlaces)
                 End If
             Else
