@@ -405,8 +405,9 @@ Public Class CalculateTotalsAndVATNew
                 .CurrNonRecoverableVat = vatItem.CurrNonRecVAT
 
             End If
-            ' The final nominal code is always nlCode, whichever branch ran above.
-            CType(detail, IGLCodeDetails).NominalCode = nlCode
+            If SageConfig.GetBool("NL_INSTAL") Then
+                CType(detail, IGLCodeDetails).NominalCode = nlCode
+            End If
             .VATPercentage = vatItem.PercentageUsed
         End With
         Return True
