@@ -42,6 +42,14 @@ Namespace IxleVoNLJournals
             Dim back = _api.GetUnpostedJournals(number)
             Assert.Equal({"100-4000", "200-4000"}, back.NLJournalDetailList.Select(Function(d) d.NominalCode.Trim()))
             Assert.Equal({100.0, -100.0}, back.NLJournalDetailList.Select(Function(d) d.TransactionValue.Value))
+
+            ' Lines given by their local value alone keep it as their amount.
+            Dim byLocal = Journal(New Date(2026, 3, 10), ("100-4000", 100), ("200-4000", -100))
+            For Each line In byLocal.NLJournalsList(0).NLJournalDetailList
+                line.LocalValue = line.TransactionValue : line.TransactionValue = Nothing
+            Next
+            Assert.Empty(_api.Validate(byLocal))
+            Assert.Equal({100.0, -100.0}, byLocal.NLJournalsList(0).NLJournalDetailList.Select(Function(d) d.TransactionValue.GetValueOrDefault()))
         End Sub
 
         <Fact>
