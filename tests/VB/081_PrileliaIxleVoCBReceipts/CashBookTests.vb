@@ -49,6 +49,13 @@ Namespace IxleVoCashBook
             Dim receipt = Assert.Single(back.CBItemDTOList)
             Assert.Equal("CHQ100", receipt.ItemNo.Trim())
             Assert.Equal(120.0, receipt.Details.Sum(Function(d) d.TransactionValue.Value))
+
+            ' A receipt given by a one-digit period and its year gets the two-digit period.
+            Dim byPeriod = Batch(ModuleLedgerEnum.SL, "B01", "C001", "CHQ101", New Date(2026, 3, 12), 50)
+            Dim item = byPeriod.BatchList(0).CBItemDTOList(0)
+            item.EffectiveDate = Nothing : item.TransPeriod = "3" : item.TransYear = "26"
+            Assert.Empty(api.Validate(byPeriod).Select(Function(e) e.SourceId & " " & e.MessageId))
+            Assert.Equal("03", item.TransPeriod)
         End Sub
 
         <Fact>
