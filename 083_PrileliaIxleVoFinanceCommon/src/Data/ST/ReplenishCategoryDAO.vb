@@ -27,7 +27,7 @@ Namespace Data.ST
             Try
                 If String.IsNullOrWhiteSpace(repCategory) Then Return False
 
-                Dim existSQL As String = String.Format("select count(*) from " & FullTableName(("strpctm")) & " where replenish_category = '" & repCategory.Trim().Replace("'", "''") & "'")
+                Dim existSQL As String = "select count(*) from " & FullTableName(("strpctm")) & " where replenish_category = '" & repCategory.Trim().Replace("'", "''") & "'"
                 Return (CInt(MyBase.AdoTemplate.ExecuteScalar(CommandType.Text, existSQL)) > 0)
             Catch ex As Exception
                 Throw
@@ -36,7 +36,7 @@ Namespace Data.ST
 
         Public Function GetData() As List(Of Types.ReplenishCategoryDTO) Implements IReplenishCategoryDAO.GetData
             Dim sql As String
-            sql = "select replenish_category from " & FullTableName(("strpctm"))
+            sql = "select replenish_category, description from " & FullTableName(("strpctm"))
             Return MyBase.AdoTemplate.QueryWithRowMapper(Of Types.ReplenishCategoryDTO)(CommandType.Text, sql, New ReplenishCategoryDTORowMapper(Of Types.ReplenishCategoryDTO)())
         End Function
 

@@ -77,14 +77,14 @@ Namespace Validation.FinancialTransaction.Detail
                         End If
 
                         If .LocalValue IsNot Nothing Then
-                            .TransactionValue = .TransBaseCurrConv.Convert(.LocalValue)
+                            .TransactionValue = .TransBaseCurrConv.ConvertTo(.LocalValue)
                         Else
                             .LocalValue = .TransBaseCurrConv.Convert(.TransactionValue)
                         End If
                     End If
 
                     '' Validate the rate
-                    If .TransBaseExcRate < 0 Then
+                    If .TransBaseExcRate <= 0 Then
                         AddMessage("InvalidTransBaseExcRate")
                         Return False
                     End If
@@ -108,7 +108,11 @@ Namespace Validation.FinancialTransaction.Detail
                     End If
 
                     ' A base currency line always has local equal to transaction and a rate of 1.
-                    .LocalValue = .TransactionValue
+                    If .TransactionValue Is Nothing Then
+                        .TransactionValue = .LocalValue
+                    Else
+                        .LocalValue = .TransactionValue
+                    End If
                     .TransBaseExcRate = 1
                     .TransBaseFreqInd = .TransBaseCurrConv.Frequency
                 End If
