@@ -225,7 +225,6 @@ Friend Class PriceListToSheet
             For Each rangeStatus As RangeStatus In multiRowRangeValues
                 PutValue(detail, rangeStatus, index)
             Next
-            index += 1
         Next
     End Sub
 

@@ -116,12 +116,8 @@ Namespace Prilelia.Sage200.Finance.Server
                 ItemValidationList.FastValidate = Not validationMode
                 For Each dto In baseDTO.Items
                     If Not InternalValidateSingleItem(dto, validationMode) Then
-                        If validationMode Then
-                            allValid = False
-                        Else
-                            allValid = False
-                            Return False
-                        End If
+                        allValid = False
+                        If Not validationMode Then Return False
                     End If
                 Next
                 Return allValid

@@ -493,6 +493,14 @@ Public Class VATAllocationService
 #End Region
 
     ''' <summary>
+    ''' A line's share of an apportioned VAT total: its VAT amount, or, with zero-rated allocation
+    ''' forced, its goods at the percentage used (100 for zero-rated lines).
+    ''' </summary>
+    Private Function AllocationShare(ByVal vatItem As VATItemDTO) As Double
+        Return If(AllocateToZeroRated, CDbl(vatItem.CurrVatableAmount) * CDbl(vatItem.PercentageUsed) / 100, CDbl(vatItem.CurrVATAmount))
+    End Function
+
+    ''' <summary>
     ''' Apportion the given VAT amount onto the VATItems in the collection
     ''' </summary>
     ''' <param name="allocCol">List of VATItems to apportion the VAT</param>
@@ -579,7 +587,7 @@ Public Class VATAllocationService
                         If vatItemOriginal.VatCode = vatCode _
                         Or vatCode = Nothing Then
                             ' Add Goods/(Goods * vat Percentage)
-                            totalVATDivider = totalVATDivider + If(AllocateToZeroRated, CDbl(vatItemOriginal.CurrVatableAmount) * CDbl(vatItemOriginal.PercentageUsed) / 100, CDbl(vatItemOriginal.CurrVATAmount)) _
+                            totalVATDivider = totalVATDivider + AllocationShare(vatItemOriginal) _
                                                 / CDbl(goodsCurrVATAmount * percentTotalUsed)
                         End If
                     Next
@@ -595,7 +603,7 @@ Public Class VATAllocationService
                             ' then turn to base and let that round to 2dp as usual
                             ' This will be sure to give whole numbers
                             .CurrVATAmount = CDbl(forceCurrTotalVAT) _
-                                                * If(AllocateToZeroRated, CDbl(.CurrVatableAmount) * CDbl(.PercentageUsed) / 100, CDbl(.CurrVATAmount)) _
+                                                * AllocationShare(vatItem) _
                                                 / CDbl(totalVATDivider * CDbl(goodsCurrVATAmount) _
                                                 * CDbl(percentTotalUsed))
 

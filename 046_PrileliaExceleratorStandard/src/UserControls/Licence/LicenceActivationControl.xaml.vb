@@ -155,13 +155,8 @@ Namespace UserControls.Licence
 					' Option Compare Text makes this product code match case-insensitive. Only the
 					' first matching licence is used.
 					Dim lic = user.Licences.Where(Function(l) l.ProductCode = kvp.Value).FirstOrDefault
-					Dim prd As ProductDTO
 					' Modules without a matching licence still get a row, with a null licence.
-					If lic Is Nothing Then
-						prd = New ProductDTO(kvp.Key, lic)
-					Else
-						prd = New ProductDTO(kvp.Key, lic)
-					End If
+					Dim prd As New ProductDTO(kvp.Key, lic)
 
 					colll.Add(prd)
 					If prd.LicenceInfo IsNot Nothing AndAlso prd.IsUnrestricted Then

@@ -129,7 +129,7 @@ Public Class SupplierDBHelper
             .Add("CitSupplier", "cit_supplier")
 
             If Me.SageConfig.Sage500Version > 6 Then
-                .Add(New DTOBinding("TolCheck", "tol_check", If(Me.SageConfig.Sage500Version > 6, DTOBindingMode.DBToDTO, DTOBindingMode.None)))
+                .Add(New DTOBinding("TolCheck", "tol_check", DTOBindingMode.DBToDTO))
             End If
         End With
 

@@ -31,10 +31,9 @@ Namespace Validation.FinancialTransaction.Item
                 If Not .DiscountValue.HasValue Then
                     ' Set by Percentage
                     .DiscountValue = APIUtils.NewRound(.Percentage.GetValueOrDefault(0) * itemTotal / 100, dp)
-                ' An explicit zero value forces the percentage to 0, whatever was entered.
-                ElseIf .DiscountValue.Value = 0 Then
-                    .Percentage = 0
-                ElseIf itemTotal = 0 Then
+                ' An explicit zero value, or no item total, forces the percentage to 0, whatever
+                ' was entered.
+                ElseIf .DiscountValue.Value = 0 OrElse itemTotal = 0 Then
                     .Percentage = 0
                 Else
                     ' Set by value
