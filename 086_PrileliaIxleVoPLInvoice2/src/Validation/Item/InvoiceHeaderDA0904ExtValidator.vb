@@ -27,7 +27,7 @@ Namespace Validation.Item
             Try
                 ' The parameter is the received date before defaulting; it is empty when no date
                 ' is set.
-                Me.MessageParameters = New List(Of String)(New String() {objectToValidate.InvoiceExtra.InvoiceReceivedDate.ToString()})
+                Me.MessageParameters = New List(Of String)(New String() {If(objectToValidate.InvoiceExtra Is Nothing, String.Empty, objectToValidate.InvoiceExtra.InvoiceReceivedDate.ToString())})
 
                 Dim result As Boolean = True
 
