@@ -37,8 +37,10 @@ Namespace Validation.Item
         Protected Overrides Function InternalValidate(objectToValidate As PLInvoiceDTO) As Boolean
             Try
                 ' The parameters hold the first comment and the dispute code as entered.
-                Me.MessageParameters = New List(Of String)(New String() {objectToValidate.DA1173Extension.DisputeComment1, _
-                                                                         objectToValidate.DA1173Extension.DisputeCode})
+                If Not objectToValidate.DA1173Extension Is Nothing Then
+                    Me.MessageParameters = New List(Of String)(New String() {objectToValidate.DA1173Extension.DisputeComment1, _
+                                                                             objectToValidate.DA1173Extension.DisputeCode})
+                End If
 
                 Dim result As Boolean = True
 
