@@ -37,10 +37,14 @@ Namespace Validation.Item
                     If Me.ProjectConfig.DA0370 Then
 
                         ' A blank code is replaced by the supplier's retention code, which is not
-                        ' looked up. AccountDTO must be set and be a SupplierDTO.
+                        ' looked up. Without a supplier account, which the supplier check reports,
+                        ' the code stays blank.
                         If String.IsNullOrWhiteSpace(.DefaultRetentionCode) Then
                             'Default
-                            .DefaultRetentionCode = CType(objectToValidate.AccountDTO, SupplierDTO).RetentionCode
+                            Dim supplier As SupplierDTO = TryCast(objectToValidate.AccountDTO, SupplierDTO)
+                            If supplier IsNot Nothing Then
+                                .DefaultRetentionCode = supplier.RetentionCode
+                            End If
                         ElseIf Not String.IsNullOrWhiteSpace(.DefaultRetentionCode) Then
                             ' A code the user entered must exist in the retention code table.
                             If CERacodeDAO.GetData(objectToValidate.DefaultRetentionCode) Is Nothing Then
