@@ -23,7 +23,7 @@ Namespace Validation.PostDetails
                 ' UserTotalsNew appears twice, so user totals are checked both before and after
                 ' the authoriser and settlement discount steps.
                 Return (
-                    {CalculateTotalsAndRetentionsNew, UserTotalsNew, TotalLinesValidatorNew,
+                    {CalculateTotalsAndRetentionsNew, CalculateTotalsAndVATNew, UserTotalsNew, TotalLinesValidatorNew,
                      AuthoriserValidator, SettlementDiscountValueCalculateNew, UserTotalsNew}).ToList()
             End Get
         End Property
