@@ -315,7 +315,7 @@ Namespace Stock
             Dim useNewFormat = (cnt = 0)
 
             If (Not useNewFormat) Then
-                sCommand = "select MAX(sequence_number) as NEXT_SEQ from " & FullTableName("stquem") & " where " & warehousePrm
+                sCommand = "select MAX(sequence_number) as NEXT_SEQ from " & FullTableName("stquem") & " where sequence_number >= '000000' and sequence_number <= '999999' and" & warehousePrm
                 Dim oMaxObj = AdoTemplate.ExecuteScalar(CommandType.Text, sCommand, parameterBuilder.GetParameters())
                 ' No rows gives 0, so numbering starts at 000001. Example: a max of "000041"
                 ' yields 42 and then "000042".
