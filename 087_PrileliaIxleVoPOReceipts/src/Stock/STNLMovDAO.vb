@@ -155,11 +155,13 @@ Namespace Stock
                     Throw New System.Data.DataException("Error saving stnlmovm", ex)
 
                 End Try
-                ' The increment and the 99999 check run after every attempt, successful or not.
-                sequenceNumber += 1
+                ' The increment and the 99999 check run only after a duplicate key.
+                If Not tryAn Then
+                    sequenceNumber += 1
 
-                If sequenceNumber >= 99999 Then
-                    Throw New ServiceException("No more sequence numbers available")
+                    If sequenceNumber >= 99999 Then
+                        Throw New ServiceException("No more sequence numbers available")
+                    End If
                 End If
             Loop
 
