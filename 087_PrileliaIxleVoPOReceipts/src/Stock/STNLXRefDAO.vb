@@ -266,7 +266,7 @@ Namespace Stock
             ' nl_category is trimmed directly, so it must not be null here.
             stnlrefomDTO.NLCategory = row("nl_category").trimend
 
-            stnlrefomDTO.POPBadGoods = APIUtils.StrBlkIfNull(row("st_badgoods_acc"))
+            stnlrefomDTO.POPBadGoods = APIUtils.StrBlkIfNull(row("st_badgoods_acc")).TrimEnd
 
             stnlrefomDTO.POPReceipts = APIUtils.StrBlkIfNull(row("po_recp_acc")).TrimEnd
 
