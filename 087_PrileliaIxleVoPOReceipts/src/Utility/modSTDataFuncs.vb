@@ -3,7 +3,7 @@ Namespace Utility
         Public Function JulianDate(ByRef dDate As Date) As Integer
             ' Counts days after 31/12/1899. 1 January 1900 gives 1, and earlier dates give
             ' negative values.
-            JulianDate = DateDiff(DateInterval.Day, CDate("31/12/1899"), dDate)
+            JulianDate = DateDiff(DateInterval.Day, New Date(1899, 12, 31), dDate)
 
         End Function
 
