@@ -93,13 +93,13 @@ Namespace Validation.Batch
 
 
         ''' <summary>
-        ''' The supplier is taken from the first receipt's order line, and every receipt's order
+        ''' The supplier is taken from the first order line found on a receipt, and every receipt's order
         ''' header must match it. Receipts with no PODetail or POOrderDTO are skipped. If the first
         ''' supplier is Nothing, the batch passes. The first mismatch stops the check with a single
         ''' message.
         ''' </summary>
         Protected Overrides Function InternalValidate(poReceiptBatchDTO As POReceiptBatchDTO) As Boolean
-            Dim supplier = poReceiptBatchDTO.POReceiptDTOList(0).PODetail.Supplier
+            Dim supplier = poReceiptBatchDTO.POReceiptDTOList.FirstOrDefault(Function(r) r.PODetail IsNot Nothing)?.PODetail.Supplier
             If supplier IsNot Nothing Then
                 For Each rcpt In poReceiptBatchDTO.POReceiptDTOList
                     If rcpt.PODetail IsNot Nothing AndAlso rcpt.PODetail.POOrderDTO IsNot Nothing Then
