@@ -172,11 +172,13 @@ Namespace Validation.Receipt
                     _priceUnit = boughtItem.UnitCode
                 Else
                     Dim bkExp = False
-                    ' From here to the end of the method, errors are passed over rather than
-                    ' thrown. Err.Number shows whether reading POCOSTTYPE failed.
+                    ' An error reading POCOSTTYPE is passed over rather than thrown. Err.Number
+                    ' shows whether reading POCOSTTYPE failed.
                     On Error Resume Next
                     costTypeKey = CType(SageConfig, IPolicy).GetString("POCOSTTYPE")
-                    If Err.Number = 0 Then
+                    Dim costTypeReadOk As Boolean = (Err.Number = 0)
+                    On Error GoTo 0
+                    If costTypeReadOk Then
                         SetCostType(costTypeKey, _stStockPoDto.ItemCosts)
                         ' An EXPECTED cost type with a zero expected cost, or a failed read above,
                         ' falls back to the STCOSTTYPE cost type.
