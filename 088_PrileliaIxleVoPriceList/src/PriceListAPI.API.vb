@@ -96,7 +96,7 @@ Public Class PriceListAPI
         For Each pricelist As PriceListBaseDTO In priceLists
             If pricelist.IsSavable Then
                 ' check if save option is replace or add
-                If PriceListDAO.Exists(pricelist.PriceList, "") Then
+                If PriceListDAO.Exists(pricelist.PriceList, If(pricelist.Mode = EnumPriceListMode.POP, pricelist.Account, "")) Then
                     ' An existing list with any other save option is left as it is and nothing
                     ' of it is saved.
                     Select Case pricelist.SaveOption
@@ -230,7 +230,7 @@ Public Class PriceListAPI
                 baseDTO.IgnoreAllWarnings = True
             End If
 
-            baseDTO.IgnoreWarnings.AddRange(priceList.IgnoreWarnings)
+            baseDTO.IgnoreWarnings.AddRange(priceList.IgnoreWarnings.Except(baseDTO.IgnoreWarnings).ToList())
             If quitValidation Then Exit For
         Next
         Return result
