@@ -122,7 +122,7 @@ Public Class PriceListDAO
                 'Then Record will start and end date
                 detail.StartDate = tempDate
                 detail.EndDate = tempEndDate
-                detail.SequenceNumber = sequence.ToString.PadLeft("00")
+                detail.SequenceNumber = sequence.ToString("00")
                 InternalSaveDetail(detail, priceList)
 
                 tempDate = Nothing
@@ -184,7 +184,7 @@ Public Class PriceListDAO
             .Unit = row("@unit_code").ToString.TrimEnd()
             .UnitCodeGroup = row("@unit_code_group").ToString.TrimEnd()
             .UnitQtyPerPrice = CDbl(row("@unit_qty_per_price").ToString.TrimEnd())
-            .VAT = CBool(row("@vat_inclusive_flag").ToString.TrimEnd()) ' y or n
+            .VAT = (row("@vat_inclusive_flag").ToString.TrimEnd() = "Y") ' y or n
 
         End With
 
@@ -383,7 +383,7 @@ Public Class PriceListDAO
         Dim selectSQL As New System.Text.StringBuilder
 
         selectSQL.Append("set transaction isolation level read uncommitted;")
-        selectSQL.Append(String.Format("select p.*, c.name as customerName, s.description as stockDescription from {0} p left join (select distinct Top 1 product, description from {1}) as s on s.product=p.product_code left join {2} c on c.customer=p.customer_code where p.price_list = '", TableName, FullTableName("stockm"), FullTableName("slcustm")) + EscapeSqlLiteral(priceList) + "'")
+        selectSQL.Append(String.Format("select p.*, c.name as customerName, s.description as stockDescription from {0} p left join (select distinct product, description from {1}) as s on s.product=p.product_code left join {2} c on c.customer=p.customer_code where p.price_list = '", TableName, FullTableName("stockm"), FullTableName("slcustm")) + EscapeSqlLiteral(priceList) + "'")
 
         Dim dataList As DataSet = MyBase.GetData(selectSQL.ToString)
 
