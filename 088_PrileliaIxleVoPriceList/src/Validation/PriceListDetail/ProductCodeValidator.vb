@@ -65,7 +65,7 @@ Namespace Validation.PriceListDetail
 			' code as given.
 			Dim foundData As IList(Of StockDTO) = StockDAO.GetData(objectToValidate.ProductServiceCode.TrimEnd())
 
-			If foundData IsNot Nothing And foundData.Count > 0 Then
+			If foundData IsNot Nothing AndAlso foundData.Count > 0 Then
 				' Only the first matching stock row is used.
 				Dim stock = foundData(0)
 				objectToValidate.StandardCost = stock.Cost
