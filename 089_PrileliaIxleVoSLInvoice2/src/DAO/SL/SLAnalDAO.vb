@@ -31,8 +31,8 @@ Namespace DAO.SL
         End Enum
 
         ''' <summary>
-        ''' Maps one slanalm row. The invoice key comes from the item column, which has no enum
-        ''' member.
+        ''' Maps one slanalm row. The invoice key comes from the invoice column and is kept in
+        ''' Item.
         ''' </summary>
         Private Class SLanalDTORowMapper(Of T As SLAnalDTO)
             Implements Spring.Data.Generic.IRowMapper(Of SLAnalDTO)
@@ -47,7 +47,7 @@ Namespace DAO.SL
                     .AnalysisCode2 = reader(BankAnalColumns.analysis2.ToString),
                     .AnalysisCode3 = reader(BankAnalColumns.analysis3.ToString),
                     .Customer = reader(BankAnalColumns.customer.ToString),
-                    .Item = reader("item"),
+                    .Item = reader(BankAnalColumns.invoice.ToString),
                     .Line = reader(BankAnalColumns.line.ToString)
                 }
                 Return slDto
@@ -118,9 +118,9 @@ Namespace DAO.SL
                 ' Only trailing spaces are removed. A Nothing customer or invoice throws here.
                 .Create.Name(BankAnalColumns.customer.ToString).Type(DbType.String).Value(customer.TrimEnd)
                 .Create.Name(BankAnalColumns.invoice.ToString).Type(DbType.String).Value(invoice.TrimEnd)
-                ' The line is right-aligned to five characters by FormatLineNo, so 7 is bound as "
-                ' 7".
-                .Create.Name(BankAnalColumns.line.ToString).Type(DbType.String).Value(FormatLineNo(lineNo.ToString))
+                ' The line is right-aligned to four characters, as SLInvoiceDAO has Save store it,
+                ' so 7 becomes "   7".
+                .Create.Name(BankAnalColumns.line.ToString).Type(DbType.String).Value(lineNo.ToString().PadLeft(4))
             End With
 
             Dim sql As String = "select * from " & FullTableName("slanalm") & " where customer = @customer and invoice = @invoice and line = @line"
