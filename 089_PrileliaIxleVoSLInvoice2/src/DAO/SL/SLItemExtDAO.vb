@@ -46,7 +46,7 @@ Public Class SLItemExtDAO
             If slitemext.InvoiceExtra1.ExtraAnal IsNot Nothing Then
                 .Create.Name("extra_anal01").Type(DbType.String).Value(slitemext.InvoiceExtra1.ExtraAnal.TrimEnd)
             Else
-                .Create.Name("extra_anal01").Type(DbType.String).Size(10)
+                .Create.Name("extra_anal01").Type(DbType.String).Value(New String(" "c, 10))
             End If
             ' A missing analysis code is stored as ten spaces rather than NULL. A present code is
             ' stored with trailing spaces removed, so "AB   " becomes "AB".
@@ -189,8 +189,8 @@ Public Class SLItemExtDAO
         dbParam.Create.Name("item_no").Type(DbType.String).Value(If(item, String.Empty))
         Dim sqlCommand As String = String.Format("delete from {0} where customer = @customer and item_no = @item_no",
                                                  FullTableName("slitemextm"))
-        Dim recs As Boolean = AdoTemplate.ExecuteScalar(CommandType.Text, sqlCommand, dbParam.GetParameters)
-        Return recs
+        Dim recs As Integer = AdoTemplate.ExecuteNonQuery(CommandType.Text, sqlCommand, dbParam.GetParameters)
+        Return recs > 0
     End Function
 
 End Class
