@@ -396,7 +396,7 @@ Public Class SLInvoiceDAO
     Protected Overrides Sub SetItemParameters(transItem As IFinancialTransItem, ByVal pageNo As Integer)
 
         Dim slInvoice = CType(transItem, SLInvoiceDTO)
-        Dim transDated = CType((SqlDateTime.Null), DateTime)
+        Dim transDated As Object = DBNull.Value
         With CType(slInvoice, SLInvoiceDTO)
             paramsBat("@page_no").Value = FormatPageNo(pageNo)
             ' total_amount is the currency goods total plus VAT, so 100 + 20 gives 120. total_vat
@@ -1065,7 +1065,7 @@ Public Class SLInvoiceDAO
             Dim item659sql As String = "select count(*) from " & FullTableName("slitemem") & " where customer=@customer and item_no=@item_no"
             Dim dbpBuilder659 = CreateDbParametersBuilder()
             dbpBuilder659.Create().Name("customer").Type(DbType.String).Value(accountNo.TrimEnd)
-            dbpBuilder659.Create().Name("item_no").Type(DbType.String).Value(itemNo.TrimEnd)
+            dbpBuilder659.Create().Name("item_no").Type(DbType.String).Value(If(itemNo, "").TrimEnd)
             itemcount = AdoTemplate.ExecuteScalar(CommandType.Text, item659sql, dbpBuilder659.GetParameters())
 
         End If
