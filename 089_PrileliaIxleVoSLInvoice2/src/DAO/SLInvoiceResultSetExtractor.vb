@@ -135,7 +135,7 @@ Namespace DAO
                 .ItemNo = nmfr.GetString("item")
                 .Account = nmfr.GetString("customer")
                 .Alpha = nmfr.GetString("alpha")
-                .Address1 = (.UserName = nmfr.GetString("username"))
+                .UserName = nmfr.GetString("username")
                 .UserDate = nmfr.GetNullableOfDate("userdate")
                 .CustomerOrderNumber = nmfr.GetString("customer_order_num")
                 .SettlementCategory = nmfr.GetString("sett_category")
