@@ -54,6 +54,8 @@ Namespace Prilelia.Excelerator.Sage200.SalesInvoice
             sageCoLink.BrowseColumn = "sage_company"
             sageCoLink.AddDownloadOnly = False
 
+            CombinedMetaData(basicMetaData)
+
             Return basicMetaData
 
         End Function
