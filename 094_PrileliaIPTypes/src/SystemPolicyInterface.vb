@@ -45,6 +45,7 @@ End Class
 ''' For maintaining values that can be configured based on Polocy To
 ''' </summary>
 ''' <remarks></remarks>
+<Serializable()> _
 Public Class PolicyValue
     Private _PVID As Integer
     Public Property PVID() As Integer
@@ -123,6 +124,7 @@ End Class
 ''' For maintaining to whom a policy is to be configured
 ''' </summary>
 ''' <remarks></remarks>
+<Serializable()> _
 Public Class PolicyConfiguredTo
     ''' <summary>
     ''' With no initialiser this reads PolicyTo.None (0) until it is set.
