@@ -82,7 +82,7 @@ Public Class APIUtils
     Public Shared Function NotMoreThanDecimalPlace(ByVal val As Double, ByVal allowedDp As Integer)
         ' Scale by 10^allowedDp and test for a whole number. 1.25 with 2 places gives 125, so
         ' True; 1.255 gives about 125.5, so False.
-        Dim retVal As Double = val * (10 ^ allowedDp)
+        Dim retVal As Decimal = CDec(val) * CDec(10 ^ allowedDp)
         Return retVal = Int(retVal)
     End Function
 
