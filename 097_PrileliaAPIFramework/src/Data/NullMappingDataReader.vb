@@ -216,7 +216,7 @@ Namespace Data
                     End If
                 End If
 
-                LastFieldNotNull = True
+                LastFieldNotNull = Not IsDBNull(i)
                 Return MyBase.Item(i)
             End Get
         End Property
