@@ -73,18 +73,18 @@ Namespace MetaData
         '****************************************************************************************************
         Public Function GetDTOInformation(ByVal type As Type) As MetaDataDefinition
             _CachedUsed = False
-            ' The key is the simple type name, so types with the same Name in different namespaces
-            ' share one entry.
-            If _attrCache.ContainsKey(type.Name) Then
+            ' The key is the full type name, so types with the same Name in different namespaces
+            ' get separate entries.
+            If _attrCache.ContainsKey(type.FullName) Then
                 _CachedUsed = True
-                Return _attrCache(type.Name)
+                Return _attrCache(type.FullName)
             End If
             Dim exctdMetaData As New MetaDataDefinition
             _MetaDataExtractedCount += 1
 
             ' The root type is transaction level 0. Each SubObject nesting adds one.
             ExtractDTOInformation(exctdMetaData, type, 0)
-            _attrCache.Add(type.Name, exctdMetaData)
+            _attrCache.Add(type.FullName, exctdMetaData)
             Return exctdMetaData
         End Function
 
@@ -98,16 +98,17 @@ Namespace MetaData
         '****************************************************************************************************
         Public Function GetDTOInformation(ByVal type As Type, ByVal modifyArraySizes As Dictionary(Of String, Integer)) As MetaDataDefinition
             _CachedUsed = False
-            ' This overload shares the cache with the other one, so a definition built by either
-            ' is returned unchanged, whatever modifyArraySizes holds.
-            If _attrCache.ContainsKey(type.Name) Then
-                Return _attrCache(type.Name)
+            ' This overload shares the cache with the other one when modifyArraySizes is empty.
+            ' With array size overrides the definition is built fresh and not cached.
+            Dim useCache As Boolean = modifyArraySizes Is Nothing OrElse modifyArraySizes.Count = 0
+            If useCache AndAlso _attrCache.ContainsKey(type.FullName) Then
+                Return _attrCache(type.FullName)
             End If
             Dim exctdMetaData As New MetaDataDefinition
             _MetaDataExtractedCount += 1
 
             ExtractDTOInformation(exctdMetaData, type, 0, "", modifyArraySizes)
-            _attrCache.Add(type.Name, exctdMetaData)
+            If useCache Then _attrCache.Add(type.FullName, exctdMetaData)
             Return exctdMetaData
         End Function
 
@@ -132,6 +133,11 @@ Namespace MetaData
         '****************************************************************************************************
         Private Sub ExtractPropertiesInformation(ByVal metaDataList As MetaDataDefinition, ByVal dtoType As Type, ByVal transactionLevel As Integer,
                                                  ByVal baseType As String)
+            ExtractPropertiesInformation(metaDataList, dtoType, transactionLevel, baseType, Nothing)
+        End Sub
+
+        Private Sub ExtractPropertiesInformation(ByVal metaDataList As MetaDataDefinition, ByVal dtoType As Type, ByVal transactionLevel As Integer,
+                                                 ByVal baseType As String, ByVal modifyArraySizes As Dictionary(Of String, Integer))
             ' A hidden property comes back with a Nothing attribute and is skipped like an
             ' unmarked one.
             Dim props As List(Of PropsAndAttributesDTO) = PropsAndAttributesCache.GetCachedProperties(dtoType)
@@ -168,6 +174,10 @@ Namespace MetaData
                 ElseIf TypeOf attribute Is DTOFieldArrayAttribute Then
                     Dim dtoFieldArr As DTOFieldArrayAttribute = CType(attribute, DTOFieldArrayAttribute)
                     Dim arrayLength As Integer = dtoFieldArr.ArrayLength
+                    Dim overrideLength As Integer
+                    If modifyArraySizes IsNot Nothing AndAlso modifyArraySizes.TryGetValue(baseDTOType & "." & propInf.Name, overrideLength) Then
+                        arrayLength = overrideLength
+                    End If
                     ' The array field stays in this definition. Its element fields go into a
                     ' separate ArrayMetaData linked by the field's Key.
                     Dim mdf As New MetaDataField(transactionLevel, 0, "", False, False, parentTypeName, propInf.Name, PropertyType.Array, False, False, 0)
@@ -201,7 +211,7 @@ Namespace MetaData
                     ' Flattens the nested object's fields into this definition at the same level,
                     ' with a dotted key root. E.g. "OrderDTO.ShipTo" keeps base DTO type
                     ' "OrderDTO".
-                    ExtractPropertiesInformation(metaDataList, propInf.PropertyType, transactionLevel, parentTypeName & "." & propInf.Name)
+                    ExtractPropertiesInformation(metaDataList, propInf.PropertyType, transactionLevel, parentTypeName & "." & propInf.Name, modifyArraySizes)
                 ElseIf attribute.SpecialProperties.HasFlag(SpecialProperties.SubList) Then
                     ' A sub-list must be generic, and its generic definition must implement
                     ' ICollection. The field then describes the element type, not the collection.
@@ -258,7 +268,7 @@ Namespace MetaData
             ' It does not care what it is if we are looking at properties.
             ' It only needs the detail when we are looking at the complex property.
             ' The calling subroutine should care about it.
-            ExtractPropertiesInformation(metaDataList, dtoType, transactionLevel, baseType)
+            ExtractPropertiesInformation(metaDataList, dtoType, transactionLevel, baseType, modifyArraySizes)
             ' Pickup the transaction description.
             Dim tranDesc As String = String.Empty
             ' With inherit False only the type's own DTOTypeAttribute counts. Without one the
