@@ -22,7 +22,7 @@ Namespace MetaData
 
         Public Sub ProcessDTO(ByVal dto As Object, ByVal objectStack As List(Of String))
 
-            InternalProcessDTO(dto, New List(Of String))
+            InternalProcessDTO(dto, If(objectStack, New List(Of String)))
 
         End Sub
 
@@ -55,10 +55,12 @@ Namespace MetaData
                         ElseIf fieldAttribute.SpecialProperties.HasFlag(SpecialProperties.ComplexType) Then
                             Dim propValue As Object = propertyInfo.GetValue(dto, Nothing)
 
-                            np.Add(Me.ObjectStackName(propertyInfo))
-                            ' The complex property must hold an object, because the nested call
+                            ' An unset complex property is skipped, because the nested call
                             ' reads its type first.
-                            Me.InternalProcessDTO(propValue, np)
+                            If propValue IsNot Nothing Then
+                                np.Add(Me.ObjectStackName(propertyInfo))
+                                Me.InternalProcessDTO(propValue, np)
+                            End If
 
                         ElseIf fieldAttribute.SpecialProperties.HasFlag(SpecialProperties.ChildList) Then
                             ProcessList.Invoke(propertyAttr, dto, objectStack)
