@@ -84,7 +84,7 @@ Namespace MetaData
 
         Private Function GetFormattedString(ByVal metaDataField As MetaDataField, ByVal isChildList As Boolean) As String
             Dim retVal As String
-            Dim numericFormat As String = String.Format(".Add(Of {0})(Function(x) x.{1},""{2}""", metaDataField.KeyRoot.Split("."c)(0), PropertyNameToUse(metaDataField), metaDataField.Description)
+            Dim numericFormat As String = String.Format(".Add(Of {0})(Function(x) x.{1},""{2}""", metaDataField.KeyRoot.Split("."c)(0), PropertyNameToUse(metaDataField), If(metaDataField.Description, String.Empty).Replace("""", """"""))
             If metaDataField.PropertyType = PropertyType.NumbericArrayProperty Then
                 Dim arrayLenght As String
                 ' The data length is written only when it differs from the array length, matching
