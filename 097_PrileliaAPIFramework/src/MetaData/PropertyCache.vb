@@ -15,9 +15,10 @@ Namespace MetaData
         ''' </summary>
         Public Function GetProperty(ByVal type As Type, ByVal propertyName As String) As PropertyInfo
             Dim props As Dictionary(Of String, PropertyInfo) = Nothing
-            If Not _typePropInfo.TryGetValue(type.Name, props) Then
+            Dim typeKey As String = If(type.AssemblyQualifiedName, type.ToString())
+            If Not _typePropInfo.TryGetValue(typeKey, props) Then
                 props = type.GetProperties().ToDictionary(Of String)(Function(propInf) propInf.Name)
-                _typePropInfo.Add(type.Name, props)
+                _typePropInfo.Add(typeKey, props)
             End If
 
             Dim prop As PropertyInfo = Nothing
