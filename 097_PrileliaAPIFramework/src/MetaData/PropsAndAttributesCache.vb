@@ -6,7 +6,7 @@ Imports Prilelia.API.Types
 Namespace MetaData
 
     ''' <summary>
-    ''' Caches, per simple type name, each public property with its effective DTOFieldAttribute,
+    ''' Caches, per type, each public property with its effective DTOFieldAttribute,
     ''' after DTOFieldOverrideAttribute values from the type and its bases are applied.
     ''' </summary>
     Public Class PropsAndAttributesCache
@@ -16,7 +16,8 @@ Namespace MetaData
 
         Public Function GetCachedProperties(ByVal type As Type) As List(Of PropsAndAttributesDTO)
             Dim props As List(Of PropsAndAttributesDTO) = Nothing
-            If Not _typePropertiesCache.TryGetValue(type.Name, props) Then
+            Dim cacheKey As String = If(type.AssemblyQualifiedName, type.ToString())
+            If Not _typePropertiesCache.TryGetValue(cacheKey, props) Then
                 props = New List(Of PropsAndAttributesDTO)
                 For Each propInf As PropertyInfo In type.GetProperties()
                     ' Inherited attributes are included, and only the first is used. Reflection
@@ -78,7 +79,7 @@ Namespace MetaData
                     End If
                     props.Add(New PropsAndAttributesDTO(propInf, fieldAttr))
                 Next propInf
-                _typePropertiesCache.Add(type.Name, props)
+                _typePropertiesCache.Add(cacheKey, props)
             End If
             Return props
         End Function
