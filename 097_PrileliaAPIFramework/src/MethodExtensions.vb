@@ -15,21 +15,35 @@ Public Module MethodExtensions
             Return attributes(0)
         Else
             Dim previousMethod As MethodInfo = method
-            Dim baseMethod As MethodInfo = method.GetBaseDefinition()
+            Dim baseMethod As MethodInfo = GetParentDefinition(method)
 
-            ' At the root, GetBaseDefinition returns the same method, which ends the loop.
+            ' At the root, GetParentDefinition returns the same method, which ends the loop.
             Do While Not baseMethod.Equals(previousMethod)
                 previousMethod = baseMethod
                 attributes = baseMethod.GetCustomAttributes(attributeType, False)
                 If attributes.Length > 0 Then
                     Return attributes(0)
                 End If
-                baseMethod = baseMethod.GetBaseDefinition()
+                baseMethod = GetParentDefinition(baseMethod)
             Loop
 
             Return Nothing
         End If
 
+    End Function
+
+    Private Function GetParentDefinition(ByVal method As MethodInfo) As MethodInfo
+        Dim root As MethodInfo = method.GetBaseDefinition()
+        Dim baseType As Type = method.DeclaringType.BaseType
+        Do While baseType IsNot Nothing
+            For Each candidate As MethodInfo In baseType.GetMethods(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
+                If candidate.GetBaseDefinition().Equals(root) Then
+                    Return candidate
+                End If
+            Next
+            baseType = baseType.BaseType
+        Loop
+        Return root
     End Function
 
 End Module
