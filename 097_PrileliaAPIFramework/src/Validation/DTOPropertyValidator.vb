@@ -166,10 +166,13 @@ Public Class DTOPropertyValidator(Of T As IBusinessObjectWithSource)
             ' A KeyRoot with a single segment means the object itself.
             value = GetObjectFromNestedProperty(objectToValidate, mdf.KeyRoot)
 
-            Dim cachedProperties As List(Of PropertyInfo) = GetCachedProperties(value.GetType())
+            Dim objValue As Object = Nothing
+            If value IsNot Nothing Then
+                Dim cachedProperties As List(Of PropertyInfo) = GetCachedProperties(value.GetType())
 
-            ' Exactly one property must carry the field's name, otherwise Single throws.
-            Dim objValue As Object = cachedProperties.Where(Function(pi) pi.Name = mdf.Name).Single().GetValue(value, Nothing)
+                ' Exactly one property must carry the field's name, otherwise Single throws.
+                objValue = cachedProperties.Where(Function(pi) pi.Name = mdf.Name).Single().GetValue(value, Nothing)
+            End If
             If Not ValidateLength(objValue, mdf, intSourceID) Then
                 ret = False
             End If
@@ -298,6 +301,7 @@ Public Module ReflectionHelper
         Else
             Dim currentApexObject As Object = obj
             For index As Integer = 1 To propertiesArray.Length - 1
+                If currentApexObject Is Nothing Then Return Nothing
                 currentApexObject = currentApexObject.GetType().GetProperty(propertiesArray(index)).GetValue(currentApexObject, Nothing)
             Next
             Return currentApexObject
