@@ -64,6 +64,7 @@ Namespace Validation
 				End If
 
 				Dim dto As BusinessDTO = TryCast(validationContext, BusinessDTO)
+				Dim currValid As Boolean = True
 
 				If codisvalidator IsNot Nothing AndAlso dto IsNot Nothing Then
 					If ValidateDirtyOnly Then
@@ -73,23 +74,23 @@ Namespace Validation
 							' we do not validate the validator
 							Continue For
 						Else
-							' And evaluates both sides, so later validators still run after a
+							' Each validator is always called, so later validators still run after a
 							' failure unless the loop exits below.
-							valid = valid And validator.Validate(validationContext, contextParams, errors)
+							currValid = validator.Validate(validationContext, contextParams, errors)
 						End If
 					Else
-						valid = valid And validator.Validate(validationContext, contextParams, errors)
+						currValid = validator.Validate(validationContext, contextParams, errors)
 					End If
 				Else
-					valid = valid And validator.Validate(validationContext, contextParams, errors)
+					currValid = validator.Validate(validationContext, contextParams, errors)
 				End If
+				valid = valid And currValid
 
 				' Set the flag to true so that the client code can see something BAD happened
-				If (Not valid) And criticalValidator Then _criticalValidatorFailed = True
+				If (Not currValid) And criticalValidator Then _criticalValidatorFailed = True
 
-				' valid accumulates, so after any earlier failure the next critical validator sets
-				' the flag and stops the loop even if it passed itself.
-				If (Not valid) AndAlso (criticalValidator Or Me.FastValidate) Then
+				' Only the current validator's own result sets the flag and stops the loop.
+				If (Not currValid) AndAlso (criticalValidator Or Me.FastValidate) Then
 					Exit For
 				End If
 			Next
