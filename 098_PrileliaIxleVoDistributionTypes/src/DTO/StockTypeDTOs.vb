@@ -41,9 +41,7 @@ Namespace DTO
 
 
     ''' <summary>
-    ''' Warehouse code and description. The type is a DataContract, but neither property has
-    ''' DataMember, and the DataContractSerializer writes only marked members, so it carries neither
-    ''' value.
+    ''' Warehouse code and description. Both properties are DataMembers.
     ''' </summary>
     <DataContract()> _
     Public Class StkwhDTO
@@ -58,6 +56,7 @@ Namespace DTO
 
 #Region "Class Properties"
 
+        <DataMember()> _
         Public Property Warehouse() As String
             Get
                 Return _Warehouse
@@ -66,6 +65,7 @@ Namespace DTO
                 _Warehouse = value
             End Set
         End Property
+        <DataMember()> _
         Public Property Description() As String
             Get
                 Return _Description
