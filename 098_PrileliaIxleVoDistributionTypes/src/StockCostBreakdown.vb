@@ -118,6 +118,8 @@ Public Class ItemCosts
             ' breakdowns if they are absent.
             Me.Standard.CopyFrom(.Standard)
             Me.Current.CopyFrom(.Current)
+            Me.Expected.CopyFrom(.Expected)
+            Me.CostMode = .CostMode
         End With
     End Sub
 
