@@ -34,6 +34,7 @@ Public Class BudgetActualsDAO
         End If
         Dim result As List(Of BudgetActualsDTO) = MyBase.Download(params)
 
+        If _currentParam.Budgets IsNot Nothing Then
         For Each dto As BudgetActualsDTO In result
             'accessing DAO
             dto.Budgets = Me.BudgetsDAO.GetBudgetForPostingCodes(dto.Code, _currentParam.Budgets)
@@ -47,6 +48,7 @@ Public Class BudgetActualsDAO
                 CalculateYearToDateMovements(params.CurrentPeriodNumber, b.BaseAmounts)
             Next
         Next
+        End If
 
         Return result
     End Function
@@ -59,7 +61,7 @@ Public Class BudgetActualsDAO
             params.NominalCodes = item.Select(Function(n) n.Code).ToList()
             Dim dtos As List(Of BudgetActualsDTO) = Download(params)
             For Each dto As BudgetActualsDTO In dtos
-                dto.SourceID = item.Item(dtos.IndexOf(dto)).Position
+                dto.SourceID = item.First(Function(n) String.Equals(n.Code.Trim(), dto.Code.Trim(), StringComparison.OrdinalIgnoreCase)).Position
             Next
             result.AddRange(dtos)
         Next
