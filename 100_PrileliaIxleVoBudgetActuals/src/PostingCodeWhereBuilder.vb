@@ -69,8 +69,6 @@ Public Class PostingCodeWhereBuilder : Inherits NominalCodeQueryBuilder
         Dim tranJoin = New JoinClause(Enums.JoinType.InnerJoin, FullTableNameFunc.Invoke("nlforcm"), "nominal_code", Enums.Comparison.Equals, Me.MainTableFullName(),
                                         "nominal_code")
 
-        tranJoin.ColumnList.Add(New JoinColumn(String.Format("{{fn length({0}.nominal_code)}}", MainTableName), "nominal_code"))
-
         AddJoin(tranJoin)
 
     End Sub
