@@ -49,12 +49,12 @@ Public Class AttributeBasedMetadataBuilder
 
     Public Function GetDTOInformation(type As Type) As MetaDataDefinition
         CachedUsed = False
-        ' The cache key is type.Name without the namespace. Two types with the same simple name
-        ' therefore share one entry, and whichever is built first is returned for both.
-        If _attrCache.ContainsKey(type.Name) Then
+        ' The cache key is type.FullName, including the namespace, so types with the same simple
+        ' name in different namespaces get separate entries.
+        If _attrCache.ContainsKey(type.FullName) Then
             CachedUsed = True
             ' Found in cache, just return the cached list.
-            Return _attrCache(type.Name)
+            Return _attrCache(type.FullName)
         End If
 
         ' Not found in cache so construct the list
@@ -65,7 +65,7 @@ Public Class AttributeBasedMetadataBuilder
         Me.ExtractDTOInformation(metaDataList, type, 0)
         ' Stored only after extraction finishes. If extraction throws, nothing is cached and the
         ' next call builds again.
-        _attrCache.Add(type.Name, metaDataList)
+        _attrCache.Add(type.FullName, metaDataList)
 
         Return metaDataList
     End Function
@@ -74,16 +74,17 @@ Public Class AttributeBasedMetadataBuilder
     Public Function GetDTOInformation(type As Type, modifyArraySizes As Dictionary(Of String, Integer)) As MetaDataDefinition
         CachedUsed = False
         ' Shares the same cache and type-name key as the overload above.
-        If _attrCache.ContainsKey(type.Name) Then
+        If _attrCache.ContainsKey(type.FullName) Then
+            CachedUsed = True
             ' Found in cache, just return the cached list.
-            Return _attrCache(type.Name)
+            Return _attrCache(type.FullName)
         End If
 
         ' Not found in cache so construct the list
         Dim metaDataList As New MetaDataDefinition
         Me.MetaDataExtractedCount += 1
         Me.ExtractDTOInformation(metaDataList, type, 0, "", modifyArraySizes)
-        _attrCache.Add(type.Name, metaDataList)
+        _attrCache.Add(type.FullName, metaDataList)
 
         Return metaDataList
     End Function
