@@ -23,7 +23,7 @@ Namespace MetaData
 
             ' KeyRoot takes the short type name, without namespace, so types with the same name in
             ' different namespaces share a KeyRoot.
-            Dim retval As CustomMetaDataField = New CustomMetaDataField With {.KeyRoot = GetType(T).Name}
+            Dim retval As CustomMetaDataField = New CustomMetaDataField With {.KeyRoot = GetType(T).Name, .Name = fieldName}
 
 
             ' The result is typed Object, so callers cast it back to CustomMetaDataField.
