@@ -91,7 +91,7 @@ Namespace MetaData
         Friend Sub OnDeserialized(context As StreamingContext)
             ' Type.GetType returns Nothing when the assembly cannot be resolved here, so DTOType
             ' can be Nothing after deserialisation even though the name was sent.
-            _dtoType = Type.GetType(Me.AssemblyQualifiedName)
+            If Me.AssemblyQualifiedName IsNot Nothing Then _dtoType = Type.GetType(Me.AssemblyQualifiedName)
         End Sub
 
     End Class
