@@ -11,27 +11,29 @@ Namespace MetaData
     Public Class PropsAndAttributesCache
 
         ''' <summary>
-        ''' Keyed by Type.Name, the short name, for both caches. Each list holds every public
+        ''' Keyed by Type for both caches. Each list holds every public
         ''' property, with Nothing as the attribute when the property has none or is hidden.
         ''' </summary>
-        Private ReadOnly _typePropertiesCache As Dictionary(Of String, List(Of PropsAndAttributesDTO))
+        Private ReadOnly _typePropertiesCache As Dictionary(Of Type, List(Of PropsAndAttributesDTO))
         Private ReadOnly _baseClassCache As PropertyCache
 
         ''' <summary>
         ''' Cache per class
         ''' </summary>
         Public Sub New()
-            _typePropertiesCache = New Dictionary(Of String, List(Of PropsAndAttributesDTO))
+            _typePropertiesCache = New Dictionary(Of Type, List(Of PropsAndAttributesDTO))
             _baseClassCache = New PropertyCache
         End Sub
 
         Public Function GetCachedProperties(type As Type) As List(Of PropsAndAttributesDTO)
             Dim cachedProps As List(Of PropsAndAttributesDTO) = Nothing
-            ' Built once per name. Later calls return the same list instance, so changes a caller
+            ' Built once per type. Later calls return the same list instance, so changes a caller
             ' makes to it are seen by every later caller.
-            If Not _typePropertiesCache.TryGetValue(type.Name, cachedProps) Then
+            If Not _typePropertiesCache.TryGetValue(type, cachedProps) Then
                 cachedProps = New List(Of PropsAndAttributesDTO)
                 For Each prop As PropertyInfo In type.GetProperties()
+                    ' A base property that the type shadows is left out, so each name is listed once.
+                    If _baseClassCache.GetProperty(type, prop.Name).DeclaringType IsNot prop.DeclaringType Then Continue For
                     ' Only the first DTOFieldAttribute is used. The overrides below modify this
                     ' instance, and the modified instance is what gets cached.
                     Dim attributes = DirectCast(Attribute.GetCustomAttributes(prop, GetType(DTOFieldAttribute), True),
@@ -77,7 +79,7 @@ Namespace MetaData
                     End If
                     cachedProps.Add(New PropsAndAttributesDTO(prop, dtoAttr))
                 Next
-                _typePropertiesCache.Add(type.Name, cachedProps)
+                _typePropertiesCache.Add(type, cachedProps)
             End If
             Return cachedProps
         End Function
@@ -128,25 +130,31 @@ Namespace MetaData
     End Class
 
     Public Class PropertyCache
-        Private ReadOnly _typePropInfo As Dictionary(Of String, Dictionary(Of String, PropertyInfo))
+        Private ReadOnly _typePropInfo As Dictionary(Of Type, Dictionary(Of String, PropertyInfo))
 
         ''' <summary>
         ''' Cache per class
         ''' </summary>
         Public Sub New()
-            _typePropInfo = New Dictionary(Of String, Dictionary(Of String, PropertyInfo))
+            _typePropInfo = New Dictionary(Of Type, Dictionary(Of String, PropertyInfo))
         End Sub
 
         ''' <summary>
         ''' Returns Nothing when the type has no public property of that name, which ends the
-        ''' base-type walk above. Property lists are cached per Type.Name.
+        ''' base-type walk above. Property lists are cached per Type.
         ''' </summary>
         Public Function GetProperty(type As Type, propertyName As String) As PropertyInfo
             Dim entry As Dictionary(Of String, PropertyInfo) = Nothing
-            If Not _typePropInfo.TryGetValue(type.Name, entry) Then
+            If Not _typePropInfo.TryGetValue(type, entry) Then
                 Dim foundProps As PropertyInfo() = type.GetProperties()
-                entry = foundProps.ToDictionary(Function(propInf) propInf.Name)
-                _typePropInfo.Add(type.Name, entry)
+                entry = New Dictionary(Of String, PropertyInfo)
+                For Each propInf As PropertyInfo In foundProps
+                    Dim existing As PropertyInfo = Nothing
+                    If Not entry.TryGetValue(propInf.Name, existing) OrElse propInf.DeclaringType.IsSubclassOf(existing.DeclaringType) Then
+                        entry(propInf.Name) = propInf
+                    End If
+                Next
+                _typePropInfo.Add(type, entry)
             End If
             Dim propToFind As PropertyInfo = Nothing
             entry.TryGetValue(propertyName, propToFind)
