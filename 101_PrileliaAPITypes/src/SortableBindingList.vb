@@ -47,6 +47,9 @@ Public Class SortableBindingList(Of T)
                 Function(a, b)
                     Dim propertyValueA As IComparable = TryCast(prop.GetValue(a), IComparable)
                     Dim propertyValueB As IComparable = TryCast(prop.GetValue(b), IComparable)
+                    If propertyValueA Is Nothing Then
+                        Return If(propertyValueB Is Nothing, 0, -1) * sortDir
+                    End If
                     Return propertyValueA.CompareTo(propertyValueB) * sortDir
                 End Function)
             Items.Clear()
@@ -89,7 +92,7 @@ Public Class SortableBindingList(Of T)
 
     Protected Overrides Sub OnListChanged(ByVal e As ListChangedEventArgs)
         If Not _ignoreOnChange Then
-
+            MyBase.OnListChanged(e)
         End If
     End Sub
 End Class
