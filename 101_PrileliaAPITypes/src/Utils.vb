@@ -10,8 +10,10 @@ Public Class Utils
     Public Shared Function PropertyToDataType(propType As Type) As MetaData.PropertyType
 
         ' Generic types map from their first type argument, so Nullable(Of Int32) maps to Integer.
-        ' A nullable enum goes through its name and throws.
-        If propType.IsGenericType Then
+        ' A nullable enum maps to Enum.
+        If propType.IsGenericType AndAlso propType.GetGenericArguments(0).IsEnum Then
+            Return MetaData.PropertyType.Enum
+        ElseIf propType.IsGenericType Then
             Return PropertyNameToDataType(propType.GetGenericArguments(0).Name)
         ElseIf propType.IsEnum Then
             Return MetaData.PropertyType.Enum
