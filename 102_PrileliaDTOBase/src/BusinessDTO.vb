@@ -282,6 +282,7 @@ Public MustInherit Class BusinessDTO
 
         ' Only saved children are counted, with Item1 for new ones and Item2 for existing ones;
         ' unsaved children are left out.
+        If Me.Children Is Nothing Then Return Totals
         For Each child As BusinessDTO In Me.Children
             If child.IsSaved Then
                 If child.IsNew Then
