@@ -47,6 +47,7 @@ Imports System.Runtime.Serialization
             Me._Description = .Description
             Me._MessageId = .MessageId
             Me._SourceId = .SourceId
+            Me.SourceId2 = .SourceId2
             Me._DtoType = .DtoType
             Me.Context = .Context
             Me.Parameters = .Parameters
