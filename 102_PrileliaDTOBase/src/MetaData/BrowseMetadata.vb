@@ -32,26 +32,26 @@ Public Class BrowseMetadata
         Me.FriendlyName = friendlyName
     End Sub
 
-    Public Property Name() As String
-    Public Property DataType() As String
-    Public Property Scale() As Integer
-    Public Property IsMandatory() As Boolean
+    <DataMember> Public Property Name() As String
+    <DataMember> Public Property DataType() As String
+    <DataMember> Public Property Scale() As Integer
+    <DataMember> Public Property IsMandatory() As Boolean
     ''' <summary>
     ''' This defaults to 200 unless a column sets its own order.
     ''' </summary>
-    Public Property DisplayOrder As Integer = 200
-    Public Property Category() As String
-    Public Property AllowFilter() As Boolean
-    Public Property IsDatabaseColumn() As Boolean
-    Public Property FriendlyName() As String
+    <DataMember> Public Property DisplayOrder As Integer = 200
+    <DataMember> Public Property Category() As String
+    <DataMember> Public Property AllowFilter() As Boolean
+    <DataMember> Public Property IsDatabaseColumn() As Boolean
+    <DataMember> Public Property FriendlyName() As String
     ''' <summary>
     ''' The column defaults to star sizing and left alignment and is visible.
     ''' </summary>
-    Public Property ColumnWidthType() As DataGridUnitType = DataGridUnitType.Star
-    Public Property ColumnWidth() As Integer = 0
-    Public Property BoundProperty() As String
-    Public Property Alignment() As HorizontalAlignment = HorizontalAlignment.Left
-    Public Property Hidden() As Boolean = False
+    <DataMember> Public Property ColumnWidthType() As DataGridUnitType = DataGridUnitType.Star
+    <DataMember> Public Property ColumnWidth() As Integer = 0
+    <DataMember> Public Property BoundProperty() As String
+    <DataMember> Public Property Alignment() As HorizontalAlignment = HorizontalAlignment.Left
+    <DataMember> Public Property Hidden() As Boolean = False
 
 End Class
 End Namespace
