@@ -39,6 +39,7 @@ Public Class WarningMessageDTO
 
         With DirectCast(source, WarningMessageDTO)
             Me.IgnoreById = .IgnoreById
+            Me.AllowGlobalIgnore = .AllowGlobalIgnore
             Me.AcceptsGlobalIgnore = .AcceptsGlobalIgnore
             Me.DefaultOption = .DefaultOption
             Me.WasIgnored = .WasIgnored
