@@ -546,7 +546,8 @@ Public Class AddinModule
     End Sub
 
     Protected Sub ResetAllProducts()
-        CreateExceleratorLoader().ResetModules()
+        Dim loader = CreateExceleratorLoader()
+        If loader IsNot Nothing Then loader.ResetModules()
     End Sub
 
 
