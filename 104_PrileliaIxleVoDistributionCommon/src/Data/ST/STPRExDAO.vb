@@ -69,7 +69,7 @@ Namespace Data.ST
 
             End With
 
-            Return CType(AdoTemplate.ExecuteScalar(CommandType.Text, sql, bldr.GetParameters()), Boolean)
+            Return AdoTemplate.ExecuteNonQuery(CommandType.Text, sql, bldr.GetParameters()) > 0
 
         End Function
 
