@@ -59,7 +59,7 @@ Namespace Data.ST
                     .CommodityCode = resultReader.GetString("commodity")
                     .SizeSupplementaryUnts = resultReader.GetString("suppunitqty")
                     .CountryOrigin = resultReader.GetString("country_orig")
-                    .WeightKg = resultReader.GetString("weight")
+                    .WeightKg = resultReader.GetString("weightkg")
                 End With
                 Return resultDTO
             End Function
@@ -120,7 +120,7 @@ Namespace Data.ST
                     Else
                         .Create().Name("warehouse").Type(DbType.String).Value(stockem.Warehouse.GetValueOrDefault)
                         .Create().Name("product").Type(DbType.String).Value(stockem.Product.GetValueOrDefault)
-                        insertSql = "Insert into " & TableName & " (warehouse,product,statind,procind,commodity,suppunitqty,country_orig, ssdstate) values(@warehouse,@product,@statind,@procind,@commodity,@suppunitqty,@country_orig,  '')"
+                        insertSql = "Insert into " & TableName & " (warehouse,product,statind,procind,commodity,suppunitqty,country_orig, ssdstate, weightkg) values(@warehouse,@product,@statind,@procind,@commodity,@suppunitqty,@country_orig,  '', @weight)"
                     End If
 
                     .Create().Name("statind").Type(DbType.String).Value(stockem.StatisticsIndicator.GetValueOrDefault)
@@ -144,8 +144,8 @@ Namespace Data.ST
 
 
         ''' <summary>
-        ''' Only the statistics columns are changed, and the row is matched on separate warehouse
-        ''' and product columns. TrimEnd throws on a Nothing string, so those DTO fields must be
+        ''' Only the statistics columns are changed, and the row is matched on the key for the
+        ''' configured layout. TrimEnd throws on a Nothing string, so those DTO fields must be
         ''' set.
         ''' </summary>
         Public Function Update(stockem As StockEMDTO) As Boolean Implements IStockEMDAO.Update
@@ -166,7 +166,13 @@ Namespace Data.ST
                     .Create().Name("weight").Type(DbType.String).Value(stockem.WeightKg.TrimEnd)
                 End With
 
-                sqlQuery = "Update " & TableName & " set statind=@statind, procind=@procind, commodity=@commodity, suppunitqty=@suppunitqty, country_orig=@country_orig where warehouse=@warehouse and product=@product"
+                If SageConfig.Sage500Version < 6 Then
+                    Dim whproduct As String = stockem.Warehouse.PadRight(2) & stockem.Product
+                    paramBuilder.Create().Name("whproduct").Type(DbType.String).Value(whproduct)
+                    sqlQuery = "Update " & TableName & " set statind=@statind, procind=@procind, commodity=@commodity, suppunitqty=@suppunitqty, country_orig=@country_orig where whproduct=@whproduct"
+                Else
+                    sqlQuery = "Update " & TableName & " set statind=@statind, procind=@procind, commodity=@commodity, suppunitqty=@suppunitqty, country_orig=@country_orig where warehouse=@warehouse and product=@product"
+                End If
 
                 AdoTemplate.ExecuteNonQuery(CommandType.Text, sqlQuery, paramBuilder.GetParameters)
 
