@@ -83,8 +83,8 @@ Namespace Data.ST
                         .Create().Name("analysis_e").Type(DbType.String).Value(stockpg.AnalysisE.GetValueOrDefault)
                         .Create().Name("analysis_f").Type(DbType.String).Value(stockpg.AnalysisF.GetValueOrDefault)
                     End If
-                    .Create().Name("delivery_qty_tol").Type(DbType.String).Value(stockpg.DeliveryQtyTol.GetValueOrDefault)
-                    .Create().Name("call_off_qty_tol").Type(DbType.String).Value(stockpg.CallOffQtyTol.GetValueOrDefault)
+                    .Create().Name("delivery_qty_tol").Type(DbType.String).Value(If(ProjectConfig.DA0533, stockpg.DeliveryQtyTol.GetValueOrDefault, ""))
+                    .Create().Name("call_off_qty_tol").Type(DbType.String).Value(If(ProjectConfig.DA0534, stockpg.CallOffQtyTol.GetValueOrDefault, ""))
                     .Create().Name("consumer_unit").Type(DbType.String).Value(stockpg.ConsumerUnit.GetValueOrDefault)
                 End With
                 ' The column list always names all eight columns. The DA0512 branch supplies
