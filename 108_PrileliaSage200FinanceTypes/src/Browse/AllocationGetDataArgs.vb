@@ -24,6 +24,7 @@ Public Class AccountItemsGetDataArgs
     Public Sub New(account As String, itemTypes As TradingItemTypeEnum, credOrDebits As CreditsOrDebitsEnum, getTheseFields As IEnumerable(Of String))
         MyBase.New(getTheseFields)
         Me.Account = account
+        Me.ItemTypes = itemTypes
         Me.CreateOrDebits = credOrDebits
     End Sub
 
