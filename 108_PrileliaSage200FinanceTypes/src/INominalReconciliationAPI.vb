@@ -34,7 +34,7 @@ Public Interface INominalReconciliationAPI
     ''' <summary>Gets Nominal Ledger info</summary>
     ''' <remarks></remarks>
     <CompanyPermissionRequired>
-    <OperationContract()>
+    <OperationContract(Name:="GetAllNLReconciliationSessions")>
     Function GetNLReconciliationSessions() As List(Of NominalReconciliationBrowseDTO)
 
     ''' <summary>Gets Nominal Ledger info</summary>
