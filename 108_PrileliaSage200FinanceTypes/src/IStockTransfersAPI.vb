@@ -18,7 +18,7 @@ Public Interface IStockTransfersAPI
     Function GetWarehouses() As List(Of StockTransfer.WarehouseBrowseDTO)
 
 
-    <OperationContract>
+    <OperationContract(Name:="GetWarehousesByStockCode")>
     <CompanyPermissionRequired>
     Function GetWarehouses(stockCode As String) As List(Of StockTransfer.WarehouseBrowseDTO)
 
