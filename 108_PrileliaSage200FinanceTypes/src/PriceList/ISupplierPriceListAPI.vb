@@ -36,7 +36,7 @@ Namespace PriceList
         ''' List form of the single-fetch overload above. It takes many fetch arguments and returns
         ''' a list of price lists.
         ''' </summary>
-        <OperationContract>
+        <OperationContract(Name:="GetSupplierStockItemsList")>
         <CompanyPermissionRequired>
         Function GetSupplierStockItems(suppliersStockItemsFetchDTO As List(Of SupplierStockItemsFetchDTO)) As List(Of SupplierPriceListDTO)
 
