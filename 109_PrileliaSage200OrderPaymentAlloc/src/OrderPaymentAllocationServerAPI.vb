@@ -70,7 +70,6 @@ Public Class OrderPaymentAllocationServerAPI
                             ' The sales order object prepared during validation is saved
                             ' directly. No ledger allocation is needed.
                             DirectCast(DirectCast(dtoItem.SalesOrderDto, ExtendedMainBusinessDTO).SageObject, SOPOrderReturn).Update()
-                            _sopOrderPayAllocHistoryAPI.Save(dtoItem.DocumentNo, dtoItem.SourceID.ToString(), dtoItem.PaymentReference, dtoItem.PaymentReceived.GetValueOrDefault)
 
                         ElseIf dtoItem.AllocationMethod = EnumAllocationMethodToUse.AllocateToInvoice Then
 
