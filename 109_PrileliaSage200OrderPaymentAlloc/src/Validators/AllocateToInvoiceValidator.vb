@@ -54,6 +54,7 @@ Namespace Validators
             End If
             If String.IsNullOrWhiteSpace(objectToValidate.BankCode) Then
                 AddMessage("Generic", "Payment method or bank code required")
+                TryCast(sopOrderItemInvoiceItemView, IDisposable)?.Dispose()
                 Return False
             End If
             bankAlloc.BankCode = objectToValidate.BankCode
