@@ -48,7 +48,6 @@ Namespace Validators
           objectToValidate.IsValid = False
           valid = False
         Else
-          paymentMethod.Dispose()
           Dim SageOrder = CType(salesOrderHeaderDTO.SageObject, Sage.Accounting.SOP.SOPOrderReturn)
           Dim orderNetValue As Double = Convert.ToDouble(SageOrder.TotalGrossValueIncSett)
           ' orderNetValue holds TotalGrossValueIncSett. Both sides are rounded to 2 places, so
@@ -66,9 +65,9 @@ Namespace Validators
               objectToValidate.IsValid = False
               valid = False
             Else
-              ' "Y" only when this single payment equals the total. A part payment that completes
-              ' earlier ones still gives "N".
-              If NewRound(Convert.ToDouble(paymentAllocationDto.PaymentReceived.Value), 2) = NewRound(orderNetValue, 2) Then
+              ' "Y" when this payment plus those already on the order equals the total, otherwise
+              ' "N".
+              If NewRound(Convert.ToDouble(totalPaymentReceived + paymentAllocationDto.PaymentReceived.Value), 2) = NewRound(orderNetValue, 2) Then
                 salesOrderHeaderDTO.FullPayment = "Y"
               Else
                 salesOrderHeaderDTO.FullPayment = "N"
@@ -100,6 +99,9 @@ Namespace Validators
 
               valid = True
             End If
+          End If
+          If Not valid OrElse String.IsNullOrWhiteSpace(salesOrderHeaderDTO.PaymentMethod) Then
+            paymentMethod.Dispose()
           End If
         End If
       End If
