@@ -401,7 +401,7 @@ Public Class StockExcelMetaDataSource
             .Item(Of StockDTO)(Function(x) x.StandardBuyingUnit).PreviousVersionRangeName = "BuyingUnit"
 
             .Add(Of StockDTO)(Function(x) x.StandardBuyingFactor, , "Costing & Pricing", "Standard Buying Factor") _
-             .BrowseObject = StockUnits
+             .BrowseObject = Nothing
             .Item(Of StockDTO)(Function(x) x.StandardBuyingFactor).PreviousVersionRangeName = "BuyingFactor"
 
             .Add(Of StockDTO)(Function(x) x.DespatchUnitUse, , "Costing & Pricing", "Despatch Unit Use")
