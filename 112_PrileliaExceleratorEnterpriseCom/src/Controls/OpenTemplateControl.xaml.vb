@@ -45,8 +45,10 @@ Partial Public Class OpenTemplateControl
     Private Sub CboExceleratorsSelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles cboExcelerators.SelectionChanged
         ' The grid is cleared before rebinding so it resets for the newly chosen application.
         dgTemplates.ItemsSource = Nothing
-        dgTemplates.ItemsSource = DirectCast(cboExcelerators.SelectedItem, ApplicationDetail). _
-                                                               ApplicationTemplate.Templates
+        Dim detail As ApplicationDetail = DirectCast(cboExcelerators.SelectedItem, ApplicationDetail)
+        If detail IsNot Nothing AndAlso detail.ApplicationTemplate IsNot Nothing Then
+            dgTemplates.ItemsSource = detail.ApplicationTemplate.Templates
+        End If
     End Sub
 
     Private Sub CancelClick(sender As Object, e As RoutedEventArgs) Handles btnCancel.Click
