@@ -13,6 +13,7 @@ Namespace Core
 		Implements IChannelProvider(Of T)
 
 		Protected _channel As T
+		Private _factory As ChannelFactory(Of T)
 
 		Protected MustOverride ReadOnly Property EndpointAddress() As String
 		Protected MustOverride ReadOnly Property MessageInspector() As IClientMessageInspector
@@ -49,7 +50,8 @@ Namespace Core
 			Dim factoryChannel As New ChannelFactory(Of T)(binding, endpointAddr)
 			factoryChannel.Endpoint.Behaviors.Add(MessageInspector)
 			SetDataContractSerializerBehavior(factoryChannel.Endpoint.Contract)
-			' Only the channel is kept; the factory is not stored.
+			' The factory is kept beside the channel so that ResetChannel can close both.
+			_factory = factoryChannel
 			_channel = factoryChannel.CreateChannel()
 			Return _channel
 
@@ -60,7 +62,23 @@ Namespace Core
 		''' inspector.
 		''' </summary>
 		Public Sub ResetChannel()
+			CloseOrAbort(TryCast(CObj(_channel), ICommunicationObject))
+			CloseOrAbort(_factory)
 			_channel = Nothing
+			_factory = Nothing
+		End Sub
+
+		Private Shared Sub CloseOrAbort(obj As ICommunicationObject)
+			If obj Is Nothing Then Return
+			Try
+				If obj.State = CommunicationState.Faulted Then
+					obj.Abort()
+				Else
+					obj.Close()
+				End If
+			Catch
+				obj.Abort()
+			End Try
 		End Sub
 
 		''' <summary>
