@@ -74,9 +74,9 @@ Public Class AccountCodeValidator
             'Get the header account.
             Dim headerAccount As String = Left(currentAccountCode.Code, structureValue.LeadSectionLengths(structureValue.Segments.Count - 2))
             'Does the account code exist?
-            If Not AccountCodeDAO.Exists(headerAccount) Then
-                ' Existence is checked with AccountCodeDAO, but the header's type is read below
-                ' through AccountCodeNotDetailOnlyDAO, so the two lookups can disagree.
+            If Not AccountCodeNotDetailOnlyDAO.Exists(headerAccount) Then
+                ' Existence is checked with AccountCodeNotDetailOnlyDAO, the same DAO that reads
+                ' the header's type below, so the two lookups agree.
                 AddMessage(currentAccountCode, "AccountCodeValidator.HeaderAccountNotFound", headerAccount)
                 Return False
             End If
@@ -88,8 +88,8 @@ Public Class AccountCodeValidator
                 '(Note: Normally you cannot change account type but sometimes we can be there.)
                 Dim structureHeaderAccount As AccountCodeDTO = AccountCodeNotDetailOnlyDAO.GetData(headerAccount)
                 If String.IsNullOrWhiteSpace(currentAccountCode.AccountType) Then
-                    ' The header passed Exists above but can still be Nothing from the
-                    ' not-detail-only DAO; a blank type then has nothing to inherit.
+                    ' If the header record still comes back as Nothing, a blank type has nothing
+                    ' to inherit.
                     If structureHeaderAccount Is Nothing Then
                         AddMessage("AccountCodeValidator.BlankHeaderAccountType")
                         Return False
