@@ -32,7 +32,7 @@ Namespace AccountCode
             Return isValidationOK
         End Function
 
-        Public Event RecordExist(postingCode As AccountCodeDTO, bUpdateRecord As Boolean)
+        Public Event RecordExist(postingCode As AccountCodeDTO, ByRef bUpdateRecord As Boolean)
     End Class
 
     Public Class ReValueValidator
