@@ -53,8 +53,11 @@ Public Class CreateFullPCFromCCAndAccountValidator
                                                        Me.SageConfig.GetString("NLCURRTYPE"),
                                                        Now,
                                                        Me.SageConfig.GetString("NLPERIOD"))
-                ConvertValues(postingCodeDTO.PreviousYearMovementRep, postingCodeDTO.PreviousYearMovement, currConv) ' DA-4230 : Move values from report columns to base or reporting column
-                ConvertValues(postingCodeDTO.PreviousYearMovement, postingCodeDTO.PreviousYearMovementRep, currConv) ' DA-4230 : Move values from report columns to base or reporting column
+                If postingCodeDTO.PreviousYearMovement.AnyRequired Then
+                    ConvertValues(postingCodeDTO.PreviousYearMovementRep, postingCodeDTO.PreviousYearMovement, currConv) ' DA-4230 : Move values from report columns to base or reporting column
+                Else
+                    ConvertValues(postingCodeDTO.PreviousYearMovement, postingCodeDTO.PreviousYearMovementRep, currConv) ' DA-4230 : Move values from report columns to base or reporting column
+                End If
             End If
 
         End If
