@@ -13,7 +13,7 @@ Public Class NoCostCentresValidator
             Me.AddMessage("SplitPostCode.NO_COST_CENTRE")
             Return False
         Else
-            Return False
+            Return True
         End If
     End Function
 End Class
