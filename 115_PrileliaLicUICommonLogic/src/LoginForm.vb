@@ -36,6 +36,7 @@ Public Class LoginForm
         listener = TryNetSh(TryRandomPortHttpListener(TryTemporaryListener(listener, _redirectUrl), _redirectUrl), _redirectUrl)
 
         If listener Is Nothing Then
+            _redirectUrl = Nothing
             RaiseEvent UseAlternateMethod()
             Exit Sub
         End If
@@ -49,10 +50,15 @@ Public Class LoginForm
                 ' The listener serves one request, so clearing this makes the next
                 ' ShowLoginForm build a new listener.
                 _redirectUrl = Nothing
-                If t.Exception IsNot Nothing Then
-                    RaiseEvent AuthCodeObtained(Nothing, Nothing, t.Exception)
-                End If
-                GotContext(t.Result)
+                Try
+                    If t.Exception IsNot Nothing Then
+                        RaiseEvent AuthCodeObtained(Nothing, Nothing, t.Exception)
+                    Else
+                        GotContext(t.Result)
+                    End If
+                Finally
+                    listener.Close()
+                End Try
             End Sub, originalTaskScheduler)
     End Sub
 
