@@ -185,7 +185,7 @@ Namespace Core
         End Property
         Public Overridable ReadOnly Property DA1484() As Boolean
             Get
-                Return CheckS1000Project("CODDA1184")
+                Return CheckS1000Project("CODDA1484")
             End Get
         End Property
         Public Overridable ReadOnly Property DA0167() As Boolean
