@@ -31,7 +31,7 @@ Namespace Data
 		End Sub
 
 		Public Overloads Sub Add(dtoProp As String, dbField As String, secondaries As List(Of DTOBinding))
-			MyBase.Add(New DTOBinding(dtoProp, dbField))
+			MyBase.Add(New DTOBinding(dtoProp, dbField, New List(Of DTOBindingField)(secondaries)))
 		End Sub
 
 		Public Overloads Sub Add(dtoProp As String, dbField As String, ByVal ParamArray secondaryTables As String())
