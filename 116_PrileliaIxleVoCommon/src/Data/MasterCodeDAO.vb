@@ -213,7 +213,8 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
             Dim changedFieldList As MasterTablesUpdateResults = Nothing
             Dim newFieldList As MasterTablesUpdateResults = Nothing
 
-            ' Changed fields are computed only when the master row was read at load time.
+            ' Changed fields are computed up front when the master row was read at load time,
+            ' otherwise on the first update.
             If masterTableDTO.RecordsFound.Contains(MasterTableName) Then
                 changedFieldList = db.CreateChangedFieldsList(masterTableDTO)
             End If
@@ -227,6 +228,7 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
                 tm = TransactionManager.GetTransaction(Nothing)
             End If
 
+            Try
             For Each s As String In tablesUsed
                 If Not GetDBHelper.IgnoreThisTable(s) Then
                     If Not masterTableDTO.RecordsFound.Contains(s) Then
@@ -237,10 +239,19 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
                         End If
                         InsertRow(s, masterTableDTO, newFieldList)
                     Else
+                        If changedFieldList Is Nothing Then
+                            changedFieldList = db.CreateChangedFieldsList(masterTableDTO)
+                        End If
                         masterTableDTO.FieldsUpdated = masterTableDTO.FieldsUpdated + UpdateRow(s, masterTableDTO, changedFieldList)
                     End If
                 End If
             Next
+            Catch
+                If Not tm Is Nothing Then
+                    TransactionManager.Rollback(tm)
+                End If
+                Throw
+            End Try
             ' A new record is always marked saved. An existing one is marked saved only if at
             ' least one field was written. IsSaved is never set back to False here.
             If masterTableDTO.RecordsFound.Contains(MasterTableName) = False Then
