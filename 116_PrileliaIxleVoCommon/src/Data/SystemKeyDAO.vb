@@ -109,7 +109,7 @@ Namespace Data
 				' A missing row becomes SystemKeyMissingException, which the default-taking
 				' methods catch. Every other failure becomes SystemKeyException, which they do not
 				' catch.
-				Throw New SystemKeyMissingException("Error reading key:" & systemKey, ex)
+				Throw New SystemKeyMissingException(systemKey, ex)
 			Catch ex As Exception
 				Throw New SystemKeyException("Error reading value for " & systemKey & ".", ex)
 
