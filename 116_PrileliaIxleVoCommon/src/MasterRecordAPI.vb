@@ -116,8 +116,9 @@ Public MustInherit Class MasterRecordAPI(Of TDTO As {MasterRecordDTO})
                         dtoClones.Add(clonedDTO)
                     End If
                 Next
-                ' On success, the returned DTO holds every company's items in company order.
-                If overallResult Then
+                ' On success, the returned DTO holds every company's items in company order. A
+                ' clone that is the original itself already holds its saved items.
+                If overallResult AndAlso Not dtoClones.Contains(mainBusinessDTO) Then
                     baseDTO.Items.Clear()
                     For Each clonedDTO As MainBusinessDTO In dtoClones
                         For Each item As MasterRecordDTO In DirectCast(clonedDTO, IMasterRecordBase(Of TDTO)).Items
