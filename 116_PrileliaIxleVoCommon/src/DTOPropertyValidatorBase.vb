@@ -131,25 +131,33 @@ Public Class DTOPropertyValidatorBase(Of T As BusinessDTO)
                                                              currentLevel As Integer,
                                                              busObj As T,
                                                              childObjectExistCollection As IDictionary(Of String, PropertyInfo)) As Boolean
+        Return LengthValidationUsingTransactionLevel(def, currentLevel, busObj, busObj, childObjectExistCollection)
+    End Function
+
+    Private Function LengthValidationUsingTransactionLevel(def As API.Types.MetaData.MetaDataDefinition,
+                                                           currentLevel As Integer,
+                                                           busObj As T,
+                                                           objectToValidate As IBusinessObjectWithSource,
+                                                           childObjectExistCollection As IDictionary(Of String, PropertyInfo)) As Boolean
 
         Dim mds = From f In def Where f.TransactionLevel = currentLevel AndAlso f.DataLength > 0
         Dim listOfMetaDataField As IEnumerable(Of MetaDataField) = mds.Select(Function(f) f)
 
-        ' The first argument receives the messages and the last is where values are read. Here
-        ' they are the same object.
-        Dim isValid As Boolean = ValidateObjectLength(busObj, listOfMetaDataField.ToList, busObj)
+        ' The first argument receives the messages and the last is where values are read. At
+        ' the top level they are the same object.
+        Dim isValid As Boolean = ValidateObjectLength(busObj, listOfMetaDataField.ToList, objectToValidate)
         ' Only the first CollectionObject property of the type is followed.
-        Dim childObjectExistField As System.Reflection.PropertyInfo = ContainChildList(busObj, childObjectExistCollection)
+        Dim childObjectExistField As System.Reflection.PropertyInfo = ContainChildList(objectToValidate, childObjectExistCollection)
 
         If childObjectExistField Is Nothing Then
             Return isValid
         Else
             ' The collection property must not be Nothing, or the For Each throws.
-            Dim data As System.Collections.IEnumerable = childObjectExistField.GetValue(busObj, Nothing)
+            Dim data As System.Collections.IEnumerable = childObjectExistField.GetValue(objectToValidate, Nothing)
             For Each child As IBusinessObjectWithSource In data
                 ' isValid stays False once any child fails. Every child is still visited, so
                 ' all messages are gathered.
-                isValid = If(Not LengthValidationUsingTransactionLevel(def, currentLevel + 1, child, childObjectExistCollection), False, isValid)
+                isValid = If(Not LengthValidationUsingTransactionLevel(def, currentLevel + 1, busObj, child, childObjectExistCollection), False, isValid)
             Next
 
             Return isValid
