@@ -43,6 +43,7 @@ Namespace Validation.Master
                 masterTableDTO.IsNew = True
                 masterTableDTO.IsDirty = False
                 masterTableDTO.ChangedFields.Clear()
+                masterTableDTO.RecordsFound.Clear()
 
                 Dim originalDTO As Types.Data.Master.MasterRecordDTO
                 originalDTO = MasterRecordDAO.GetData(masterTableDTO)
