@@ -42,16 +42,19 @@ Public Class EnterpriseExceleratorLoader
 #End Region
 
 	Private _allowedCompanies As IList(Of PrileliaCompanyInterface)
+	Private _factoryApplication As ApplicationDetail
+	Private _factoryHandlerAdded As Boolean
 
 #Region "Enable/Disable"
 	Private Sub EnableDisableButtons()
-		' Enabled states are only updated while the command bar is visible. The ribbon Login
+		' Command bar enabled states are only updated while the command bar is visible. The ribbon Login
 		' and Logout buttons toggle visibility instead, so exactly one of them is shown.
 		If ExceleratorCommandbar.Visible Then
 			_adxLoginButton.Enabled = Not AuthenticationProvider.IsAuthenticated
 			_adxOpenTemplateButton.Enabled = AuthenticationProvider.IsAuthenticated
 			_adxLogoutButton.Enabled = AuthenticationProvider.IsAuthenticated
 			_adxChangePasswordButton.Enabled = AuthenticationProvider.IsAuthenticated
+		End If
 			Try
 				_adxLoginRibbonButton.Visible = Not AuthenticationProvider.IsAuthenticated
 				_adxLogoutRibbonButton.Visible = AuthenticationProvider.IsAuthenticated
@@ -61,7 +64,6 @@ Public Class EnterpriseExceleratorLoader
 			Catch ex As Exception
 				'Do nothing.
 			End Try
-		End If
 	End Sub
 
 	Public Overrides Sub RibbonButtonHandler(sender As Object, control As IRibbonControl, pressed As Boolean)
@@ -109,7 +111,7 @@ Public Class EnterpriseExceleratorLoader
 				InternalShowOptions()
 				Return
 			End If
-			If tag = String.Format(ControlGroup(), "Open Templates") Then
+			If tag = String.Format(ControlGroup(), "Open Template") Then
 				InternalOpenTemplate()
 				Return
 			End If
@@ -218,11 +220,16 @@ Public Class EnterpriseExceleratorLoader
 				Dim applicationModuleDef = moduleDef
 				' The handler is attached before CreateObjectLogException so that the factory
 				' receives its ApplicationDetail while the module object is being created.
-				' application2 holds this iteration's value for the lambda.
-				AddHandler AssemblyLoader.BeforeCreateFactory, Sub(factory)
-																   SetServiceEndpoint(factory, application2)
-															   End Sub
+				' _factoryApplication holds this iteration's value while the object is created.
+				_factoryApplication = application2
+				If Not _factoryHandlerAdded Then
+					AddHandler AssemblyLoader.BeforeCreateFactory, Sub(factory)
+																	   If _factoryApplication IsNot Nothing Then SetServiceEndpoint(factory, _factoryApplication)
+																   End Sub
+					_factoryHandlerAdded = True
+				End If
 				AssemblyLoader.CreateObjectLogException(moduleDef)
+				_factoryApplication = Nothing
 				If applicationModuleDef.ExObject IsNot Nothing Then
 					' Any other provider type is replaced, so the check below always succeeds
 					' when ExObject is set.
