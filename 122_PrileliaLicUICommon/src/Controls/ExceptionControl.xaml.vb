@@ -19,6 +19,10 @@ Namespace Controls
     ''' Description read late-bound, by name at run time.
     ''' </summary>
     Private Sub ExceptionTree_SelectedItemChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Object))
+        If e.NewValue Is Nothing Then
+            ExceptionDescriptionText.Text = String.Empty
+            Exit Sub
+        End If
         If e.NewValue.GetType = GetType(TreeViewItem) Then
             ExceptionDescriptionText.Text = "Exception"
             Exit Sub
