@@ -83,7 +83,7 @@ Namespace Models
                 ' are notified only after the assignment.
                 BeforePropertyChanged(strPropertyName)
                 strCurrentValue = strNewValue
-                RaiseOnPropertyChanged(strPropertyName)
+                OnPropertyChanged(strPropertyName)
                 AfterPropertyChanged(strPropertyName)
                 Exit Sub
             End If
@@ -104,7 +104,7 @@ Namespace Models
                 m_IsDirty = True
                 BeforePropertyChanged(strPropertyName)
                 objCurrentValue = objNewValue
-                RaiseOnPropertyChanged(strPropertyName)
+                OnPropertyChanged(strPropertyName)
                 AfterPropertyChanged(strPropertyName)
                 Exit Sub
             End If
