@@ -71,9 +71,9 @@ Public Class POOStockDAO
             .StandardCost = row.Field(Of Double)("standard_cost")
             .Weight = row.Field(Of Double)("weight")
             .ExpectedCost = row.Field(Of Double)("expected_cost")
-            ' The current on_order_qty lands in AdjustOnOrderQty, which Update adds as a delta.
-            ' Passing a DTO from GetData straight to Update turns 5 into 10.
-            .AdjustOnOrderQty = row.Field(Of Double)("on_order_qty")
+            ' The current on_order_qty is not copied into AdjustOnOrderQty, which Update adds as a delta.
+            ' Passing a DTO from GetData straight to Update leaves 5 as 5.
+            .AdjustOnOrderQty = 0
             .StandardLabour = row.Field(Of Double)("standard_labour")
             .StandardMaterial = row.Field(Of Double)("standard_material")
             .StandardOverhead = row.Field(Of Double)("standard_overhead")
