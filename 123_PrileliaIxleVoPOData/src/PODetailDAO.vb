@@ -1,6 +1,7 @@
 Imports System
 Imports System.Collections.Generic
 Imports System.Text
+Imports System.Globalization
 Imports System.Data
 Imports Prilelia.IxleVo.Common.Data
 Imports Prilelia.IxleVo.Common.Types
@@ -54,7 +55,7 @@ Public Class PODetailDAO
            "UPDATE " + FullTableName("podetm") + _
            " set inv_qty_to_date = inv_qty_to_date + @inv_qty_to_date, " + _
            "  inv_value_logged = inv_value_logged + @inv_value_logged " + _
-           " where order_no=? and order_line_no=@order_line_no"
+           " where order_no=@order_no and order_line_no=@order_line_no"
 
         Dim mParamBuilder As Spring.Data.Common.IDbParametersBuilder = CreateDbParametersBuilder()
         With mParamBuilder
@@ -620,16 +621,16 @@ Public Class PODetailDAO
             ' when empty, so every one must be set before a receipt update. Quotes in Status are
             ' doubled so that a quote cannot end the literal early.
             sql2 = " update " & FullTableName("podetm") &
-                   " set tran_recd_qty=" & .QtyReceived.Transaction.Value &
-                   " ,tran_order_qty=" & .QtyOrdered.Transaction.Value &
-                   " ,qty_received=" & .QtyReceived.Stock.Value &
-                   " ,qty_ordered=" & .QtyOrdered.Stock.Value &
-                   " ,unalloc_qty = " & .QtyReceived.Stock.Value &
+                   " set tran_recd_qty=" & Convert.ToString(.QtyReceived.Transaction.Value, CultureInfo.InvariantCulture) &
+                   " ,tran_order_qty=" & Convert.ToString(.QtyOrdered.Transaction.Value, CultureInfo.InvariantCulture) &
+                   " ,qty_received=" & Convert.ToString(.QtyReceived.Stock.Value, CultureInfo.InvariantCulture) &
+                   " ,qty_ordered=" & Convert.ToString(.QtyOrdered.Stock.Value, CultureInfo.InvariantCulture) &
+                   " ,unalloc_qty = " & Convert.ToString(.QtyReceived.Stock.Value, CultureInfo.InvariantCulture) &
                    " ,status='" & Replace(.Status, "'", "''") &
-                   "' ,local_expect_cost=" & .ActualPrice.BaseCosts.Stock.Value &
-                   " ,local_total_expect=" & .ActualPrice.BaseValue &
-                   " ,foreign_exp_cost=" & .ActualPrice.SupplierCurrencyCosts.Stock.Value &
-                   " ,foreign_total_exp=" & .ActualPrice.SupplierCurrencyValue &
+                   "' ,local_expect_cost=" & Convert.ToString(.ActualPrice.BaseCosts.Stock.Value, CultureInfo.InvariantCulture) &
+                   " ,local_total_expect=" & Convert.ToString(.ActualPrice.BaseValue, CultureInfo.InvariantCulture) &
+                   " ,foreign_exp_cost=" & Convert.ToString(.ActualPrice.SupplierCurrencyCosts.Stock.Value, CultureInfo.InvariantCulture) &
+                   " ,foreign_total_exp=" & Convert.ToString(.ActualPrice.SupplierCurrencyValue, CultureInfo.InvariantCulture) &
                    " where order_no= @OrderNo and order_line_no = @LineNo "
         End With
 
