@@ -425,7 +425,7 @@ Public Class POOrderDAO
     Public Function GetOrder(ByRef sPONumber As String, Optional ByVal lines() As Integer = Nothing, Optional ByRef bLockHeader As Boolean = False, Optional ByRef bLockDetails As Boolean = False) As POOrderDTO Implements IPOOrderDAO.GetOrder
         Dim poOrderDTO As POOrderDTO
 
-        poOrderDTO = ReadOrderHeader(sPONumber)
+        poOrderDTO = ReadOrderHeader(sPONumber, bLockHeader)
         If poOrderDTO Is Nothing Then
             Return poOrderDTO
         End If
