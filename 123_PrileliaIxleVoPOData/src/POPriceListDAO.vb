@@ -51,9 +51,8 @@ Public Class POPriceListDAO
         }
 
         Dim countOfRows As Object = AdoTemplate.ExecuteScalar(CommandType.Text, sql, pb.GetParameters())
-        ' DirectCast needs the count to come back as a boxed Integer. Any other numeric type
-        ' throws InvalidCastException.
-        Dim numberOfRows As Integer = DirectCast(countOfRows, Integer)
+        ' CInt converts the count from whichever numeric type the database returns.
+        Dim numberOfRows As Integer = CInt(countOfRows)
 
         Return (numberOfRows > 0)
 
@@ -80,7 +79,7 @@ Public Class POPriceListDAO
             Return Nothing
         End If
 
-        Dim dtoList As POPriceListDTO = BuildHeadDTO(ds.Tables("poplist").Rows(0))
+        Dim dtoList As POPriceListDTO = BuildHeadDTO(ds.Tables(0).Rows(0))
 
         ' Each matching row adds one dated price. The header fields of the later rows are not
         ' read.
