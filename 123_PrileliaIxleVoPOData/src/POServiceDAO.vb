@@ -40,7 +40,7 @@ Public Class POServiceDAO
         ' databases use an ANSI left join. Both forms bind the single service_code parameter.
         If ProjectConfig.DA0512 Then
             If IsOracle Then
-                strSQL &= String.Format(", {0} t2 where t1.service = t2.service(+)", FullTableName("poservpgm")) & " and service = @service_code"
+                strSQL &= String.Format(", {0} t2 where t1.service = t2.service(+)", FullTableName("poservpgm")) & " and t1.service = @service_code"
             Else
                 ' The left join keeps services that have no poservpgm row. For those rows,
                 ' product groups D to F come back null.
