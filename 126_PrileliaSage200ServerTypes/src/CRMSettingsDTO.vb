@@ -6,12 +6,16 @@ Imports System.Runtime.Serialization
 <DataContract()>
 Public Class CRMSettingsDTO
 
+    <DataMember()>
     Public Property URL() As String
 
+    <DataMember()>
     Public Property UserName() As String
 
+    <DataMember()>
     Public Property Password() As String
 
+    <DataMember()>
     Public Property UseConnector() As Boolean
 
 End Class
