@@ -2,9 +2,9 @@ Imports System.Runtime.Serialization
 <DataContract()>
 Public Class FieldValue
 
-    Public Property Field() As String
+    <DataMember()> Public Property Field() As String
 
-    Public Property Value() As String
+    <DataMember()> Public Property Value() As String
 
     ''' <summary>
     ''' Starts both Field and Value as empty strings rather than Nothing.
