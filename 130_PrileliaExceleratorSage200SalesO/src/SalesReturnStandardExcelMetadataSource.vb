@@ -30,7 +30,7 @@ Namespace Prilelia.Excelerator.Sage200.SalesOrder
 
             ' The group heading marks the order number and quantity as download only.
             metalist.Add(Function(x As Global.Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header.ReturnDTO) x.ReturnsSalesOrderNo, HeadDetailInd.Head, "SalesOrderDetails", "Order no.").BrowseObjectFunc = AddressOf CreateSalesOrderBrowse
-            metalist.Add(Function(x As Global.Prilelia.Sage200.Finance.Server.Types.SalesOrder.Detail.ReturnItemDTO) x.ReturnsSalesOrderQty, HeadDetailInd.Head, "SalesOrderDetails", "Order qty")
+            metalist.Add(Function(x As Global.Prilelia.Sage200.Finance.Server.Types.SalesOrder.Detail.ReturnItemDTO) x.ReturnsSalesOrderQty, HeadDetailInd.Detail, "SalesOrderDetails", "Order qty")
 
             metalist.Item(Function(x As Global.Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header.ReturnDTO) x.OnHold).Description = "Return On Hold(Y/N)"
 
