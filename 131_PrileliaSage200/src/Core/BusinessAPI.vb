@@ -240,6 +240,7 @@ Namespace Core
             AddHandler backgroundWorker1.DoWork, Sub(sender, e)
                                                      Dim result = ""
                                                      Dim data As ProgressData
+                                                     Try
                                                      Do
                                                          ' Polls once a second; progress text is forwarded
                                                          ' only when it changes and is not blank.
@@ -269,8 +270,12 @@ Namespace Core
                                                      progressMonitor.Close()
                                                      ' This releases the waiting caller, and is reached
                                                      ' both after normal completion and after an "Error"
-                                                     ' exit from the loop.
-                                                     autoEvent.Set()
+                                                     ' exit from the loop, and also when polling throws.
+                                                     Catch ex As Exception
+                                                         workerException = If(workerException, ex)
+                                                     Finally
+                                                         autoEvent.Set()
+                                                     End Try
 
                                                  End Sub
             AddHandler backgroundWorker1.RunWorkerCompleted, Sub(sender, e)
@@ -458,7 +463,7 @@ Namespace Core
             If SageDetailsProvider.IsSageOnline() Then
                 Return GetPortalObject().CallMethod(BusinessServerAPI, "CanAdd", Nothing)
             Else
-                Return DirectCast(BusinessServerAPI, BusinessServerAPIBase).CanAmend()
+                Return DirectCast(BusinessServerAPI, BusinessServerAPIBase).CanAdd()
             End If
         End Function
 
