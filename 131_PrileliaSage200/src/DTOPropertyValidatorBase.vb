@@ -85,14 +85,15 @@ Public Class DTOPropertyValidatorBase(Of T As BusinessDTO)
 
         ' Only the previous root is remembered, so a root whose entries are not contiguous is
         ' recursed into again.
-        If entry.KeyRoot <> currentRoot Then
-          currentRoot = entry.KeyRoot
+        ' Example: KeyRoot "Order.Customer" or "Order.Customer.Address" with base "Order" gives property "Customer".
+        Dim propName = GetRootType(entry.KeyRoot.Replace(baseTypeName & ".", ""))
+        Dim childRoot = baseTypeName & "." & propName
+        If childRoot <> currentRoot Then
+          currentRoot = childRoot
 
-          Dim mdfNestedList = metaDataList.Where(Function(f) f.KeyRoot = currentRoot)
-          ' Example: KeyRoot "Order.Customer" with base "Order" gives property "Customer".
-          Dim propName = entry.KeyRoot.Replace(baseTypeName & ".", "")
+          Dim mdfNestedList = metaDataList.Where(Function(f) f.KeyRoot = currentRoot OrElse f.KeyRoot.StartsWith(currentRoot & ".", StringComparison.Ordinal))
           Dim obj = busObj.GetType().GetProperty(propName).GetValue(busObj, Nothing)
-          If Not CheckObject(obj, mdfNestedList, entry.KeyRoot) Then Return False
+          If Not CheckObject(obj, mdfNestedList, currentRoot) Then Return False
 
         Else
           Continue For
