@@ -305,7 +305,7 @@ Public Class AddinModule
         ' for example False to True on entering a cell and True to False on leaving it.
         Dim curEditing As Boolean = IsEditing()
         If curEditing <> _wasEditing Then
-            _eventPublisher.Publish(New SpreadsheetEditStateChangedEvent(curEditing))
+            If _eventPublisher IsNot Nothing Then _eventPublisher.Publish(New SpreadsheetEditStateChangedEvent(curEditing))
             _wasEditing = curEditing
         End If
     End Sub
@@ -360,9 +360,8 @@ Public Class AddinModule
     End Sub
 
     Private Sub SendStateChangedEvent()
-        ' DirectCast requires the active sheet to be a Worksheet. With a chart sheet active it
-        ' throws InvalidCastException.
-        Dim worksheet As Microsoft.Office.Interop.Excel.Worksheet = DirectCast(Me.ExcelApp.ActiveWorkbook.ActiveSheet, Microsoft.Office.Interop.Excel.Worksheet)
+        ' TryCast gives Nothing when the active sheet is not a Worksheet, such as a chart sheet.
+        Dim worksheet As Microsoft.Office.Interop.Excel.Worksheet = TryCast(Me.ExcelApp.ActiveWorkbook.ActiveSheet, Microsoft.Office.Interop.Excel.Worksheet)
         Dim ownerHwnd = Me.ExcelApp.Hwnd
         If _productState IsNot Nothing Then
             ' The stored Excel window handle lets dialogs be owned by Excel; OnError passes
@@ -403,7 +402,7 @@ Public Class AddinModule
         ' the library's own error handling.
         Dim ex = e.ADXError.InnerException
         Dim ae = TryCast(ex, AggregateException)
-        If ae IsNot Nothing Then ex = ae
+        If ae IsNot Nothing AndAlso ae.InnerException IsNot Nothing Then ex = ae.InnerException
         prileliaForm.ViewModel = New Prilelia.Wpf.Models.ExceptionDialogViewModel(ex, "An unexpected error has occurred")
         ExceleratorUI.SetCurrentOwnerHwnd(prileliaForm, _productState)
         prileliaForm.ShowDialog()
