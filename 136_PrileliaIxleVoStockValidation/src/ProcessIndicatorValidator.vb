@@ -12,7 +12,7 @@ Public Class ProcessIndicatorValidator
 
 		' Check the value for a valid process Indicator (only Y or N is allowed)
 		With objectToValidate
-			If Not String.IsNullOrWhiteSpace(.StockEM.ProcessIndicator) AndAlso (.StockEM.ProcessIndicator.TrimEnd <> "Y" AndAlso .StockEM.ProcessIndicator <> "N") Then
+			If Not String.IsNullOrWhiteSpace(.StockEM.ProcessIndicator) AndAlso (.StockEM.ProcessIndicator.TrimEnd <> "Y" AndAlso .StockEM.ProcessIndicator.TrimEnd <> "N") Then
 				AddMessage("ECDetailValidatorException.InvalidProcessIndicator")
 				Return False
 			End If
