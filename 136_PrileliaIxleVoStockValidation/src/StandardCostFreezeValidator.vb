@@ -19,7 +19,7 @@ objectToValidate.StandardCostFreeze = "N"
 Return True
         Else
             ' Any other value must be N or Y.
-            If objectToValidate.StandardCostFreeze.TrimEnd() <> "N" AndAlso objectToValidate.StandardCostFreeze <> "Y" Then
+            If objectToValidate.StandardCostFreeze.TrimEnd() <> "N" AndAlso objectToValidate.StandardCostFreeze.TrimEnd() <> "Y" Then
 	AddMessage("StandardCostFreezeValidatorException.InvalidStandardCostFreeze")
 
                 Return False
