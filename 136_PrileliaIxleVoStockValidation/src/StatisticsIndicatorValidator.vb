@@ -15,7 +15,7 @@ Public Class StatisticsIndicatorValidator
 
 	Protected Overrides Function InternalValidate(objectToValidate As StockDTO) As Boolean
 		If Not String.IsNullOrWhiteSpace(objectToValidate.StockEM.StatisticsIndicator) AndAlso objectToValidate.StockEM.StatisticsIndicator.TrimEnd() <> "Y" AndAlso
-			objectToValidate.StockEM.StatisticsIndicator <> "N" AndAlso objectToValidate.StockEM.StatisticsIndicator.TrimEnd() <> "S" AndAlso
+			objectToValidate.StockEM.StatisticsIndicator.TrimEnd() <> "N" AndAlso objectToValidate.StockEM.StatisticsIndicator.TrimEnd() <> "S" AndAlso
 			objectToValidate.StockEM.StatisticsIndicator.TrimEnd() <> "E" Then
 			AddMessage("ECDetailValidatorException.InvalidStatisticsIndicator")
 
