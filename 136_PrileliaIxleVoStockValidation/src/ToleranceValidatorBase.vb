@@ -36,13 +36,13 @@ Public MustInherit Class ToleranceValidatorBase : Inherits MasterDTOValidatorBas
                 lngSpacePosition = lngCounter
             End If
         Next
-        If blnSpaceFound Then
+        If blnSpaceFound And lngSpacePosition <> -1 Then
             qtyArray.Add(RTrim(Left(qtyTotal, lngSpacePosition - 1)))
             qtyArray.Add(RTrim(Mid(qtyTotal, lngSpacePosition)))
         Else
             ' With no space, the whole text is taken as the second part.
             qtyArray.Add(Nothing)
-            qtyArray.Add(qtyTotal)
+            qtyArray.Add(RTrim(qtyTotal))
         End If
         ' Only the second part is checked, so a third space-separated part counts as a syntax
         ' error.
