@@ -130,5 +130,11 @@ Public Class ConnectionEntry
         Me.Close()
     End Sub
 
+    ' The control taken out of the panel is not disposed with the form, so dispose it here.
+    Private Sub ConnectionEntryDisposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If Not SageConnection1.IsDisposed Then SageConnection1.Dispose()
+        If Not CompanySelection1.IsDisposed Then CompanySelection1.Dispose()
+    End Sub
+
 End Class
 End Namespace
