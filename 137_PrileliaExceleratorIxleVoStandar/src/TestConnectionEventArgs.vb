@@ -16,7 +16,7 @@ Public NotInheritable Class TestConnectionEventArgs
     ''' </summary>
     Private _ErrorDescription As String
 
-    Private _DBConnectionDetails As DBConnectionDetails
+    Private _DBConnectionDetails As New DBConnectionDetails
 
 #End Region
 
