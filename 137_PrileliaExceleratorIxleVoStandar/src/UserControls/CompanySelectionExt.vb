@@ -99,6 +99,10 @@ Public Class CompanySelectionExt
 
 
     Protected Overrides Sub CmdOKClick(ByVal sender As Object, ByVal e As System.EventArgs)
+        If _connSection Is Nothing Then
+            MessageBox.Show("Connections file is not loaded.")
+            Exit Sub
+        End If
         Dim company As ExcelCompaniesDTO = TryCast(Me.cmbCompany.SelectedItem, ExcelCompaniesDTO)
         ' No selection, or an item that is not an ExcelCompaniesDTO, stops here. Nothing is saved
         ' and OKHandler is not called.
@@ -120,6 +124,10 @@ Public Class CompanySelectionExt
     ''' Calls TestHandler directly, so this control does not need TestConnectionHandler.
     ''' </summary>
     Protected Overrides Sub CmdTestClick(ByVal sender As Object, ByVal e As System.EventArgs)
+        If _connSection Is Nothing Then
+            MessageBox.Show("Connections file is not loaded.")
+            Exit Sub
+        End If
         Call TestHandler()
     End Sub
 
