@@ -101,8 +101,8 @@ Public Class DBDetailsEntry
                 Me.lblUserName.Text = "SQL-User"
                 Me.lblServerName.Text = "Server"
                 Me.txtDatabase.Enabled = True
-                Me.txtDBUserName.Enabled = True
-                Me.txtPassword.Enabled = True
+                Me.txtDBUserName.Enabled = Not chkUseTrusted.Checked
+                Me.txtPassword.Enabled = Not chkUseTrusted.Checked
                 chkUseTrusted.Enabled = True
 
             Case OracleDBName
@@ -111,6 +111,7 @@ Public Class DBDetailsEntry
                 Me.txtDatabase.Enabled = True
                 Me.txtDBUserName.Enabled = True
                 Me.txtPassword.Enabled = True
+                chkUseTrusted.CheckState = CheckState.Unchecked
                 chkUseTrusted.Enabled = False
 
         End Select
