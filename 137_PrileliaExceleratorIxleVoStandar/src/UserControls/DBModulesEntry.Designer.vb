@@ -46,7 +46,7 @@ Partial Class DBModulesEntry
         'lblModules
         '
         Me.lblModules.AutoSize = True
-        Me.lblModules.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.lblModules.Dock = System.Windows.Forms.DockStyle.Top
         Me.lblModules.Font = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.lblModules.Location = New System.Drawing.Point(0, 0)
         Me.lblModules.Margin = New System.Windows.Forms.Padding(4, 0, 4, 0)
