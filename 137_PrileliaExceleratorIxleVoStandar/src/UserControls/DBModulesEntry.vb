@@ -53,7 +53,7 @@ Public Class DBModulesEntry
             lDB = Nothing
         Next
 
-        Me.Height = TableLayoutPanel1.Height
+        Me.Height = TableLayoutPanel1.Top + TableLayoutPanel1.Height
     End Sub
 
 End Class
