@@ -148,6 +148,14 @@ Public Class SageConnectionEntry
     End Sub
 
     Private _modulesAdded As Boolean = False
+    Private _boundSageConn As SageConnectionConfig
+
+    Private Sub SageConnectionEntryDisposed(sender As Object, e As EventArgs) Handles MyBase.Disposed
+        If _boundSageConn IsNot Nothing Then
+            RemoveHandler _boundSageConn.PropertyChanged, AddressOf PropertyChanged
+            _boundSageConn = Nothing
+        End If
+    End Sub
 
     Public Sub BindToSageConnection(sageConn As SageConnectionConfig)
 
@@ -157,7 +165,11 @@ Public Class SageConnectionEntry
         txtSQLOwner.DataBindings.Clear()
         txtSQLOwner.DataBindings.Add("Text", sageConn, "SQLOwner")
 
+        If _boundSageConn IsNot Nothing Then
+            RemoveHandler _boundSageConn.PropertyChanged, AddressOf PropertyChanged
+        End If
         AddHandler sageConn.PropertyChanged, AddressOf PropertyChanged
+        _boundSageConn = sageConn
 
         With DbModules1
 
@@ -186,6 +198,7 @@ Public Class SageConnectionEntry
             Next
         End With
         _modulesAdded = True
+        SetShowAdvanced()
         ' Called directly because SetShowAdvanced may leave Checked unchanged, and then
         ' CheckedChanged never fires to update the rows.
         SetRowsStatus()
