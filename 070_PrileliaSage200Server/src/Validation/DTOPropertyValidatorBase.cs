@@ -136,14 +136,23 @@ namespace Prilelia.Sage200.Server.Validation
         /// </summary>
         protected bool LengthValidationUsingTransactionLevel(MetaDataDefinition def, int currentLevel, T busObj, IDictionary<string, PropertyInfo> childObjectExistCollection)
         {
-            var isValid = ValidateObjectLength(busObj, def.Where(f => f.TransactionLevel == currentLevel && f.DataLength > 0).ToList(), (IBusinessObjectWithSource)busObj);
-            var childList = ContainChildList((IBusinessObjectWithSource)busObj, childObjectExistCollection);
+            return LengthValidationUsingTransactionLevel(def, currentLevel, busObj, (IBusinessObjectWithSource)busObj, childObjectExistCollection);
+        }
+
+        /// <summary>
+        /// busObj receives the messages and objectToValidate is where values are read: the same
+        /// object at the top level, a child (of any DTO class) below it.
+        /// </summary>
+        private bool LengthValidationUsingTransactionLevel(MetaDataDefinition def, int currentLevel, T busObj, IBusinessObjectWithSource objectToValidate, IDictionary<string, PropertyInfo> childObjectExistCollection)
+        {
+            var isValid = ValidateObjectLength(busObj, def.Where(f => f.TransactionLevel == currentLevel && f.DataLength > 0).ToList(), objectToValidate);
+            var childList = ContainChildList(objectToValidate, childObjectExistCollection);
             if (childList == null) return isValid;
-            foreach (T childObj in (IEnumerable)childList.GetValue(busObj, null))
+            foreach (IBusinessObjectWithSource childObj in (IEnumerable)childList.GetValue(objectToValidate, null))
             {
                 // The non-short-circuit & makes every child be validated and report its messages,
                 // even after an earlier failure.
-                isValid = LengthValidationUsingTransactionLevel(def, currentLevel + 1, childObj, childObjectExistCollection) & isValid;
+                isValid = LengthValidationUsingTransactionLevel(def, currentLevel + 1, busObj, childObj, childObjectExistCollection) & isValid;
             }
             return isValid;
         }
