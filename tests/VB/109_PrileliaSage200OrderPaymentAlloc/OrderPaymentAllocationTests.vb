@@ -67,6 +67,23 @@ Namespace OrderPaymentAllocationServer
         End Sub
 
         <Fact>
+        Public Sub APaymentThatCompletesEarlierOnesMarksTheOrderFullyPaid()
+            Dim number = PostOrder("ABB001")
+            Using container = SageScope.Build(New StandardObjectBindings())
+                Dim api = SageScope.Api(Of IOrderPaymentAllocationAPI)(container)
+                Dim first = api.Save(Payments(Payment(number, 4D)))
+                Assert.True(first.ErrorList.Count = 0, SageScope.Errors(first))
+                Dim total = New SOPOrders().Single(Function(o) o.DocumentNo = number).TotalGrossValueIncSett
+
+                Dim saved = api.Save(Payments(Payment(number, total - 4D)))
+
+                Assert.True(saved.ErrorList.Count = 0, SageScope.Errors(saved))
+                Dim order = New SOPOrders().Single(Function(o) o.DocumentNo = number)
+                Assert.Equal(New Object() {total, SOPOrderPaymentTypeEnum.Full}, {order.PaymentValue, order.PaymentType})
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub PaymentForAnInvoicedOrderIsAllocatedToItsInvoice()
             Dim number = PostOrder("BRO001")
             ' Invoiced in Sage itself.
