@@ -32,7 +32,7 @@ Namespace IxleVoCommon
             Assert.Equal(CShort(12), keys.GetShort("LASTPERIOD"))
             Assert.False(keys.GetBool("PR_INSTAL"))
             Assert.True(keys.GetBool("NOSUCHKEY", True))
-            Assert.Throws(Of SystemKeyMissingException)(Sub() keys.GetString("NOSUCHKEY"))
+            Assert.Equal("System key:NOSUCHKEY not found", Assert.Throws(Of SystemKeyMissingException)(Sub() keys.GetString("NOSUCHKEY")).Message)
             ' Only YES or NO are booleans, whatever default is given.
             Assert.Throws(Of SystemKeyException)(Sub() keys.GetBool("NLBASECURR", False))
 
@@ -49,6 +49,8 @@ Namespace IxleVoCommon
             Assert.False(projects.DA0370)
             keys.CreateKey("CODDA1170", "YES", "")
             Assert.Throws(Of ProjectNotAllowedException)(Function() projects.DA1170)
+            keys.CreateKey("CODDA1484", "YES", "")
+            Assert.True(projects.DA1484)
             ' Mandatory on the 1000 edition without asking the keys.
             config.IsSage1000 = True
             Assert.True(projects.DA0370)
