@@ -21,7 +21,7 @@ namespace Prilelia.API.Common.MetaData
         public static int MetaDataExtractedCount;
 
         /// <summary>
-        /// Cache of metadata definitions, keyed by DTO type name.
+        /// Cache of metadata definitions, keyed by full DTO type name.
         /// </summary>
         private static Dictionary<string, MetaDataDefinition> _attrCache = new Dictionary<string, MetaDataDefinition>();
 
@@ -34,12 +34,12 @@ namespace Prilelia.API.Common.MetaData
         public static MetaDataDefinition GetDTOInformation(Type type, Action<MetaDataDefinition> addAdditionalFields = null)
         {
             // get the values from cache
-            if (_attrCache.ContainsKey(type.Name))
+            if (_attrCache.ContainsKey(type.FullName))
             {
                 // A cached definition is returned as it is, so addAdditionalFields runs only on
                 // the call that builds the entry and is ignored on every later hit for the same
                 // type name.
-                return _attrCache[type.Name];
+                return _attrCache[type.FullName];
             }
 
             MetaDataDefinition mdObjectResult = new MetaDataDefinition();
@@ -49,7 +49,7 @@ namespace Prilelia.API.Common.MetaData
             ExtractDTOInformation(mdObjectResult, type, 0);
             // The entry is cached before addAdditionalFields runs. The callback changes that same
             // instance, so the extra fields also end up in the cached definition.
-            _attrCache.Add(type.Name, mdObjectResult);
+            _attrCache.Add(type.FullName, mdObjectResult);
 
             // add additional custom fields if needed
             if (addAdditionalFields != null)
@@ -70,17 +70,17 @@ namespace Prilelia.API.Common.MetaData
         public static MetaDataDefinition GetDTOInformation(Type type, Dictionary<string, int> modifyArraySizes)
         {
             // get the values from cache
-            if (_attrCache.ContainsKey(type.Name))
+            if (_attrCache.ContainsKey(type.FullName))
             {
                 // This overload shares its cache with the other one. When an entry already exists
                 // for the type name, modifyArraySizes has no effect.
-                return _attrCache[type.Name];
+                return _attrCache[type.FullName];
             }
 
             MetaDataDefinition mdObjectResult = new MetaDataDefinition();
             MetaDataExtractedCount++;
             ExtractDTOInformation(mdObjectResult, type, 0, "", modifyArraySizes);
-            _attrCache.Add(type.Name, mdObjectResult);
+            _attrCache.Add(type.FullName, mdObjectResult);
 
             return mdObjectResult;
         }

@@ -20,11 +20,10 @@ Namespace MetaData
             Dim retVal As MetaDataDefinition
             Dim list As New Dictionary(Of String, MetaDataField)
 
-            ' The cache is keyed by the simple type name, not the full name, so two types with the
-            ' same Name in different namespaces share the first definition extracted under that
-            ' name.
-            If (_attrCache.ContainsKey(type.Name) = True) Then
-                retVal = _attrCache(type.Name)
+            ' The cache is keyed by the full type name, so types with the same Name in different
+            ' namespaces get separate entries.
+            If (_attrCache.ContainsKey(type.FullName) = True) Then
+                retVal = _attrCache(type.FullName)
             Else
                 retVal = New MetaDataDefinition
                 ' This counts cache misses, and so how many definitions have actually been built.
@@ -32,7 +31,7 @@ Namespace MetaData
                 Call DTOUtils.ExtractDTOInformation(retVal, type, 0)
                 ' The definition is cached only after extraction completes. If extraction throws,
                 ' nothing is cached and the next call tries again.
-                _attrCache.Add(type.Name, retVal)
+                _attrCache.Add(type.FullName, retVal)
             End If
 
             Return retVal
@@ -44,13 +43,13 @@ Namespace MetaData
 
             ' When the type is already cached, modifyArraySizes is not applied. Sizes only take
             ' effect on the first extraction for that name, or after ClearCache.
-            If (_attrCache.ContainsKey(type.Name) = True) Then
-                retVal = _attrCache(type.Name)
+            If (_attrCache.ContainsKey(type.FullName) = True) Then
+                retVal = _attrCache(type.FullName)
             Else
                 retVal = New MetaDataDefinition
                 MetaDataExtractedCount += 1
                 Call DTOUtils.ExtractDTOInformation(retVal, type, 0, "", modifyArraySizes)
-                _attrCache.Add(type.Name, retVal)
+                _attrCache.Add(type.FullName, retVal)
             End If
 
             Return retVal
