@@ -161,15 +161,14 @@ Namespace MetaData
         End Function
 
         ''' <summary>
-        ''' Keyed by Type.Name only, so types with the same simple name in different namespaces
-        ''' share one entry for the life of this instance.
+        ''' Keyed by type, and kept for the life of this instance.
         ''' </summary>
         Private _typePropertiesCache As New Dictionary(Of String, List(Of PropertyInfo))
         Private Function GetCachedProperties(ByVal type As Type) As List(Of PropertyInfo)
             Dim ret As List(Of PropertyInfo) = Nothing
-            If Not _typePropertiesCache.TryGetValue(type.Name, ret) Then
+            If Not _typePropertiesCache.TryGetValue(type.FullName, ret) Then
                 ret = type.GetProperties.ToList
-                _typePropertiesCache.Add(type.Name, ret)
+                _typePropertiesCache.Add(type.FullName, ret)
             End If
             Return ret
         End Function

@@ -249,14 +249,13 @@ Public Class DTOPropertyValidator(Of T As IBusinessObjectWithSource)
     'Dictionary to cache type properties
     Private ReadOnly _typePropertiesCache As New Dictionary(Of String, List(Of PropertyInfo))
     ''' <summary>
-    ''' The cache is keyed by simple type name and kept for the validator's lifetime, so two types
-    ''' with the same name share one property list.
+    ''' The cache is keyed by type and kept for the validator's lifetime.
     ''' </summary>
     Private Function GetCachedProperties(ByVal type As Type) As List(Of PropertyInfo)
         Dim properties As List(Of PropertyInfo) = Nothing
-        If Not _typePropertiesCache.TryGetValue(type.Name, properties) Then
+        If Not _typePropertiesCache.TryGetValue(type.FullName, properties) Then
             properties = type.GetProperties().ToList()
-            _typePropertiesCache.Add(type.Name, properties)
+            _typePropertiesCache.Add(type.FullName, properties)
         End If
         Return properties
     End Function
