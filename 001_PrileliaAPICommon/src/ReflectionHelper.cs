@@ -8,8 +8,8 @@ namespace Prilelia.API.Common
     {
         /// <summary>
         /// The first name segment stands for obj itself and is skipped. For example,
-        /// "Order.Rule.Name" returns obj.Rule.Name, and a single segment returns obj. A missing
-        /// property or a null in the middle of the path throws.
+        /// "Order.Rule.Name" returns obj.Rule.Name, and a single segment returns obj. A null in the
+        /// middle of the path gives null; a missing property throws.
         /// </summary>
         public static object GetObjectFromNestedProperty(this object obj, string nestedPropertyName)
         {
@@ -20,6 +20,7 @@ namespace Prilelia.API.Common
 
             for (var i = 1; i <= owningPropertyNames.Length -1 ; i++)
             {
+                if (owner == null) return null;
                 owner = owner.GetType().GetProperty(owningPropertyNames[i]).GetValue(owner, null);
             }
             return owner;

@@ -196,7 +196,7 @@ namespace Prilelia.Sage200.Server.Validation
                 objValue = ReflectionHelper.GetObjectFromNestedProperty(objectToValidate, mdf.KeyRoot);
                 // Single throws unless the nested object has exactly one property with the field's
                 // name.
-                var value = GetCachedProperties(objValue.GetType()).Where(pi => pi.Name == mdf.Name).Single().GetValue(objValue, null);
+                var value = objValue == null ? null : GetCachedProperties(objValue.GetType()).Where(pi => pi.Name == mdf.Name).Single().GetValue(objValue, null);
                 if (!ValidateLength(busObj, value, mdf, sourceID)) isValid = false;
                 if (!ValidateMandatory(busObj, value, mdf, sourceID)) isValid = false;
                 if (!ValidateReadOnly(busObj, value, mdf, sourceID)) isValid = false;

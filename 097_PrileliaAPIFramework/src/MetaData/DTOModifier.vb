@@ -112,6 +112,8 @@ Namespace MetaData
                 ' KeyRoot can point further down the tree, so the property is looked up and
                 ' cleared on the nested object it leads to rather than on objectToValidate.
                 value = Validation.ReflectionHelper.GetObjectFromNestedProperty(objectToValidate, mdf.KeyRoot)
+                ' An unset nested object has nothing to clear.
+                If value Is Nothing Then Continue For
 
                 'Get the property from the object for the actual validation
                 Dim propertyCollection = From p In GetCachedProperties(value.GetType)
