@@ -86,6 +86,10 @@ Namespace APIFramework
             Assert.Equal({"No account for amount -3", "Amount -3 must be positive"}, errors.Select(Function(e) e.Description))
             Assert.All(errors, Sub(e) Assert.Equal("Line 2", e.Context))
             Assert.All(errors, Sub(e) Assert.Equal(4, e.SourceId))
+
+            ' Only the account check fails: the critical amount check passes, so no critical failure.
+            Assert.False(group.Validate(New PostingLineDTO() With {.Amount = 5}, api.ValidationErrors))
+            Assert.False(group.CriticalValidatorFailed)
         End Sub
 
     End Class
