@@ -120,25 +120,33 @@ Public Class DTOPropertyValidatorBase(Of T As BusinessDTO)
                                                currentLevel As Integer,
                                                busObj As T,
                                                childObjectExistCollection As IDictionary(Of String, System.Reflection.PropertyInfo)) As Boolean
+    Return LengthValidationUsingTransactionLevel(def, currentLevel, busObj, busObj, childObjectExistCollection)
+  End Function
+
+  Private Function LengthValidationUsingTransactionLevel(def As MetaDataDefinition,
+                                               currentLevel As Integer,
+                                               busObj As T,
+                                               objectToValidate As IBusinessObjectWithSource,
+                                               childObjectExistCollection As IDictionary(Of String, System.Reflection.PropertyInfo)) As Boolean
 
     ' Only fields at this level with DataLength above zero are checked, so mandatory and read-only
     ' rules on fields without a length are not applied here.
     Dim validLengths As Boolean = ValidateObjectLength(busObj,
                                                    (From f In def Where f.TransactionLevel = currentLevel AndAlso f.DataLength > 0 Select f).ToList(),
-                                                   busObj)
+                                                   objectToValidate)
 
 
     ' Only the first list-flagged property of each type is followed. Its items are checked at the
     ' next level down.
-    Dim pi = ContainChildList(busObj, childObjectExistCollection)
+    Dim pi = ContainChildList(objectToValidate, childObjectExistCollection)
     If pi Is Nothing Then
       Return validLengths
     Else
-      Dim ox As System.Collections.IEnumerable = pi.GetValue(busObj, Nothing)
+      Dim ox As System.Collections.IEnumerable = pi.GetValue(objectToValidate, Nothing)
       For Each o As IBusinessObjectWithSource In ox
-        ' Every child is checked even after a failure, so all messages are collected. Each child
-        ' must be of type T for the cast.
-        validLengths = If(LengthValidationUsingTransactionLevel(def, currentLevel + 1, CType(o, T), childObjectExistCollection) = True, validLengths, False)
+        ' Every child is checked even after a failure, so all messages are collected. The
+        ' messages go to busObj; the values are read from the child, whatever its class.
+        validLengths = If(LengthValidationUsingTransactionLevel(def, currentLevel + 1, busObj, o, childObjectExistCollection) = True, validLengths, False)
       Next
     End If
 
