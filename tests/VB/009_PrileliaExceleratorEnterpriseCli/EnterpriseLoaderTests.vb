@@ -108,6 +108,20 @@ Namespace EnterpriseClients
             Assert.Equal({"PO Receipts", "Price Lists", "Stock", "Suppliers"}, modules.OrderBy(Function(m) m))
             Assert.Equal(("DEMO", "TRAIN"), (first, picked))
         End Sub
+
+        ''' <summary>With only the ribbon shown, the log-in still swaps Login for Logout and shows the companies.</summary>
+        <Fact>
+        Public Sub WithTheCommandBarHiddenTheRibbonStillOffersLogoutAndTheCompanies()
+            Dim commandBar = _started.Addin.ComponentsOf(Of ADXCommandBar)().Single(Function(c) c.GetType() Is GetType(ADXCommandBar))
+            commandBar.Visible = False
+            LogIn("CLERK", "clerk")
+            Dim shown = (_started.Control(Of ADXRibbonButton)("Login").Visible, _started.Control(Of ADXRibbonButton)("Logout").Visible,
+                         _started.Control(Of ADXRibbonCustomDropDown)("Select Sage company").Visible)
+            _started.Control(Of ADXRibbonButton)("Logout").PerformClick()
+            commandBar.Visible = True
+
+            Assert.Equal((False, True, True), shown)
+        End Sub
     End Class
 
 End Namespace
