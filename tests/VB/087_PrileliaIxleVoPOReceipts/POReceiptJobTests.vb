@@ -125,4 +125,32 @@ Namespace IxleVoPOReceipts
             Assert.Equal("5 -5", _company.Scalar("select group_concat(amount_posted order by account separator ' ') from stnlmovm where tranaction_ref = 'G00001'"))
         End Sub
     End Class
+
+    ''' <summary>The same receipt saved where a comma is the decimal mark, on a company of its own.</summary>
+    <Collection("IxleVo company")>
+    Public Class POReceiptCommaCultureTests
+        Implements IClassFixture(Of POReceiptsCompany)
+
+        Private ReadOnly _company As POReceiptsCompany
+
+        Public Sub New(company As POReceiptsCompany)
+            _company = company
+            _company.Licence.Licensed(True)
+        End Sub
+
+        <Fact>
+        Public Sub AReceiptWithAFractionalCostIsSavedUnderADecimalCommaCulture()
+            Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Dim receipts = POReceiptJobTests.Batch("S001", "PO0001", 1, 2)
+            Try
+                _company.GetObject(Of IPOReceiptsAPI)("POReceiptsAPI").Save(receipts)
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
+
+            Assert.Empty(receipts.ErrorList)
+            Assert.Equal("6 2.5", _company.Scalar("select concat(tran_recd_qty, ' ', local_expect_cost) from podetm where order_no = 'PO0001'"))
+        End Sub
+    End Class
 End Namespace
