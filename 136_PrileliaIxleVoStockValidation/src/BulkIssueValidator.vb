@@ -18,7 +18,7 @@ Public Class BulkIssueValidator
 			End If
 
 			If objectToValidate.BulkItem.TrimEnd <> "Y" _
-				AndAlso objectToValidate.BulkItem <> "N" Then
+				AndAlso objectToValidate.BulkItem.TrimEnd <> "N" Then
 
 				AddMessage("BulkIssueValidatorException.InvalidBulkIssue")
 				Return False
