@@ -13,8 +13,8 @@ Public Class DespatchUnitUseValidator
 
 			If Not String.IsNullOrWhiteSpace(objectToValidate.DespatchUnitUse) Then
 				If objectToValidate.DespatchUnitUse.TrimEnd <> "P" _
-					AndAlso objectToValidate.DespatchUnitUse <> "D" _
-					AndAlso objectToValidate.DespatchUnitUse <> "B" Then
+					AndAlso objectToValidate.DespatchUnitUse.TrimEnd <> "D" _
+					AndAlso objectToValidate.DespatchUnitUse.TrimEnd <> "B" Then
 
 					AddMessage("DespatchUnitUseValidatorException.InvalidDespatchUnitUse")
 					Return False
