@@ -26,8 +26,8 @@ Public Class TracebilityValidator
                 objectToValidate.BatchTraceability = "N"
             Else
                 If objectToValidate.BatchTraceability.TrimEnd <> "F" _
-                    AndAlso objectToValidate.BatchTraceability <> "N" _
-                    AndAlso objectToValidate.BatchTraceability <> "B" Then
+                    AndAlso objectToValidate.BatchTraceability.TrimEnd <> "N" _
+                    AndAlso objectToValidate.BatchTraceability.TrimEnd <> "B" Then
                     ' No message parameters are set here, so the message does not show the
                     ' rejected value.
                     AddMessage("TracebilityValidatorException.InvalidTracebility")
