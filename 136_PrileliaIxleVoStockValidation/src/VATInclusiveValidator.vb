@@ -24,7 +24,7 @@ Public Class VATInclusiveValidator
             ' which gets a default.
             If Not String.IsNullOrWhiteSpace(objectToValidate.VatInclusive) Then
                 If objectToValidate.VatInclusive.TrimEnd <> "Y" _
-                    AndAlso objectToValidate.VatInclusive <> "N" Then
+                    AndAlso objectToValidate.VatInclusive.TrimEnd <> "N" Then
                     AddMessage("VATInclusiveValidatorException.InvalidVATInclusive")
                     result = False
                 End If
