@@ -54,6 +54,16 @@ Namespace IxleVoStock
         End Sub
 
         <Fact>
+        Public Sub FlagsAndTolerancesPaddedWithTrailingSpacesValidate()
+            Dim item As New StockDTO() With {.Warehouse = "01", .Product = "WIDGET", .StandardCostFreeze = "Y ", .BulkItem = "N ",
+                .DespatchUnitUse = "D ", .BatchTraceability = "N ", .VatInclusive = "N ", .SourceId = 8}
+            item.StockEM.ProcessIndicator = "N "
+            item.StockEM.StatisticsIndicator = "N "
+            item.Stockxpg.DeliveryQtyTol = "5% "
+            Assert.Empty(_api.Validate(Amendment(item)))
+        End Sub
+
+        <Fact>
         Public Sub UnknownUnitIsReportedAgainstItsRow()
             Dim saved = _api.Save(Amendment(New StockDTO() With {.Warehouse = "01", .Product = "GADGET", .UnitCode = "CRATE", .SourceId = 4}))
             Assert.Contains(saved.ErrorList, Function(e) e.SourceId = 4 AndAlso e.MessageId = "StockUnitValidatorException.InvalidStockUnit")
