@@ -309,7 +309,7 @@ Namespace Stock
         ''' Results are cached per category with no expiry. After the first read, changes to
         ''' stnlrefm or stnlrfxm for that category are not seen until the cache is cleared.
         ''' </summary>
-        <Spring.Caching.CacheResult("NonExpiringCache", "'STNLXRefDTO.NLCategory=' + #NLCategory")> _
+        <Spring.Caching.CacheResult("NonExpiringCache", "'STNLXRefDTO.NLCategory=' + #nlCategory")> _
         Public Function GetStnlxRefDTO(ByRef nlCategory As String) As STNLXRefDTO Implements ISTNLXRefDAO.GetStnlxRefDTO
 
             Dim stnlrefmDTO As STNLXRefDTO
