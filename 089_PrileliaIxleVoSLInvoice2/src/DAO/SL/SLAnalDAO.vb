@@ -93,9 +93,9 @@ Namespace DAO.SL
                 With deleteParams
                     .Create.Name(BankAnalColumns.customer.ToString).Type(DbType.String).Value(If(customer, ""))
                     .Create.Name(BankAnalColumns.invoice.ToString).Type(DbType.String).Value(If(invoice, ""))
-                    ' The line number is bound as its plain decimal text with no padding, so 7
-                    ' becomes "7".
-                    .Create.Name(BankAnalColumns.line.ToString).Type(DbType.String).Value(CStr(lineNo))
+                    ' The line number is right-aligned to four characters, as Save's caller stores
+                    ' it, so 7 becomes "   7".
+                    .Create.Name(BankAnalColumns.line.ToString).Type(DbType.String).Value(lineNo.ToString().PadLeft(4))
                 End With
 
                 deleteSql = "delete " & FullTableName("slanalm") & " where customer = @customer and invoice= @invoice and line = @line"
