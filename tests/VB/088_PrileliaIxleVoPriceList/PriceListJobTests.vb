@@ -57,6 +57,18 @@ Namespace IxleVoPriceList
         End Sub
 
         <Fact>
+        Public Sub SalesPriceListOfSeveralProductsComesBackWithTheirDescriptions()
+            Dim list As New PriceListSOPDTO() With {.PriceList = "S2", .PriceListDescription = "Retail prices", .CurrencyCode = "GBP", .SourceId = 1}
+            list.PriceListDetailList.Add(New PriceListSOPDetailDTO() With {.ProductServiceCode = "WIDGET", .Price = 3.1, .SequenceNumber = "1", .SourceId = 10})
+            list.PriceListDetailList.Add(New PriceListSOPDetailDTO() With {.ProductServiceCode = "GADGET", .Price = 8.2, .SequenceNumber = "1", .SourceId = 11})
+            Dim batch As New PriceListArrayMainDTO()
+            batch.PriceListSOP.PriceListSOPList.Add(list)
+            Assert.Empty(_api.Save(batch).ErrorList)
+            Dim downloaded = _company.GetObject(Of IPriceListBrowseAPI)("PriceListBrowseAPI").GetSOPData("S2")
+            Assert.Equal({("GADGET", "Gadget"), ("WIDGET", "Widget")}, downloaded.PriceListDetailList.Select(Function(l) (l.ProductServiceCode, l.ProductDescription)).OrderBy(Function(l) l.ProductServiceCode))
+        End Sub
+
+        <Fact>
         Public Sub UnknownProductIsReportedAgainstItsLine()
             Dim errors = _api.Validate(PurchaseList("Q2", "WIDGET", "NOSUCH"))
             Dim warning = Assert.Single(errors)
