@@ -56,6 +56,15 @@ Namespace IxleVoSLInvoices
         End Sub
 
         <Fact>
+        Public Sub DownloadedInvoiceKeepsTheUserWhoEnteredIt()
+            Dim base = Batch("C001", "INV110", New Date(2026, 3, 12), ("100-4000", 50, "1"))
+            base.BatchList(0).SLInvoiceList(0).UserName = "CLERK1"
+            Assert.Empty(_api.Save(base).ErrorList)
+            Dim back = DirectCast(_api.GetDataforDownload(base.BatchList(0).BatchNo), SLInvoiceBatchDTO)
+            Assert.Equal("CLERK1", Assert.Single(back.SLInvoiceList).UserName.Trim())
+        End Sub
+
+        <Fact>
         Public Sub VATIsCalculatedWithoutSaving()
             Dim base = Batch("C001", "INV200", New Date(2026, 3, 12), ("100-4000", 80.35, "3"))
             base.DontSave = True
