@@ -93,12 +93,14 @@ Public Class POVHstDAO
                 Throw New DataException("Error saving povhstdm", expSave)
             End Try
 
-            sequenceNumber += 1
-            ' This caps the retries. Once the next number reaches 99999 a DataException is thrown
-            ' and no further insert is attempted.
-            If Not sequenceNumber < 99999 Then
-                'Throw App exception - there is a limit to the number of child povhstm lines
-                Throw New System.Data.DataException("No more sequence numbers available for povhstdm")
+            ' Only a duplicate key moves on. This caps the retries: once the next number reaches
+            ' 99999 a DataException is thrown and no further insert is attempted.
+            If Not recordSaved Then
+                sequenceNumber += 1
+                If Not sequenceNumber < 99999 Then
+                    'Throw App exception - there is a limit to the number of child povhstm lines
+                    Throw New System.Data.DataException("No more sequence numbers available for povhstdm")
+                End If
             End If
         Loop
     End Sub
