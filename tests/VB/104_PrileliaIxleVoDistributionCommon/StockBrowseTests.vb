@@ -36,5 +36,36 @@ Namespace IxleVoDistribution
             Assert.Equal({"01GADGET", "01WIDGET"}, items.Select(Function(i) i.StockCode))
             Assert.Equal("EACH", items(1).Unit)
         End Sub
+
+        ' The EC and expense rows of a stock item are written and read back on the demo layout
+        ' (version 6: warehouse and product columns).
+        <Fact>
+        Public Sub StockItemExtrasAreSavedAndReadBack()
+            Dim root As String = AppDomain.CurrentDomain.BaseDirectory
+            While Not File.Exists(Path.Combine(root, "scripts", "ixlevo-db.sh"))
+                root = Path.GetDirectoryName(root.TrimEnd(Path.DirectorySeparatorChar))
+            End While
+            Using reset = Process.Start(New ProcessStartInfo("bash", "scripts/ixlevo-db.sh reset") With {.WorkingDirectory = root, .UseShellExecute = False})
+                reset.WaitForExit()
+            End Using
+            Dim provider As New SageDBProvider(Spring.Data.Common.DbProviderFactory.GetDbProvider("TSqlOnMariaDb")) With {
+                .ConnectionString = "Server=" & Path.Combine(root, "build", "ixlevo-db", "mysqld.sock") & ";Database=ixlevo;User ID=ixlevo;Password=ixlevo"}
+            Dim template As New Spring.Data.Generic.AdoTemplate(provider) With {.DataReaderWrapperType = GetType(Prilelia.API.Framework.Data.NullMappingDataReader)}
+            Dim config As New SageConfig() With {.Policy = New SystemKeyDAO() With {.AdoTemplate = template}}
+            Dim stockem = DirectCast(Activator.CreateInstance(GetType(StockEMDAO), True), StockEMDAO)
+            Dim stprex = DirectCast(Activator.CreateInstance(GetType(STPRExDAO), True), STPRExDAO)
+            For Each dao As SageBaseDAO In {stockem, stprex}
+                dao.AdoTemplate = template
+                dao.SageConfig = config
+                dao.SageCompanyCache = New SageCompanyCache()
+            Next
+
+            stockem.InsertRow(New Prilelia.IxleVo.Distribution.Types.DTO.StockEMDTO With {
+                .Warehouse = "01", .Product = "WIDGET", .StatisticsIndicator = "S", .ProcessIndicator = "P",
+                .CommodityCode = "84719000", .SizeSupplementaryUnts = "1", .CountryOrigin = "GB", .WeightKg = "2.5"})
+            Assert.Equal("2.5", stockem.GetData("01", "WIDGET").WeightKg)
+            Assert.True(stprex.InsertRow(New Prilelia.IxleVo.Distribution.Types.ST.STPRExDTO With {
+                .Warehouse = "01", .Product = "WIDGET", .ExpenseCode = "EXP1"}))
+        End Sub
     End Class
 End Namespace
