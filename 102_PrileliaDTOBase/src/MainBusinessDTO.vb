@@ -168,6 +168,7 @@ Public MustInherit Class MainBusinessDTO
         _itemsAdded = 0
         _itemsUpdated = 0
         _validItems = 0
+        If Children Is Nothing Then Return
         For Each businessDTO As BusinessDTO In Children
             ' A saved new item counts as added and a saved existing item as updated, so each
             ' saved child is counted once.
