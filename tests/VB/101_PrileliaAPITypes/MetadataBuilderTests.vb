@@ -26,6 +26,14 @@ Namespace APITypes
         Public Property Lines As Integer
     End Class
 
+    Public Class StatusAccountDTO
+        Inherits AccountDTO
+        <DTOField("Balance", 10)>
+        Public Shadows Property Balance As String
+        <DTOField("Status", 1)>
+        Public Property Status As DayOfWeek?
+    End Class
+
     Public Class MetadataBuilderTests
 
         Private Shared Function Field(definition As MetaDataDefinition, name As String) As MetaDataField
@@ -57,5 +65,27 @@ Namespace APITypes
             Assert.Throws(Of SubListTypeException)(Sub() builder.GetDTOInformation(GetType(BadSubListDTO)))
         End Sub
 
+        ' Metadata is built per type: a same-named DTO of another namespace, a shadowed property
+        ' and a nullable enum each get their own field.
+        <Fact>
+        Public Sub EachTypeGetsItsOwnFields()
+            Dim builder As New AttributeBasedMetadataBuilder()
+            Assert.NotNull(Field(builder.GetDTOInformation(GetType(AccountDTO)), "Balance"))
+            Dim ledgerAccount = builder.GetDTOInformation(GetType(Ledger.AccountDTO))
+            Assert.NotNull(Field(ledgerAccount, "Currency"))
+            Assert.Null(Field(ledgerAccount, "Balance"))
+            Dim status = builder.GetDTOInformation(GetType(StatusAccountDTO))
+            Assert.Equal(PropertyType.Enum, Field(status, "Status").PropertyType)
+        End Sub
+
     End Class
+End Namespace
+
+Namespace APITypes.Ledger
+
+    Public Class AccountDTO
+        <DTOField("Currency", 3)>
+        Public Property Currency As String
+    End Class
+
 End Namespace
