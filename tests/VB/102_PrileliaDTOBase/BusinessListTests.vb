@@ -33,5 +33,14 @@ Namespace DTOBase
             Assert.Empty(New JournalLineDTO().GetMainDTOs())
         End Sub
 
+        ' A document whose type keeps the base Children (Nothing) has no saved children to count.
+        <Fact>
+        Public Sub TotalsOfADocumentWithoutChildrenAreZero()
+            Dim journal As New JournalDTO()
+            Assert.Equal((0, 0), journal.Totals())
+            journal.CalculateTotals()
+            Assert.Equal(0, journal.ItemsAdded + journal.ItemsUpdated + journal.ValidItems)
+        End Sub
+
     End Class
 End Namespace
