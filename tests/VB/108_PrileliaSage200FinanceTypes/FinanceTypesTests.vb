@@ -25,6 +25,16 @@ Namespace Sage200FinanceTypes
             Assert.False(taxSettlement.CreateOrDebits.HasFlag(CreditsOrDebitsEnum.Debits))
         End Sub
 
+        ' A service host or client channel describes the contract first; overloads need their
+        ' own operation names there.
+        <Fact>
+        Public Sub ContractsWithOverloadsCanBeDescribed()
+            For Each contract In {GetType(Prilelia.Sage200.Finance.Types.INominalReconciliationAPI), GetType(Prilelia.Sage200.Finance.Types.IStockTransfersAPI),
+                                  GetType(Prilelia.Sage200.Finance.Types.PriceList.ISupplierPriceListAPI)}
+                Assert.NotEmpty(System.ServiceModel.Description.ContractDescription.GetContract(contract).Operations)
+            Next
+        End Sub
+
     End Class
 
 End Namespace
