@@ -83,12 +83,9 @@ Namespace MetaData
           metaDataField.Name = expression.Member.Name
           ' Throws if the member is a field rather than a property.
           Dim memberType = DirectCast(expression.Member, Reflection.PropertyInfo).PropertyType
-          ' Generic types map by their first type argument, so Nullable(Of Integer) maps as Int32.
-          If memberType.IsGenericType Then
-            metaDataField.PropertyType = Types.Utils.PropertyNameToDataType(memberType.GetGenericArguments()(0).Name)
-          Else
-            metaDataField.PropertyType = Types.Utils.PropertyNameToDataType(memberType.Name)
-          End If
+          ' Generic types map by their first type argument, so Nullable(Of Integer) maps as Int32,
+          ' and an enum, nullable or not, maps as Enum.
+          metaDataField.PropertyType = Types.Utils.PropertyToDataType(memberType)
         ElseIf String.IsNullOrWhiteSpace(metaDataField.KeyRoot) Then
           metaDataField.KeyRoot = expression.Member.Name
         Else
