@@ -113,14 +113,8 @@ namespace Prilelia.API.Common.MetaData
                 // InvalidCastException here.
                 var typeProperty = ((System.Reflection.PropertyInfo)(expression.Member)).PropertyType;
                 // For generic types such as Nullable<int> or List<T> the data type comes from the
-                // first type argument.
-                if(typeProperty.IsGenericType){
-                    metaDataField.PropertyType = Prilelia.API.Types.Utils.PropertyNameToDataType(typeProperty.GetGenericArguments()[0].Name);
-                }
-                else
-                {
-                    metaDataField.PropertyType = Prilelia.API.Types.Utils.PropertyNameToDataType(typeProperty.Name);
-                }
+                // first type argument; an enum, nullable or not, maps as Enum.
+                metaDataField.PropertyType = Prilelia.API.Types.Utils.PropertyToDataType(typeProperty);
             }
             else if (String.IsNullOrWhiteSpace(metaDataField.KeyRoot)) 
             {
