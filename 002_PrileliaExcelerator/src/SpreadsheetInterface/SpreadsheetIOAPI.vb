@@ -2468,7 +2468,7 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
     ''' </summary>
     Private Class PropertyCache
 
-        Private _typePropInfo As New Dictionary(Of String, Dictionary(Of String, Reflection.PropertyInfo))
+        Private _typePropInfo As New Dictionary(Of Type, Dictionary(Of String, Reflection.PropertyInfo))
 
         Public Function GetProperty(objType As Type, propName As String) As Reflection.PropertyInfo
             Dim propInf As Reflection.PropertyInfo = Nothing
@@ -2478,12 +2478,12 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
 
         Public Function GetProperties(objType As Type) As Dictionary(Of String, Reflection.PropertyInfo)
             Dim props As Dictionary(Of String, Reflection.PropertyInfo) = Nothing
-            ' The key is Type.Name, the short name without namespace.
-            If Not _typePropInfo.TryGetValue(objType.Name, props) Then
+            ' The key is the Type, so same-named types of other namespaces are kept apart.
+            If Not _typePropInfo.TryGetValue(objType, props) Then
                 ' ToDictionary throws ArgumentException when two public properties share a name,
                 ' as overloaded Item indexers do.
                 props = objType.GetProperties().ToDictionary(Function(propInf) propInf.Name)
-                _typePropInfo.Add(objType.Name, props)
+                _typePropInfo.Add(objType, props)
             End If
             Return props
         End Function
