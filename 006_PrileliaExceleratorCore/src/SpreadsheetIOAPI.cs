@@ -2220,12 +2220,11 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
     }
 
     /// <summary>
-    /// Caches properties by the short type name. Two types with the same Name but different
-    /// namespaces would share one entry.
+    /// Caches properties by type, so same-named types of other namespaces are kept apart.
     /// </summary>
     private class PropertyCache
     {
-        private readonly Dictionary<string, Dictionary<string, PropertyInfo>> _typePropInfo = new();
+        private readonly Dictionary<Type, Dictionary<string, PropertyInfo>> _typePropInfo = new();
 
         public PropertyInfo GetProperty(Type type, string propertyName)
         {
@@ -2238,10 +2237,10 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
         public Dictionary<string, PropertyInfo> GetProperties(Type type)
         {
             Dictionary<string, PropertyInfo> cachedInfo = null;
-            if (!_typePropInfo.TryGetValue(type.Name, out cachedInfo))
+            if (!_typePropInfo.TryGetValue(type, out cachedInfo))
             {
                 cachedInfo = type.GetProperties().ToDictionary(propInf => propInf.Name);
-                _typePropInfo.Add(type.Name, cachedInfo);
+                _typePropInfo.Add(type, cachedInfo);
             }
 
             return cachedInfo;
