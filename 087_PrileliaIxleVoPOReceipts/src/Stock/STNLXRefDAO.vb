@@ -266,7 +266,7 @@ Namespace Stock
             ' nl_category is trimmed directly, so it must not be null here.
             stnlrefomDTO.NLCategory = row("nl_category").trimend
 
-            stnlrefomDTO.POPBadGoods = APIUtils.StrBlkIfNull(row("st_badgoods_acc"))
+            stnlrefomDTO.POPBadGoods = APIUtils.StrBlkIfNull(row("st_badgoods_acc")).TrimEnd
 
             stnlrefomDTO.POPReceipts = APIUtils.StrBlkIfNull(row("po_recp_acc")).TrimEnd
 
@@ -309,7 +309,7 @@ Namespace Stock
         ''' Results are cached per category with no expiry. After the first read, changes to
         ''' stnlrefm or stnlrfxm for that category are not seen until the cache is cleared.
         ''' </summary>
-        <Spring.Caching.CacheResult("NonExpiringCache", "'STNLXRefDTO.NLCategory=' + #NLCategory")> _
+        <Spring.Caching.CacheResult("NonExpiringCache", "'STNLXRefDTO.NLCategory=' + #nlCategory")> _
         Public Function GetStnlxRefDTO(ByRef nlCategory As String) As STNLXRefDTO Implements ISTNLXRefDAO.GetStnlxRefDTO
 
             Dim stnlrefmDTO As STNLXRefDTO

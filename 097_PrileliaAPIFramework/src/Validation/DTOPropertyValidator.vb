@@ -166,10 +166,13 @@ Public Class DTOPropertyValidator(Of T As IBusinessObjectWithSource)
             ' A KeyRoot with a single segment means the object itself.
             value = GetObjectFromNestedProperty(objectToValidate, mdf.KeyRoot)
 
-            Dim cachedProperties As List(Of PropertyInfo) = GetCachedProperties(value.GetType())
+            Dim objValue As Object = Nothing
+            If value IsNot Nothing Then
+                Dim cachedProperties As List(Of PropertyInfo) = GetCachedProperties(value.GetType())
 
-            ' Exactly one property must carry the field's name, otherwise Single throws.
-            Dim objValue As Object = cachedProperties.Where(Function(pi) pi.Name = mdf.Name).Single().GetValue(value, Nothing)
+                ' Exactly one property must carry the field's name, otherwise Single throws.
+                objValue = cachedProperties.Where(Function(pi) pi.Name = mdf.Name).Single().GetValue(value, Nothing)
+            End If
             If Not ValidateLength(objValue, mdf, intSourceID) Then
                 ret = False
             End If
@@ -246,14 +249,13 @@ Public Class DTOPropertyValidator(Of T As IBusinessObjectWithSource)
     'Dictionary to cache type properties
     Private ReadOnly _typePropertiesCache As New Dictionary(Of String, List(Of PropertyInfo))
     ''' <summary>
-    ''' The cache is keyed by simple type name and kept for the validator's lifetime, so two types
-    ''' with the same name share one property list.
+    ''' The cache is keyed by type and kept for the validator's lifetime.
     ''' </summary>
     Private Function GetCachedProperties(ByVal type As Type) As List(Of PropertyInfo)
         Dim properties As List(Of PropertyInfo) = Nothing
-        If Not _typePropertiesCache.TryGetValue(type.Name, properties) Then
+        If Not _typePropertiesCache.TryGetValue(type.FullName, properties) Then
             properties = type.GetProperties().ToList()
-            _typePropertiesCache.Add(type.Name, properties)
+            _typePropertiesCache.Add(type.FullName, properties)
         End If
         Return properties
     End Function
@@ -298,6 +300,7 @@ Public Module ReflectionHelper
         Else
             Dim currentApexObject As Object = obj
             For index As Integer = 1 To propertiesArray.Length - 1
+                If currentApexObject Is Nothing Then Return Nothing
                 currentApexObject = currentApexObject.GetType().GetProperty(propertiesArray(index)).GetValue(currentApexObject, Nothing)
             Next
             Return currentApexObject
