@@ -5,7 +5,7 @@ Namespace MetaData
     Public Class PropertyCache
 
 #Region " Private member variables "
-        Private _typePropInfo As New Dictionary(Of String, Dictionary(Of String, PropertyInfo))
+        Private _typePropInfo As New Dictionary(Of Type, Dictionary(Of String, PropertyInfo))
 #End Region
 
 #Region " Public methods "
@@ -15,10 +15,9 @@ Namespace MetaData
         ''' </summary>
         Public Function GetProperty(ByVal type As Type, ByVal propertyName As String) As PropertyInfo
             Dim props As Dictionary(Of String, PropertyInfo) = Nothing
-            Dim typeKey As String = If(type.AssemblyQualifiedName, type.ToString())
-            If Not _typePropInfo.TryGetValue(typeKey, props) Then
+            If Not _typePropInfo.TryGetValue(type, props) Then
                 props = type.GetProperties().ToDictionary(Of String)(Function(propInf) propInf.Name)
-                _typePropInfo.Add(typeKey, props)
+                _typePropInfo.Add(type, props)
             End If
 
             Dim prop As PropertyInfo = Nothing

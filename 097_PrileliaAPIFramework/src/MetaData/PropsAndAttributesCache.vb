@@ -11,13 +11,12 @@ Namespace MetaData
     ''' </summary>
     Public Class PropsAndAttributesCache
 
-        Private _typePropertiesCache As New Dictionary(Of String, List(Of PropsAndAttributesDTO))
+        Private _typePropertiesCache As New Dictionary(Of Type, List(Of PropsAndAttributesDTO))
         Private _baseClassCache As New PropertyCache()
 
         Public Function GetCachedProperties(ByVal type As Type) As List(Of PropsAndAttributesDTO)
             Dim props As List(Of PropsAndAttributesDTO) = Nothing
-            Dim cacheKey As String = If(type.AssemblyQualifiedName, type.ToString())
-            If Not _typePropertiesCache.TryGetValue(cacheKey, props) Then
+            If Not _typePropertiesCache.TryGetValue(type, props) Then
                 props = New List(Of PropsAndAttributesDTO)
                 For Each propInf As PropertyInfo In type.GetProperties()
                     ' Inherited attributes are included, and only the first is used. Reflection
@@ -79,7 +78,7 @@ Namespace MetaData
                     End If
                     props.Add(New PropsAndAttributesDTO(propInf, fieldAttr))
                 Next propInf
-                _typePropertiesCache.Add(cacheKey, props)
+                _typePropertiesCache.Add(type, props)
             End If
             Return props
         End Function
