@@ -167,7 +167,6 @@ Public MustInherit Class CurrencyFactory : Inherits SageBusinessObject : Impleme
       .Year = ""
     End With
 
-    'bug 8181
     Return CreateNoConversion([base], "", [base], "", Nothing, "", False)
 
   End Function
@@ -205,7 +204,7 @@ Public MustInherit Class CurrencyFactory : Inherits SageBusinessObject : Impleme
         If CECurrency Is Nothing Then
           Throw New CurrencyMissingException("Currency not found", [base])
         Else
-          .DecimalPlaces = CECurrency.DecimalPlaces ' Currency conversion decimal places    ' Bug 4958 replace constant
+          .DecimalPlaces = CECurrency.DecimalPlaces ' Currency conversion decimal places
         End If
       End If
 
@@ -260,7 +259,7 @@ Public MustInherit Class CurrencyFactory : Inherits SageBusinessObject : Impleme
       If ce Is Nothing Then
         'if base currency/year doesn't exist
         If Not isReverse Then
-          Return Me.Create(currency, year, [base], type, spotDate, period, True) ' so try with reversed currency bug 3686
+          Return Me.Create(currency, year, [base], type, spotDate, period, True) ' so try with reversed currency
         Else
           Throw New CurrencyMissingException(curr)
         End If
@@ -298,7 +297,7 @@ Public MustInherit Class CurrencyFactory : Inherits SageBusinessObject : Impleme
 
       If rate Is Nothing Then
         If Not isReverse AndAlso CECurrencyDAO.GetData(currency, year, [base], type) IsNot Nothing Then
-          Return Me.Create(currency, year, [base], type, spotDate, period, True) ' so try with reversed currency bug 3686
+          Return Me.Create(currency, year, [base], type, spotDate, period, True) ' so try with reversed currency
         Else
           Throw New CurrencyRateMissingException(curr)
         End If
@@ -307,10 +306,9 @@ Public MustInherit Class CurrencyFactory : Inherits SageBusinessObject : Impleme
 
       'getcurrency_details for required currency
       .ConversionOperator = ce.ConversionOperator
-      .DecimalPlaces = ce.DecimalPlaces ' Currency conversion decimal places    ' Bug 4958 replace constant
+      .DecimalPlaces = ce.DecimalPlaces ' Currency conversion decimal places
       .ExchangeRate = rate.ExchangeRate.Value
 
-      'bug 1359
       If .IsReversed Then
         ' A reversed pair's rate is stated the other way round, so the operator is flipped: '/'
         ' becomes '*' and anything else becomes '/'. For example, a stored rate of 2 with '*' is
