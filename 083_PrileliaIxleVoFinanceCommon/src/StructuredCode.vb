@@ -16,7 +16,7 @@ Imports Prilelia.IxleVo.Common.Core
 Public Class StructuredCode : Inherits SageBusinessObject : Implements IStructuredCode
 
 
-  ' Bug 6176 trial to see if global default wildcard character of _ is ok
+  ' Trial to see if global default wildcard character of _ is ok
   Protected Overridable ReadOnly Property MaxCodeLength() As Short
     Get
       ' Structures whose total length, dashes included, is over this are rejected by
