@@ -111,7 +111,7 @@ Public Class VATAllocationService
         End If
         With vatDetails
             If ProjectConfig.DA0370 Then
-                'CESC-804: if ledger has no value (ie vat code applies to all ledgers) nothing to check 
+                'If ledger has no value (ie vat code applies to all ledgers) nothing to check 
                 If InStr(If(detailHdr.Batch.ModuleLedger = ModuleLedgerEnum.PL, "P", "R"), vatCodeData.Ledger) = 0 And vatCodeData.Ledger IsNot Nothing Then
                     Throw New InvalidLedgerIndicatorValidationException("This VAT Code " & .VatCode & " is not valid for this ledger.", .VatCode)
                 End If
@@ -121,7 +121,7 @@ Public Class VATAllocationService
             Dim invoiceBase = TryCast(detailHdr, InvoiceBaseDTO)
             Dim settlementDiscount As SettlementDiscountDTO
 
-            'CESC-1332 Russian Conf: Mark SDs as Discounted Before Date 
+            'Russian Conf: Mark SDs as Discounted Before Date 
             If Not SageConfig.GetBool("CESETTDISC") Then
                 If invoiceBase IsNot Nothing Then
                     settlementDiscount = invoiceBase.SettlementDiscount1
@@ -211,7 +211,7 @@ Public Class VATAllocationService
         'Add the item to the Detail.VATData Collection
         financialTransDetail.VATData.Add(vatDetails)
 
-        ' Add secondary vat code info if any - DA0442.
+        ' Add secondary vat code info if any.
         If Not String.IsNullOrWhiteSpace(vatCodeData.SecondVatCode) Then
             ' The second code is processed with primaryVATCode False, so it never overwrites
             ' the detail's VAT amount or percentage. A chain of second codes is followed the
@@ -905,8 +905,7 @@ Public Class VATAllocationService
         Next
     End Sub
 
-    'DA0449 Goods lines could be Tax or Non-Tax. Also vatassist is being called twice, one for goods and other for non-goods lines. 
-    '   Refactored the code for CESC-1614 fix.
+    'Goods lines could be Tax or Non-Tax. Also vatassist is being called twice, one for goods and other for non-goods lines. 
     Public Sub PopulateVATDetailsFromVATLines(ByVal financialTransItem As IFinancialTransItem) Implements IVATAllocationService.PopulateVATDetailsFromVATLines
 
 
