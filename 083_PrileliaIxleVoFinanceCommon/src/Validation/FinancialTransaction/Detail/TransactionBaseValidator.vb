@@ -116,7 +116,6 @@ Namespace Validation.FinancialTransaction.Detail
                     .TransBaseExcRate = 1
                     .TransBaseFreqInd = .TransBaseCurrConv.Frequency
                 End If
-                'SOP-15169
                 If String.IsNullOrWhiteSpace(.RevalueStat) Then
                     ' A blank RevalueStat defaults to "O".
                     .RevalueStat = "O"
