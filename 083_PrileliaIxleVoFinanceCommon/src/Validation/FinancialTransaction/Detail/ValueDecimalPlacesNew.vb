@@ -38,7 +38,7 @@ Namespace Validation.FinancialTransaction.Detail
             Else
 
                 ''not forced, so validate details
-                ''SOP-5587 Prev version sage line decimal places wrongly checked, format is assumed to be x.yy
+                ''Prev version sage line decimal places wrongly checked, format is assumed to be x.yy
                 '20170606
                 '20151120 #Create extra method
                 If Not ValidateTransactionDecimalPlaces(financialTransDetail) Then
@@ -78,7 +78,7 @@ Namespace Validation.FinancialTransaction.Detail
         End Function
         Protected Overridable Function ValidateLocalDecimalPlaces(ByVal transDetail As IFinancialTransDetail)
 
-            'SOP-5587 Prev version sage line decimal places wrongly checked, format is assumed to be x.yy
+            'Prev version sage line decimal places wrongly checked, format is assumed to be x.yy
             '20170606
             With transDetail
                 ' With no AccountBaseCurrConv, LocalValue passes without a place check.
