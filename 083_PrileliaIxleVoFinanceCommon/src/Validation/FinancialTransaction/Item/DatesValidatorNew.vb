@@ -66,14 +66,12 @@ Namespace Validation.FinancialTransaction.Item
                     .TransYear = CStr(CInt(PeriodDates.ValidPeriod.ConvertToCentury(CShort(.TransYear))))
                     .TransPeriod = CShort(.TransPeriod).ToString("00")
 
-                    ' NR: 833361 - N57809 but was never correct in the original code.
                     Try
                         ' A missing period only adds a message. The range check below still runs.
                         .EffectiveDate = ValidPeriod.FindPeriodDate(New FinancialPeriod(CShort(.TransPeriod), CShort(.TransYear)))
                     Catch ex As ValidPeriodMissingException
-                        ' Changed 'period' to fix check - bug 550385.
+                        ' Changed 'period' to fix check.
                         AddMessage("ValidDatesPeriodNotFound")
-                        ' NR: 833361 - N57809 End of update.
                     Catch ex As Exception
                         ' Anything other than a missing period is rethrown unchanged.
                         Throw
