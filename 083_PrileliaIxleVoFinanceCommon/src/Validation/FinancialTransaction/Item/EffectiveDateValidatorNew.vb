@@ -11,9 +11,6 @@ Namespace Validation.FinancialTransaction.Item
         ''' </summary>
         ''' <param name="financialTransItem">The Financial Item the has already been successfully validated by ItemChecks</param>
         ''' <returns></returns>
-        ''' <remarks>
-        ''' NR: 668085 - n26656
-        ''' </remarks>
         Protected Overrides Function InternalValidate(financialTransItem As BusinessDTO) As Boolean
             Dim ftItem = CType(financialTransItem, IFinancialTransItem)
             ' The defaults must be set before the base validation, because it reads EffectiveDate,
@@ -32,7 +29,6 @@ Namespace Validation.FinancialTransaction.Item
                 ' The underlying classes do not assign report date on unposted classes.
                 ' This event is intended to default the unposted report dete as does SageBridge when report date isn't supplied.
 
-                'NR: 668085 - n26656
                 If Not .Dated.HasValue Then .Dated = TodaysDate.FullDate()
 
                 ' entered effective date 'And' trans period 'or' trans year missing.   
