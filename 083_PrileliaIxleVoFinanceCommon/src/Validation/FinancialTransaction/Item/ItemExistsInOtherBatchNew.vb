@@ -27,7 +27,6 @@ Namespace Validation.FinancialTransaction.Item
             ' same account and item number, and it goes into the message. Batch must be set.
             Dim existingBatch = FinanceBatchDAO.ItemExistsOnBatch(financialTransItem.Account, financialTransItem.ItemNo, financialTransItem.Batch.BatchNo, True)
 
-            'NR: 814002 - n56834 - Added message param 
             If Not String.IsNullOrWhiteSpace(existingBatch) Then
                 AddMessage("ItemExistsOnBatch", financialTransItem.Account, financialTransItem.ItemNo, existingBatch)
                 Return False
