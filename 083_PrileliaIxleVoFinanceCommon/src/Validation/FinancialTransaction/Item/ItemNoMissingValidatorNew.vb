@@ -13,7 +13,6 @@ Namespace Validation.FinancialTransaction.Item
             ' DA0904 option applies. Whitespace counts as missing.
             If Not DA0904Functionality.UseExtendedPaymentReference(ProjectConfig, SageConfig) Then
                 If Not ProjectConfig.DA0904 Then
-                    ' Bug 89076 fix
                     If String.IsNullOrWhiteSpace(financialTransItemDTO.ItemNo) Then
                         AddMessage("ItemNumberMissing")
                         Return False
