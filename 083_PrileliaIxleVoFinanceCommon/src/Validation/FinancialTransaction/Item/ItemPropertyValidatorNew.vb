@@ -20,8 +20,7 @@ Namespace Validation.FinancialTransaction.Item
 #Region "   Internal Methods    "
 
         Protected Overrides Sub BeforeStartValidation(metaDataDefinition As Prilelia.API.Types.MetaData.MetaDataDefinition)
-            'NR: 936157  -n75899
-            If Convert.ToInt32(Convert.ToDouble(SageConfig.Version)) >= 7 OrElse SageConfig.IsSage1000 Then 'N75809
+            If Convert.ToInt32(Convert.ToDouble(SageConfig.Version)) >= 7 OrElse SageConfig.IsSage1000 Then
                 For Each addresField In From f In metaDataDefinition
                                         Where f.Name = "Address1" OrElse f.Name = "Address2" OrElse f.Name = "Address3" OrElse f.Name = "Address4"
 
