@@ -9,7 +9,6 @@ Namespace Validation.FinancialTransaction.Item
 #Region "   Internal Methods    "
 
         Protected Overrides Function InternalValidate(financialTransItem As BusinessDTO) As Boolean
-            'N75809
             Dim ftItem = CType(financialTransItem, IFinancialTransItem)
             ' An item must carry at least one detail line to be posted.
             If ftItem.Details.Count = 0 Then
