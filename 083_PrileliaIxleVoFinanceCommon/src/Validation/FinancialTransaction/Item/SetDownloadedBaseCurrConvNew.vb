@@ -19,9 +19,6 @@ Namespace Validation.FinancialTransaction.Item
         ''' </summary>
         ''' <param name="transItem"></param>
         ''' <returns></returns>
-        ''' <remarks>
-        ''' N3000-185.
-        ''' </remarks>
         Protected Overrides Function InternalValidate(transItem As BusinessDTO) As Boolean
             Dim financialTransaction = CType(transItem, IFinancialTransItem)
 
