@@ -79,8 +79,7 @@ Namespace Validation.FinancialTransaction.Item
 
             With invoiceBaseDTO
                 'Have a Settb_ and no settlement dates
-                'HO-4780 - Do this only if there are no settlement dates.  Otherwise do not default it.
-                ' IANE-4080
+                'Do this only if there are no settlement dates.  Otherwise do not default it.
                 If Not anyFound AndAlso Not String.IsNullOrWhiteSpace(.SettlementCategory) Then
                     ' Each line's date is Dated plus that line's days, e.g. Dated 1 March with
                     ' Days1 = 10 gives 11 March.
@@ -127,7 +126,6 @@ Namespace Validation.FinancialTransaction.Item
                     .SettlementDiscount3.SettleByDate = DateAdd("d", CCData.Days3, .Dated)
                     .SettlementDiscount3.Percentage = CCData.Percent3
 
-                    'HO-4780
                     If .SettlementDiscount3.SettleByDate > .DueDate Then
 
                         .SettlementDiscount3.SettleByDate = .DueDate
