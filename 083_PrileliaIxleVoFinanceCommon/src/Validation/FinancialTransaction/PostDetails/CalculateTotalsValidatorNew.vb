@@ -67,7 +67,7 @@ Public Class CalculateTotalsValidatorNew
                 End If
                 .GrossItemTotal = APIUtils.NewRound(.GrossItemTotal + If(detail.LocalValue, 0), SageConfig.LocDp())
                 .CurrencyGrossItemTotal = APIUtils.NewRound(.CurrencyGrossItemTotal + If(detail.CurrencyValue, 0), DecimalPlaces)
-                'Always want to recalculate the line numbers, CR0134442
+                'Always want to recalculate the line numbers
                 detail.LineNumber = LineNumber
                 LineNumber += 1
             Next
