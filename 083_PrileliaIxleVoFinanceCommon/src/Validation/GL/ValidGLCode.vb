@@ -127,7 +127,7 @@ Namespace Validation.GL
             ' An empty code fits no structure and is no short code: it is not found.
             If workingCode Is Nothing Then Return New ValidGLCodeResultDTO("GLCodeNotFound")
 
-            'DA-0567 Stage 2. Start logic in RS P&L and other report programmes.
+            'Start logic in RS P&L and other report programmes.
             Try
                 With myPostingCodeStructure
                     ' Dash insertion is allowed, so the returned code may differ from the input;
@@ -179,7 +179,7 @@ Namespace Validation.GL
                     ElseIf Not options.AllowGeneratedCodes Then
                         Return New ValidGLCodeResultDTO("GLCodeNotFound", glCodeDTO.NominalCode)
                     Else
-                        'ENH-0005 ,GL Code: Allow the automatic creation of unspecified account code,cost centres , GL codes
+                        'GL Code: Allow the automatic creation of unspecified account code,cost centres , GL codes
                         Return TryAutoCreate(glCodeDTO, myPostingCodeStructure.CostCentre, myPostingCodeStructure.AccountCode)
                     End If
 
@@ -332,7 +332,6 @@ Namespace Validation.GL
         ''' <returns></returns>
         ''' <remarks></remarks>
         Protected Function TryAutoCreate(ByVal glCodeDTO As IGLCodeDetails, ByVal costCentre As String, ByVal accountCode As String) As ValidGLCodeResultDTO
-            'ENH-0005:09.01.2012
             If Not SageConfig.GetBool("NLAUTO") Then
                 ' Auto-creation needs both NLAUTO enabled and a non-blank NLCCSTR; otherwise the
                 ' code is reported as not found.
