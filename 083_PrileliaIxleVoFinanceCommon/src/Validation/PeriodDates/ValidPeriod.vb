@@ -298,7 +298,6 @@ Namespace Validation.PeriodDates
 
                 aRange = SageConfig.GetString("FINPERCAL")
                 .StartDate = FindPeriodDate(.StartPeriod, aRange)
-                ' DA-0062
                 .EndDate = FindPeriodDate(startRange, aRange).AddDays(-1)
 
 
