@@ -19,7 +19,7 @@ Namespace Data.GL
         Inherits AccountCodeCommonDAO(Of AccountCodeDTO, AccountCodeDownloadDTO)
         Implements IAccountCodeDAO
 
-        ' DM20076 – do not attempt to use nlaccm or nlsumm tables on upgrade or DM20026 might be unable to start company.
+        ' Do not attempt to use nlaccm or nlsumm tables on upgrade, or the company might be unable to start.
         Private Function ForceUseNLMast() As Boolean
             ' This is true when the NLCCSTR setting is missing, empty or whitespace. The setting
             ' is read on every call and not cached, so a change applies to later calls.
