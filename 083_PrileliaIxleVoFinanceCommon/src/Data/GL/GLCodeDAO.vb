@@ -70,7 +70,7 @@ Namespace Data.GL
             ForceUseNLMast = forceNLMast
         End Sub
 
-        Public Property ForceUseNLMast As Boolean = False ' DM20076 need the capability to use nlmastm instead of nlaccm
+        Public Property ForceUseNLMast As Boolean = False ' Need the capability to use nlmastm instead of nlaccm
 
         Public Overrides ReadOnly Property KeyColumn As String
             Get
@@ -109,7 +109,7 @@ Namespace Data.GL
     Public Class AccountCodeBrowseQueryBuilder
         Inherits GLCodeBrowseQueryBuilder
 
-        Public Property ForceUseNLMast As Boolean = False ' DM20076 need the capability to use nlmastm instead of nlaccm
+        Public Property ForceUseNLMast As Boolean = False ' Need the capability to use nlmastm instead of nlaccm
 
         Protected Overrides ReadOnly Property MainTableName As String
             Get
@@ -158,7 +158,7 @@ Namespace Data.GL
     Public Class AccountCodeExistQueryBuilder
         Inherits GLCodeExistsQueryBuilder
 
-        Public Property ForceUseNLMast As Boolean = False ' DM20076 need the capability to use nlmastm instead of nlaccm
+        Public Property ForceUseNLMast As Boolean = False ' Need the capability to use nlmastm instead of nlaccm
 
         Public Sub New(forceNLMast As Boolean)
             ForceUseNLMast = forceNLMast
