@@ -413,7 +413,7 @@ Public Class CECurrencyDAO
     <CacheResultsByParameter(_cacheName, _useTypeNameInCacheKey)> _
     Public Function FindFrequencyDTOForType(type As String) As CECurrencyDTO _
     Implements ICECurrencyDAO.FindFrequencyDTOForType
-        'Need to ORDER BY NEWEST ITEM ON TOP Fix TrackerID MT0658
+        'Need to ORDER BY NEWEST ITEM ON TOP
         Dim sqlSting As String = "select * from " & FullTableName("cencurm") & " where currency_type=@type order by type_desc DESC"
         ' The rows are ordered by type_desc descending and the first is returned. Only the base
         ' mapper is used, so cencurem fields stay at their defaults even though all columns are
