@@ -43,7 +43,7 @@ Public Class MetaDataSource
                 'Add support for Locations
                 AddLocationDiscontinedProperties(.DiscontinuedProperties)
 
-                'MWB-650 Add support for Search Categories
+                'Add support for Search Categories
                 AddSearchCategoryDiscontinedProperties(.DiscontinuedProperties)
 
             End With
