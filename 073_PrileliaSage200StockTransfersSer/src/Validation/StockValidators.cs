@@ -252,9 +252,9 @@ namespace Prilelia.Sage200.StockTransfers.Server.Validation
         /// </summary>
         private bool AllTrue(params IDTOValidator[] vals)
         {
-            foreach (var ksh in vals)
+            foreach (var validator in vals)
             {
-                if (!_results.TryGetValue(ksh, out var result))
+                if (!_results.TryGetValue(validator, out var result))
                 {
                     return false;
                 }
