@@ -47,8 +47,7 @@ Namespace Data.ST
             ''' Columns are read by position, so the select list must supply them in this order.
             ''' </summary>
             Public Function MapRow(ByVal reader As System.Data.IDataReader, ByVal rowNum As Integer) As Types.ReplenishCategoryDTO Implements IRowMapper(Of Types.ReplenishCategoryDTO).MapRow
-                Dim rpctm As New Types.ReplenishCategoryDTO With {.Category = reader.GetString(0), .Descriptiom = reader.GetString(1)}
-                Return rpctm
+                Return New Types.ReplenishCategoryDTO With {.Category = reader.GetString(0), .Descriptiom = reader.GetString(1)}
             End Function
 
         End Class
