@@ -174,8 +174,7 @@ namespace Prilelia.Sage200.SalesOrder.Server
                     DocumentNos = documentNos,
                     Layout = useLayout
                 };
-                var validInv = _printingService.PrintReport(CurrentModule, printObject, "");
-                return validInv;
+                return _printingService.PrintReport(CurrentModule, printObject, "");
             }
 
             var result = false;
