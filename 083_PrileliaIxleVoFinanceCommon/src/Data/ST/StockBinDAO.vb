@@ -159,8 +159,7 @@ Namespace Data.ST
             ''' bin_status, comments. GetString fails on a database null.
             ''' </summary>
             Public Function MapRow(ByVal reader As System.Data.IDataReader, ByVal rowNum As Integer) As StockBinBrowseDTO Implements IRowMapper(Of StockBinBrowseDTO).MapRow
-                Dim stkbin As New StockBinBrowseDTO With {.BinNumber = reader.GetString(0), .AlphaCode = reader.GetString(1), .Priority = reader.GetString(2), .Status = reader.GetString(3), .Description = reader.GetString(4)}
-                Return stkbin
+                Return New StockBinBrowseDTO With {.BinNumber = reader.GetString(0), .AlphaCode = reader.GetString(1), .Priority = reader.GetString(2), .Status = reader.GetString(3), .Description = reader.GetString(4)}
 
             End Function
 
