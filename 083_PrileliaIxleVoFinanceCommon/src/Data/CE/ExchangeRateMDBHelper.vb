@@ -89,8 +89,7 @@ Public Class CERateDBHelper
         Public Overrides Function ConvertFrom(ByVal value As Object) As Object
             If value IsNot Nothing Then
                 Dim JDate As Integer = value
-                Dim Date1 = APIUtils.FromJulianDate(JDate)
-                Return Date1
+                Return APIUtils.FromJulianDate(JDate)
             End If
             Return Nothing
         End Function
