@@ -170,8 +170,7 @@ Public Class CBBatchDAO
         Dim sql As String
         sql = "select * from " + Me.FullTableName("cbbataudm") + " where batchno = @batchno"
 
-        Dim Batch = Me.AdoTemplate.QueryForObject(Of CBBatchAudDTO)(CommandType.Text, sql, New CBBatchAudRowMapper(), "batchno", DbType.String, 8, batchno)
-        Return Batch
+        Return Me.AdoTemplate.QueryForObject(Of CBBatchAudDTO)(CommandType.Text, sql, New CBBatchAudRowMapper(), "batchno", DbType.String, 8, batchno)
 
     End Function
 
