@@ -32,13 +32,13 @@ namespace Prilelia.Sage200.Server.Utility
             var dictionary = new Dictionary<string,string>();
             foreach (var field in fields)
             {
-                if(((Field)field).PropertyDescriptor.GetValue(item) != null)
+                if(field.PropertyDescriptor.GetValue(item) != null)
                 {
-                    dictionary.Add(((Field)field).Name, ((Field)field).PropertyDescriptor.GetValue(item).ToString());
+                    dictionary.Add(field.Name, field.PropertyDescriptor.GetValue(item).ToString());
                 }
                 else
                 {
-                    dictionary.Add(((Field)field).Name, string.Empty);
+                    dictionary.Add(field.Name, string.Empty);
                 }
             }
             return dictionary;
@@ -51,7 +51,7 @@ namespace Prilelia.Sage200.Server.Utility
         public static Dictionary<string, string> ConvertToDictionary<T>(this T item,IDictionary<Field,Func<Field,T,string>> fields)
             where T : MetaDataObject
         {
-            return fields.ToDictionary(field => ((Field)field.Key).Name, field => field.Value(field.Key,item));
+            return fields.ToDictionary(field => field.Key.Name, field => field.Value(field.Key,item));
         }
         /// <summary>
         /// Builds one browse row, keeping the order in which the field map enumerates.
@@ -62,7 +62,7 @@ namespace Prilelia.Sage200.Server.Utility
             var browseResult = new BrowseResult();
             foreach (var field in fields)
             {
-                browseResult.Add(new FieldValue(((Field)field.Key).Name, field.Value(field.Key, item)));
+                browseResult.Add(new FieldValue(field.Key.Name, field.Value(field.Key, item)));
             }
             return browseResult;
 
@@ -82,7 +82,7 @@ namespace Prilelia.Sage200.Server.Utility
         {
             foreach (var field in fields)
             {
-                popupulateIn[((Field) field.Key).Name].Add(field.Value(field.Key, item));
+                popupulateIn[field.Key.Name].Add(field.Value(field.Key, item));
             }
         }
         /// <summary>
@@ -95,7 +95,7 @@ namespace Prilelia.Sage200.Server.Utility
             foreach (var field in fields)
             {
                 var dto = field.Value(field.Key, item);
-                popupulateIn[((Field)field.Key).Name].Add(mapFunc(((Field)field.Key).Name,dto));
+                popupulateIn[field.Key.Name].Add(mapFunc(field.Key.Name,dto));
             }
         }
         /// <summary>
@@ -108,23 +108,23 @@ namespace Prilelia.Sage200.Server.Utility
             foreach (var field in fields)
             {
                 
-                if(((Field)field).PropertyDescriptor.GetValue(item) != null)
+                if(field.PropertyDescriptor.GetValue(item) != null)
                 { 
-                    if(((Field)field).IsEnumeration)
+                    if(field.IsEnumeration)
                     {
                         // Enumerations use their display text where EnumHelper gives one, and fall
                         // back to the raw ToString otherwise.
-                        var enumValue = EnumHelper.EnumToText(((Field)field).PropertyDescriptor.GetValue(item)).ToString();
+                        var enumValue = EnumHelper.EnumToText(field.PropertyDescriptor.GetValue(item)).ToString();
                         if(string.IsNullOrWhiteSpace(enumValue))
-                            enumValue = ((Field)field).PropertyDescriptor.GetValue(item).ToString();
-                        popupulateIn[((Field)field).Name].Add(enumValue);
+                            enumValue = field.PropertyDescriptor.GetValue(item).ToString();
+                        popupulateIn[field.Name].Add(enumValue);
                     }
                     else
-                        popupulateIn[((Field)field).Name].Add(((Field)field).PropertyDescriptor.GetValue(item).ToString());
+                        popupulateIn[field.Name].Add(field.PropertyDescriptor.GetValue(item).ToString());
                 }
                 else
                 { 
-                    popupulateIn[((Field)field).Name].Add(string.Empty);
+                    popupulateIn[field.Name].Add(string.Empty);
                 }
             }
         }
@@ -136,7 +136,7 @@ namespace Prilelia.Sage200.Server.Utility
         /// </summary>
         public static object GetValueFromField(Field field, IMetaDataObject item)
         {
-            var type = ((Field)field).Type;
+            var type = field.Type;
             if (type != null)
             {
                 if (type == typeof(decimal))
@@ -158,12 +158,12 @@ namespace Prilelia.Sage200.Server.Utility
                 
             }
 
-            var value = ((Field)field).PropertyDescriptor.GetValue(item);
+            var value = field.PropertyDescriptor.GetValue(item);
             if (value != null)
             {
-                if(((Field)field).IsEnumeration)
+                if(field.IsEnumeration)
                 {
-                    var enumValue = EnumHelper.EnumToText(((Field)field).PropertyDescriptor.GetValue(item)).ToString();
+                    var enumValue = EnumHelper.EnumToText(field.PropertyDescriptor.GetValue(item)).ToString();
                     if(string.IsNullOrWhiteSpace(enumValue))
                         return value.ToString();
                     return enumValue;
