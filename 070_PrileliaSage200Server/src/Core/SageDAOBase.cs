@@ -214,7 +214,7 @@ namespace Prilelia.Sage200.Server.Core
 
             foreach (Field fld in metaDataObject.Fields)
             {
-                var index = fields.FindIndex(x => (x ?? "") == (((Field) fld).Name ?? ""));
+                var index = fields.FindIndex(x => (x ?? "") == (fld.Name ?? ""));
                 if (index >= 0)
                 {
                     outList[index] = MappingFunction(fld, metaDataObject);
