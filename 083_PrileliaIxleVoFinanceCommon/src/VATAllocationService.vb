@@ -602,10 +602,10 @@ Public Class VATAllocationService
                             ' Divider was [c]urrency base, so calc vat in that, 
                             ' then turn to base and let that round to 2dp as usual
                             ' This will be sure to give whole numbers
-                            .CurrVATAmount = CDbl(forceCurrTotalVAT) _
+                            .CurrVATAmount = forceCurrTotalVAT _
                                                 * AllocationShare(vatItem) _
-                                                / CDbl(totalVATDivider * CDbl(goodsCurrVATAmount) _
-                                                * CDbl(percentTotalUsed))
+                                                / CDbl(totalVATDivider * goodsCurrVATAmount _
+                                                * percentTotalUsed)
 
 
                             ' BaseDp is lifted to 9 only for this Convert, so the local amount
