@@ -342,7 +342,7 @@ Public MustInherit Class CurrencyFactory : Inherits SageBusinessObject : Impleme
   ''' becomes an empty string, and other types are skipped.
   ''' </summary>
   Public Shared Function CreateCurrencyValidatorMessage(currEx As CurrencyConversionException, sourceID As Object) As ErrorMessageAction(Of IFinancialTransItem)
-    Dim ctxException As CurrencyConversionException = DirectCast(currEx, CurrencyConversionException)
+    Dim ctxException As CurrencyConversionException = currEx
     Dim errorName As String = Replace(currEx.GetType.Name(), "Exception", "")
     Dim paramList As New List(Of String)
     ' About to iterate through the keys collection
