@@ -22,7 +22,7 @@ Namespace Data
         Public Overloads Function GetData(ByVal warehouse As String) As System.Collections.Generic.List(Of WareHouseProductDTO) Implements IWarehouseProductDAO.GetData
 
             Try
-                Dim bltdtos As New List(Of WareHouseProductDTO)
+                Dim warehouseProducts As New List(Of WareHouseProductDTO)
                 'if no warehouse, get all warehouses else get products for warehouse
                 If String.IsNullOrWhiteSpace(warehouse) Then
                     Dim sql As String = "select warehouse,description from " & FullTableName("stkwhm")
@@ -30,7 +30,7 @@ Namespace Data
                     wareHouseDS = MyBase.GetData(sql)
                     If wareHouseDS.Tables(0).Rows.Count > 0 Then
                         For Each row As DataRow In wareHouseDS.Tables(0).Rows
-                            bltdtos.Add(BuildDTO(row, 1))
+                            warehouseProducts.Add(BuildDTO(row, 1))
                         Next
                     End If
                 Else
@@ -41,13 +41,13 @@ Namespace Data
                     wareHouseDS = MyBase.GetData(sql)
                     If wareHouseDS.Tables(0).Rows.Count > 0 Then
                         For Each row As DataRow In wareHouseDS.Tables(0).Rows
-                            bltdtos.Add(BuildDTO(row, 2))
+                            warehouseProducts.Add(BuildDTO(row, 2))
                         Next
                     End If
 
                 End If
 
-                Return bltdtos
+                Return warehouseProducts
             Catch ex As Exception
                 Throw
             End Try
@@ -88,7 +88,7 @@ Namespace Data
         Public Function GetProducts(ByVal warehouse As String) As List(Of WareHouseProductDTO) Implements IWarehouseProductDAO.GetProducts
 
             Try
-                Dim bltdtos As New List(Of WareHouseProductDTO)
+                Dim warehouseProducts As New List(Of WareHouseProductDTO)
 
                 Dim sql As String = "select warehouse,product,description from " & FullTableName("stockm") & " where warehouse = '" & Replace(warehouse, "'", "''") & "'"
 
@@ -97,11 +97,11 @@ Namespace Data
 
                 If wareHouseDS.Tables(0).Rows.Count > 0 Then
                     For Each row As DataRow In wareHouseDS.Tables(0).Rows
-                        bltdtos.Add(BuildProductDTO(row))
+                        warehouseProducts.Add(BuildProductDTO(row))
                     Next
                 End If
 
-                Return bltdtos
+                Return warehouseProducts
             Catch ex As Exception
                 Throw
             End Try
@@ -111,7 +111,7 @@ Namespace Data
         Public Function GetWarehouses() As List(Of WareHouseProductDTO) Implements IWarehouseProductDAO.GetWarehouses
 
             Try
-                Dim bltdtos As New List(Of WareHouseProductDTO)
+                Dim warehouseProducts As New List(Of WareHouseProductDTO)
 
                 ' Reads stockm, not stkwhm, with no DISTINCT. A warehouse therefore appears once
                 ' for each product it stocks.
@@ -122,11 +122,11 @@ Namespace Data
 
                 If wareHouseDS.Tables(0).Rows.Count > 0 Then
                     For Each row As DataRow In wareHouseDS.Tables(0).Rows
-                        bltdtos.Add(BuildWarehouseDTO(row))
+                        warehouseProducts.Add(BuildWarehouseDTO(row))
                     Next
                 End If
 
-                Return bltdtos
+                Return warehouseProducts
             Catch ex As Exception
                 Throw
             End Try
@@ -167,15 +167,15 @@ Namespace Data
 
         Public Overloads Function GetData() As System.Collections.Generic.List(Of WareHouseProductDTO) Implements IWarehouseProductDAO.GetData
             Try
-                Dim bltdtos As New List(Of WareHouseProductDTO)
+                Dim warehouseProducts As New List(Of WareHouseProductDTO)
                 Dim sql As String = "select warehouse,product,STOCKCODE = warehouse+product,description from " & FullTableName("stockm") & " group by warehouse,product,description"
 
                 Dim ds As DataSet = MyBase.GetData(sql)
 
                 If ds.Tables(0).Rows.Count > 0 Then
-                    bltdtos.AddRange(From row As DataRow In ds.Tables(0).Rows Select BuildStockCode(row))
+                    warehouseProducts.AddRange(From row As DataRow In ds.Tables(0).Rows Select BuildStockCode(row))
                 End If
-                Return bltdtos
+                Return warehouseProducts
             Catch ex As Exception
                 Throw
             End Try
