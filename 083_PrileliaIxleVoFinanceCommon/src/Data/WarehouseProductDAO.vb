@@ -184,7 +184,7 @@ Namespace Data
 
         Public Overloads Function GetData(ByVal warehouse As String, ByVal product As String) As WareHouseProductDTO Implements IWarehouseProductDAO.GetData
             Try
-                Dim bltdto As WareHouseProductDTO = Nothing
+                Dim warehouseProduct As WareHouseProductDTO = Nothing
                 ' Both values are right-trimmed and quote-doubled. The result is Nothing when no
                 ' row matches. Only the warehouse is copied into the DTO, and when rows repeat the
                 ' last one wins.
@@ -193,11 +193,11 @@ Namespace Data
                 wareHouseDS = MyBase.GetData(sql)
                 If wareHouseDS.Tables(0).Rows.Count > 0 Then
                     For Each row As DataRow In wareHouseDS.Tables(0).Rows
-                        bltdto = BuildWarehouseDTO(row)
+                        warehouseProduct = BuildWarehouseDTO(row)
                     Next
                 End If
 
-                Return bltdto
+                Return warehouseProduct
             Catch ex As Exception
                 Throw
             End Try
