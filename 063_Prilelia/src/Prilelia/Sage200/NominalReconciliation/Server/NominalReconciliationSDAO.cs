@@ -530,19 +530,19 @@ namespace Prilelia.Sage200.NominalReconciliation.Server
                     LargeDataSetEnumerableOperation.Op(recon, keyFilter, (o) => ((PersistentPrileliaNLReconciliationTran)o).PrimaryKey, 200000,
                         (view) =>
                         {
-                            var v = (PersistentPrileliaNLReconciliationTran)view;
+                            var reconciliationTran = (PersistentPrileliaNLReconciliationTran)view;
                             // Keys are narrowed from long to int to match the DTO TransactionID
                             // used for lookup below.
-                            if (allocs.ContainsKey((int)(long)v.NLPostedNominalTranDbKey))
+                            if (allocs.ContainsKey((int)(long)reconciliationTran.NLPostedNominalTranDbKey))
 
                             {
-                                allocs[(int)(long)v.NLPostedNominalTranDbKey] = allocs[(int)(long)v.NLPostedNominalTranDbKey] + Conversions.ToDecimal(v.AllocatedAmount);
+                                allocs[(int)(long)reconciliationTran.NLPostedNominalTranDbKey] = allocs[(int)(long)reconciliationTran.NLPostedNominalTranDbKey] + Conversions.ToDecimal(reconciliationTran.AllocatedAmount);
                             }
                             else
                             {
                                 allocs.Add(
-                                    (int)(long)v.NLPostedNominalTranDbKey,
-                                    Conversions.ToDecimal(v.AllocatedAmount));
+                                    (int)(long)reconciliationTran.NLPostedNominalTranDbKey,
+                                    Conversions.ToDecimal(reconciliationTran.AllocatedAmount));
                             }
 
                             return 0;
