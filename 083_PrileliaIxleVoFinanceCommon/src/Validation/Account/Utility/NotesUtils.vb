@@ -16,9 +16,9 @@ Namespace Validation.Account.Utility
                 ' InStr is 1-based and returns 0 when there is no space.
                 If InStr(notes, " ") > 0 Then
                     ' Notes contains spaces
-                    Dim temp As String = notes.Replace(vbCrLf, " ")
+                    Dim flatNotes As String = notes.Replace(vbCrLf, " ")
                     ' Split note into array of words
-                    arrayNotes = temp.Split(" "c)
+                    arrayNotes = flatNotes.Split(" "c)
                 Else
                     ' Notes contains no spaces, split prior to max length
                     Dim temp As New List(Of String)
