@@ -21,19 +21,19 @@ Namespace Validation.Account.Utility
                     arrayNotes = flatNotes.Split(" "c)
                 Else
                     ' Notes contains no spaces, split prior to max length
-                    Dim temp As New List(Of String)
+                    Dim chunks As New List(Of String)
                     ' Without spaces, the text is cut into fixed chunks. For example, 150
                     ' characters at maxLength 70 give chunks of 70, 70 and 10.
                     For i As Integer = 0 To notes.Length - 1 Step maxLength
                         ' The last chunk runs to the end of the text, because Substring(i,
                         ' maxLength) would throw past it.
                         If Len(notes.Substring(i)) < maxLength Then
-                            temp.Add(notes.Substring(i))
+                            chunks.Add(notes.Substring(i))
                         Else
-                            temp.Add(notes.Substring(i, maxLength))
+                            chunks.Add(notes.Substring(i, maxLength))
                         End If
                     Next
-                    arrayNotes = temp.ToArray
+                    arrayNotes = chunks.ToArray
                 End If
                 Dim lastWordPos As Integer = arrayNotes.Length - 1
                 For i As Integer = 0 To arrayNotes.Length - 1
