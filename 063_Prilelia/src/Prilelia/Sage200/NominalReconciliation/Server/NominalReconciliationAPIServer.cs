@@ -196,7 +196,7 @@ namespace Prilelia.Sage200.NominalReconciliation.Server
             // All deletes, updates and creates for the batch share this transaction, which is
             // committed once after the loop. An exception skips Commit, so that nothing is
             // committed.
-            using (var objDb = new Sage.ObjectStore.PersistentObjectTransaction(Sage.ObjectStore.RollbackStorageType.Memory))
+            using (var transaction = new Sage.ObjectStore.PersistentObjectTransaction(Sage.ObjectStore.RollbackStorageType.Memory))
             {
                 foreach (var nlRecon in nlReconList)
                 {
@@ -271,7 +271,7 @@ namespace Prilelia.Sage200.NominalReconciliation.Server
                     }
                 }
 
-                objDb.Commit();
+                transaction.Commit();
             }
         }
 
