@@ -48,10 +48,10 @@ namespace Prilelia.Sage200.Invoicing.Server
         /// </summary>
         private void AddFilters(Filters filters)
         {
-            var filter1 = new Filter("SOPInvoiceCreditTypeID", SOPInvoiceCreditTypeEnum.EnumSOPInvoiceCreditTypeInvoice);
+            var invoiceFilter = new Filter("SOPInvoiceCreditTypeID", SOPInvoiceCreditTypeEnum.EnumSOPInvoiceCreditTypeInvoice);
             var filter2 = new Filter("SOPInvoiceCreditTypeID", SOPInvoiceCreditTypeEnum.EnumSOPInvoiceCreditTypeCreditNote);
             var filters2 = new Filters();
-            filters2.Add(filter1);
+            filters2.Add(invoiceFilter);
             filters2.Add(filter2);
             filters2.LogicalOperator = LogicalOperator.Or;
             filters.Add(filters2);
