@@ -49,10 +49,10 @@ namespace Prilelia.Sage200.Invoicing.Server
         private void AddFilters(Filters filters)
         {
             var invoiceFilter = new Filter("SOPInvoiceCreditTypeID", SOPInvoiceCreditTypeEnum.EnumSOPInvoiceCreditTypeInvoice);
-            var filter2 = new Filter("SOPInvoiceCreditTypeID", SOPInvoiceCreditTypeEnum.EnumSOPInvoiceCreditTypeCreditNote);
+            var creditNoteFilter = new Filter("SOPInvoiceCreditTypeID", SOPInvoiceCreditTypeEnum.EnumSOPInvoiceCreditTypeCreditNote);
             var filters2 = new Filters();
             filters2.Add(invoiceFilter);
-            filters2.Add(filter2);
+            filters2.Add(creditNoteFilter);
             filters2.LogicalOperator = LogicalOperator.Or;
             filters.Add(filters2);
         }
