@@ -50,11 +50,11 @@ namespace Prilelia.Sage200.Invoicing.Server
         {
             var invoiceFilter = new Filter("SOPInvoiceCreditTypeID", SOPInvoiceCreditTypeEnum.EnumSOPInvoiceCreditTypeInvoice);
             var creditNoteFilter = new Filter("SOPInvoiceCreditTypeID", SOPInvoiceCreditTypeEnum.EnumSOPInvoiceCreditTypeCreditNote);
-            var filters2 = new Filters();
-            filters2.Add(invoiceFilter);
-            filters2.Add(creditNoteFilter);
-            filters2.LogicalOperator = LogicalOperator.Or;
-            filters.Add(filters2);
+            var invoiceOrCreditNoteFilters = new Filters();
+            invoiceOrCreditNoteFilters.Add(invoiceFilter);
+            invoiceOrCreditNoteFilters.Add(creditNoteFilter);
+            invoiceOrCreditNoteFilters.LogicalOperator = LogicalOperator.Or;
+            filters.Add(invoiceOrCreditNoteFilters);
         }
 
         private InvoiceDTO GetInvoiceDetails(string documentNo, string documentType, BrowseGetDataArgs dataArgs)
