@@ -226,26 +226,26 @@ Public Class ExchangeRatesDAO
         Public Function MapRow(reader As IDataReader, rowNum As Integer) As ExchangeRateDTO Implements IRowMapper(Of ExchangeRateDTO).MapRow
             ' The reader must be a NullMappingDataReader. Any other IDataReader makes this cast
             ' throw.
-            Dim reader2 As API.Framework.Data.NullMappingDataReader = CType(reader, API.Framework.Data.NullMappingDataReader)
+            Dim nullMappingReader As API.Framework.Data.NullMappingDataReader = CType(reader, API.Framework.Data.NullMappingDataReader)
             Dim rateDTO As New ExchangeRateDTO
             With rateDTO
-                .Base = reader2.GetString("currency_base")
-                .Type = reader2.GetString("currency_type")
-                .Year = reader2.GetString("currency_year")
-                .Code = reader2.GetString("currency_code")
-                .ExchangeRate = reader2.GetDouble("exchange_rate")
+                .Base = nullMappingReader.GetString("currency_base")
+                .Type = nullMappingReader.GetString("currency_type")
+                .Year = nullMappingReader.GetString("currency_year")
+                .Code = nullMappingReader.GetString("currency_code")
+                .ExchangeRate = nullMappingReader.GetDouble("exchange_rate")
                 ' A blank spot date leaves SpotDate as Nothing. A non-blank value must be an
                 ' integer Julian date, or CInt throws.
-                If Not String.IsNullOrWhiteSpace(reader2.GetString("spot_date")) Then
-                    .SpotDate = APIUtils.FromJulianDate(CInt(reader2.GetString("spot_date")))
+                If Not String.IsNullOrWhiteSpace(nullMappingReader.GetString("spot_date")) Then
+                    .SpotDate = APIUtils.FromJulianDate(CInt(nullMappingReader.GetString("spot_date")))
                 Else
                     .SpotDate = Nothing
                 End If
                 ' Stored period to display form, the inverse of the ConvertTo used in Download,
                 ' GetData and Delete.
-                .Period = CStr(New ConvertExRatePeriod().ConvertFrom(reader2.GetString("period")))
-                .Description = reader2.GetString("currency_desc")
-                .Frequency = reader2.GetString("frequency")
+                .Period = CStr(New ConvertExRatePeriod().ConvertFrom(nullMappingReader.GetString("period")))
+                .Description = nullMappingReader.GetString("currency_desc")
+                .Frequency = nullMappingReader.GetString("frequency")
             End With
             Return rateDTO
         End Function
