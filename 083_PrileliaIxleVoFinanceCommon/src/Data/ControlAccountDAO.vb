@@ -24,7 +24,7 @@ Namespace Data
         Public Function GetControlAccount(type As String, accountType As String, shortName As String, currency As String) As ControlAccountDTO Implements IControlAccountDAO.GetControlAccount
             Dim rowCont As New ControlAccountDTO
             Dim DA260SNm As String = ""
-            Dim DA260Type As String = ""
+            Dim keyAccountType As String = ""
             Dim DA260Cur As String = ""
             Dim contMeth As String
 
@@ -45,7 +45,7 @@ Namespace Data
             ' Methods 1 to 5 use account type, methods 1, 2 and 5 use short name, and methods 1,
             ' 4, 5 and 6 use currency. Any other method leaves all three blank.
             If contMeth = "1" Or contMeth = "2" Or contMeth = "3" Or contMeth = "4" Or contMeth = "5" Then
-                DA260Type = accountType
+                keyAccountType = accountType
             End If
 
             If contMeth = "1" Or contMeth = "2" Or contMeth = "5" Then
@@ -64,7 +64,7 @@ Namespace Data
 
             ' Lookups run in this order: the full key, then the same key without currency, then
             ' the type alone with blank fields, then the configured default.
-            rowCont = CEContDAO.ReadCECont(type, DA260Type, DA260SNm, DA260Cur)
+            rowCont = CEContDAO.ReadCECont(type, keyAccountType, DA260SNm, DA260Cur)
             If rowCont IsNot Nothing Then
                 Return rowCont
             End If
@@ -73,7 +73,7 @@ Namespace Data
                 GoTo step2
             End If
 
-            rowCont = CEContDAO.ReadCECont(type, DA260Type, DA260SNm, "")
+            rowCont = CEContDAO.ReadCECont(type, keyAccountType, DA260SNm, "")
             If rowCont Is Nothing Then GoTo step2
 
             Return rowCont
@@ -81,7 +81,7 @@ Namespace Data
 step2:
             ' The blank-key read runs only when account type was part of the key. Otherwise
             ' rowCont is still the null from the failed reads, so the default is returned.
-            If Not String.IsNullOrWhiteSpace(DA260Type) Then
+            If Not String.IsNullOrWhiteSpace(keyAccountType) Then
                 rowCont = CEContDAO.ReadCECont(type, "", "", "")
             End If
             If rowCont IsNot Nothing Then Return rowCont
