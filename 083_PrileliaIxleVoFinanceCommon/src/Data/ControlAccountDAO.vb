@@ -23,7 +23,7 @@ Namespace Data
         ''' </summary>
         Public Function GetControlAccount(type As String, accountType As String, shortName As String, currency As String) As ControlAccountDTO Implements IControlAccountDAO.GetControlAccount
             Dim rowCont As New ControlAccountDTO
-            Dim DA260SNm As String = ""
+            Dim keyShortName As String = ""
             Dim keyAccountType As String = ""
             Dim DA260Cur As String = ""
             Dim contMeth As String
@@ -49,7 +49,7 @@ Namespace Data
             End If
 
             If contMeth = "1" Or contMeth = "2" Or contMeth = "5" Then
-                DA260SNm = shortName
+                keyShortName = shortName
             End If
 
             If contMeth = "1" Or contMeth = "4" Or contMeth = "5" Or contMeth = "6" Then
@@ -64,7 +64,7 @@ Namespace Data
 
             ' Lookups run in this order: the full key, then the same key without currency, then
             ' the type alone with blank fields, then the configured default.
-            rowCont = CEContDAO.ReadCECont(type, keyAccountType, DA260SNm, DA260Cur)
+            rowCont = CEContDAO.ReadCECont(type, keyAccountType, keyShortName, DA260Cur)
             If rowCont IsNot Nothing Then
                 Return rowCont
             End If
@@ -73,7 +73,7 @@ Namespace Data
                 GoTo step2
             End If
 
-            rowCont = CEContDAO.ReadCECont(type, keyAccountType, DA260SNm, "")
+            rowCont = CEContDAO.ReadCECont(type, keyAccountType, keyShortName, "")
             If rowCont Is Nothing Then GoTo step2
 
             Return rowCont
