@@ -25,7 +25,7 @@ Namespace Data
             Dim rowCont As New ControlAccountDTO
             Dim keyShortName As String = ""
             Dim keyAccountType As String = ""
-            Dim DA260Cur As String = ""
+            Dim keyCurrency As String = ""
             Dim contMeth As String
 
 
@@ -53,7 +53,7 @@ Namespace Data
             End If
 
             If contMeth = "1" Or contMeth = "4" Or contMeth = "5" Or contMeth = "6" Then
-                DA260Cur = currency
+                keyCurrency = currency
             End If
 
             ' Method 5 on the sales side gives an empty control account with no lookup.
@@ -64,12 +64,12 @@ Namespace Data
 
             ' Lookups run in this order: the full key, then the same key without currency, then
             ' the type alone with blank fields, then the configured default.
-            rowCont = CEContDAO.ReadCECont(type, keyAccountType, keyShortName, DA260Cur)
+            rowCont = CEContDAO.ReadCECont(type, keyAccountType, keyShortName, keyCurrency)
             If rowCont IsNot Nothing Then
                 Return rowCont
             End If
 
-            If String.IsNullOrWhiteSpace(DA260Cur) Then
+            If String.IsNullOrWhiteSpace(keyCurrency) Then
                 GoTo step2
             End If
 
