@@ -153,7 +153,7 @@ Namespace Prilelia.Sage200.Finance.Server.SOP
                     ' Every order in the batch is saved inside this one transaction. Leaving the
                     ' Using block without reaching Commit leaves none of the batch committed.
                     Using transaction As New PersistentObjectTransaction(CType(1, RollbackStorageType))
-                        ' CD-284: When single Un/Post transaction occurs, we need to update the progress meter.
+                        ' When single Un/Post transaction occurs, we need to update the progress meter.
                         Dim totalOrders As Integer = CType(batchDTO, SalesOrderBaseDTOBase).Children.Count
                         Dim currentOrder As Integer = 1
                         For Each salesOrder As SalesOrderDTOBase In CType(batchDTO, SalesOrderBaseDTOBase).Children
@@ -200,7 +200,7 @@ Namespace Prilelia.Sage200.Finance.Server.SOP
                                 ' so an order held by the credit limit check keeps its line order.
                                 If Not salesOrder.IsStatusChanged OrElse (salesOrder.IsOrderOnHold.HasValue AndAlso Not salesOrder.IsOrderOnHold.Value) Then
 
-                                    ' CD-4793 The resequence part
+                                    ' The resequence part
                                     For Each lineDTO As SalesOrderItemDTO In salesOrder.Children
                                         If lineDTO.IsDeleted OrElse lineDTO.IsIgnored Then
                                             Continue For
@@ -363,7 +363,7 @@ Namespace Prilelia.Sage200.Finance.Server.SOP
         ''' </summary>
         Protected Overridable Sub CleanUpObject(ByVal salesOrder As SalesOrderDTOBase, cancelOrder As Boolean, disposeLock As Boolean)
 
-            'Dbase-81-Cleanup the sales DTO and Unlock the sales order record.
+            'Cleanup the sales DTO and Unlock the sales order record.
             If salesOrder.SageObject IsNot Nothing Then
                 Dim order As SOPOrderReturn = TryCast(salesOrder.SageObject, SOPOrderReturn)
                 If order IsNot Nothing Then
