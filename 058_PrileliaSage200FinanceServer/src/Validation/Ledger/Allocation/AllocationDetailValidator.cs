@@ -24,7 +24,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger.Allocation
 
         protected override bool InternalValidate(AllocationDetailDTO allocationDTO)
         {
-            var batchResult = string.Empty;		// Sage200-1130
+            var batchResult = string.Empty;
             // The adjustment is disposed when this method ends.
             using (var adjustment = (TradingAllocationAdjustment)((TraderAllocationBaseDTO)allocationDTO.TraderAllocation).SageAllocationObject)
             {
