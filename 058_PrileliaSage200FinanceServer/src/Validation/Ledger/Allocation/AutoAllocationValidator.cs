@@ -79,7 +79,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger.Allocation
                             if (totalAmountNeededToBeAllocated >= (double?)allocationDetail.Outstanding)
                             {
                                 allocationDetail.AllocateAmount = allocationDetail.Outstanding;
-								entry.AllocateThisTime = allocationDetail.AllocateAmount.Value;       //Sage200-1204
+								entry.AllocateThisTime = allocationDetail.AllocateAmount.Value;
                                 totalAmountNeededToBeAllocated -= (double)allocationDetail.Outstanding.Value;
 
 
