@@ -28,7 +28,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger.Allocation
 
             var receiptFilters = new Filters { LogicalOperator = LogicalOperator.Or };
 
-			List<AllocationDetailDTO> allocationDetailList = new List<AllocationDetailDTO>();           //Sage200-893
+			List<AllocationDetailDTO> allocationDetailList = new List<AllocationDetailDTO>();
 			List<long> allocationURNList = new List<long>();
 			foreach (AllocationDetailDTO allocationDTO in objectToValidate.AllocationDetails)
 			{
