@@ -62,7 +62,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Details
                 case LineTypeEnum.EnumLineTypeCharge:
                     var sopAdditionalChargeLine = (SOPAdditionalChargeLine)objectToValidate.SageObject;
 
-                    // NOMIS 89278 && SPRING-32873 - coordinator will calculate project & analysis codes
+                    // Coordinator will calculate project & analysis codes
                     isValid = PopulateProjectAnalysis(sopAdditionalChargeLine, objectToValidate);
                     break;
 
