@@ -302,7 +302,7 @@ Namespace Prilelia.Sage200.Finance.Server.Validation.SOP
                 End If
             End Try
 
-            ' CAP-48: D365 and Sage200 -- Dynamics - Default Weight on Sales Order Line 
+            ' D365 and Sage200 -- Dynamics - Default Weight on Sales Order Line 
             If copyFrom.SellingUnitWeight.HasValue Then
                 ' A zero weight counts as not supplied, and the line keeps its current weight. The
                 ' value is written only when it differs.
