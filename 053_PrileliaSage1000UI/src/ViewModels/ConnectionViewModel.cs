@@ -199,14 +199,14 @@ namespace Prilelia.Sage1000.UI.ViewModels
       await RunMonitoredAsyncBeforeWindow(async serviceArgs =>
       {
         AsyncAdornerStatusViewModel.CommandLoadingText = "Loading companies - please wait";
-        var tmp = await Sage1000ConnectionService.GetCompanies((DBConnectionParametersArgs)serviceArgs);
+        var companies = await Sage1000ConnectionService.GetCompanies((DBConnectionParametersArgs)serviceArgs);
         // Earlier master and company messages are cleared before the new results are added.
         ClearFromStatusList(UseMasterCommandTestProperty);
         ClearFromStatusList(LoadCompaniesProperty);
 
         // The list is refilled in place so bindings to CompanyList keep the same collection.
         CompanyList.Clear();
-        foreach (var res in tmp)
+        foreach (var res in companies)
         {
           CompanyList.Add(new IDDescriptionViewModel(res.Id, res.Description));
         }
