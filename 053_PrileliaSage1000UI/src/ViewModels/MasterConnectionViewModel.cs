@@ -19,14 +19,14 @@ namespace Prilelia.Sage1000.UI.ViewModels
     protected override Func<TaskServiceArgs, Task<DBConnectionModel>> LoadConnectionTask =>
       (async serviceArgs =>
       {
-        var tmp = await Sage1000ConnectionService.GetMasterConnectionSettings(serviceArgs);
+        var connectionSettings = await Sage1000ConnectionService.GetMasterConnectionSettings(serviceArgs);
         // Unlike the main screen, no null check is made here before copying the result.
-        CopyFromServiceResult(tmp);
+        CopyFromServiceResult(connectionSettings);
         // Sets the loading text ahead of the company load that ConnectionViewModel starts after
         // this.
         AsyncAdornerStatusViewModel.CommandLoadingText = "Loading companies";
 
-        return tmp;
+        return connectionSettings;
       });
 
     protected override Func<TaskServiceArgs, Task> SaveConnectionTask =>
