@@ -119,9 +119,9 @@ namespace Prilelia.Sage200.CBReceipts.Server.Validation
             var ret = true;
             foreach (object child in dto.Children)
             {
-                var c = child as CBReceiptDetailDTO;
-                c.IsIgnored = CanIgnoreValue(c.GoodsAmount) && CanIgnoreValue(c.GrossAmount) && CanIgnoreValue(c.TaxAmount);
-                if (!c.IsIgnored)
+                var detail = child as CBReceiptDetailDTO;
+                detail.IsIgnored = CanIgnoreValue(detail.GoodsAmount) && CanIgnoreValue(detail.GrossAmount) && CanIgnoreValue(detail.TaxAmount);
+                if (!detail.IsIgnored)
                 {
                     ret = false;
                 }
