@@ -188,9 +188,9 @@ namespace Prilelia.Sage200.Finance.Server.NominalLedger
         public NominalCode FetchNominalCodeObject(NominalCodeDTO nominalCode, ICacheManager cacheManager)
         {
             var nomKey = new NominalCodeKey(nominalCode);
-            var isInvalid = false;
+            var isCacheUsed = false;
             return (NominalCode)cacheManager.GetCacheItem(CacheLevel.ProcessLevel, "NominalCodeObjectCache", nomKey.Key,
-                FetchNominalCodeObject, ref isInvalid);
+                FetchNominalCodeObject, ref isCacheUsed);
         }
 
         /// <summary>
