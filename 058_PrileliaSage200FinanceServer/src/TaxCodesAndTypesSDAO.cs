@@ -154,10 +154,10 @@ namespace Prilelia.Sage200.Finance.Server
         {
             if (cacheManager != null)
             {
-                var returnValueISCACHITEMADDED = false;
+                var isCacheUsed = false;
                 // Entries are cached per session under the raw code text, so "5" and "05" become
                 // separate entries even though both parse to code 5.
-                return (TaxCode)cacheManager.GetCacheItem(CacheLevel.CompanyLevel, "TaxCodeByCodeCache", code, new Func<string, object>(GetTaxCode), ref returnValueISCACHITEMADDED);
+                return (TaxCode)cacheManager.GetCacheItem(CacheLevel.CompanyLevel, "TaxCodeByCodeCache", code, new Func<string, object>(GetTaxCode), ref isCacheUsed);
             }
 
             return GetTaxCode(code);
@@ -182,11 +182,11 @@ namespace Prilelia.Sage200.Finance.Server
         {
             if (cacheManager != null)
             {
-                var returnValueISCACHITEMADDED = false;
+                var isCacheUsed = false;
                 // The cache key is the code as text, and the loader is the string overload, which
                 // parses it back to a short. For example, 12 is stored under "12" in the
                 // "TaxCodeByShortCache" session cache.
-                return (TaxCode)cacheManager.GetCacheItem(CacheLevel.CompanyLevel, "TaxCodeByShortCache", code.ToString(), new Func<string, object>(GetTaxCode), ref returnValueISCACHITEMADDED);
+                return (TaxCode)cacheManager.GetCacheItem(CacheLevel.CompanyLevel, "TaxCodeByShortCache", code.ToString(), new Func<string, object>(GetTaxCode), ref isCacheUsed);
             }
 
             return GetTaxCode(code);
