@@ -771,14 +771,14 @@ namespace Prilelia.Sage200.Finance.Server.POP
             // large data set operation moves this same filter forward, using the key selector
             // below, to fetch the next batch of 1000. Because of that, the key column and the sort
             // on DocumentNo must stay in step.
-            var e = new Filter("DocumentNo", FilterOperator.GreaterThan, string.Empty);
-            pos.Query.Filters.Add(e);
+            var noDocumentNoFilter = new Filter("DocumentNo", FilterOperator.GreaterThan, string.Empty);
+            pos.Query.Filters.Add(noDocumentNoFilter);
             // This variable is declared first and assigned separately so that the callback lambda
             // can capture it and set Cancel on it.
             Sage.Common.EnumerableOperations.LargeDataSetEnumerableOperation operation = null;
             operation = Sage.Common.EnumerableOperations.LargeDataSetEnumerableOperation.Op(
                                                             pos,
-                                                            e,
+                                                            noDocumentNoFilter,
                                                             (view =>
                                                                     ((PurchaseOrderView)view).DocumentNo),
                                                             largeDataSetBatchSize,
@@ -813,26 +813,26 @@ namespace Prilelia.Sage200.Finance.Server.POP
         /// <returns></returns>
         private List<object> CreatePOResultSet(object view, List<string> fields, BrowseGetDataArgs dataArgs)
         {
-            var vx = (MetaDataObject)view;
+            var moView = (MetaDataObject)view;
             // The row has one slot more than the requested fields. FindIndex never returns Count,
             // so the last slot is always left null. Requested fields that the view does not expose
             // also stay null.
             var row = new object[fields.Count + 1];
 
-            foreach (Field fld in vx.Fields)
+            foreach (Field fld in moView.Fields)
             {
                 // Names are compared exactly and case-sensitively, with null treated as empty. If
                 // a field is requested twice, only its first position is filled.
-                var id = fields.FindIndex(x => (x ?? "") == (fld.Name ?? ""));
-                if (id >= 0)
+                var index = fields.FindIndex(x => (x ?? "") == (fld.Name ?? ""));
+                if (index >= 0)
                 {
-                    row[id] = MappingFunction(fld, vx);
+                    row[index] = MappingFunction(fld, moView);
                 }
             }
 
             // Each view row is disposed once its values have been copied, so MappingFunction must
             // not return anything that depends on the live view.
-            vx.Dispose();
+            moView.Dispose();
 
             return row.ToList();
         }
