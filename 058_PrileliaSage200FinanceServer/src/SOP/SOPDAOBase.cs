@@ -930,23 +930,23 @@ namespace Prilelia.Sage200.Finance.Server.SOP
 
         private List<object> CreateResultSet(object view, List<string> fields, BrowseGetDataArgs dataArgs)
         {
-            var o = (MetaDataObject)view;
+            var moView = (MetaDataObject)view;
             // Each row has one slot per requested field plus one extra slot that is never filled.
             // Requested fields the view lacks stay null.
             var resultSet = new object[fields.Count + 1];
-            foreach (var fld in (ArrayHashtable<Field>)o.Fields)
+            foreach (var fld in (ArrayHashtable<Field>)moView.Fields)
             {
                 // Null field names compare as empty strings. If a field name is repeated, only the
                 // first matching position gets the value.
-                var x = fields.FindIndex(new Predicate<string>(p => ((p ?? "") == (fld.Name ?? ""))));
-                if (x >= 0)
+                var index = fields.FindIndex(new Predicate<string>(p => ((p ?? "") == (fld.Name ?? ""))));
+                if (index >= 0)
                 {
-                    resultSet[x] = this.MappingFunction(fld, o);
+                    resultSet[index] = this.MappingFunction(fld, moView);
                 }
             }
 
             // The view row is disposed once its values have been mapped.
-            o.Dispose();
+            moView.Dispose();
 
             return resultSet.ToList();
         }
@@ -1008,9 +1008,9 @@ namespace Prilelia.Sage200.Finance.Server.SOP
                 quotes.Query.Filters.Add(new Filter("ExternalReference", opportunityId));
             }
 
-            foreach (SOPQuoteItem o in quotes)
+            foreach (SOPQuoteItem quoteItem in quotes)
             {
-                var quote = o.Quote;
+                var quote = quoteItem.Quote;
                 // Only headers are populated here, and the quote objects are not disposed by this
                 // method.
                 var dto = (QuotationDTO)this.PopulateOrder(quote, new QuotationDTO());
@@ -1039,22 +1039,22 @@ namespace Prilelia.Sage200.Finance.Server.SOP
                 col.Query.Filters.Add(new Filter("DocumentNo", documentNo));
                 col.Find();
 
-                var o = col.First;
-                if (o == null)
+                var quote = col.First;
+                if (quote == null)
                 {
                     throw new Exception("Invalid document number:" + documentNo);
                 }
 
-                var so = this.PopulateOrder(o, salesQuote);
+                var so = this.PopulateOrder(quote, salesQuote);
 
                 object guidValue;
                 if (useConnector)
                 {
-                    guidValue = o.Fields["CRMReference"].Value;
+                    guidValue = quote.Fields["CRMReference"].Value;
                 }
                 else
                 {
-                    guidValue = o.Fields["ExternalReference"].Value;
+                    guidValue = quote.Fields["ExternalReference"].Value;
                 }
 
                 // OpportunityID is added to CustomValues only when the reference field has a
@@ -1068,7 +1068,7 @@ namespace Prilelia.Sage200.Finance.Server.SOP
                 {
                     // Quote lines are populated without download events, and they are not
                     // disposed.
-                    foreach (SOPOrderReturnLine l in (PersistentObjectCollection)o.Lines)
+                    foreach (SOPOrderReturnLine l in (PersistentObjectCollection)quote.Lines)
                     {
                         SalesOrderItemDTO itemDTO;
                         if (asSalesOrder)
