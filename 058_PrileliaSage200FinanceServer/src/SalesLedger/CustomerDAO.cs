@@ -458,7 +458,7 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
             // An exchange rate of 1 is used for customers that trade in the base currency.
             const int exchangeRate = 1;
 
-            var cbD = new CustomerBrowseDTO()
+            var dto = new CustomerBrowseDTO()
             {
                 AccountName = sageCustomer.CustomerAccountName,
                 AccountReference = sageCustomer.CustomerAccountNumber,
@@ -487,42 +487,42 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
                 currencyConverter.Reset();
                 currencyConverter.UserExchangeRateType = sageCustomer.Customer.TradingAccount.ExchangeRateType;
                 currencyConverter.CurrencyFrom = financialCurrency;
-                cbD.ExchangeRate = decimal.Round(currencyConverter.CalculateCurrencyRates().ExchangeRate, 6);
+                dto.ExchangeRate = decimal.Round(currencyConverter.CalculateCurrencyRates().ExchangeRate, 6);
             }
             else
             {
-                cbD.ExchangeRate = exchangeRate;
+                dto.ExchangeRate = exchangeRate;
             }
-            cbD.DefaultNominalCodeDTO.AccountReference = sageCustomer.DefaultNominalAccountNumber;
-            cbD.DefaultNominalCodeDTO.CostCentre = sageCustomer.DefaultNominalCostCentre;
-            cbD.DefaultNominalCodeDTO.Department = sageCustomer.DefaultNominalDepartment;
+            dto.DefaultNominalCodeDTO.AccountReference = sageCustomer.DefaultNominalAccountNumber;
+            dto.DefaultNominalCodeDTO.CostCentre = sageCustomer.DefaultNominalCostCentre;
+            dto.DefaultNominalCodeDTO.Department = sageCustomer.DefaultNominalDepartment;
             // Available credit is the limit minus the balance and can go below zero; for example,
             // a limit of 5000 and a balance of 6200 give -1200.
-            cbD.AvailableCredit = sageCustomer.CreditLimit - sageCustomer.AccountBalance;
-            cbD.Telephone = sageCustomer.ContactTelephone;
-            cbD.Postcode = sageCustomer.PostCode;
-            cbD.AnalysisCode1 = sageCustomer.AnalysisCode1;
-            cbD.AnalysisCode2 = sageCustomer.AnalysisCode2;
-            cbD.AnalysisCode3 = sageCustomer.AnalysisCode3;
-            cbD.AnalysisCode4 = sageCustomer.AnalysisCode4;
-            cbD.AnalysisCode5 = sageCustomer.AnalysisCode5;
-            cbD.AnalysisCode6 = sageCustomer.AnalysisCode6;
-            cbD.AnalysisCode7 = sageCustomer.AnalysisCode7;
-            cbD.AnalysisCode8 = sageCustomer.AnalysisCode8;
-            cbD.AnalysisCode9 = sageCustomer.AnalysisCode9;
-            cbD.AnalysisCode10 = sageCustomer.AnalysisCode10;
-            cbD.AnalysisCode11 = sageCustomer.AnalysisCode11;
-            cbD.AnalysisCode12 = sageCustomer.AnalysisCode12;
-            cbD.AnalysisCode13 = sageCustomer.AnalysisCode13;
-            cbD.AnalysisCode14 = sageCustomer.AnalysisCode14;
-            cbD.AnalysisCode15 = sageCustomer.AnalysisCode15;
-            cbD.AnalysisCode16 = sageCustomer.AnalysisCode16;
-            cbD.AnalysisCode17 = sageCustomer.AnalysisCode17;
-            cbD.AnalysisCode18 = sageCustomer.AnalysisCode18;
-            cbD.AnalysisCode19 = sageCustomer.AnalysisCode19;
-            cbD.AnalysisCode20 = sageCustomer.AnalysisCode20;
+            dto.AvailableCredit = sageCustomer.CreditLimit - sageCustomer.AccountBalance;
+            dto.Telephone = sageCustomer.ContactTelephone;
+            dto.Postcode = sageCustomer.PostCode;
+            dto.AnalysisCode1 = sageCustomer.AnalysisCode1;
+            dto.AnalysisCode2 = sageCustomer.AnalysisCode2;
+            dto.AnalysisCode3 = sageCustomer.AnalysisCode3;
+            dto.AnalysisCode4 = sageCustomer.AnalysisCode4;
+            dto.AnalysisCode5 = sageCustomer.AnalysisCode5;
+            dto.AnalysisCode6 = sageCustomer.AnalysisCode6;
+            dto.AnalysisCode7 = sageCustomer.AnalysisCode7;
+            dto.AnalysisCode8 = sageCustomer.AnalysisCode8;
+            dto.AnalysisCode9 = sageCustomer.AnalysisCode9;
+            dto.AnalysisCode10 = sageCustomer.AnalysisCode10;
+            dto.AnalysisCode11 = sageCustomer.AnalysisCode11;
+            dto.AnalysisCode12 = sageCustomer.AnalysisCode12;
+            dto.AnalysisCode13 = sageCustomer.AnalysisCode13;
+            dto.AnalysisCode14 = sageCustomer.AnalysisCode14;
+            dto.AnalysisCode15 = sageCustomer.AnalysisCode15;
+            dto.AnalysisCode16 = sageCustomer.AnalysisCode16;
+            dto.AnalysisCode17 = sageCustomer.AnalysisCode17;
+            dto.AnalysisCode18 = sageCustomer.AnalysisCode18;
+            dto.AnalysisCode19 = sageCustomer.AnalysisCode19;
+            dto.AnalysisCode20 = sageCustomer.AnalysisCode20;
 
-            return cbD;
+            return dto;
         }
 
         public CustomerDiscountGrp GetCustomerPromotions(string reference)
