@@ -939,7 +939,7 @@ namespace Prilelia.Sage200.Finance.Server.Stock
             foreach (Sage.Accounting.Stock.Views.WarehouseStockItemView view in warehouseViews)
             {
                 var stk = view.StockItem;
-                var th = new StockBrowseDTO
+                var browseItem = new StockBrowseDTO
                 {
                     Code = stk.Code,
                     Name = stk.Name,
@@ -950,7 +950,7 @@ namespace Prilelia.Sage200.Finance.Server.Stock
                     Fulfilment = stk.SOPOrderFulfilmentMethod.ToString(),
                     Status = stk.StockItemStatus.ToString()
                 };
-                toReturn.Add(th);
+                toReturn.Add(browseItem);
             }
 
             return toReturn;
@@ -977,7 +977,7 @@ namespace Prilelia.Sage200.Finance.Server.Stock
             foreach (Sage.Accounting.Stock.Views.WarehouseStockItemView view in warehouseViews)
             {
                 var stk = view.StockItem;
-                var th = new StockBrowseDTO
+                var browseItem = new StockBrowseDTO
                 {
                     Code = stk.Code,
                     Name = stk.Name,
@@ -988,7 +988,7 @@ namespace Prilelia.Sage200.Finance.Server.Stock
                     Fulfilment = stk.SOPOrderFulfilmentMethod.ToString(),
                     Status = stk.StockItemStatus.ToString()
                 };
-                toReturn.Add(th);
+                toReturn.Add(browseItem);
             }
 
             return toReturn;
