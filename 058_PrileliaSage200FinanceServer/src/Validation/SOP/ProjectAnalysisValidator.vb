@@ -78,7 +78,7 @@ Namespace Prilelia.Sage200.Finance.Server.Validation.SOP
                     If isValid Then
                         ' Only standard item lines are confirmed, and only after project analysis
                         ' succeeds.
-                        CType(standardLine, SOPStandardItemLine).Confirm()
+                        standardLine.Confirm()
                     End If
                 Case LineTypeEnum.AdditionalCharge
                     Dim additionalLine As SOPAdditionalChargeLine = objectToValidate.SageObject
