@@ -848,8 +848,7 @@ namespace Prilelia.Sage200.Finance.Server.POP
             // The result of Find is not checked here. Only the header and the delivery address are
             // mapped, and no lines are read.
             var order = _purchaseOrderByExternalId.Find(fieldName, value);
-            var purchaseOrder = PopulatePurchaseOrder(order, null);
-            return purchaseOrder;
+            return PopulatePurchaseOrder(order, null);
         }
 
         #endregion
