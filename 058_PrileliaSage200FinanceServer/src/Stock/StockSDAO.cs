@@ -574,8 +574,7 @@ namespace Prilelia.Sage200.Finance.Server.Stock
 
                 case "AutoGenerateSerialOption":
                     {
-                        var val = Utility.GetEnumText(GetAutoGenOptionEnumArg, fld.Value.ToString());
-                        return val;
+                        return Utility.GetEnumText(GetAutoGenOptionEnumArg, fld.Value.ToString());
                     }
 
                 case "StockItemStatusName":
@@ -595,8 +594,7 @@ namespace Prilelia.Sage200.Finance.Server.Stock
                         // A null shelf-life unit is treated as 0 before the lookup, whereas the
                         // other cases call ToString on the value directly.
                         var str = fld.Value != null ? fld.Value.ToString() : "0";
-                        var val = Utility.GetEnumText(GetShelfLifeEnumArg, str);
-                        return val;
+                        return Utility.GetEnumText(GetShelfLifeEnumArg, str);
                     }
 
                 case "LabelPrintingType":
