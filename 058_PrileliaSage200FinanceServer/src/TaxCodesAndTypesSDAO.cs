@@ -174,8 +174,7 @@ namespace Prilelia.Sage200.Finance.Server
             _taxCodes.Query.Filters.Add(new Sage.ObjectStore.Filter("Name", code));
             _taxCodes.Find();
             // Gives the first matching record, or null when nothing matches.
-            TaxCode retTaxCode = _taxCodes.IsEmpty ? null : _taxCodes.First;
-            return retTaxCode;
+            return _taxCodes.IsEmpty ? null : _taxCodes.First;
         }
 
         public TaxCode GetTaxCode(short code, ICacheManager cacheManager)
