@@ -126,8 +126,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger.Allocation
         protected Filters GetNullFilters()
         {
             // No entry has URN -1, so this filter deliberately matches nothing.
-            var nullFilters = new Filters {new Filter("UniqueReferenceNumber", -1)};
-            return nullFilters;
+            return new Filters {new Filter("UniqueReferenceNumber", -1)};
         }
 
         protected abstract TradingAllocationEntryViews CreateEntryViews();
