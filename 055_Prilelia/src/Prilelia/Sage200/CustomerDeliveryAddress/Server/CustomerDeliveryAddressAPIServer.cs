@@ -162,7 +162,7 @@ namespace Prilelia.Sage200.CustomerDeliveryAddress.Server
             {
                 // Deletes and updates for every account share this one transaction, so a failure
                 // in any account rolls back all of them.
-                transaction = new PersistentObjectTransaction((RollbackStorageType)1);
+                transaction = new PersistentObjectTransaction(RollbackStorageType.InMemory);
 
                 foreach (CustomerDeliveryAddressDTO customerDeliveryAddress in customerAddresses)
                 {
