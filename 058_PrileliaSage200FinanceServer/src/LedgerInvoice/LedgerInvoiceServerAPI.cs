@@ -31,7 +31,7 @@ namespace Prilelia.Sage200.Finance.Server.LedgerInvoice
         where TBase : LedgerBaseDTO, new()
         where THeader : LedgerDTO
     {
-        private const RollbackStorageType TransactionRollbackStorage = (RollbackStorageType)1;
+        private const RollbackStorageType TransactionRollbackStorage = RollbackStorageType.InMemory;
 
         private readonly LedgerInvoiceSDAO LedgerInvoiceSDAO;
 
