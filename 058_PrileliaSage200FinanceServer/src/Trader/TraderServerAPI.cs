@@ -224,7 +224,7 @@ namespace Prilelia.Sage200.Finance.Server.Trader
             {
                 // Each trader gets its own transaction, so traders deleted earlier stay deleted if
                 // a later one fails.
-                using (PersistentObjectTransaction transaction = new PersistentObjectTransaction((RollbackStorageType)1))
+                using (PersistentObjectTransaction transaction = new PersistentObjectTransaction(RollbackStorageType.InMemory))
                 {
                     tempTrader.Value.Delete();
                     RaiseDeleteEndEvent(CurrentModule, tempTrader.Value);
