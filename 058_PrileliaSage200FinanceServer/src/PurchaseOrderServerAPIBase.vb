@@ -112,7 +112,7 @@ Namespace Prilelia.Sage200.Finance.Server
             'so that we can rollback
             Try
                 If InternalValidate(sor, False) Then
-                    Using posTransaction As PersistentObjectTransaction = New PersistentObjectTransaction(CType(1, RollbackStorageType))
+                    Using posTransaction As PersistentObjectTransaction = New PersistentObjectTransaction(RollbackStorageType.InMemory)
                         Dim extendedMainBusinessDTOs = sor.Children
                         Dim numberOfRecords = extendedMainBusinessDTOs.Count
                         Dim currentRecord = 1
