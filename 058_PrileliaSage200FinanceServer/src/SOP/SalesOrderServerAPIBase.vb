@@ -152,7 +152,7 @@ Namespace Prilelia.Sage200.Finance.Server.SOP
                 If InternalValidate(CType(batchDTO, SalesOrderBaseDTOBase), False, True) Then
                     ' Every order in the batch is saved inside this one transaction. Leaving the
                     ' Using block without reaching Commit leaves none of the batch committed.
-                    Using transaction As New PersistentObjectTransaction(CType(1, RollbackStorageType))
+                    Using transaction As New PersistentObjectTransaction(RollbackStorageType.InMemory)
                         ' When single Un/Post transaction occurs, we need to update the progress meter.
                         Dim totalOrders As Integer = CType(batchDTO, SalesOrderBaseDTOBase).Children.Count
                         Dim currentOrder As Integer = 1
