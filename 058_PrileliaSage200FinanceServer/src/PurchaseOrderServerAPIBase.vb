@@ -106,7 +106,7 @@ Namespace Prilelia.Sage200.Finance.Server
 
         Public Overrides Function Save(batchDTO As Prilelia.DTO.Base.MainBusinessDTO) As Prilelia.DTO.Base.MainBusinessDTO
 
-            Dim sor = DirectCast(batchDTO, POBaseDTOBase) 'DocumentNumbering 932: from IPInvoiceServerAPI.Save
+            Dim sor = DirectCast(batchDTO, POBaseDTOBase) 'from IPInvoiceServerAPI.Save
             'If revalidation is successful
             'We will create within an object store transaction
             'so that we can rollback
