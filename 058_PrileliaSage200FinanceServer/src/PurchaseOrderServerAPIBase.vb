@@ -106,14 +106,14 @@ Namespace Prilelia.Sage200.Finance.Server
 
         Public Overrides Function Save(batchDTO As Prilelia.DTO.Base.MainBusinessDTO) As Prilelia.DTO.Base.MainBusinessDTO
 
-            Dim sor = DirectCast(batchDTO, POBaseDTOBase) 'from IPInvoiceServerAPI.Save
+            Dim purchaseOrderBatch = DirectCast(batchDTO, POBaseDTOBase) 'from IPInvoiceServerAPI.Save
             'If revalidation is successful
             'We will create within an object store transaction
             'so that we can rollback
             Try
-                If InternalValidate(sor, False) Then
+                If InternalValidate(purchaseOrderBatch, False) Then
                     Using posTransaction As PersistentObjectTransaction = New PersistentObjectTransaction(RollbackStorageType.InMemory)
-                        Dim extendedMainBusinessDTOs = sor.Children
+                        Dim extendedMainBusinessDTOs = purchaseOrderBatch.Children
                         Dim numberOfRecords = extendedMainBusinessDTOs.Count
                         Dim currentRecord = 1
 
@@ -132,7 +132,7 @@ Namespace Prilelia.Sage200.Finance.Server
                                 ' batch is discarded and unlocked. The batch is returned without
                                 ' reaching Commit.
                                 If Me.RaiseSaveStart(purchaseOrderHeaderDto) = False Then
-                                    CleanUp(sor.Children, True, True)
+                                    CleanUp(purchaseOrderBatch.Children, True, True)
                                     Return batchDTO
                                 End If
                                 SetProgress(GetProgressMessage(purchaseOrderHeaderDto, currentRecord, numberOfRecords))
@@ -192,12 +192,12 @@ Namespace Prilelia.Sage200.Finance.Server
 
                     ''All user interaction is finalised, so
                     '' dispose locks and detach objects
-                    CleanUp(sor.Children, False, True)
+                    CleanUp(purchaseOrderBatch.Children, False, True)
                 End If
 
                 Return batchDTO
             Catch ex As Exception
-                CleanUp(sor.Children, True, True)
+                CleanUp(purchaseOrderBatch.Children, True, True)
                 Throw
             End Try
 
