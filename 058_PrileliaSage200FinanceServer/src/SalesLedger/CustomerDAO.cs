@@ -338,33 +338,33 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
             {
                 // The default contact comes from a separate view filtered to this customer's
                 // account and its default role, which costs one query per customer row.
-                var defaultv = new PersistentSLCustomerContactDefaultsVws();
-                defaultv.Query.Filters.Add(new Sage.ObjectStore.Filter("SLCustomerAccount", Sage.Common.Data.FilterOperator.Equal, customer.SLCustomerAccount));
-                defaultv.Query.Filters.Add(new Sage.ObjectStore.Filter("IsDefaultRole", Sage.Common.Data.FilterOperator.Equal, 1));
+                var defaultContacts = new PersistentSLCustomerContactDefaultsVws();
+                defaultContacts.Query.Filters.Add(new Sage.ObjectStore.Filter("SLCustomerAccount", Sage.Common.Data.FilterOperator.Equal, customer.SLCustomerAccount));
+                defaultContacts.Query.Filters.Add(new Sage.ObjectStore.Filter("IsDefaultRole", Sage.Common.Data.FilterOperator.Equal, 1));
                 // The first matching default-role row is used; when no such row exists the
                 // contact columns are left null.
-                var PersistentSLCustomerContactDefaultsVw = defaultv.First;
-                if (offsets.ContactTelephone >= 0) responseObj[offsets.ContactTelephone] = PersistentSLCustomerContactDefaultsVw?.DefaultTelephone;
-                if (offsets.ContactEmailAddress >= 0) responseObj[offsets.ContactEmailAddress] = PersistentSLCustomerContactDefaultsVw?.DefaultEmail;
-                if (offsets.ContactName >= 0) responseObj[offsets.ContactName] = PersistentSLCustomerContactDefaultsVw?.Contact;
+                var defaultContact = defaultContacts.First;
+                if (offsets.ContactTelephone >= 0) responseObj[offsets.ContactTelephone] = defaultContact?.DefaultTelephone;
+                if (offsets.ContactEmailAddress >= 0) responseObj[offsets.ContactEmailAddress] = defaultContact?.DefaultEmail;
+                if (offsets.ContactName >= 0) responseObj[offsets.ContactName] = defaultContact?.Contact;
 
 
 
                 // Name parts are held on the contact record rather than the defaults view, so that
                 // record is fetched only when a name part is requested, and disposed straight
                 // after.
-                if (PersistentSLCustomerContactDefaultsVw != null && (offsets.ContactFirstName >= 0 || offsets.ContactMiddleName >= 0 || offsets.ContactLastName >= 0))
+                if (defaultContact != null && (offsets.ContactFirstName >= 0 || offsets.ContactMiddleName >= 0 || offsets.ContactLastName >= 0))
                 {
-                    var con = CustomerContactFactory.Factory.Fetch(PersistentSLCustomerContactDefaultsVw.SLCustomerContact);
-                    if (offsets.ContactFirstName >= 0) responseObj[offsets.ContactFirstName] = con.FirstName;
-                    if (offsets.ContactMiddleName >= 0) responseObj[offsets.ContactMiddleName] = con.MiddleName;
-                    if (offsets.ContactLastName >= 0) responseObj[offsets.ContactLastName] = con.LastName;
-                    con.Dispose();
+                    var contact = CustomerContactFactory.Factory.Fetch(defaultContact.SLCustomerContact);
+                    if (offsets.ContactFirstName >= 0) responseObj[offsets.ContactFirstName] = contact.FirstName;
+                    if (offsets.ContactMiddleName >= 0) responseObj[offsets.ContactMiddleName] = contact.MiddleName;
+                    if (offsets.ContactLastName >= 0) responseObj[offsets.ContactLastName] = contact.LastName;
+                    contact.Dispose();
                 }
 
 
-                PersistentSLCustomerContactDefaultsVw?.Dispose();
-                defaultv.Dispose();
+                defaultContact?.Dispose();
+                defaultContacts.Dispose();
 
             }
             //Contact1.FirstName
@@ -738,15 +738,15 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
 
         protected override void PopulateAttachment(Sage.Accounting.TradeLedger.Trader trader, TraderDTO dto)
         {
-            var customerobj = (Customer)trader;
+            var customer = (Customer)trader;
             int copiedAttach = 1;
 
             // At most the first ten attachments are copied, into Attachment1 to Attachment10 in
             // collection order; further attachments are ignored.
-            for (int index = customerobj.Attachments.Count > 10 ? 10 : customerobj.Attachments.Count; copiedAttach <= index; copiedAttach++)
+            for (int index = customer.Attachments.Count > 10 ? 10 : customer.Attachments.Count; copiedAttach <= index; copiedAttach++)
             {
                 // Grab friendly name
-                var friendlyName = customerobj.Attachments[copiedAttach - 1].Fields["FriendlyName"].GetString();
+                var friendlyName = customer.Attachments[copiedAttach - 1].Fields["FriendlyName"].GetString();
 
                 switch (copiedAttach)
                 {
@@ -789,24 +789,24 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
         protected override void PopulateExtra(Sage.Accounting.TradeLedger.Trader trader, TraderDTO dto)
         {
             var customer = (Customer)trader;
-            var dtoX = (CustomerDTO)dto;
-            dtoX.UsetaxcodeasSOPdefault = customer.UseTaxCodeAsDefault;
-            dtoX.DUNSCode = customer.DUNSCode;
-            dtoX.FinanceCharges = customer.FinanceCharge.FinanceChargePercent;
+            var customerDTO = (CustomerDTO)dto;
+            customerDTO.UsetaxcodeasSOPdefault = customer.UseTaxCodeAsDefault;
+            customerDTO.DUNSCode = customer.DUNSCode;
+            customerDTO.FinanceCharges = customer.FinanceCharge.FinanceChargePercent;
             // The stored layout enum name has its StatementLayout text removed, so the value
             // returned here is the short name that FindStatementLayout accepts.
-            dtoX.StatementProduction = Enum.GetName(typeof(StatementLayoutTypeEnum), customer.CustomerStatementSettings.StatementLayoutType).Replace("StatementLayout", string.Empty);
-            dtoX.UseConsolidatingBilling = customer.CustomerDocumentTerms.UseConsolidatedBilling;
-            dtoX.InvoiceDiscount = customer.InvoiceDiscountPercent;
-            dtoX.LineDiscount = customer.LineDiscountPercent;
-            dtoX.HeadOfficeStatus = Enum.GetName(typeof(EnumHeadOfficeStatus), customer.OfficeType);
+            customerDTO.StatementProduction = Enum.GetName(typeof(StatementLayoutTypeEnum), customer.CustomerStatementSettings.StatementLayoutType).Replace("StatementLayout", string.Empty);
+            customerDTO.UseConsolidatingBilling = customer.CustomerDocumentTerms.UseConsolidatedBilling;
+            customerDTO.InvoiceDiscount = customer.InvoiceDiscountPercent;
+            customerDTO.LineDiscount = customer.LineDiscountPercent;
+            customerDTO.HeadOfficeStatus = Enum.GetName(typeof(EnumHeadOfficeStatus), customer.OfficeType);
             // Only satellite accounts get a head office reference; other office types leave that
             // field unset.
             if (customer.OfficeType == EnumHeadOfficeStatus.Satellite)
-                dtoX.AssociatedHeadOffice = customer.CustomerStatementSettings.HeadOfficeTrader.Reference;
-            dtoX.SalesInvoiceLayout = GetLayoutName(DocumentTypeEnum.SalesInvoice, customer.CustomerDocumentTerms.InvoiceDocument);
-            dtoX.SalesCreditNoteLayout = GetLayoutName(DocumentTypeEnum.SalesCreditNote, customer.CustomerDocumentTerms.CreditNoteDocument);
-            PopulatePriceing(customer, dtoX);
+                customerDTO.AssociatedHeadOffice = customer.CustomerStatementSettings.HeadOfficeTrader.Reference;
+            customerDTO.SalesInvoiceLayout = GetLayoutName(DocumentTypeEnum.SalesInvoice, customer.CustomerDocumentTerms.InvoiceDocument);
+            customerDTO.SalesCreditNoteLayout = GetLayoutName(DocumentTypeEnum.SalesCreditNote, customer.CustomerDocumentTerms.CreditNoteDocument);
+            PopulatePriceing(customer, customerDTO);
         }
 
         protected override void PopulateMemo(Sage.Accounting.TradeLedger.Trader trader, TraderDTO dto)
