@@ -164,11 +164,10 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
         public List<CustomerBrowseDTO> GetCustomers(bool activeStatus)
         {
             
-            var rubbish = GetViews(activeStatus).Cast<CustomerView>().Select(view =>
+            return GetViews(activeStatus).Cast<CustomerView>().Select(view =>
                 {
                     return CreateCustomerFromSageCustomer(view);
                 }).ToList();
-            return rubbish;
         }
 
         /// <summary>
