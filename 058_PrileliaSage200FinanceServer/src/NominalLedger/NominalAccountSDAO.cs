@@ -276,10 +276,10 @@ namespace Prilelia.Sage200.Finance.Server.NominalLedger
                 dao.Query.Filters.Add(new Filter("AccountType", FilterOperator.NotEqual, "Group"));
             }
 
-            var args1 = dataArgs as ActiveBrowseGetDataArgs;
+            var activeArgs = dataArgs as ActiveBrowseGetDataArgs;
             // The account status filter is added only when the Sage version is above 19; status 0
             // is taken as active.
-            if (SageVersionProvider.SageVersion > 19 && args1 != null && !args1.GetInactive)
+            if (SageVersionProvider.SageVersion > 19 && activeArgs != null && !activeArgs.GetInactive)
             {
                 dao.Query.Filters.Add(new Filter("SYSAccountStatusID", FilterOperator.Equal, 0));
             }
