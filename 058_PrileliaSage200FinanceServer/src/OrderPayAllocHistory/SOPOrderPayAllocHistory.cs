@@ -390,16 +390,16 @@ namespace Prilelia.Sage200.Finance.Server.OrderPayAllocHistory
             if (IsExternalIdExists(externalId))
                 return false;
 
-            var obj = new SOPOrderPayAllocHistory();
-            obj.DocumentNo = documentNo;
-            obj.External = externalId;
+            var history = new SOPOrderPayAllocHistory();
+            history.DocumentNo = documentNo;
+            history.External = externalId;
             // The date comes from the injected provider, not the system clock, so tests can fix
             // it.
-            obj.PaymentDate = _dateTimeProvider.Now;
+            history.PaymentDate = _dateTimeProvider.Now;
             // A null reference is stored as empty text.
-            obj.PaymentReference = paymentReference ?? string.Empty;
-            obj.Payment = payment;
-            obj.Update();
+            history.PaymentReference = paymentReference ?? string.Empty;
+            history.Payment = payment;
+            history.Update();
 
             return true;
         }
