@@ -185,10 +185,10 @@ namespace Prilelia.Sage200.Finance.Server.Stock
                 var sview = new Sage.MMS.View.Data.Stock.StockItemsView();
                 viewFields = sview.Fields.Where(f => fieldsToRead.Contains(f.Name)).ToList();
                 var mappingDictionary = new Dictionary<Field, Func<Field, StockItemsView, Object>>();
-                foreach (var toadd in viewFields)
+                foreach (var viewField in viewFields)
                 {
-                    mappingDictionary.Add(toadd, Prilelia.Sage200.Server.Utility.ExtensionMethods.GetValueFromField);
-                    stockView.Query.Columns.Add(new Column(toadd));
+                    mappingDictionary.Add(viewField, Prilelia.Sage200.Server.Utility.ExtensionMethods.GetValueFromField);
+                    stockView.Query.Columns.Add(new Column(viewField));
                 }
             }
 
@@ -446,10 +446,10 @@ namespace Prilelia.Sage200.Finance.Server.Stock
                 line[(usesSUref)] = stkView.StockItem.UsesSupplementaryUnit;
             }
 
-            var visref = fieldsToReturn.FindIndex(x => (x ?? "") == (Prilelia.Sage200.Finance.Server.Types.BrowseSchema.StockItemSchema.SupplementaryUnitConversionRatio ?? ""));
-            if (visref >= 0)
+            var suConversionRatioRef = fieldsToReturn.FindIndex(x => (x ?? "") == (Prilelia.Sage200.Finance.Server.Types.BrowseSchema.StockItemSchema.SupplementaryUnitConversionRatio ?? ""));
+            if (suConversionRatioRef >= 0)
             {
-                line[(visref)] = stkView.StockItem.SupplementaryUnitConversionRatio;
+                line[(suConversionRatioRef)] = stkView.StockItem.SupplementaryUnitConversionRatio;
             }
 
             var descref = fieldsToReturn.FindIndex(x => (x ?? "") == (Prilelia.Sage200.Finance.Server.Types.BrowseSchema.StockItemSchema.Description ?? ""));
