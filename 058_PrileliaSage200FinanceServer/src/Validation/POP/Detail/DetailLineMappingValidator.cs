@@ -114,9 +114,9 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Detail
             switch (purchaseOrderDetailDTO.LineType)
             {
                 case LineType.Standard:
-                    var poPstdOlder = new POPStandardItemLine();
-                    poPstdOlder.POPOrderReturn = popOrder;
-                    return poPstdOlder;
+                    var popStandardItemLine = new POPStandardItemLine();
+                    popStandardItemLine.POPOrderReturn = popOrder;
+                    return popStandardItemLine;
                 case LineType.AdditionalCharge:
                     var popAdditionalCharger = new POPAdditionalChargeLine();
                     popAdditionalCharger.POPOrderReturn = popOrder;
