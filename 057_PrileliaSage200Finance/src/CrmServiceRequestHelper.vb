@@ -230,11 +230,11 @@ Public Class CrmServiceRequestHelper
                 ' A cached person object is shared by every opportunity with that person id,
                 ' so changing one item's person changes them all.
                 If _personRecordCache.ContainsKey(item.Person.Id.Value) = False Then
-                    Dim r = service.queryrecord("Pers_PersonId,Pers_FirstName,Pers_LastName", String.Format(query1, item.Person.Id), "Person", String.Empty)
+                    Dim personQueryResult = service.queryrecord("Pers_PersonId,Pers_FirstName,Pers_LastName", String.Format(query1, item.Person.Id), "Person", String.Empty)
 
-                    If r.records IsNot Nothing AndAlso r.records.Count > 0 Then
-                        item.Person.FirstName = r.records(0).records(1).value
-                        item.Person.LastName = r.records(0).records(2).value
+                    If personQueryResult.records IsNot Nothing AndAlso personQueryResult.records.Count > 0 Then
+                        item.Person.FirstName = personQueryResult.records(0).records(1).value
+                        item.Person.LastName = personQueryResult.records(0).records(2).value
                         _personRecordCache.Add(item.Person.Id.Value, item.Person)
                     End If
                 Else
@@ -261,9 +261,9 @@ Public Class CrmServiceRequestHelper
             _users = New List(Of users)
 
             Dim result As queryresult = service.query(String.Empty, "Users")
-            Dim r As ewarebase
-            For Each r In result.records
-                _users.Add(CType(r, users))
+            Dim record As ewarebase
+            For Each record In result.records
+                _users.Add(CType(record, users))
             Next
         End If
 
@@ -287,10 +287,10 @@ Public Class CrmServiceRequestHelper
         If _channels Is Nothing Then
             Dim result As queryrecordresult = service.queryrecord("Chan_ChannelId,Chan_Description", String.Empty, "Channel", String.Empty)
             _channels = New List(Of CodeAndNameDTO)
-            Dim dto As crmrecord
+            Dim record As crmrecord
 
-            For Each dto In result.records
-                _channels.Add(New CodeAndNameDTO(dto.records(0).value, dto.records(1).value))
+            For Each record In result.records
+                _channels.Add(New CodeAndNameDTO(record.records(0).value, record.records(1).value))
             Next
         End If
 
@@ -302,9 +302,9 @@ Public Class CrmServiceRequestHelper
     ''' has that status.
     ''' </summary>
     Public Function IsValidOpportunityId(accountId As Integer, opportunityId As Integer, ByVal service As WebService) As Boolean Implements IServiceRequestHelper.IsValidOpportunityId
-        Dim wh As String = String.Format("Oppo_OpportunityId={0} AND Oppo_PrimaryAccountId={1} {2}", opportunityId, accountId, GetProgressStatusFilterQuery())
+        Dim opportunityWhere As String = String.Format("Oppo_OpportunityId={0} AND Oppo_PrimaryAccountId={1} {2}", opportunityId, accountId, GetProgressStatusFilterQuery())
 
-        Dim result As queryresult = service.query(wh, "Opportunity")
+        Dim result As queryresult = service.query(opportunityWhere, "Opportunity")
         Return (result IsNot Nothing AndAlso result.records IsNot Nothing AndAlso result.records.Count() > 0)
     End Function
 
