@@ -193,7 +193,7 @@ Public Class CrmServiceRequestHelper
         Loop While queryResult.more
 
         ' Get Assigned and Account person names for the relavant users and the person names.
-        Dim query1 = "Pers_PersonId={0}"
+        Dim personQuery = "Pers_PersonId={0}"
         For Each item In result
 
             ' Get the Assigned user name
@@ -230,7 +230,7 @@ Public Class CrmServiceRequestHelper
                 ' A cached person object is shared by every opportunity with that person id,
                 ' so changing one item's person changes them all.
                 If _personRecordCache.ContainsKey(item.Person.Id.Value) = False Then
-                    Dim personQueryResult = service.queryrecord("Pers_PersonId,Pers_FirstName,Pers_LastName", String.Format(query1, item.Person.Id), "Person", String.Empty)
+                    Dim personQueryResult = service.queryrecord("Pers_PersonId,Pers_FirstName,Pers_LastName", String.Format(personQuery, item.Person.Id), "Person", String.Empty)
 
                     If personQueryResult.records IsNot Nothing AndAlso personQueryResult.records.Count > 0 Then
                         item.Person.FirstName = personQueryResult.records(0).records(1).value
