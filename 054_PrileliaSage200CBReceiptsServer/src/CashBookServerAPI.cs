@@ -140,16 +140,16 @@ namespace Prilelia.Sage200.CBReceipts.Server
             var criterias = new Criteria();
             var criterion = criterias.Add();
             criterion.Name = "ACCOUNT_CODE";
-            var objs = new List<object>();
+            var values = new List<object>();
             // Each bank entry must be a whole number string, for example "1200" becomes 1200. A
             // non-numeric entry makes Convert.ToInt32 throw before the report runs. A null entry
             // becomes 0.
-            foreach (var b in banks)
+            foreach (var bank in banks)
             {
-                objs.Add(Convert.ToInt32(b));
+                values.Add(Convert.ToInt32(bank));
             }
 
-            criterion.Values = objs.ToArray();
+            criterion.Values = values.ToArray();
 
             // Criteria with no values are still added, presumably so the layout finds every
             // criterion it names, left unset.
@@ -163,11 +163,11 @@ namespace Prilelia.Sage200.CBReceipts.Server
             criterion.Name = "TRAN_TYPE";
             // The list is reused: the account codes were already copied by ToArray, so clearing it
             // leaves them unchanged.
-            objs.Clear();
+            values.Clear();
             // Limits the report to the transaction type of this module, receipts or payments.
-            objs.Add(ModuleType);
+            values.Add(ModuleType);
 
-            criterion.Values = objs.ToArray();
+            criterion.Values = values.ToArray();
 
             criterion = criterias.Add();
             criterion.Name = "STATEMENT_PAGE_NUMBER";
