@@ -196,8 +196,8 @@ namespace Prilelia.Sage200.CBReceipts.Server.Validation.Detail
 
         private NominalSpecification SetNominalSpecification(CBReceiptDetailDTO receiptDetailDTO)
         {
-            // Line 114 already ensures a non-blank reference on the path from there, so this check
-            // does not fire on that path.
+            // FindAndSetNominalSpecification already ensures a non-blank reference on the path from
+            // there, so this check does not fire on that path.
             if (string.IsNullOrEmpty(receiptDetailDTO.NominalAccountDTO.AccountReference))
             {
                 this.AddMessage("NominalAccountReferenceRequired", (Expression<Func<CBReceiptDetailDTO, object>>) null);
