@@ -134,7 +134,7 @@ namespace Prilelia.Sage200.CBReceipts.Server.Validation.Detail
                 var cbCommonDto = copyFrom.CBCommonDTO;
                 // Cost wins when the value is null, is COST in any case, or the DTO's account,
                 // cost centre and department all equal the item's default expense code, so an
-                // account matching both defaults gets the expense one. Unlike line 85, an empty or
+                // account matching both defaults gets the expense one. Unlike InternalValidate, an empty or
                 // whitespace value is not treated as cost here.
                 if (cbCommonDto.AsCostElseRevenue == null || cbCommonDto.AsCostElseRevenue.ToUpper() == "COST" || CheckWhetherCostOrRevenue(copyFrom, projectCostItem.DefaultExpenseNominalCode))
                 {
