@@ -149,17 +149,17 @@ namespace Prilelia.Sage1000.UI.ViewModels
       SQLOwner = res.SQLOwner;
       // ModuleDataSources is appended to, not cleared, so loading twice without a reset adds each
       // module again.
-      foreach (var mod in res.AvailableModules)
+      foreach (var module in res.AvailableModules)
       {
-        var dsource = string.Empty;
+        var dataSource = string.Empty;
         // A licensed module with no saved configuration gets an empty data source; only the first
         // matching configuration is used.
-        var config = res.ModulesConfigurations.FirstOrDefault(x => x.Module == mod);
+        var config = res.ModulesConfigurations.FirstOrDefault(x => x.Module == module);
         if(config!=null)
         {
-          dsource = config.DataSource;
+          dataSource = config.DataSource;
         }
-        ModuleDataSources.Add( new ModulesDataSource(mod, dsource));
+        ModuleDataSources.Add( new ModulesDataSource(module, dataSource));
       }
 
       // Raised by hand because the collection property itself is not replaced.
@@ -206,9 +206,9 @@ namespace Prilelia.Sage1000.UI.ViewModels
 
         // The list is refilled in place so bindings to CompanyList keep the same collection.
         CompanyList.Clear();
-        foreach (var res in companies)
+        foreach (var company in companies)
         {
-          CompanyList.Add(new IDDescriptionViewModel(res.Id, res.Description));
+          CompanyList.Add(new IDDescriptionViewModel(company.Id, company.Description));
         }
 
         AdjustStatusList(LoadCompaniesProperty, CreateValidationResultsFromErrorList(serviceArgs.ValidationResults));
