@@ -276,8 +276,8 @@ Namespace CrmSupport
             If _users Is Nothing Then
                 _users = New List(Of CrmService.users)
                 Dim records = service.query(String.Empty, "Users").records
-                For Each u In records
-                    _users.Add(DirectCast(u, CrmService.users))
+                For Each record In records
+                    _users.Add(DirectCast(record, CrmService.users))
                 Next
             End If
             Return _users
