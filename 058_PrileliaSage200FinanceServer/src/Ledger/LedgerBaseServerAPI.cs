@@ -120,16 +120,16 @@ namespace Prilelia.Sage200.Finance.Server.Ledger
             // adds blank criteria for the Criterias names.
             return reportHelper.PrintItems(sageItems, useLayout, (criteria, seItems) =>
             {
-                Criterion a;
+                Criterion criterion;
                 var values = new List<object>();
-                a = criteria.Add();
-                a.Name = KeyCriteria;
+                criterion = criteria.Add();
+                criterion.Name = KeyCriteria;
                 foreach (var reference in items)
                 {
                     values.Add(reference);
                 }
 
-                a.Values = values.ToArray();
+                criterion.Values = values.ToArray();
 
                 var criteriaNames = Criterias;
                 reportHelper.AddBlankCriterion(criteria, criteriaNames);
