@@ -131,8 +131,7 @@ namespace Prilelia.Sage200.Finance.Server.Ledger
 
                 criterion.Values = values.ToArray();
 
-                var criteriaNames = Criterias;
-                reportHelper.AddBlankCriterion(criteria, criteriaNames);
+                reportHelper.AddBlankCriterion(criteria, Criterias);
             });
         }
     }
