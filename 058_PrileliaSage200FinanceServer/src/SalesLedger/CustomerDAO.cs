@@ -446,8 +446,8 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
             {
                 return _baseCurrencySymbol;
             }
-            var currencies = FinancialCurrencyFactory.Factory.GetBaseCurrency();
-            _baseCurrencySymbol = currencies.Symbol;
+            var baseCurrency = FinancialCurrencyFactory.Factory.GetBaseCurrency();
+            _baseCurrencySymbol = baseCurrency.Symbol;
             return _baseCurrencySymbol;
 
         }
