@@ -236,8 +236,8 @@ namespace Prilelia.Sage200.Finance.Server.Stock
             {
                 if (filteredCodes != null && filteredCodes.Count > 0)
                 {
-                    var f = InFilter.CreateNew("Code", InOperator.In, filteredCodes.ToArray());
-                    stockView.Query.Filters.Add(f);
+                    var inFilter = InFilter.CreateNew("Code", InOperator.In, filteredCodes.ToArray());
+                    stockView.Query.Filters.Add(inFilter);
                 }
                 else
                 {
