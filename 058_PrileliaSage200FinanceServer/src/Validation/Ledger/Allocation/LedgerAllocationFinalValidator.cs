@@ -74,13 +74,13 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Ledger.Allocation
 
             // The handler must be subscribed before Validate so warnings raised during it are
             // caught, and disposal unsubscribes it even when Validate throws.
-            using (var ah = new SageAllocationHandler(cashItem, this, tradingAllocationAdjustment))
+            using (var allocationHandler = new SageAllocationHandler(cashItem, this, tradingAllocationAdjustment))
             {
                 try
                 {
                     tradingAllocationAdjustment.Validate();
                     cashItem.SageAllocationObject = tradingAllocationAdjustment;
-                    return ah.GetResult();
+                    return allocationHandler.GetResult();
                 }
                 catch (System.Exception ex)
                 {
