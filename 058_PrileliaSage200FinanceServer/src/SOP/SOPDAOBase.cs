@@ -86,21 +86,21 @@ namespace Prilelia.Sage200.Finance.Server.SOP
 
                 // Lines are read in collection order. That order fixes the LineNumber each line
                 // gets, and line deletion later depends on those numbers.
-                foreach (SOPOrderReturnLine i in (PersistentObjectCollection)sopOrder.Lines)
+                foreach (SOPOrderReturnLine sopLine in (PersistentObjectCollection)sopOrder.Lines)
                 {
-                    var salesOrderItemDTO = this.PopulateOrderLine(salesOrder, i, new TDetail());
+                    var salesOrderItemDTO = this.PopulateOrderLine(salesOrder, sopLine, new TDetail());
                     salesOrder.Children.AddChild(salesOrderItemDTO);
-                    EventPublisher.Publish(new Prilelia.Sage200.Server.Types.Interfaces.DownloadArgument(ModuleTypeEnum.SalesOrder, i, salesOrderItemDTO));
+                    EventPublisher.Publish(new Prilelia.Sage200.Server.Types.Interfaces.DownloadArgument(ModuleTypeEnum.SalesOrder, sopLine, salesOrderItemDTO));
                     // With preserveSageObj set, the Sage line and order stay attached to the DTOs
                     // for later use, and the caller then owns their disposal. Otherwise each one
                     // is disposed as soon as it has been copied.
                     if (preserveSageObj)
                     {
-                        salesOrderItemDTO.SageObject = i;
+                        salesOrderItemDTO.SageObject = sopLine;
                     }
                     else
                     {
-                        i.Dispose();
+                        sopLine.Dispose();
                     }
                 }
             }
