@@ -58,22 +58,22 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Group
             _purchaseOrderFinalValidator.ValidationMode = ValidationMode;
             _purchaseItemValidator.ValidationMode = ValidationMode;
 
-            foreach (PurchaseOrderDTOBase o in objectToValdate.Children)
+            foreach (PurchaseOrderDTOBase purchaseOrder in objectToValdate.Children)
             {
-                SetProgress(string.Format(progressMessage, o.Account, i, count));
+                SetProgress(string.Format(progressMessage, purchaseOrder.Account, i, count));
 
                 // Line types are set before anything else reads them, and ignored orders are found
                 // before any order-specific check runs.
-                if (!_lineTypeSetterValidator.Validate(o))
+                if (!_lineTypeSetterValidator.Validate(purchaseOrder))
                     result = false;
 
-                if (!_orderIgnoreValidator.Validate(o))
+                if (!_orderIgnoreValidator.Validate(purchaseOrder))
                     result = false;
-                if (o.IsIgnored)
+                if (purchaseOrder.IsIgnored)
                     continue;
     
 
-                if (!_purchaseItemValidator.Validate(o))
+                if (!_purchaseItemValidator.Validate(purchaseOrder))
                 {
                     result = false;
                     continue;
@@ -82,21 +82,21 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Group
                 // gets this far and are kept for every later order.
                 if (!_analysisValidator.AmendHeaderAnalysisCodes.HasValue || !_analysisValidator.AmendDetailAnalysisCodes.HasValue)
                 {
-                    _analysisValidator.AmendHeaderAnalysisCodes = ((POPOrderReturn)o.SageObject).POPLedger.Setting.AmendHeaderAnalysisCodes;
-                    _analysisValidator.AmendDetailAnalysisCodes = ((POPOrderReturn)o.SageObject).POPLedger.Setting.AmendAnalysisCodes;
+                    _analysisValidator.AmendHeaderAnalysisCodes = ((POPOrderReturn)purchaseOrder.SageObject).POPLedger.Setting.AmendHeaderAnalysisCodes;
+                    _analysisValidator.AmendDetailAnalysisCodes = ((POPOrderReturn)purchaseOrder.SageObject).POPLedger.Setting.AmendAnalysisCodes;
                 }
 
-                if (!_analysisValidator.Validate(o))
+                if (!_analysisValidator.Validate(purchaseOrder))
                     result = false;             
 
                 // When a status change puts the order on hold, line mapping and line checks are
                 // skipped for that order.
-                if (o.IsStatusChanged && o.IsOrderOnHold==true)
+                if (purchaseOrder.IsStatusChanged && purchaseOrder.IsOrderOnHold==true)
                 {
                     continue;
                 }
 
-                if (!_mapOrderItemValidator.Validate(o))
+                if (!_mapOrderItemValidator.Validate(purchaseOrder))
                 {
                     result = false;
                     // In fast mode a mapping failure skips this order's line checks. Otherwise the
@@ -106,10 +106,10 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Group
                 }
 
                 int iLine = 1;
-                int Linecount = o.Children.Count;
-                foreach (PurchaseOrderDetailDTO dto in o.Children)
+                int Linecount = purchaseOrder.Children.Count;
+                foreach (PurchaseOrderDetailDTO dto in purchaseOrder.Children)
                 {
-                    SetProgress(string.Format(progressMessage + ". Validating line {3}\\{4}", o.Account, i, count, iLine, Linecount));
+                    SetProgress(string.Format(progressMessage + ". Validating line {3}\\{4}", purchaseOrder.Account, i, count, iLine, Linecount));
                     iLine++;
                     if (!_purchaseOrderRequiredDetailValidator.Validate(dto))
                     {
@@ -127,7 +127,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Group
                 if (!result)
                     return result;
 
-                foreach (PurchaseOrderDetailDTO pod in o.Children)
+                foreach (PurchaseOrderDetailDTO pod in purchaseOrder.Children)
                 {
                     if (!_purchaseOrderDetailsValidator.Validate(pod))
                         result = false;
@@ -143,7 +143,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Group
                     if (!result)
                         return result;
 
-                    result = _purchaseOrderFinalValidator.Validate(o);
+                    result = _purchaseOrderFinalValidator.Validate(purchaseOrder);
                 }
                 
             }
