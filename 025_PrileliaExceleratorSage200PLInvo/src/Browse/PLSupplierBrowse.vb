@@ -23,22 +23,22 @@ Public Class PLSupplierBrowse
         Get
             ' Built anew on each read, so a caller can change the returned dictionary without
             ' affecting later reads.
-            Dim rfaf As New Dictionary(Of String, String)
+            Dim rangesAndFields As New Dictionary(Of String, String)
 
             ' Keys are full property paths on the invoice DTO and values are supplier browse
             ' columns; choosing a supplier fills each such field.
-            rfaf.Add(Utils.GetFullPropertyName(Of PLInvoiceDTO)(Function(x) x.AccountReference), BrowseSchema.SupplierSchema.Reference)
-            rfaf.Add(Utils.GetFullPropertyName(Of PLInvoiceDTO)(Function(x) x.ShortName), BrowseSchema.SupplierSchema.ShortName)
-            rfaf.Add(Utils.GetFullPropertyName(Of PLInvoiceDTO)(Function(x) x.Name), BrowseSchema.SupplierSchema.Name)
-            rfaf.Add(Utils.GetFullPropertyName(Of PLInvoiceDTO)(Function(x) x.PostCode), BrowseSchema.TradersSchema.PostCode)
+            rangesAndFields.Add(Utils.GetFullPropertyName(Of PLInvoiceDTO)(Function(x) x.AccountReference), BrowseSchema.SupplierSchema.Reference)
+            rangesAndFields.Add(Utils.GetFullPropertyName(Of PLInvoiceDTO)(Function(x) x.ShortName), BrowseSchema.SupplierSchema.ShortName)
+            rangesAndFields.Add(Utils.GetFullPropertyName(Of PLInvoiceDTO)(Function(x) x.Name), BrowseSchema.SupplierSchema.Name)
+            rangesAndFields.Add(Utils.GetFullPropertyName(Of PLInvoiceDTO)(Function(x) x.PostCode), BrowseSchema.TradersSchema.PostCode)
 
             ' Dictionary.Add throws on a duplicate key, so the trader mappings must not repeat any
             ' of the four fields added above.
             For Each kvp In (New TraderToLedgerMappings(Of PLInvoiceDTO, PLInvoiceDetailDTO).GetTradersViewMappings())
-                rfaf.Add(kvp.Key, kvp.Value)
+                rangesAndFields.Add(kvp.Key, kvp.Value)
             Next
 
-            Return rfaf
+            Return rangesAndFields
         End Get
     End Property
 
