@@ -269,12 +269,12 @@ namespace Prilelia.Excelerator.Sage200.PriceBands
                 // The check throws before any clearing, so the sheet is left untouched.
                 if (priceBandsList.Any(priceBandsDto => priceBandsDto.HasAStartDate()))
                 {
-                    var priceBandsList2 = priceBandsList.Where(priceBandsDto => priceBandsDto.HasAStartDate()).Select(x => x.Name);
+                    var datedPriceBandNames = priceBandsList.Where(priceBandsDto => priceBandsDto.HasAStartDate()).Select(x => x.Name);
                     if (!RangeGroupStatusCache.GetData().PropertyExists<PriceBandsExtDTO>(x => x.StartDate)
                         || !RangeGroupStatusCache.GetData().PropertyExists<PriceBandsExtDTO>(x => x.EndDate))
                     {
                         throw new ExceleratorException("The following Price bands use dates but you've not included date ranges on the sheet: " +
-                            string.Join(",", priceBandsList2));
+                            string.Join(",", datedPriceBandNames));
                     }
                 }
                 // The sheet is cleared only when the user picks ClearEntireSheet. Otherwise the
