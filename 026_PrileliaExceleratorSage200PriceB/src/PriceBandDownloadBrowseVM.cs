@@ -201,10 +201,10 @@ namespace Prilelia.Excelerator.Sage200.PriceBands
             var selectedDownloadType = PriceBandDownloadVM.GetDownloadType(IgnoreZeroValue, IgnoreUseStandard);
 
             // Null stock codes mean every item in the band is offered for selection.
-            var params1 = new PriceBandDownloadParameters(priceBand, selectedDownloadType, null);
-            var browse = new PriceBandItemsBrowse(_priceBandsApi, params1, _settingsService);
+            var downloadParameters = new PriceBandDownloadParameters(priceBand, selectedDownloadType, null);
+            var browse = new PriceBandItemsBrowse(_priceBandsApi, downloadParameters, _settingsService);
             browse.UseMultiSelectionDelegate = () => true;
-            browse.Caption = "Prices for " + params1.Name;
+            browse.Caption = "Prices for " + downloadParameters.Name;
             browse.DisplayBrowse();
 
             if (browse.Result == MessageBoxWindowResult.OK)
