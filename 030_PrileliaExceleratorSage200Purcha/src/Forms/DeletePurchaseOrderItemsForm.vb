@@ -23,7 +23,7 @@ Public Class DeletePurchaseOrderItemsForm
 
         ShowDialog()
 
-        Return CType(DeletePurchaseOrderItemsControl1, Prilelia.Excelerator.Sage200.PurchaseOrder.Controls.DeletePurchaseOrderItemsControl).IsOk
+        Return DeletePurchaseOrderItemsControl1.IsOk
     End Function
 End Class
 End Namespace
