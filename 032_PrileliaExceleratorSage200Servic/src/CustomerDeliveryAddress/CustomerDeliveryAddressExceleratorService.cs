@@ -28,21 +28,21 @@ namespace Prilelia.Excelerator.Sage200.Services.CustomerDeliveryAddress
             {
                 // Progress is hidden in the finally block, so it runs even if loading or the flag
                 // loop throws.
-                var cbra = SpreadsheetIOAPI.LoadSheet<CustomerDeliveryAddressBaseDTO>();
+                var deliveryAddresses = SpreadsheetIOAPI.LoadSheet<CustomerDeliveryAddressBaseDTO>();
 
                 //set the setting to not to overwrite all
-                if (cbra.CustomerDeliveryAddressList == null || cbra.CustomerDeliveryAddressList.Count <= 0)
-                    return cbra;
+                if (deliveryAddresses.CustomerDeliveryAddressList == null || deliveryAddresses.CustomerDeliveryAddressList.Count <= 0)
+                    return deliveryAddresses;
 
                 // Every loaded address has overwrite turned off and warnings kept, whatever the
                 // sheet held. A null or empty list is returned unchanged.
-                foreach (var item in cbra.CustomerDeliveryAddressList)
+                foreach (var item in deliveryAddresses.CustomerDeliveryAddressList)
                 {
                     item.IgnoreAllWarnings = false;
                     item.CanOverWrite = false;
                 }
 
-                return cbra;
+                return deliveryAddresses;
             }
             finally
             {
