@@ -64,15 +64,15 @@ namespace Prilelia.Excelerator.Sage200.PriceBands
         {
             // For a name such as "MainPriceBand.Name", the part after the first dot is tried first
             // and the whole first segment is the fallback, giving "Name" then "MainPriceBand".
-            var temp = propName.Split('.');
+            var nameParts = propName.Split('.');
             PropertyInfo propInfo = null;
-            if (temp.Length > 1 && GetProperties(t).ContainsKey(temp[1]))
+            if (nameParts.Length > 1 && GetProperties(t).ContainsKey(nameParts[1]))
             {
-                propInfo = GetProperties(t)[temp[1]];
+                propInfo = GetProperties(t)[nameParts[1]];
             }
-            else if (GetProperties(t).ContainsKey(temp[0]))
+            else if (GetProperties(t).ContainsKey(nameParts[0]))
             {
-                propInfo = GetProperties(t)[temp[0]];
+                propInfo = GetProperties(t)[nameParts[0]];
             }
 
             // Null when neither part matches a cached property, and callers skip the value in that
