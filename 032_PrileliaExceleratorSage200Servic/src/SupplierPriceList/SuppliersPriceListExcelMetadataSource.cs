@@ -61,9 +61,9 @@ namespace Prilelia.Excelerator.Sage200.Services.SupplierPriceList
 
             // Company is a master-level field with no group. It is set through properties, which
             // has the same effect as the fluent calls used in the supplier metadata.
-            var ss = metaDataFields.Add<SupplierPriceListBaseDTO>(x => x.Company, HeadDetailInd.Master, null, "Sage Company");
-            ss.BrowseColumn = "sage_company";
-            ss.AddMirrorDownload = false;
+            var companyField = metaDataFields.Add<SupplierPriceListBaseDTO>(x => x.Company, HeadDetailInd.Master, null, "Sage Company");
+            companyField.BrowseColumn = "sage_company";
+            companyField.AddMirrorDownload = false;
 
             // Detail rows are matched on our stock item code together with the supplier's stock
             // code. Changing either one changes how existing rows are identified.
