@@ -28,8 +28,8 @@ namespace Prilelia.Excelerator.Sage200.Services.Suppliers
             var groupHeadings = metaData.GroupHeadingsList;
             groupHeadings.Add(new ExcelDisplayGroup("Bank", "Bank"));
             var metaDataFields = metaData.MetaDataFields;
-            var ss = metaDataFields.Item<SupplierDTO>(x => x.AccountReference);
-            ss.Description("Supplier's Code");
+            var accountReferenceField = metaDataFields.Item<SupplierDTO>(x => x.AccountReference);
+            accountReferenceField.Description("Supplier's Code");
             // The list-wide blank-range default is switched on only while the extra fields are
             // merged in, then reset to false. The Company field added after that does not inherit
             // it.
