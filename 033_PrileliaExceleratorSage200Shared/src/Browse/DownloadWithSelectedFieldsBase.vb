@@ -50,7 +50,7 @@ Namespace Prilelia.Excelerator.Sage200.Shared.Browse
                 ' row 11.
                 Case DownloadClearOption.Clear_Existing_Download_From_Anywhere_In_Spreadsheet : newRow = SpreadsheetIOAPI.GetRangeExtent(keyRange) + 1
             End Select
-            Return CType(newRow, Integer)
+            Return newRow
         End Function
 
     End Class
