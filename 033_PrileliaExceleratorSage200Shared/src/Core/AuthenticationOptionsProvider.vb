@@ -25,28 +25,28 @@ Public Class AuthenticationOptionsProvider
 
     Private Function CreateApplicationSection() As ApplicationOptionsSection
         Dim service = New OptionsConfigurationService(Of ApplicationOptionsSection)(ApplicationName)
-        Dim option1 = service.GetConfig()
-        If option1.Keys("User") Is Nothing Then
-            option1.Keys.Add(New ApplicationElement() With {.Key = "User", .Description = "User Name", .Scope = OptionScopeEnum.Application, .ValueType = ValueType.String})
+        Dim applicationSection = service.GetConfig()
+        If applicationSection.Keys("User") Is Nothing Then
+            applicationSection.Keys.Add(New ApplicationElement() With {.Key = "User", .Description = "User Name", .Scope = OptionScopeEnum.Application, .ValueType = ValueType.String})
         End If
 
-        If option1.Keys("Password") Is Nothing Then
-            option1.Keys.Add(New ApplicationElement() With {.Key = "Password", .Description = "Password", .Scope = OptionScopeEnum.Application, .ValueType = ValueType.String})
+        If applicationSection.Keys("Password") Is Nothing Then
+            applicationSection.Keys.Add(New ApplicationElement() With {.Key = "Password", .Description = "Password", .Scope = OptionScopeEnum.Application, .ValueType = ValueType.String})
         End If
 
-        If option1.Keys("RememberMe") Is Nothing Then
-            option1.Keys.Add(New ApplicationElement() With {.Key = "RememberMe", .Description = "Remember Me", .Scope = OptionScopeEnum.Application, .ValueType = ValueType.Boolean})
+        If applicationSection.Keys("RememberMe") Is Nothing Then
+            applicationSection.Keys.Add(New ApplicationElement() With {.Key = "RememberMe", .Description = "Remember Me", .Scope = OptionScopeEnum.Application, .ValueType = ValueType.Boolean})
         End If
 
-        If option1.Keys("AutoLogin") Is Nothing Then
-            option1.Keys.Add(New ApplicationElement() With {.Key = "AutoLogin", .Description = "Auto Login", .Scope = OptionScopeEnum.Application, .ValueType = ValueType.Boolean})
+        If applicationSection.Keys("AutoLogin") Is Nothing Then
+            applicationSection.Keys.Add(New ApplicationElement() With {.Key = "AutoLogin", .Description = "Auto Login", .Scope = OptionScopeEnum.Application, .ValueType = ValueType.Boolean})
         End If
 
-        If option1.Keys("CompanyName") Is Nothing Then
-            option1.Keys.Add(New ApplicationElement() With {.Key = "CompanyName", .Description = "Company Name", .Scope = OptionScopeEnum.Application, .ValueType = ValueType.String})
+        If applicationSection.Keys("CompanyName") Is Nothing Then
+            applicationSection.Keys.Add(New ApplicationElement() With {.Key = "CompanyName", .Description = "Company Name", .Scope = OptionScopeEnum.Application, .ValueType = ValueType.String})
         End If
 
-        Return (option1)
+        Return (applicationSection)
     End Function
 
     Public Sub Save(item As ApplicationOptionsSection)
