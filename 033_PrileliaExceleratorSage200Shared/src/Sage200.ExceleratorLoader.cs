@@ -169,10 +169,10 @@ namespace Prilelia.Excelerator.Sage200.Shared
             // What was cached for the company before goes.
             EventPublisher.Publish(new Prilelia.Sage200.Types.CompanyChangedEvent());
 
-            var ass = new AuthenticationSettingsService();
+            var settingsService = new AuthenticationSettingsService();
             // Settings are read on a background task; the continuation then writes the company
             // name back into them.
-            var task = Task.Factory.StartNew(() => ass.GetSettings());
+            var task = Task.Factory.StartNew(() => settingsService.GetSettings());
             var cancellationTokenSource = new CancellationTokenSource();
 
             // The token source is never cancelled, so the continuation always runs once the read
@@ -181,7 +181,7 @@ namespace Prilelia.Excelerator.Sage200.Shared
             {
                 UserPasswordViewModelBase upwd = upwdtsk.Result;
                 upwd.Company = _menuSelectedCompany;
-                ass.SaveSettings(upwd);
+                settingsService.SaveSettings(upwd);
             }, cancellationTokenSource.Token, cancellationTokenSource.Token).ConfigureAwait(false);
         }
 
@@ -258,12 +258,12 @@ namespace Prilelia.Excelerator.Sage200.Shared
         {
             try
             {
-                var ap = new AuthenticationProvider(GetSageApplication(), _productState);
+                var authenticationProvider = new AuthenticationProvider(GetSageApplication(), _productState);
                 // The sender is matched against the stored buttons; when it matches neither,
                 // nothing happens.
                 if (sender.Equals(_loginRibbonButton))
                 {
-                    var (isAuthenticated, companyDetailDto) = ap.Logon();
+                    var (isAuthenticated, companyDetailDto) = authenticationProvider.Logon();
 
                     ExceleratorLoader.Logger?.Debug("Logon completed.");
 
@@ -305,7 +305,7 @@ namespace Prilelia.Excelerator.Sage200.Shared
                 }
                 else if (sender.Equals(_logoutRibbonButton))
                 {
-                    bool isSuccess = ap.Logout();
+                    bool isSuccess = authenticationProvider.Logout();
                     SetBrowseEnabled(false);
                     // Only a successful logout brings back the logged-out button layout.
                     EnableDisableButtons(isSuccess);
