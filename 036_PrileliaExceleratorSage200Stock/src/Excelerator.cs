@@ -57,16 +57,16 @@ namespace Prilelia.Excelerator.Sage200.Stock
                 if (!string.IsNullOrWhiteSpace(companyNameHelpMessage))
                     displayMessage += $" (Company:{companyNameHelpMessage})";
                 
-                var test = new DisplayConfirmationEvent(displayMessage,
+                var confirmationEvent = new DisplayConfirmationEvent(displayMessage,
                     "Confirmation...",
                     messageIcon: ConfirmationIcons.Warning,
                     messageBoxButtons: ConfirmationOptions.No | ConfirmationOptions.Yes,
                     expectedResult: ConfirmationOptions.Yes);
 
-                RaiseConfirmationEvent(test);
+                RaiseConfirmationEvent(confirmationEvent);
                 // Declining ends the operation here: save does not go ahead, and ValidateBatch
                 // returns null.
-                if (!test.Result)
+                if (!confirmationEvent.Result)
                     return false;
             }
             else if(isValidation is false)
