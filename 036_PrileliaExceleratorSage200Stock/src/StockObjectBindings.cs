@@ -40,14 +40,14 @@ namespace Prilelia.Excelerator.Sage200.Stock
                 var businessAPI = ctx.Resolve<IBusinessAPI>() as Prilelia.Sage200.Types.Interfaces.IMasterAPI<StockDto>;
                 // A direct cast, so the build throws if the registered ExceleratorServicesBase is
                 // not a StockExceleratorService.
-                var exserbase = (StockExceleratorService)ctx.Resolve<ExceleratorServicesBase>();
+                var exceleratorService = (StockExceleratorService)ctx.Resolve<ExceleratorServicesBase>();
 
                 return new StockStockBrowse(bparams, businessAPI, (vm, idx) =>
                 {
                     var data = vm.FullSelectedData;
                     // The isDown flag captured at build time tells PutStockToSheet which of the
                     // two registrations made this browse.
-                    exserbase.PutStockToSheet(data.Cast<StockDto>().ToList(), idx, isDown);
+                    exceleratorService.PutStockToSheet(data.Cast<StockDto>().ToList(), idx, isDown);
 
                 }, "StockBrowse");
             };
