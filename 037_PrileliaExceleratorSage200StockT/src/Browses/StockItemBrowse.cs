@@ -120,8 +120,8 @@ namespace Prilelia.Excelerator.Sage200.StockTransfers.Browses
             ViewModel.CreateBrowseDataArgs = (flds) => new StockDataServiceArgs(new WarehouseBin(FromWarehouse, FromBin), new WarehouseBin(ToLocation, ToBin)) { GetTheseFields = flds };
             ViewModel.CreateGetSelectedDataArgs = (codes, flds) =>
             {
-                var froM = new WarehouseBin(FromWarehouse, FromBin);
-                var tO = new WarehouseBin(ToLocation, ToBin);
+                var fromWarehouseBin = new WarehouseBin(FromWarehouse, FromBin);
+                var toWarehouseBin = new WarehouseBin(ToLocation, ToBin);
                 var f = flds;
                 // These fields are appended to the caller's list itself, so the list passed in
                 // grows on every call.
@@ -129,8 +129,8 @@ namespace Prilelia.Excelerator.Sage200.StockTransfers.Browses
 
                 return new StockDataServiceArgs(codes)
                 {
-                    FromLocation = froM,
-                    ToLocation = tO,
+                    FromLocation = fromWarehouseBin,
+                    ToLocation = toWarehouseBin,
                     GetTheseFields = f
                 };
             };
