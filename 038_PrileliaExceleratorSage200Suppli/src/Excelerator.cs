@@ -197,8 +197,8 @@ namespace Prilelia.Excelerator.Sage200.SupplierPriceList
         {
             if (_supplierPriceListApi.CanEnquire() == false)
             {
-                var t = new BusinessErrorEvent($"You cannot download supplier stock item price(s) because this feature is disabled in Sage. Please contact Sage Administrator. ", "");
-                EventPublisher.Publish(t);
+                var errorEvent = new BusinessErrorEvent($"You cannot download supplier stock item price(s) because this feature is disabled in Sage. Please contact Sage Administrator. ", "");
+                EventPublisher.Publish(errorEvent);
                 return;
             }
             try
@@ -248,8 +248,8 @@ namespace Prilelia.Excelerator.Sage200.SupplierPriceList
         {
             if (_supplierPriceListApi.CanEnquire() == false)
             {
-                var t = new BusinessErrorEvent($"You cannot download supplier stock item price(s) because this feature is disabled in Sage. Please contact Sage Administrator. ", "");
-                EventPublisher.Publish(t);
+                var errorEvent = new BusinessErrorEvent($"You cannot download supplier stock item price(s) because this feature is disabled in Sage. Please contact Sage Administrator. ", "");
+                EventPublisher.Publish(errorEvent);
                 return;
             }
             if (ValidateRanges().Any())
