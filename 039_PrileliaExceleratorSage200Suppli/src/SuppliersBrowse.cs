@@ -109,7 +109,7 @@ namespace Prilelia.Excelerator.Sage200.Suppliers
             // added or removed since the screen opened change which option groups are requested.
             ViewModel.CreateGetSelectedDataArgs = (codes, flds) => 
             {
-                var da = new MasterDataServiceArgs(codes);
+                var serviceArgs = new MasterDataServiceArgs(codes);
                 var statusCache = RangeGroupStatusCache.GetData();
 
                 // Each option group is added only when some range carries the matching tag; a
@@ -143,11 +143,11 @@ namespace Prilelia.Excelerator.Sage200.Suppliers
                     dOptions.IncludeDefaultNominalCodeDetail();
                 }
 
-                da.DownloadOptions = dOptions;
+                serviceArgs.DownloadOptions = dOptions;
                 // The caller's field list is passed through unchanged, alongside the option groups
                 // chosen above.
-                da.GetTheseFields = flds;
-                return da;
+                serviceArgs.GetTheseFields = flds;
+                return serviceArgs;
             };
         }
     }
