@@ -57,20 +57,20 @@ namespace Prilelia.Excelerator.Sage200.Suppliers
             builder.RegisterType<SupplierItemPrint>().As<IItemPrint>();
             // Shared factory for the supplier browse; isDown decides whether picked rows are
             // written as a download or as a plain lookup.
-            var createSuppBr = new System.Func<bool, IComponentContext, SuppliersBrowse>(
+            var createSupplierBrowse = new System.Func<bool, IComponentContext, SuppliersBrowse>(
                 (isDown, ctx) =>
                 {
-                    var o = ctx.Resolve<IPLBrowseServiceParams>();
+                    var browseParams = ctx.Resolve<IPLBrowseServiceParams>();
                     var masterApi = ctx.Resolve<Prilelia.API.Types.Interfaces.IBusinessAPI>() as Prilelia.Sage200.Types.Interfaces.IMasterAPI<SupplierDTO>;
                     // The cast requires ExceleratorServicesBase to resolve to
                     // SupplierExceleratorService, as registered above; another registration would
                     // throw here.
-                    var exserbase = (SupplierExceleratorService)ctx.Resolve<ExceleratorServicesBase>();
+                    var exceleratorService = (SupplierExceleratorService)ctx.Resolve<ExceleratorServicesBase>();
 
                     return new SuppliersBrowse(
-                            o,
+                            browseParams,
                             masterApi,
-                            (vm, idx) => exserbase.PutTraderToSheet(vm.FullSelectedData.Cast<SupplierDTO>().ToList(),
+                            (vm, idx) => exceleratorService.PutTraderToSheet(vm.FullSelectedData.Cast<SupplierDTO>().ToList(),
                                 idx, isDown),
                             "SuppliersSuppliersBrowse")
                     { IsDownload = isDown };
@@ -78,12 +78,12 @@ namespace Prilelia.Excelerator.Sage200.Suppliers
             // Download variant, resolved as the master download browse.
             builder.Register(
                 (ctx, _) =>
-                        createSuppBr.Invoke(true, ctx))
+                        createSupplierBrowse.Invoke(true, ctx))
                     .As<IMasterDownloadBrowse>();
             // Non-download variant, resolved by its concrete type.
             builder.Register(
                 (ctx, _) =>
-                        createSuppBr.Invoke(false, ctx))
+                        createSupplierBrowse.Invoke(false, ctx))
                     .As<SuppliersBrowse>();
 
             builder.RegisterType<SuppliersAddBrowseObjects>().As<IAddExcelBrowseMetaData>()
@@ -93,7 +93,7 @@ namespace Prilelia.Excelerator.Sage200.Suppliers
                     // The resolved context is kept for later calls to CreateBrowseAccount, after
                     // activation has finished.
                     var ctx = e.Context.Resolve<IComponentContext>();
-                    e.Instance.CreateBrowseAccount = () => createSuppBr.Invoke(false, ctx);
+                    e.Instance.CreateBrowseAccount = () => createSupplierBrowse.Invoke(false, ctx);
 
                 });
 
