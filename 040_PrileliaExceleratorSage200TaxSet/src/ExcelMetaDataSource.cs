@@ -79,10 +79,10 @@ namespace Prilelia.Excelerator.Sage200.TaxSettlement
         {
             // Account is read-only but may act as the header for its block, and blank cells are
             // allowed, so the continuation rows under one account need not repeat it.
-            var myvar = metaData.MetaDataFields.Add((TaxSettlementAccountDTO x) => x.Account, _header, LedgerAllocationHeader, "Customers");
-            myvar.SpecialProperties = ExcelSpecialProperties.ReadOnly;
-            myvar.CanBeHeader = true;
-            myvar.BlankRangeExists = true;
+            var accountField = metaData.MetaDataFields.Add((TaxSettlementAccountDTO x) => x.Account, _header, LedgerAllocationHeader, "Customers");
+            accountField.SpecialProperties = ExcelSpecialProperties.ReadOnly;
+            accountField.CanBeHeader = true;
+            accountField.BlankRangeExists = true;
 
             metaData.MetaDataFields.Add((TaxSettlementAccountDTO x) => x.ShortName, _header, LedgerAllocationHeader, "Short Name").SpecialProperties = ExcelSpecialProperties.DownloadOnlyRange;
             metaData.MetaDataFields.Add((TaxSettlementAccountDTO x) => x.Name, _header, LedgerAllocationHeader, "Name").SpecialProperties = ExcelSpecialProperties.DownloadOnlyRange;
