@@ -161,9 +161,9 @@ Namespace Prilelia.Excelerator.Shared
                     ' A plugin is attached to at most one module: the first whose AssemblyType
                     ' matches, in the order AssemblyTypes lists them.
                     For Each sAssemblyType As String In plg.AssemblyTypes
-                        Dim mod1 = result.Find(Function(x) x.AssemblyType = sAssemblyType)
-                        If mod1 IsNot Nothing Then
-                            mod1.PluginMenuItems.Add(plg)
+                        Dim matchingModule = result.Find(Function(x) x.AssemblyType = sAssemblyType)
+                        If matchingModule IsNot Nothing Then
+                            matchingModule.PluginMenuItems.Add(plg)
                             foundMenu = True
                             Exit For
                         End If
@@ -173,8 +173,8 @@ Namespace Prilelia.Excelerator.Shared
                 Next
 
                 'Load all Customisation Startup - i.e., User Extension 
-                Dim l As IList(Of TCustomisationPlugin) = (New PluginLoader(Of TCustomisationPlugin)).GetPluginsFromFolder(Me.PluginsPath.GetCustomisationPluginPath)
-                For Each customPlugin In l
+                Dim customisationPlugins As IList(Of TCustomisationPlugin) = (New PluginLoader(Of TCustomisationPlugin)).GetPluginsFromFolder(Me.PluginsPath.GetCustomisationPluginPath)
+                For Each customPlugin In customisationPlugins
                     If customPlugin.AssemblyTypes Is Nothing OrElse customPlugin.AssemblyTypes.Count = 0 OrElse String.IsNullOrWhiteSpace(customPlugin.AssemblyTypes(0)) Then
                         Logger.Error("Plugin does not have a group or an assembly type")
                         Continue For
@@ -182,9 +182,9 @@ Namespace Prilelia.Excelerator.Shared
 
                     ' A customisation with no matching module is dropped without logging.
                     For Each sAssemblyType As String In customPlugin.AssemblyTypes
-                        Dim mod1 = result.Find(Function(x) x.AssemblyType = sAssemblyType)
-                        If mod1 IsNot Nothing Then
-                            mod1.CustomisationItems.Add(customPlugin)
+                        Dim matchingModule = result.Find(Function(x) x.AssemblyType = sAssemblyType)
+                        If matchingModule IsNot Nothing Then
+                            matchingModule.CustomisationItems.Add(customPlugin)
                             Exit For
                         End If
                     Next
@@ -196,17 +196,17 @@ Namespace Prilelia.Excelerator.Shared
                     ' groups never take part in the user order. Its AssemblyType is empty and the
                     ' admin, fast entry, tools and validation menus are hidden.
                     For Each grpFolder In originalCustomGroupFolders
-                        Dim mod3 As ExceleratorModuleDef = New ExceleratorModuleDef
-                        mod3.AssemblyType = ""
-                        mod3.Caption = grpFolder.GroupCaption
-                        mod3.DontShowAdmin = True
-                        mod3.DontShowFastEntry = True
-                        mod3.DontShowTools = True
-                        mod3.DontShowValidation = True
-                        mod3.CustomImageList = New ImageList()
-                        result.Add(mod3)
+                        Dim groupModule As ExceleratorModuleDef = New ExceleratorModuleDef
+                        groupModule.AssemblyType = ""
+                        groupModule.Caption = grpFolder.GroupCaption
+                        groupModule.DontShowAdmin = True
+                        groupModule.DontShowFastEntry = True
+                        groupModule.DontShowTools = True
+                        groupModule.DontShowValidation = True
+                        groupModule.CustomImageList = New ImageList()
+                        result.Add(groupModule)
                         For Each plgn In grpFolder.Plugins
-                            mod3.PluginMenuItems.Add(plgn)
+                            groupModule.PluginMenuItems.Add(plgn)
                         Next
                     Next
                 End If
