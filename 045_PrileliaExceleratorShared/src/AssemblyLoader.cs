@@ -83,19 +83,19 @@ namespace Prilelia.Excelerator.Shared
   Type factoryType = null;
             try
             {
-                var a = Assembly.LoadFrom(assemblyPath);
+                var loadedAssembly = Assembly.LoadFrom(assemblyPath);
 
 
                 // An explicit type name is looked up directly; otherwise the first type named
                 // ExceleratorFactory is used, in any namespace.
                 if (!string.IsNullOrWhiteSpace(assemblyType))
                 {
-                    factoryType = a.GetType(assemblyType);
+                    factoryType = loadedAssembly.GetType(assemblyType);
                 }
                 else
                 {
                     //Find Excelerator class
-                    foreach (Type t in a.GetTypes())
+                    foreach (Type t in loadedAssembly.GetTypes())
                     {
                         if (t.Name == "ExceleratorFactory")
                         {
