@@ -72,11 +72,11 @@ namespace Prilelia.Excelerator.Types.MetaData
         public string FullName(Expression<Func<TItem, object>> exprItem, int arrayIndex)
         {
             var exprBody = exprItem.Body;
-            var pncb = new ArrayPropNameBuilder(arrayIndex, ExUtils.GetMemberName(exprBody), typeof(TArray).Name,
+            var nameBuilder = new ArrayPropNameBuilder(arrayIndex, ExUtils.GetMemberName(exprBody), typeof(TArray).Name,
                 _arrayName);
             // Because string.Format is called with no arguments, a '{' or '}' inside a member name
             // makes it throw FormatException.
-            return string.Format(pncb.FullName);
+            return string.Format(nameBuilder.FullName);
         }
     }
 }
