@@ -362,9 +362,9 @@ namespace Prilelia.Excelerator.UI.BrowseCore
             foreach (var theseField in getDataArgs.GetTheseFields)
             {
                 // A null name matches an empty one, and the first match is used.
-                var IS = availableFields.Where(x => (x.Name ?? "") == (theseField ?? ""));
-                if (IS.Count() == 0) throw new Exception($"Field {theseField} in list of visible fields but is not on list of available fields");
-                result.Add(IS.ElementAtOrDefault(0));
+                var matchingFields = availableFields.Where(x => (x.Name ?? "") == (theseField ?? ""));
+                if (matchingFields.Count() == 0) throw new Exception($"Field {theseField} in list of visible fields but is not on list of available fields");
+                result.Add(matchingFields.ElementAtOrDefault(0));
             }
             return result;
         }
