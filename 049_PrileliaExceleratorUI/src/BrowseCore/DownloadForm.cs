@@ -33,18 +33,18 @@ namespace Prilelia.Excelerator.UI.BrowseCore
 
         private RadioButton CreateOpt(string caption, string savedSetting)
         {
-            var r = new RadioButton();
-            r.GroupName = "DownloadOptions";
-            r.Content = caption;
-            r.Checked += this.OnRadioSelectionChanged;
+            var radioButton = new RadioButton();
+            radioButton.GroupName = "DownloadOptions";
+            radioButton.Content = caption;
+            radioButton.Checked += this.OnRadioSelectionChanged;
             // Saved setting is matched by caption text, with null treated as empty.
-            r.IsChecked = (savedSetting ?? "") == (caption ?? "");
-            r.Margin = new Thickness(10);
+            radioButton.IsChecked = (savedSetting ?? "") == (caption ?? "");
+            radioButton.Margin = new Thickness(10);
 
-            r.HorizontalAlignment = System.Windows.HorizontalAlignment.Right;
-            r.VerticalAlignment = System.Windows.VerticalAlignment.Center;
+            radioButton.HorizontalAlignment = System.Windows.HorizontalAlignment.Right;
+            radioButton.VerticalAlignment = System.Windows.VerticalAlignment.Center;
 
-            return r;
+            return radioButton;
         }
         protected override void OnButtonClick(System.Windows.Controls.Button sender)
         {
@@ -83,7 +83,7 @@ namespace Prilelia.Excelerator.UI.BrowseCore
             StackPanel firstPanel = new StackPanel();
 
             firstPanel.Orientation = Orientation.Horizontal;
-            var cntrl = BrowseControl;
+            var browseControl = BrowseControl;
 
             var setting = Properties.Settings.Default.DefaultDownloadOption;
             // With no saved setting, clear-before-download is preselected.
@@ -98,10 +98,10 @@ namespace Prilelia.Excelerator.UI.BrowseCore
                     : ClearCaption;
             }
 
-            var ch = firstPanel.Children;
-            ch.Add(CreateOpt(ClearCaption, setting));
-            ch.Add(CreateOpt(AppendCaption, setting));
-            ch.Add(CreateOpt(AppendFromCurrentCaption, setting));
+            var children = firstPanel.Children;
+            children.Add(CreateOpt(ClearCaption, setting));
+            children.Add(CreateOpt(AppendCaption, setting));
+            children.Add(CreateOpt(AppendFromCurrentCaption, setting));
 
             return firstPanel;
         }
