@@ -133,14 +133,14 @@ namespace Prilelia.Excelerator.UI
                     LoginResult res;
                     try
                     {
-                        var w = _sageApplication.Connect(userName, password);
+                        var connected = _sageApplication.Connect(userName, password);
                         // The settings are saved only when rememberMe is set and Connect returned
                         // true.
-                        if (rememberMe & w)    // worked
+                        if (rememberMe & connected)    // worked
                         {
                             _userPwdSettingsService.SaveSettings(userPwdVM);
                         }
-                        res = new LoginResult() { success = w };
+                        res = new LoginResult() { success = connected };
                     }
                     catch (Exception ex)
                     {
@@ -158,24 +158,24 @@ namespace Prilelia.Excelerator.UI
 
         protected LoginResult EnterCompany(UserPasswordViewModel userPwdVM)
         {
-            var oo = GetCompanies(userPwdVM.UserName, userPwdVM.Password);
-            if (oo.success)
+            var loginResult = GetCompanies(userPwdVM.UserName, userPwdVM.Password);
+            if (loginResult.success)
             {
                 // With auto-login, the Company already held by the view model is used. A single
                 // company is picked without asking. Zero companies falls through to an empty
                 // company list.
-                if (oo.companies.Count == 1 || userPwdVM.AutoLogin)
+                if (loginResult.companies.Count == 1 || userPwdVM.AutoLogin)
                 {
                     if (!userPwdVM.AutoLogin)
                     {
-                        userPwdVM.Company = oo.companies[0].Name;
+                        userPwdVM.Company = loginResult.companies[0].Name;
                     }
                     // The success flag returned here is not used.
                     userPwdVM.SelectCompanyHandler();
                 }
                 else
                 {
-                    foreach (var company in oo.companies)
+                    foreach (var company in loginResult.companies)
                     {
                         userPwdVM.Companies.Add(company);
                     }
@@ -184,9 +184,9 @@ namespace Prilelia.Excelerator.UI
             }
             else
             {
-                userPwdVM.SetErrorMessage(oo.errorMessage);
+                userPwdVM.SetErrorMessage(loginResult.errorMessage);
             }
-            return oo;
+            return loginResult;
         }
 
         /// <summary>
@@ -197,7 +197,7 @@ namespace Prilelia.Excelerator.UI
             var result = new LoginResult();
             try
             {
-                var cc = _sageApplication.Connect(user, password);               // throws an error here.
+                var connected = _sageApplication.Connect(user, password);               // throws an error here.
                 result.companies = _sageApplication.GetAvailableCompanies();
                 result.success = true;
                 return result;
