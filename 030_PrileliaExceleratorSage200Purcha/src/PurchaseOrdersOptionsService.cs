@@ -1,4 +1,5 @@
 using Prilelia.Excelerator.Sage200.Finance;
+using Prilelia.Excelerator.Sage200.Services.PurchaseOrder;
 using Prilelia.Excelerator.Types.Configuration;
 using System;
 
@@ -23,7 +24,7 @@ namespace Prilelia.Excelerator.Sage200.PurchaseOrder
                 Description = "Number of Requested Dates",
                 Key = "NoOfRequestedDates",
                 ValueType = OptionValueType.Int,
-                DefaultValue = 5.ToString(),
+                DefaultValue = Defaults.MaxMultiRequestedDates.ToString(),
                 Tooltip = "Enter the number of requested dates that you want to be able to enter"
             });
             return optionDefinitions;
