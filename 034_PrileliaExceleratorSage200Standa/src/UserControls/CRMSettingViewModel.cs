@@ -7,31 +7,31 @@ namespace Prilelia.Excelerator.Sage200.Standard.UserControls
     /// </summary>
     public class CRMSettingViewModel : ValidationWithAsyncViewModel
     {
-        private string _url1;
+        private string _url;
         public string URL
         {
             get
             {
-                return _url1;
+                return _url;
             }
 
             set
             {
-                SetAndValidateMandatoryString(value, ref _url1, "You must enter a URL", "URL");
+                SetAndValidateMandatoryString(value, ref _url, "You must enter a URL", "URL");
             }
         }
 
-        private string _userName1;
+        private string _userName;
         public string UserName
         {
             get
             {
-                return _userName1;
+                return _userName;
             }
 
             set
             {
-                SetAndValidateMandatoryString(value, ref _userName1, "You must enter a username", "UserName");
+                SetAndValidateMandatoryString(value, ref _userName, "You must enter a username", "UserName");
             }
         }
         public string Password { get; set; }
