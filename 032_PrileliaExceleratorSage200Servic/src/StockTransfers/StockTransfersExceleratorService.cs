@@ -18,9 +18,7 @@ namespace Prilelia.Excelerator.Sage200.Services.StockTransfers
         {
             ShowProgress("Loading data");
 
-            var returnDTO = (StockTransferBaseDTO)SpreadsheetIOAPI.LoadSheet<StockTransferBaseDTO>();
-
-            return returnDTO;
+            return SpreadsheetIOAPI.LoadSheet<StockTransferBaseDTO>();
         }
     }
 }
