@@ -207,8 +207,7 @@ namespace Prilelia.Excelerator.Sage200.PriceBands
         private List<PriceBandsDTO> DownloadAndPutDtoOnSideBySideSheet(List<PriceBandDownloadParameters> downloadParameters, int getOffset = -1)
         {
             var priceBandsDataArgs = new PriceBandsDataServiceArgs(downloadParameters, new List<string>());
-            var priceBandBaseDto = _priceBandsAPI.GetPriceBandByParameters(priceBandsDataArgs);
-            return priceBandBaseDto;
+            return _priceBandsAPI.GetPriceBandByParameters(priceBandsDataArgs);
         }
 
         private void OutputSideBySidePriceLists(List<PriceBandsDTO> priceBands)
