@@ -54,8 +54,7 @@ protected override IList<DeliveryAddressDTO> GetData()
 // account's addresses; ToString throws if the Account cell yields null.
 var account = SpreadsheetIOAPI.GetValue<PurchaseOrderDTO>(Index, x => x.Account).ToString();
 
-var data = _orderAPI.GetAccountAddresses(account);
-return data;
+return _orderAPI.GetAccountAddresses(account);
 }
 }
 }
