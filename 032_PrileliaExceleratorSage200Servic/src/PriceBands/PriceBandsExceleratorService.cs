@@ -35,9 +35,7 @@ namespace Prilelia.Excelerator.Sage200.Services.PriceBands
             // Reset on every load, so a value set by an earlier caller does not carry over.
             _priceBandsLoader.IgnoreNoPriceOrStdIndicator = false;
 
-            var priceBandsDto = _priceBandsLoader.Load(populateDetails);
-
-            return priceBandsDto;
+            return _priceBandsLoader.Load(populateDetails);
         }
 
         protected override MainBusinessDTO InternalLoadSheet()
