@@ -61,8 +61,7 @@ namespace Prilelia.Excelerator.Sage200.Stock.Browses
     private static List<object> GetStockForCodes(MasterDataServiceArgs dataArgs, IMasterAPI<StockDto> masterAPI)
     {
       var masterData     = masterAPI.Downloads(dataArgs);
-      var codeAndNameDTO = masterData.Cast<object>().ToList();
-      return codeAndNameDTO;
+      return masterData.Cast<object>().ToList();
     }
 
     #endregion //ConstructorRelated
