@@ -368,14 +368,14 @@ namespace Prilelia.Excelerator.UI.UserControls
         {
             if (e.OriginalSource is Button)
                 return;
-            KeyEventArgs e1 = new KeyEventArgs(Keyboard.PrimaryDevice,
+            KeyEventArgs gridKeyEventArgs = new KeyEventArgs(Keyboard.PrimaryDevice,
                 PresentationSource.FromVisual(grdSource), 0, e.Key);
             if (e.Key == Key.Up || e.Key == Key.Down)
             {
                 if (SetSelectedRecord())
                 {
-                    e1.RoutedEvent = Keyboard.KeyDownEvent;
-                    grdSource.RaiseEvent((RoutedEventArgs)e1);
+                    gridKeyEventArgs.RoutedEvent = Keyboard.KeyDownEvent;
+                    grdSource.RaiseEvent((RoutedEventArgs)gridKeyEventArgs);
                 }
                 e.Handled = true;
             }
