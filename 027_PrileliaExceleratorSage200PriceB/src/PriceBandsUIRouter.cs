@@ -61,10 +61,8 @@ namespace Prilelia.Excelerator.Sage200.PriceBands.UI
 				case SideBySideSaveSelectionEvent sideBySideSaveSelectionEvent:
 					SideBySideSaveSelection(sideBySideSaveSelectionEvent);
 					break;
-				// The variable name says save, but this branch handles the side by side download
-				// event.
-				case SideBySideDownloadSelectionEvent sideBySideSaveSelectionEvent:
-					SideBySideDownloadSelection(sideBySideSaveSelectionEvent);
+				case SideBySideDownloadSelectionEvent sideBySideDownloadSelectionEvent:
+					SideBySideDownloadSelection(sideBySideDownloadSelectionEvent);
 					break;
 				case SingleListDownloadSelectionEvent singleListDownloadSelectionEvent:
 					SingleListDownloadSelection(singleListDownloadSelectionEvent);
