@@ -90,11 +90,11 @@ namespace Prilelia.Excelerator.Types.MetaData
         }
 
         /// <summary>
-        /// The parameter is named heading but it sets Description, not RangeHeading.
+        /// Sets Description, not RangeHeading.
         /// </summary>
-        public static ExcelBasicMetaDataField Description(this ExcelBasicMetaDataField excelBasicMetaDataField, string heading)
+        public static ExcelBasicMetaDataField Description(this ExcelBasicMetaDataField excelBasicMetaDataField, string description)
         {
-            excelBasicMetaDataField.Description = heading;
+            excelBasicMetaDataField.Description = description;
             return excelBasicMetaDataField;
         }
     }
