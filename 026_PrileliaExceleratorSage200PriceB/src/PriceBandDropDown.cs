@@ -15,14 +15,14 @@ namespace Prilelia.Excelerator.Sage200.PriceBands
         {
             // Columns are found by property name through reflection, and any property missing from
             // the type is skipped rather than failing.
-            Type br = typeof(PriceBandBrowseDTO);
-            PropertyInfo prop = br.GetProperty("Name");
+            Type browseType = typeof(PriceBandBrowseDTO);
+            PropertyInfo prop = browseType.GetProperty("Name");
             if (prop != null)
                 Columns.Add(new DataGridTextColumn(prop));
-            prop = br.GetProperty("Description");
+            prop = browseType.GetProperty("Description");
             if (prop != null)
                 Columns.Add(new DataGridTextColumn(prop));
-            prop = br.GetProperty("PriceBandType");
+            prop = browseType.GetProperty("PriceBandType");
             if (prop != null)
                 Columns.Add(new DataGridTextColumn(prop));
             // The selected row shows as its Name in the closed box.
