@@ -37,14 +37,14 @@ namespace Prilelia.Excelerator.Sage200.Services.LedgerAllocation
 
         public static bool IsCashEntry(IReadonlyRangeGroupStatusCache rngGrpStatus)
         {
-            RangeGroupStatusDTO p = rngGrpStatus.GetData();
+            RangeGroupStatusDTO rangeGroupStatus = rngGrpStatus.GetData();
 
             // Any one of these four fields being present makes it a cash entry. A header Reference
             // alone is enough, even with no bank fields.
-            return p.PropertyExists<TBank>(y => y.BankCode) ||
-                   p.PropertyExists<TBank>(y => y.BankName) ||
-                   p.PropertyExists<THeader>(y => y.Reference) ||
-                   p.PropertyExists<THeader>(y => y.CashAmount);
+            return rangeGroupStatus.PropertyExists<TBank>(y => y.BankCode) ||
+                   rangeGroupStatus.PropertyExists<TBank>(y => y.BankName) ||
+                   rangeGroupStatus.PropertyExists<THeader>(y => y.Reference) ||
+                   rangeGroupStatus.PropertyExists<THeader>(y => y.CashAmount);
         }
 
 
