@@ -13,18 +13,18 @@ namespace Prilelia.Excelerator.Sage200.Stock
         /// </summary>
         protected override OptionDefinitionList OptionDefinitions()
         {
-            OptionDefinitionList odl = base.OptionDefinitions();
-            odl.Add(new OptionDefinitionDTO() { Description = "Download ignores inactive products?", Key = "IgnoreInactiveProducts", ValueType = OptionValueType.Boolean, DefaultValue = Boolean.FalseString });
+            OptionDefinitionList optionDefinitions = base.OptionDefinitions();
+            optionDefinitions.Add(new OptionDefinitionDTO() { Description = "Download ignores inactive products?", Key = "IgnoreInactiveProducts", ValueType = OptionValueType.Boolean, DefaultValue = Boolean.FalseString });
             // Sets how many sales and purchase unit slots are laid out on the sheet; the default
             // is 5.
-            odl.Add(new OptionDefinitionDTO() { Description = "Sales and purchase units array size", Key = "UnitsArraySize", ValueType = OptionValueType.Integer, Scope = OptionScopeEnum.Session, DefaultValue = (5).ToString() });
-            odl.Add(new OptionDefinitionDTO() { Description = "Delete units that are not on sheet?", Key = "DeleteUnitsNotOnSheet", ValueType = OptionValueType.Boolean, Scope = OptionScopeEnum.Session, DefaultValue = Boolean.FalseString }); ;
+            optionDefinitions.Add(new OptionDefinitionDTO() { Description = "Sales and purchase units array size", Key = "UnitsArraySize", ValueType = OptionValueType.Integer, Scope = OptionScopeEnum.Session, DefaultValue = (5).ToString() });
+            optionDefinitions.Add(new OptionDefinitionDTO() { Description = "Delete units that are not on sheet?", Key = "DeleteUnitsNotOnSheet", ValueType = OptionValueType.Boolean, Scope = OptionScopeEnum.Session, DefaultValue = Boolean.FalseString }); ;
             // Defaults to true, unlike the other boolean options here, which default to false.
-            odl.Add(new OptionDefinitionDTO() { Description = "Ignore missing locations?", Key = "IgnoreMissingLocations", ValueType = OptionValueType.Boolean, Scope = OptionScopeEnum.Session, DefaultValue = Boolean.TrueString }); ;
+            optionDefinitions.Add(new OptionDefinitionDTO() { Description = "Ignore missing locations?", Key = "IgnoreMissingLocations", ValueType = OptionValueType.Boolean, Scope = OptionScopeEnum.Session, DefaultValue = Boolean.TrueString }); ;
             // The key SearchCategories holds an array size, not a list of categories; the default
             // is 5.
-            odl.Add(new OptionDefinitionDTO() { Description = "Search categories array size", Key = "SearchCategories", ValueType = OptionValueType.Integer, Scope = OptionScopeEnum.Session, DefaultValue =  (5).ToString() }); ;
-            return odl;
+            optionDefinitions.Add(new OptionDefinitionDTO() { Description = "Search categories array size", Key = "SearchCategories", ValueType = OptionValueType.Integer, Scope = OptionScopeEnum.Session, DefaultValue =  (5).ToString() }); ;
+            return optionDefinitions;
         }
 
         protected override string ApplicationName
