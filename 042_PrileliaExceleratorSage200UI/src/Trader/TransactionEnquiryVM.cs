@@ -144,14 +144,14 @@ namespace Prilelia.Excelerator.Sage200.UI.Trader
 
         protected override BrowseSettings CreateSaveSettings(IDictionary<string, int> fields)
         {
-            // Assumes the base returns TransactionEnquirySettings; otherwise t is null and the
+            // Assumes the base returns TransactionEnquirySettings; otherwise enquirySettings is null and the
             // next line throws.
-            var t = base.CreateSaveSettings(fields) as TransactionEnquirySettings;
+            var enquirySettings = base.CreateSaveSettings(fields) as TransactionEnquirySettings;
 
-            t.LimitNLTransactions = LimitNLTransactions;
-            t.ReverseSignForCreditNotes= ReverseSignForCreditNotes;
+            enquirySettings.LimitNLTransactions = LimitNLTransactions;
+            enquirySettings.ReverseSignForCreditNotes= ReverseSignForCreditNotes;
 
-            return t;
+            return enquirySettings;
         }
 
         public bool AllowTransactionsFromDifferentAccounts { get; set; }
@@ -178,11 +178,11 @@ namespace Prilelia.Excelerator.Sage200.UI.Trader
         /// </summary>
         protected async Task SaveSettings()
         {
-            var t = await GetSettingsWithAdorner() as TransactionEnquirySettings;
+            var enquirySettings = await GetSettingsWithAdorner() as TransactionEnquirySettings;
 
-            if (t.LimitNLTransactions != LimitNLTransactions ||
-                t.ReverseSignForCreditNotes != ReverseSignForCreditNotes)
-                await SaveSettings(t.VisibleFields);
+            if (enquirySettings.LimitNLTransactions != LimitNLTransactions ||
+                enquirySettings.ReverseSignForCreditNotes != ReverseSignForCreditNotes)
+                await SaveSettings(enquirySettings.VisibleFields);
         }
 
         public string TraderPrompt => $"{TraderType.ToUpperFirstLetter()} :";
