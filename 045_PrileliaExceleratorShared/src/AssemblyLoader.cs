@@ -122,14 +122,14 @@ namespace Prilelia.Excelerator.Shared
             try
             {
                 //get Activator object
-                IExceleratorFactory o = (IExceleratorFactory)Activator.CreateInstance(factoryType);
+                IExceleratorFactory factory = (IExceleratorFactory)Activator.CreateInstance(factoryType);
 
                 // Subscribers see the factory before it builds the object, so they can prepare it
                 // first.
-                BeforeCreateFactory?.Invoke(o);
+                BeforeCreateFactory?.Invoke(factory);
 
                 //Create the ExceleratorObject object
-                xbase = o.CreateExcelerator(_excelAutofacScope);
+                xbase = factory.CreateExcelerator(_excelAutofacScope);
                 if (xbase == null)
                 {
                     throw new ExceleratorException("Excelerator object not created");
