@@ -44,13 +44,13 @@ namespace Prilelia.Excelerator.Types.MetaData
                 BaseType = arr[0];
                 // The middle part needs exactly one '_', so an array property name containing an
                 // underscore fails to parse.
-                var arPa = arr[1].Split('_');
-                if (arPa.Length < 2 || arPa.Length > 2)
+                var arrayPropertyParts = arr[1].Split('_');
+                if (arrayPropertyParts.Length < 2 || arrayPropertyParts.Length > 2)
                     throw new Exception("Invalid array fullname array property" + value);
-                ArrayPropertyName = arPa[0];
+                ArrayPropertyName = arrayPropertyParts[0];
                 // Convert.ToInt32 throws FormatException when the text after the underscore is not
                 // a number.
-                ArrayIndex = Convert.ToInt32(arPa[1]);
+                ArrayIndex = Convert.ToInt32(arrayPropertyParts[1]);
 
                 PropertyName = arr[2];
             }
