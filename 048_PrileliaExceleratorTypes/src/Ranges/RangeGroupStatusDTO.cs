@@ -131,10 +131,10 @@ namespace Prilelia.Excelerator.Types.Ranges
             var multiLineGrps = GroupSizes.Where(x => x.Value > 1);
             if (multiLineGrps.Any())
             {
-                var ar = StatusList.Where(x => x.RangeSize == multiLineGrps.First().Value);
-                if (ar.Any())
+                var matchingRanges = StatusList.Where(x => x.RangeSize == multiLineGrps.First().Value);
+                if (matchingRanges.Any())
                 {
-                    return ar.First().PropertyName;
+                    return matchingRanges.First().PropertyName;
                 }
             }
             return null;
@@ -181,8 +181,8 @@ namespace Prilelia.Excelerator.Types.Ranges
             string childex = ExUtils.GetMemberName(childmemExp);
             // Builds the parent-to-child path so that the full name matches how child ranges are
             // keyed.
-            var x = ExUtils.CreateExpression<Parent, Child>(childExp, childex);
-            return StatusList.Contains(ExUtils.GetFullPropertyName(x));
+            var childPathExpression = ExUtils.CreateExpression<Parent, Child>(childExp, childex);
+            return StatusList.Contains(ExUtils.GetFullPropertyName(childPathExpression));
         }
         
         /// <summary>
@@ -342,8 +342,8 @@ namespace Prilelia.Excelerator.Types.Ranges
 
             if (StatusList.Any(x => x.RangeSize > 1))
             {
-                var ix = StatusList.FirstOrDefault(x => x.RangeSize > 1);
-                myList.Add(ix.RangeSize);
+                var multiRowStatus = StatusList.FirstOrDefault(x => x.RangeSize > 1);
+                myList.Add(multiRowStatus.RangeSize);
             }
 
             if (!myList.Contains(1))
