@@ -598,8 +598,8 @@ namespace Prilelia.Excelerator.UI.ViewModels
                 return
                     GetSettings().ContinueWith(res =>
                     {
-                        BrowseSettings tmp = res.Result;
-                        tmp.Left = left; tmp.Top = top;
+                        BrowseSettings currentSettings = res.Result;
+                        currentSettings.Left = left; currentSettings.Top = top;
                         TopFormPosition = top; LeftFormPosition = left;
                         // The position is merged into freshly read settings so other stored
                         // options are kept.
