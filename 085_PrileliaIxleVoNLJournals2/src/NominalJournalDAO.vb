@@ -673,7 +673,7 @@ Partial Public Class NominalJournalDAO
                     End If
 
 
-                    ' NLT-1695: this is the first use of the extended text dictionary.
+                    ' This is the first use of the extended text dictionary.
                     ' You will want to import the extended text from cegtextm and put it into the extended long text.
 
                     If ProjectConfig.DA0583 AndAlso extTextList.ContainsKey(lineNo) Then
@@ -951,7 +951,7 @@ Partial Public Class NominalJournalDAO
         ParamsBat = CreateParameters()
         ParamsPr = CreatePRParameters()
         Params370 = CreateDA0370Parameters()
-        ParamsE = CreateDA0659Parameters()               'NLT-1709 Multi-Currency 
+        ParamsE = CreateDA0659Parameters()               'Multi-Currency 
         _paramsGv = CreateGVParameters()
 
         InsSql = InsertSQL()
@@ -961,7 +961,7 @@ Partial Public Class NominalJournalDAO
         ' The extended-rate, project and goods/VAT inserts use positional ? markers and go through
         ' ConvertParameterString with their own parameter set. The main and VAT register inserts
         ' use named @ parameters and are used as built.
-        InsSqlE = ConvertParameterString(InsertSQLDA0659(), ParamsE)     'NLT-2317 Converts the ? chars when using Oracle
+        InsSqlE = ConvertParameterString(InsertSQLDA0659(), ParamsE)     'Converts the ? chars when using Oracle
         _insSqlGv = ConvertParameterString(InsertSqlGV(), _paramsGv)
 
         Dim lineCount As Integer = 0
@@ -994,7 +994,7 @@ Partial Public Class NominalJournalDAO
 
             InsertDetailAnalysisCodes(nlJournalDetail, lineCount, pageNo, transNo)
 
-            ' NLT-1695: If there is an extended text configured, save the message off 
+            ' If there is an extended text configured, save the message off 
             ' to cegtextm.
             If ProjectConfig.DA0583 And nlJournalDetail.ExtendedLongText IsNot Nothing Then
                 ' Detail extended text is saved with the page, the slot within that page (1-10)
@@ -1152,7 +1152,7 @@ Partial Public Class NominalJournalDAO
     End Function
 
     ''' <summary>
-    ''' Return all the unposted NL Journals in the live transaction table. (NLT-97)
+    ''' Return all the unposted NL Journals in the live transaction table.
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
@@ -1190,7 +1190,7 @@ Partial Public Class NominalJournalDAO
     End Function
 
     ''' <summary>
-    ''' Return all the posted NL Journals in the transaction file. (NLT-189)
+    ''' Return all the posted NL Journals in the transaction file.
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
@@ -1203,7 +1203,7 @@ Partial Public Class NominalJournalDAO
     End Function
 
     ''' <summary>
-    ''' See base for details. NLT-17
+    ''' See base for details.
     ''' </summary>
     ''' <param name="journalNumber"></param>
     ''' <remarks>Requirement says: "in 7.2a currently deletes from ....DA665 (NLJRNEM and NLJRNGM only" </remarks>
@@ -1268,7 +1268,7 @@ Partial Public Class NominalJournalDAO
     End Sub
 
     ''' <summary>
-    ''' Delete from table NLJRNLKM. (NLT-17)
+    ''' Delete from table NLJRNLKM.
     ''' </summary>
     ''' <param name="journalNumber"></param>
     ''' <remarks></remarks>
@@ -1279,7 +1279,7 @@ Partial Public Class NominalJournalDAO
     End Sub
 
     ''' <summary>
-    ''' Delete from table NLANALM.  (NLT-17)
+    ''' Delete from table NLANALM.
     ''' </summary>
     ''' <param name="journalNumber"></param>
     ''' <remarks></remarks>
@@ -1290,7 +1290,7 @@ Partial Public Class NominalJournalDAO
     End Sub
 
     ''' <summary>
-    ''' Delete data from NLJRNGVM. (NLT-17)
+    ''' Delete data from NLJRNGVM.
     ''' </summary>
     ''' <param name="journalNumber"></param>
     ''' <remarks></remarks>
