@@ -28,7 +28,6 @@ Public Class NLVatCodeValidator
                     Dim diff = 100 + vatCodeData.Percentage
                     .TransactionValue = APIUtils.NewRound((.GrossValue * 100) / diff, SageConfig.LocDp)
                 ElseIf .TransactionValue <> 0 Then
-                    'SGE-9841
                 End If
 
             End With
