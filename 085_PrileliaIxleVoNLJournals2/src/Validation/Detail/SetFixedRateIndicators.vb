@@ -8,7 +8,6 @@ Public Class SetFixedRateIndicators
 
 	Protected Overrides Function InternalValidate(nlJournalDetailDTO As NLJournalDetailDTO) As Boolean
 		Dim fixRateInd As New FixRateIndicator()
-        'SGE-8904
         Dim fixRateIndSystemOption As New FixRateIndicator()
         With nlJournalDetailDTO
 			' Defaults come from the NLFIXIND system option, read through FixRateIndicator. A
@@ -32,7 +31,7 @@ Public Class SetFixedRateIndicators
 				.BaseReptFixRateInd = IIf(fixRateInd.BaseReptFixRateInd, "Y", "N")
             End If
 
-            'SGE-8904 Update NLJournalDetail with value from CE system option
+            'Update NLJournalDetail with value from CE system option
             fixRateIndSystemOption.BaseReptFixRateInd = CType(IIf(.BaseReptFixRateInd.ToUpper() = "Y", True, False), Boolean)
             fixRateIndSystemOption.TransBaseFixRateInd = CType(IIf(.TransBaseFixRateInd.ToUpper() = "Y", True, False), Boolean)
             ' FixRateInd is rebuilt from the two per-field flags, so the combined indicator
