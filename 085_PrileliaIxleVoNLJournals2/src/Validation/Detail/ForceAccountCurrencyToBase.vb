@@ -1,5 +1,5 @@
 Namespace Validation.Detail
-	'25/10/06 PDY3723 This is SERVER SPECIFIC requirement as the base validator is incorrect for NL 
+	'25/10/06 This is SERVER SPECIFIC requirement as the base validator is incorrect for NL 
 	'and should be corrected when WL and the other products are brought across.
 	''' <summary>
 	''' This validator was written for NL to prevent an error arising if there is a VAT difference 
