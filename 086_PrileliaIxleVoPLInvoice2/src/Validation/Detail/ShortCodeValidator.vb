@@ -19,7 +19,7 @@ Namespace Validation.Detail
             Dim IsValid As Boolean = True
 
             Try
-                'DW-111: To check if short code exist.
+                'To check if short code exist.
                 If objectToValidate.ShortCodeData IsNot Nothing AndAlso
                     NLShortCodeDAO.GetCode(objectToValidate.ShortCodeData.ShortCode) Is Nothing Then
                     AddMessage("ShortCodeValidator.ShortCodeNotFound")
