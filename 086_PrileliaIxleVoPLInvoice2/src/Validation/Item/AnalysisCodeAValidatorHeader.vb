@@ -3,7 +3,7 @@ Imports Prilelia.IxleVo.Finance.Types
 
 Namespace Validation.Item
 
-    'DW-810: Validating Header A
+    'Validating Header A
     Public Class AnalysisCodeAValidatorHeader
         Inherits AnalysisCodeBaseValidatorHeader
 

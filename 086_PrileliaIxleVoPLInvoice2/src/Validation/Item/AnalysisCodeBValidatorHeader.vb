@@ -3,7 +3,7 @@ Imports Prilelia.IxleVo.Finance.Types
 
 Namespace Validation.Item
 
-    'DW-813: Validating Header B
+    'Validating Header B
     Public Class AnalysisCodeBValidatorHeader
         Inherits AnalysisCodeBaseValidatorHeader
 

@@ -3,7 +3,7 @@ Imports Prilelia.IxleVo.Finance.Types
 
 Namespace Validation.Item
 
-    'DW-815: Validating Header C
+    'Validating Header C
     Public Class AnalysisCodeCValidatorHeader
         Inherits AnalysisCodeBaseValidatorHeader
 
