@@ -44,7 +44,7 @@ Namespace Validation.Item
                 itemNoLength = 30
             End If
 
-            'DW-474 : Allow extended payment reference to be calculated for bacs export file
+            'Allow extended payment reference to be calculated for bacs export file
             If (DA0904Functionality.UseExtendedPaymentReference(Me.ProjectConfig, Me.SageConfig) AndAlso String.IsNullOrWhiteSpace(plInvoice.ItemNo)) Then
                 ' With extended payment references, an invoice that has no item number is marked
                 ' as generated.
