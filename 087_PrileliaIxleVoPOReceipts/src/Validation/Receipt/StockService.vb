@@ -145,7 +145,7 @@ Namespace Validation.Receipt
             'clear the flag that tells if Ok using the cost from the product
             Dim bGetCostOK As Boolean
             'get the costing type from the sageconfig
-            'RS100256 Client wants item price suggested from supplier info
+            'Client wants item price suggested from supplier info
             Dim costTypeKey As String = CType(SageConfig, IPolicy).GetString("POPRICING")
             bGetCostOK = False
 
