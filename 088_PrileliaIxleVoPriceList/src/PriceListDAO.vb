@@ -235,7 +235,7 @@ Public Class PriceListDAO
             .Create.Name("description").Type(DbType.String).Size(20).Value("")
             ' customer_code has no default value. SetItemParameter and SetDetailParameter
             ' always assign it.
-            .Create.Name("customer_code").Type(DbType.String).Size(8) 'dpr 26272
+            .Create.Name("customer_code").Type(DbType.String).Size(8)
             .Create.Name("unit_qty_per_price").Type(DbType.Decimal).Value(0)
             ' Dates default to SQL NULL rather than a minimum date, so an undated row reads
             ' back with no StartDate or EndDate.
@@ -319,7 +319,6 @@ Public Class PriceListDAO
             _detailParams("@price_end_date").Value = IIf(.EndDate.HasValue, .EndDate, SqlTypes.SqlDateTime.Null)
             _detailParams("@price_start_date").Value = IIf(.StartDate.HasValue, .StartDate, SqlTypes.SqlDateTime.Null)
             _detailParams("@unit_code").Value = .Unit.GetValueOrDefault()
-            'DPR24984
             _detailParams("@unit_code_group").Value = .UnitCodeGroup.GetValueOrDefault
             _detailParams("@unit_qty_per_price").Value = .UnitQtyPerPrice.GetValueOrDefault
             ' The flag is stored as "Y" or "N". PopulateDetailData treats only an exact "Y" as
