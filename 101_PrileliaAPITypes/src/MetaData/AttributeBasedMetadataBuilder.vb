@@ -122,10 +122,10 @@ Public Class AttributeBasedMetadataBuilder
         ' Metadata entries follow the order in which the cache returns the properties.
         Dim ctfPropInForList As List(Of PropsAndAttributesDTO) = PropsAndAttributesCache.GetCachedProperties(dtoType)
 
-        ' PR4321 26Jul2011: Build the complex hierarchical key for the property, using the dotted notation.
-        '                   So for example "Activity.Status.Office.FullDescription". This will be set in the BaseType meta data property for every
-        '                   field added to the collection, so each complex type has its own key.
-        '                   If for some reason need to reverse engineer, just pass in the base DTOs' DTOType which has to be a Primary.
+        ' 26Jul2011: Build the complex hierarchical key for the property, using the dotted notation.
+        '            So for example "Activity.Status.Office.FullDescription". This will be set in the BaseType meta data property for every
+        '            field added to the collection, so each complex type has its own key.
+        '            If for some reason need to reverse engineer, just pass in the base DTOs' DTOType which has to be a Primary.
         Dim parentTypeName As String = If(String.IsNullOrEmpty(baseType), dtoType.Name, baseType)
         ' The first segment of the path, "Activity" for "Activity.Status", is stamped on every
         ' field built below.
@@ -237,9 +237,9 @@ Public Class AttributeBasedMetadataBuilder
                             Dim listItemType As Type = propInf.PropertyType.GetGenericArguments()(0)
                             Dim subListField As MetaDataField = CreateMdf(propInf.Name, listItemType, dtoAttri, parentTypeName, transactionLevel, baseDTOType)
                             If subListField IsNot Nothing Then
-                                ' PR5120 22Sep2015: Fix for issue whereby a property in a complex object marked as a sublist was being picked only as a sublist and not also as a property.
-                                '                   So when sublists were created the relationship key for the sublist was pointing to a complex object and when the lists and properties merged, it was only
-                                '                   processing the lists and not the properties so the relationship was lost. A Sublist should always be a property herrin and a listin.
+                                ' 22Sep2015: Fix for issue whereby a property in a complex object marked as a sublist was being picked only as a sublist and not also as a property.
+                                '            So when sublists were created the relationship key for the sublist was pointing to a complex object and when the lists and properties merged, it was only
+                                '            processing the lists and not the properties so the relationship was lost. A Sublist should always be a property herrin and a listin.
                                 subListField.IsSublist = True
                                 metaDataList.Add(subListField)
                             End If
