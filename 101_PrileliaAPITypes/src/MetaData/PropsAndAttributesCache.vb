@@ -44,7 +44,6 @@ Namespace MetaData
                         Dim isHidden As Boolean = False
                         dtoAttr = DirectCast(attributes(0), DTOFieldAttribute)
                         Dim alloverrides As New List(Of DTOFieldOverrideAttribute)
-                        ' #8067
                         Dim t As System.Type = type
                         ' Walks from the type up through its base types, collecting the overrides
                         ' declared on the property at each level. The walk stops at the first type
@@ -60,7 +59,6 @@ Namespace MetaData
                             t = t.BaseType()
                         Loop
 
-                        ' #8067
                         alloverrides.Reverse()
                         If alloverrides.Count > 0 Then
                             For Each overrideattr In alloverrides
@@ -84,7 +82,7 @@ Namespace MetaData
             Return cachedProps
         End Function
 
-        ' #8067, updating overrides to account for inheritance
+        ' Updating overrides to account for inheritance
         Private Sub SetOverrideFromAttr(dtoAttr As DTOFieldAttribute, overrideAttr As DTOFieldOverrideAttribute)
             ' Only members that have a value overwrite dtoAttr. Unset members keep the earlier
             ' setting.
