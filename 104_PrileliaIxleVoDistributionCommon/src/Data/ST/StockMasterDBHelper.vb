@@ -153,8 +153,8 @@ Namespace Data.ST
 
 
         Private Function CreateStockMDTOToDBBinding() As DTOToDBBindings
-            Dim minst As New DTOToDBBindings
-            With minst
+            Dim masterBindings As New DTOToDBBindings
+            With masterBindings
                 ' Only Warehouse and Product also name the stockem, stockxpgm and stprexm tables.
                 ' These are the key columns that AddParamsForBinding and UpdateWhereCondition work
                 ' with.
@@ -366,8 +366,8 @@ Namespace Data.ST
                 ' mode.
                 .Add("RowStamp", "rowstamp")
             End With
-            ExcludeSaveStatusFields(minst)
-            Return minst
+            ExcludeSaveStatusFields(masterBindings)
+            Return masterBindings
         End Function
 
         Private Function CreateStockEMDTOToDBBinding() As DTOToDBBindings
