@@ -137,17 +137,17 @@ Namespace Stock
                 parameters("@transaction_type").Value = .TransactionType
             End With
 
-            Dim tryAn As New Boolean
-            tryAn = False
-            Do Until tryAn
+            Dim inserted As New Boolean
+            inserted = False
+            Do Until inserted
                 parameters("@sequence_number").Value = sequenceNumber.ToString("D6")
                 Try
                     ' Set before the insert so that success ends the loop, while a duplicate key
                     ' resets it and tries the next number.
-                    tryAn = True
+                    inserted = True
                     AdoTemplate.ExecuteScalar(CommandType.Text, insert, parameters)
                 Catch dError As Spring.Data.DuplicateKeyException
-                    tryAn = False
+                    inserted = False
 
                 Catch ex As Exception
                     ' Other failures are wrapped in a DataException with the original as the inner
@@ -156,7 +156,7 @@ Namespace Stock
 
                 End Try
                 ' The increment and the 99999 check run only after a duplicate key.
-                If Not tryAn Then
+                If Not inserted Then
                     sequenceNumber += 1
 
                     If sequenceNumber >= 99999 Then
