@@ -43,9 +43,9 @@ Namespace DAO
                 isFirst = False
                 ' The reader passed in must be a NullMappingDataReader; any other reader fails
                 ' this conversion.
-                Dim nmfr As NullMappingDataReader = reader
-                Dim itemNo As String = nmfr.GetString("item")
-                Dim custCode As String = nmfr.GetString("customer")
+                Dim nullMappingReader As NullMappingDataReader = reader
+                Dim itemNo As String = nullMappingReader.GetString("item")
+                Dim custCode As String = nullMappingReader.GetString("customer")
                 ' A new item starts whenever the item or customer differs from the previous row.
                 ' Rows for one invoice must therefore be adjacent, or the invoice is split into
                 ' two items.
@@ -69,16 +69,16 @@ Namespace DAO
         ''' Only the batch number is read from the row; the ledger is always set to Sales.
         ''' </summary>
         Protected Function BuildBatchDTO(ByVal reader As IDataReader) As IFinancialBatch
-            Dim nmfr As NullMappingDataReader = reader
+            Dim nullMappingReader As NullMappingDataReader = reader
             Dim finBatch As SLInvoiceBatchDTO
 
-            finBatch = New SLInvoiceBatchDTO With {.BatchNo = nmfr.GetString("batch")}
+            finBatch = New SLInvoiceBatchDTO With {.BatchNo = nullMappingReader.GetString("batch")}
             finBatch.ModuleLedger = ModuleLedgerEnum.Sales
             Return finBatch
         End Function
 
         Protected Function BuildDetailDTO(ByVal financialTransItem As IFinancialTransItem, ByVal reader As IDataReader, ByVal idx As Integer) As IFinancialTransDetail
-            Dim nmfr As NullMappingDataReader = reader
+            Dim nullMappingReader As NullMappingDataReader = reader
             Dim detailDTO As SLInvoiceDetailDTO
             ' An idx of 3 becomes "03", so slot 3 reads nominal_codes03, local_amounts03 and so
             ' on.
@@ -86,27 +86,27 @@ Namespace DAO
 
             ' A blank nominal code marks an unused slot, and none of that slot's other columns are
             ' read.
-            If String.IsNullOrWhiteSpace(nmfr.GetString("nominal_codes" & suffix)) Then
+            If String.IsNullOrWhiteSpace(nullMappingReader.GetString("nominal_codes" & suffix)) Then
                 Return Nothing
             Else
                 detailDTO = financialTransItem.CreateDetail
 
-                detailDTO.LocalValue = nmfr.GetDouble("local_amounts" & suffix)
-                detailDTO.CurrencyValue = nmfr.GetDouble("currency_amounts" & suffix)
+                detailDTO.LocalValue = nullMappingReader.GetDouble("local_amounts" & suffix)
+                detailDTO.CurrencyValue = nullMappingReader.GetDouble("currency_amounts" & suffix)
                 ' The transaction value is taken from the currency amount, not the local amount.
                 detailDTO.TransactionValue = detailDTO.CurrencyValue
-                detailDTO.Description = nmfr.GetString("description" & suffix)
-                detailDTO.GoodsVATIndicator = nmfr.GetString("goods_vat_ind" & suffix)
-                detailDTO.Description = nmfr.GetString("description" & suffix)
-                detailDTO.NominalCode = nmfr.GetString("nominal_codes" & suffix)
+                detailDTO.Description = nullMappingReader.GetString("description" & suffix)
+                detailDTO.GoodsVATIndicator = nullMappingReader.GetString("goods_vat_ind" & suffix)
+                detailDTO.Description = nullMappingReader.GetString("description" & suffix)
+                detailDTO.NominalCode = nullMappingReader.GetString("nominal_codes" & suffix)
                 ' The percentage is not read from the row; only the tax code is.
                 detailDTO.VATPercentage = 0
-                detailDTO.VATCode = nmfr.GetString("tax_codes" & suffix)
+                detailDTO.VATCode = nullMappingReader.GetString("tax_codes" & suffix)
                 ' Expense/revenue and project codes are read only when the PR_INSTAL setting
                 ' equals "YES".
                 If SageConfig.GetString("PR_INSTAL") = "YES" Then
-                    detailDTO.ExpRevCode = nmfr.GetString("expcode" & suffix)
-                    detailDTO.ProjectCode = nmfr.GetString("jobcode" & suffix)
+                    detailDTO.ExpRevCode = nullMappingReader.GetString("expcode" & suffix)
+                    detailDTO.ProjectCode = nullMappingReader.GetString("jobcode" & suffix)
                 End If
                 Return detailDTO
             End If
@@ -119,53 +119,53 @@ Namespace DAO
         ''' the same key add only details.
         ''' </summary>
         Protected Function BuildItemDTO(ByVal finBatch As IFinancialBatch, ByVal reader As IDataReader) As IFinancialTransItem
-            Dim nmfr As NullMappingDataReader = reader
+            Dim nullMappingReader As NullMappingDataReader = reader
             Dim itemDTO As SLInvoiceDTO = finBatch.CreateItem()
             With itemDTO
-                .SecondReference = nmfr.GetString("refernce")
-                .DueDate = nmfr.GetNullableOfDate("due_date")
-                .Name = nmfr.GetString("name")
+                .SecondReference = nullMappingReader.GetString("refernce")
+                .DueDate = nullMappingReader.GetNullableOfDate("due_date")
+                .Name = nullMappingReader.GetString("name")
                 ' The exchange rate is read as text and converted, so text that is not a number
                 ' throws here.
-                .ExchangeRate = CDec(nmfr.GetString("exchange_rate"))
-                .TransPeriod = nmfr.GetString("period")
-                .TransYear = nmfr.GetString("slyear")
-                .Dated = nmfr.GetNullableOfDate("dated")
-                .EffectiveDate = nmfr.GetNullableOfDate("effective_date")
-                .ItemNo = nmfr.GetString("item")
-                .Account = nmfr.GetString("customer")
-                .Alpha = nmfr.GetString("alpha")
-                .UserName = nmfr.GetString("username")
-                .UserDate = nmfr.GetNullableOfDate("userdate")
-                .CustomerOrderNumber = nmfr.GetString("customer_order_num")
-                .SettlementCategory = nmfr.GetString("sett_category")
-                .ShortName = nmfr.GetString("short_name")
-                .PaymentMethod = nmfr.GetString("payment_method")
-                .DirectDebit = nmfr.GetString("direct_debit")
-                .AnalysisCodes.Code1 = nmfr.GetString("analysis_codes1")
-                .AnalysisCodes.Code2 = nmfr.GetString("analysis_codes2")
-                .AnalysisCodes.Code3 = nmfr.GetString("analysis_codes3")
+                .ExchangeRate = CDec(nullMappingReader.GetString("exchange_rate"))
+                .TransPeriod = nullMappingReader.GetString("period")
+                .TransYear = nullMappingReader.GetString("slyear")
+                .Dated = nullMappingReader.GetNullableOfDate("dated")
+                .EffectiveDate = nullMappingReader.GetNullableOfDate("effective_date")
+                .ItemNo = nullMappingReader.GetString("item")
+                .Account = nullMappingReader.GetString("customer")
+                .Alpha = nullMappingReader.GetString("alpha")
+                .UserName = nullMappingReader.GetString("username")
+                .UserDate = nullMappingReader.GetNullableOfDate("userdate")
+                .CustomerOrderNumber = nullMappingReader.GetString("customer_order_num")
+                .SettlementCategory = nullMappingReader.GetString("sett_category")
+                .ShortName = nullMappingReader.GetString("short_name")
+                .PaymentMethod = nullMappingReader.GetString("payment_method")
+                .DirectDebit = nullMappingReader.GetString("direct_debit")
+                .AnalysisCodes.Code1 = nullMappingReader.GetString("analysis_codes1")
+                .AnalysisCodes.Code2 = nullMappingReader.GetString("analysis_codes2")
+                .AnalysisCodes.Code3 = nullMappingReader.GetString("analysis_codes3")
                 ' Discount values are also converted from text. Each of the four settlement
                 ' discounts has its own value column and date column.
-                .SettlementDiscount1.DiscountValue = CDbl(nmfr.GetString("discount_value"))
-                .SettlementDiscount1.SettleByDate = nmfr.GetNullableOfDate("disc_sett_date")
-                .SettlementDiscount2.DiscountValue = CDbl(nmfr.GetString("discount_value2"))
-                .SettlementDiscount2.SettleByDate = nmfr.GetNullableOfDate("disc_sett_date2")
-                .SettlementDiscount3.DiscountValue = CDbl(nmfr.GetString("discount_value3"))
-                .SettlementDiscount3.SettleByDate = nmfr.GetNullableOfDate("disc_sett_date3")
-                .SettlementDiscount4.DiscountValue = CDbl(nmfr.GetString("discount_value4"))
-                .SettlementDiscount4.SettleByDate = nmfr.GetNullableOfDate("disc_sett_date4")
-                .AccountCurrency = nmfr.GetString("currency")
-                .AnalysisCodes.Code1 = nmfr.GetString("analysis_codes1")
-                .AnalysisCodes.Code2 = nmfr.GetString("analysis_codes2")
-                .AnalysisCodes.Code3 = nmfr.GetString("analysis_codes3")
+                .SettlementDiscount1.DiscountValue = CDbl(nullMappingReader.GetString("discount_value"))
+                .SettlementDiscount1.SettleByDate = nullMappingReader.GetNullableOfDate("disc_sett_date")
+                .SettlementDiscount2.DiscountValue = CDbl(nullMappingReader.GetString("discount_value2"))
+                .SettlementDiscount2.SettleByDate = nullMappingReader.GetNullableOfDate("disc_sett_date2")
+                .SettlementDiscount3.DiscountValue = CDbl(nullMappingReader.GetString("discount_value3"))
+                .SettlementDiscount3.SettleByDate = nullMappingReader.GetNullableOfDate("disc_sett_date3")
+                .SettlementDiscount4.DiscountValue = CDbl(nullMappingReader.GetString("discount_value4"))
+                .SettlementDiscount4.SettleByDate = nullMappingReader.GetNullableOfDate("disc_sett_date4")
+                .AccountCurrency = nullMappingReader.GetString("currency")
+                .AnalysisCodes.Code1 = nullMappingReader.GetString("analysis_codes1")
+                .AnalysisCodes.Code2 = nullMappingReader.GetString("analysis_codes2")
+                .AnalysisCodes.Code3 = nullMappingReader.GetString("analysis_codes3")
 
                 ' Without DA0370, the VAT register fields are set to empty strings instead of
                 ' being left unset.
                 If ProjectConfig.DA0370 Then
-                    .VATRegister = nmfr.GetString("vat_register")
-                    .NormalRegister = nmfr.GetString("normal_register")
-                    .VatType = nmfr.GetString("vat_type")
+                    .VATRegister = nullMappingReader.GetString("vat_register")
+                    .NormalRegister = nullMappingReader.GetString("normal_register")
+                    .VatType = nullMappingReader.GetString("vat_type")
                 Else
                     itemDTO.VATRegister = ""
                     .NormalRegister = ""
@@ -175,49 +175,49 @@ Namespace DAO
                 ' With DA0659, the exchange rate read above is replaced by exchange_rate1, and the
                 ' currency operator is also read.
                 If ProjectConfig.DA0659 Then
-                    .ExchangeRate = CDec(nmfr.GetDouble("exchange_rate1"))
-                    .CurrencyOperator = nmfr.GetString("operator_1")
+                    .ExchangeRate = CDec(nullMappingReader.GetDouble("exchange_rate1"))
+                    .CurrencyOperator = nullMappingReader.GetString("operator_1")
                 End If
 
                 ' The five extra-field groups and the invoice extras are read only under DA1161.
                 ' The item and customer key are copied into InvoiceExtra as well.
                 If ProjectConfig.DA1161 Then
 
-                    itemDTO.InvoiceExtra.InvoiceExtra1.ExtraAnal = nmfr.GetString("extra_anal01")
-                    itemDTO.InvoiceExtra.InvoiceExtra1.ExtraDesc = nmfr.GetString("extra_desc01")
-                    itemDTO.InvoiceExtra.InvoiceExtra1.ExtraFlag = nmfr.GetString("extra_flag01")
-                    itemDTO.InvoiceExtra.InvoiceExtra1.ExtraDate = nmfr.GetNullableOfDate("extra_date01")
-                    itemDTO.InvoiceExtra.InvoiceExtra1.ExtraNumber = nmfr.GetDouble("extra_num01")
+                    itemDTO.InvoiceExtra.InvoiceExtra1.ExtraAnal = nullMappingReader.GetString("extra_anal01")
+                    itemDTO.InvoiceExtra.InvoiceExtra1.ExtraDesc = nullMappingReader.GetString("extra_desc01")
+                    itemDTO.InvoiceExtra.InvoiceExtra1.ExtraFlag = nullMappingReader.GetString("extra_flag01")
+                    itemDTO.InvoiceExtra.InvoiceExtra1.ExtraDate = nullMappingReader.GetNullableOfDate("extra_date01")
+                    itemDTO.InvoiceExtra.InvoiceExtra1.ExtraNumber = nullMappingReader.GetDouble("extra_num01")
 
-                    itemDTO.InvoiceExtra.InvoiceExtra2.ExtraAnal = nmfr.GetString("extra_anal02")
-                    itemDTO.InvoiceExtra.InvoiceExtra2.ExtraDesc = nmfr.GetString("extra_desc02")
-                    itemDTO.InvoiceExtra.InvoiceExtra2.ExtraFlag = nmfr.GetString("extra_flag02")
-                    itemDTO.InvoiceExtra.InvoiceExtra2.ExtraDate = nmfr.GetNullableOfDate("extra_date02")
-                    itemDTO.InvoiceExtra.InvoiceExtra2.ExtraNumber = nmfr.GetDouble("extra_num02")
+                    itemDTO.InvoiceExtra.InvoiceExtra2.ExtraAnal = nullMappingReader.GetString("extra_anal02")
+                    itemDTO.InvoiceExtra.InvoiceExtra2.ExtraDesc = nullMappingReader.GetString("extra_desc02")
+                    itemDTO.InvoiceExtra.InvoiceExtra2.ExtraFlag = nullMappingReader.GetString("extra_flag02")
+                    itemDTO.InvoiceExtra.InvoiceExtra2.ExtraDate = nullMappingReader.GetNullableOfDate("extra_date02")
+                    itemDTO.InvoiceExtra.InvoiceExtra2.ExtraNumber = nullMappingReader.GetDouble("extra_num02")
 
-                    itemDTO.InvoiceExtra.InvoiceExtra3.ExtraAnal = nmfr.GetString("extra_anal03")
-                    itemDTO.InvoiceExtra.InvoiceExtra3.ExtraDesc = nmfr.GetString("extra_desc03")
-                    itemDTO.InvoiceExtra.InvoiceExtra3.ExtraFlag = nmfr.GetString("extra_flag03")
-                    itemDTO.InvoiceExtra.InvoiceExtra3.ExtraDate = nmfr.GetNullableOfDate("extra_date03")
-                    itemDTO.InvoiceExtra.InvoiceExtra3.ExtraNumber = nmfr.GetDouble("extra_num03")
+                    itemDTO.InvoiceExtra.InvoiceExtra3.ExtraAnal = nullMappingReader.GetString("extra_anal03")
+                    itemDTO.InvoiceExtra.InvoiceExtra3.ExtraDesc = nullMappingReader.GetString("extra_desc03")
+                    itemDTO.InvoiceExtra.InvoiceExtra3.ExtraFlag = nullMappingReader.GetString("extra_flag03")
+                    itemDTO.InvoiceExtra.InvoiceExtra3.ExtraDate = nullMappingReader.GetNullableOfDate("extra_date03")
+                    itemDTO.InvoiceExtra.InvoiceExtra3.ExtraNumber = nullMappingReader.GetDouble("extra_num03")
 
-                    itemDTO.InvoiceExtra.InvoiceExtra4.ExtraAnal = nmfr.GetString("extra_anal04")
-                    itemDTO.InvoiceExtra.InvoiceExtra4.ExtraDesc = nmfr.GetString("extra_desc04")
-                    itemDTO.InvoiceExtra.InvoiceExtra4.ExtraFlag = nmfr.GetString("extra_flag04")
-                    itemDTO.InvoiceExtra.InvoiceExtra4.ExtraDate = nmfr.GetNullableOfDate("extra_date04")
-                    itemDTO.InvoiceExtra.InvoiceExtra4.ExtraNumber = nmfr.GetDouble("extra_num04")
+                    itemDTO.InvoiceExtra.InvoiceExtra4.ExtraAnal = nullMappingReader.GetString("extra_anal04")
+                    itemDTO.InvoiceExtra.InvoiceExtra4.ExtraDesc = nullMappingReader.GetString("extra_desc04")
+                    itemDTO.InvoiceExtra.InvoiceExtra4.ExtraFlag = nullMappingReader.GetString("extra_flag04")
+                    itemDTO.InvoiceExtra.InvoiceExtra4.ExtraDate = nullMappingReader.GetNullableOfDate("extra_date04")
+                    itemDTO.InvoiceExtra.InvoiceExtra4.ExtraNumber = nullMappingReader.GetDouble("extra_num04")
 
 
-                    itemDTO.InvoiceExtra.InvoiceExtra5.ExtraAnal = nmfr.GetString("extra_anal05")
-                    itemDTO.InvoiceExtra.InvoiceExtra5.ExtraDesc = nmfr.GetString("extra_desc05")
-                    itemDTO.InvoiceExtra.InvoiceExtra5.ExtraFlag = nmfr.GetString("extra_flag05")
-                    itemDTO.InvoiceExtra.InvoiceExtra5.ExtraDate = nmfr.GetNullableOfDate("extra_date05")
-                    itemDTO.InvoiceExtra.InvoiceExtra5.ExtraNumber = nmfr.GetDouble("extra_num05")
+                    itemDTO.InvoiceExtra.InvoiceExtra5.ExtraAnal = nullMappingReader.GetString("extra_anal05")
+                    itemDTO.InvoiceExtra.InvoiceExtra5.ExtraDesc = nullMappingReader.GetString("extra_desc05")
+                    itemDTO.InvoiceExtra.InvoiceExtra5.ExtraFlag = nullMappingReader.GetString("extra_flag05")
+                    itemDTO.InvoiceExtra.InvoiceExtra5.ExtraDate = nullMappingReader.GetNullableOfDate("extra_date05")
+                    itemDTO.InvoiceExtra.InvoiceExtra5.ExtraNumber = nullMappingReader.GetDouble("extra_num05")
 
-                    itemDTO.InvoiceExtra.InvoiceReceivedDate = nmfr.GetNullableOfDate("invoice_rec_date")
-                    itemDTO.InvoiceExtra.PaymentReference = nmfr.GetString("payment_reference")
-                    itemDTO.InvoiceExtra.Item = nmfr.GetString("item")
-                    itemDTO.InvoiceExtra.Account = nmfr.GetString("customer")
+                    itemDTO.InvoiceExtra.InvoiceReceivedDate = nullMappingReader.GetNullableOfDate("invoice_rec_date")
+                    itemDTO.InvoiceExtra.PaymentReference = nullMappingReader.GetString("payment_reference")
+                    itemDTO.InvoiceExtra.Item = nullMappingReader.GetString("item")
+                    itemDTO.InvoiceExtra.Account = nullMappingReader.GetString("customer")
 
                 End If
 
