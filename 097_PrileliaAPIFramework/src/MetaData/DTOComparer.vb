@@ -98,20 +98,20 @@ Namespace MetaData
                             CompareArray(compareResults, dtoExisting, dtoNew, objectStack, PAD)
 
                         ElseIf attr.SpecialProperties.HasFlag(SpecialProperties.Object) Then
-                            Dim ov As Object = propInf.GetValue(dtoExisting, Nothing)
-                            Dim non As Object = propInf.GetValue(dtoNew, Nothing)
+                            Dim existingValue As Object = propInf.GetValue(dtoExisting, Nothing)
+                            Dim newValue As Object = propInf.GetValue(dtoNew, Nothing)
 
                             objStack.Add(propInf.Name)
-                            If ov Is Nothing And non IsNot Nothing Then
+                            If existingValue Is Nothing And newValue IsNot Nothing Then
                                 DifferentValueFound(Nothing, "Not nothing", PAD, objStack, compareResults.Differences)
                             End If
 
-                            If ov IsNot Nothing And non Is Nothing Then
+                            If existingValue IsNot Nothing And newValue Is Nothing Then
                                 DifferentValueFound("Not nothing", Nothing, PAD, objStack, compareResults.Differences)
                             End If
 
-                            If ov IsNot Nothing OrElse non IsNot Nothing Then
-                                InternalCompareDTO(compareResults, ov, non, objStack)
+                            If existingValue IsNot Nothing OrElse newValue IsNot Nothing Then
+                                InternalCompareDTO(compareResults, existingValue, newValue, objStack)
                             End If
 
 
