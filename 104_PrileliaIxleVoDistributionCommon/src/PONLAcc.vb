@@ -183,27 +183,27 @@ Public Class PONLAcc
     ''' <returns>P/O code, eg POMIM09999AMY9999999X9999999</returns>
     Protected Overridable Function InsertPOAnalCodes(ByVal templateCode As String) As String
         'Create instance of CodeStructure
-        Dim poTill As StructuredCode = CodeStructureProvider.GetPostingCode
+        Dim postingCodeStructure As StructuredCode = CodeStructureProvider.GetPostingCode
 
         'Insert P/O nominal analysis codes into template!
 
         Dim accountCode As String = templateCode
         If Not String.IsNullOrWhiteSpace(CostCentre) Then
             ' The cost centre always goes into element 0, and only when it is not blank.
-            accountCode = poTill.ReplaceElement(templateCode, 0, CostCentre, True)
+            accountCode = postingCodeStructure.ReplaceElement(templateCode, 0, CostCentre, True)
         End If
 
         ' POANAL1 to POANAL3 hold 1-based element positions, and ReplaceElement takes 0-based
         ' indexes: POANAL1 = 3 replaces element 2. These run after the cost centre, so a position
         ' of 1 writes over it. Analysis codes are inserted even when empty.
-        accountCode = poTill.ReplaceElement(accountCode, SageConfig.GetShort("POANAL1") - 1, Analysis1, True)
-        accountCode = poTill.ReplaceElement(accountCode, SageConfig.GetShort("POANAL2") - 1, Analysis2, True)
-        accountCode = poTill.ReplaceElement(accountCode, SageConfig.GetShort("POANAL3") - 1, Analysis3, True)
+        accountCode = postingCodeStructure.ReplaceElement(accountCode, SageConfig.GetShort("POANAL1") - 1, Analysis1, True)
+        accountCode = postingCodeStructure.ReplaceElement(accountCode, SageConfig.GetShort("POANAL2") - 1, Analysis2, True)
+        accountCode = postingCodeStructure.ReplaceElement(accountCode, SageConfig.GetShort("POANAL3") - 1, Analysis3, True)
 
         'Now validate!
         Dim validPONlAcc As String = accountCode.Replace("-", "")
-        poTill.AllowInsertOfDashes = True
-        poTill.ValidateCode(validPONlAcc, True)
+        postingCodeStructure.AllowInsertOfDashes = True
+        postingCodeStructure.ValidateCode(validPONlAcc, True)
         Return validPONlAcc
     End Function
 
