@@ -59,8 +59,8 @@ Public Class SLInvoiceAPI
 
 
     Public Overrides Function Save(ByVal batchDTO As MainBusinessDTO) As MainBusinessDTO
-        Dim fSetupBase As IFinancialBase = TryCast(batchDTO, IFinancialBase)
-        If fSetupBase Is Nothing Then
+        Dim financialBase As IFinancialBase = TryCast(batchDTO, IFinancialBase)
+        If financialBase Is Nothing Then
             Throw New Spring.Core.MethodInvocationException("Invalid parameter used in Validate method.  Parameter must be IFinanceBase type")
         End If
 
@@ -68,11 +68,11 @@ Public Class SLInvoiceAPI
             ' Splitting runs before validation, so the validators and SaveBatchList both work
             ' on batchDTO.Children.
             Me.BatchSplitter.Split(Of FinancialBatchDTO)(batchDTO, batchDTO.Children)
-            If InternalValidate(CType(fSetupBase, SLInvoiceBaseDTO), False) Then
+            If InternalValidate(CType(financialBase, SLInvoiceBaseDTO), False) Then
                 ' With DontSave set, a full validation runs but nothing is written.
-                If fSetupBase.DontSave Then
+                If financialBase.DontSave Then
                     batchDTO.ErrorList = Me.ErrorList
-                    Return CType(fSetupBase, MainBusinessDTO)
+                    Return CType(financialBase, MainBusinessDTO)
                 Else
                     Spring.Util.AssertUtils.ArgumentNotNull(Me.TransactionManager, "TransactionManager")
                     ' All child batches are saved in one transaction, so a failure in any of
@@ -80,7 +80,7 @@ Public Class SLInvoiceAPI
                     Dim txTemplate As New TransactionTemplate(TransactionManager)
                     txTemplate.Execute(Function() SaveBatchList(batchDTO.Children))
                     batchDTO.ErrorList = Me.ErrorList
-                    Return CType(fSetupBase, MainBusinessDTO)
+                    Return CType(financialBase, MainBusinessDTO)
                 End If
             End If
         Catch
