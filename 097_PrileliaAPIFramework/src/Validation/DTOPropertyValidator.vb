@@ -199,9 +199,9 @@ Public Class DTOPropertyValidator(Of T As IBusinessObjectWithSource)
             If Not obj Is Nothing Then
                 ' Trailing spaces don't count. With DataLength 5, "abc   " passes as "abc", while
                 ' "abcdef" fails with length 6.
-                Dim ErvWaarde As String = CType(obj, String).TrimEnd()
-                If ErvWaarde.Length > mdf.DataLength Then
-                    Me.AddMessage("InvalidLengthString", sourceID, mdf.Key(), ErvWaarde)
+                Dim trimmedValue As String = CType(obj, String).TrimEnd()
+                If trimmedValue.Length > mdf.DataLength Then
+                    Me.AddMessage("InvalidLengthString", sourceID, mdf.Key(), trimmedValue)
                     Return False
                 End If
             End If
