@@ -44,23 +44,23 @@ namespace Prilelia.Wpf.UserControls
 
 		protected void SetupHeaderAndIconControl()
 		{
-			Grid mGrd = new Grid();//Dialog Grid
+			Grid dialogGrid = new Grid();//Dialog Grid
 			int rowIndex;
 
-			this.UCHeadingGrid = mGrd;
+			this.UCHeadingGrid = dialogGrid;
 			UCHeadingGrid.Name = "UCHeadingGrid";
 
 			// Create one column with Auto size and two columns with Fill-size
-			mGrd.ColumnDefinitions.Add(new ColumnDefinition() { Width = GridLength.Auto });
+			dialogGrid.ColumnDefinitions.Add(new ColumnDefinition() { Width = GridLength.Auto });
 			// The icon column sizes to the image and the rest splits 22:59. For example, 810 units
 			// left gives 220 and 590.
-			mGrd.ColumnDefinitions.Add(new ColumnDefinition() { Width = new GridLength(22, GridUnitType.Star) });
-			mGrd.ColumnDefinitions.Add(new ColumnDefinition() { Width = new GridLength(59, GridUnitType.Star) });
+			dialogGrid.ColumnDefinitions.Add(new ColumnDefinition() { Width = new GridLength(22, GridUnitType.Star) });
+			dialogGrid.ColumnDefinitions.Add(new ColumnDefinition() { Width = new GridLength(59, GridUnitType.Star) });
 
 			// Five Auto rows, but only rows 0 and 1 are used; empty Auto rows take no height.
 			for (int i = 0; i <= 4; i++)
 			{
-				mGrd.RowDefinitions.Add(new RowDefinition() { Height = GridLength.Auto });
+				dialogGrid.RowDefinitions.Add(new RowDefinition() { Height = GridLength.Auto });
 			}
 			rowIndex = 0;//always start at first row
 						//Each Object fills a column and can fills 1 or 2 rows
@@ -86,11 +86,11 @@ namespace Prilelia.Wpf.UserControls
 
 			// The heading is added last, so it draws above the others where they overlap during
 			// the slide.
-			mGrd.Children.Add(ImgInstructionIcon);
-			mGrd.Children.Add(TbInstruction);
-			mGrd.Children.Add(TbInstructionHeading);
+			dialogGrid.Children.Add(ImgInstructionIcon);
+			dialogGrid.Children.Add(TbInstruction);
+			dialogGrid.Children.Add(TbInstructionHeading);
 
-			this.Content = mGrd;
+			this.Content = dialogGrid;
 			SetupAnimations();
 
 		}
@@ -100,11 +100,11 @@ namespace Prilelia.Wpf.UserControls
 			Binding binding1 = new Binding("HeaderIcon");
 			binding1.Converter = new MessageEnumToImageConverter();
 
-			Image mImg = ImgInstructionIcon;
-			mImg.SetBinding(Image.SourceProperty, binding1);
-			mImg.VerticalAlignment = VerticalAlignment.Center;
-			mImg.Name = "imgInstructionIcon";
-			mImg.Margin = new Thickness(5, 5, 0, 0);
+			Image instructionIcon = ImgInstructionIcon;
+			instructionIcon.SetBinding(Image.SourceProperty, binding1);
+			instructionIcon.VerticalAlignment = VerticalAlignment.Center;
+			instructionIcon.Name = "imgInstructionIcon";
+			instructionIcon.Margin = new Thickness(5, 5, 0, 0);
 			this.RegisterName(ImgInstructionIcon.Name, ImgInstructionIcon);
 		}
 
@@ -118,21 +118,21 @@ namespace Prilelia.Wpf.UserControls
 			Binding binding3 = new Binding("Description");
 			binding3.Converter = new NullToCollapseConverter();
 
-			SelectableTextBlock mInst = TbInstruction;
-			mInst.RenderTransform = tinstructionTextTransForm;
-			mInst.RenderTransformOrigin = new Point(0.5, 0.5);
-			mInst.Name = "tbInstruction";
-			mInst.Margin = new Thickness(5, 0, 5, 0);
-			mInst.HorizontalAlignment = HorizontalAlignment.Stretch;
-			mInst.Width = double.NaN;
-			mInst.Height = double.NaN;
-			mInst.TextWrapping = TextWrapping.Wrap;
-			mInst.SetBinding(TextBlock.TextProperty, binding2);
+			SelectableTextBlock instruction = TbInstruction;
+			instruction.RenderTransform = tinstructionTextTransForm;
+			instruction.RenderTransformOrigin = new Point(0.5, 0.5);
+			instruction.Name = "tbInstruction";
+			instruction.Margin = new Thickness(5, 0, 5, 0);
+			instruction.HorizontalAlignment = HorizontalAlignment.Stretch;
+			instruction.Width = double.NaN;
+			instruction.Height = double.NaN;
+			instruction.TextWrapping = TextWrapping.Wrap;
+			instruction.SetBinding(TextBlock.TextProperty, binding2);
 			// A resource reference, so a missing "Normal" style leaves the default look without an
 			// error.
-			mInst.SetResourceReference(FrameworkElement.StyleProperty, "Normal");
-			mInst.SetBinding(UIElement.VisibilityProperty, binding3);
-			mInst.SetBinding(FrameworkElement.MaxWidthProperty, new Binding("TextContentMaxWidth"));
+			instruction.SetResourceReference(FrameworkElement.StyleProperty, "Normal");
+			instruction.SetBinding(UIElement.VisibilityProperty, binding3);
+			instruction.SetBinding(FrameworkElement.MaxWidthProperty, new Binding("TextContentMaxWidth"));
 			// The storyboard finds this transform by this name; renaming either side breaks the
 			// slide.
 			this.RegisterName("tbInstructionTextTransForm", tinstructionTextTransForm);
@@ -145,18 +145,18 @@ namespace Prilelia.Wpf.UserControls
 			// Registered by name so the X slide in SetupAnimations can target it.
 			this.RegisterName("tbInstructionHeadingTransForm", this.TbInstructionHeadingTransForm);
 			TbInstructionHeading = new SelectableTextBlock() { };
-			SelectableTextBlock mInst2 = this.TbInstructionHeading;
+			SelectableTextBlock instructionHeading = this.TbInstructionHeading;
 
-			mInst2.RenderTransform = TbInstructionHeadingTransForm;
-			mInst2.Name = "tbInstructionHeading";
-			mInst2.VerticalAlignment = VerticalAlignment.Center;
-			mInst2.HorizontalAlignment = HorizontalAlignment.Stretch;
-			mInst2.Height = double.NaN;
-			mInst2.TextWrapping = TextWrapping.Wrap;
-			mInst2.SetBinding(TextBlock.TextProperty, new Binding("Header"));
-			mInst2.Margin = new Thickness(5, 0, 5, 0);
-			mInst2.SetBinding(FrameworkElement.MaxWidthProperty, new Binding("TextContentMaxWidth"));
-			mInst2.SetResourceReference(FrameworkElement.StyleProperty, "AccentHeader16");
+			instructionHeading.RenderTransform = TbInstructionHeadingTransForm;
+			instructionHeading.Name = "tbInstructionHeading";
+			instructionHeading.VerticalAlignment = VerticalAlignment.Center;
+			instructionHeading.HorizontalAlignment = HorizontalAlignment.Stretch;
+			instructionHeading.Height = double.NaN;
+			instructionHeading.TextWrapping = TextWrapping.Wrap;
+			instructionHeading.SetBinding(TextBlock.TextProperty, new Binding("Header"));
+			instructionHeading.Margin = new Thickness(5, 0, 5, 0);
+			instructionHeading.SetBinding(FrameworkElement.MaxWidthProperty, new Binding("TextContentMaxWidth"));
+			instructionHeading.SetResourceReference(FrameworkElement.StyleProperty, "AccentHeader16");
 			this.RegisterName(TbInstructionHeading.Name, TbInstructionHeading);
 		}
 		#region  Animations
