@@ -75,7 +75,7 @@ Namespace GL
         Public Overloads Sub CopyFrom(ByRef postingCodeDTO As PostingCodeDTO)
             MyBase.CopyFrom(CType(postingCodeDTO, AccountCodeCommonDTO))
 
-            With CType(postingCodeDTO, PostingCodeDTO)
+            With postingCodeDTO
                 Me.AccountCode = .AccountCode
                 Me.CostCentre = .CostCentre
                 Me.PRPostType = .PRPostType
@@ -94,7 +94,7 @@ Namespace GL
         ''' code is taken from the cost centre.
         ''' </summary>
         Public Sub New(costcentreDTO As CostCentreDTO, accountCodeDTO As AccountCodeDTO)
-            With CType(accountCodeDTO, AccountCodeDTO)
+            With accountCodeDTO
                 Me.Code = costcentreDTO.Code & "-" & .Code
                 Me.Description = .Description
                 Me.DirectPosting = .DirectPosting
