@@ -27,7 +27,7 @@ Public Class PLInvoiceBatchDAO : Inherits FinanceBatchDAO : Implements IPLInvoic
 
     Public Property CurrencyFactory() As ICurrencyFactory
         Get
-            Return CType(_CurrencyFactory, ICurrencyFactory)
+            Return _CurrencyFactory
         End Get
         Set(ByVal value As ICurrencyFactory)
             _CurrencyFactory = value
@@ -40,7 +40,7 @@ Public Class PLInvoiceBatchDAO : Inherits FinanceBatchDAO : Implements IPLInvoic
     Private _PLInvoiceAuditDAO As IPLInvoiceAuditDAO
     Public Property PLInvoiceAuditDAO() As IPLInvoiceAuditDAO
         Get
-            Return CType(_PLInvoiceAuditDAO, IPLInvoiceAuditDAO)
+            Return _PLInvoiceAuditDAO
         End Get
         Set(ByVal value As IPLInvoiceAuditDAO)
             _PLInvoiceAuditDAO = value
@@ -50,7 +50,7 @@ Public Class PLInvoiceBatchDAO : Inherits FinanceBatchDAO : Implements IPLInvoic
     Private _DA0904ExtensionDAO As IDA0904ExtensionDAO
     Public Property DA0904ExtensionDAO() As IDA0904ExtensionDAO
         Get
-            Return CType(_DA0904ExtensionDAO, IDA0904ExtensionDAO)
+            Return _DA0904ExtensionDAO
         End Get
         Set(ByVal value As IDA0904ExtensionDAO)
             _DA0904ExtensionDAO = value
@@ -64,7 +64,7 @@ Public Class PLInvoiceBatchDAO : Inherits FinanceBatchDAO : Implements IPLInvoic
     Private _PLItemExtDAO As IPLItemExtDAO
     Public Property PLItemExtDAO() As IPLItemExtDAO
         Get
-            Return CType(_PLItemExtDAO, IPLItemExtDAO)
+            Return _PLItemExtDAO
         End Get
         Set(ByVal value As IPLItemExtDAO)
             _PLItemExtDAO = value
@@ -78,7 +78,7 @@ Public Class PLInvoiceBatchDAO : Inherits FinanceBatchDAO : Implements IPLInvoic
     Private _PLAnalDAO As IPLAnalDAO
     Public Property PLAnalDAO() As IPLAnalDAO
         Get
-            Return CType(_PLAnalDAO, IPLAnalDAO)
+            Return _PLAnalDAO
         End Get
         Set(ByVal value As IPLAnalDAO)
             _PLAnalDAO = value
@@ -91,7 +91,7 @@ Public Class PLInvoiceBatchDAO : Inherits FinanceBatchDAO : Implements IPLInvoic
     Private _TodaysDate As ITodaysDate
     Public Property TodaysDate() As ITodaysDate
         Get
-            Return CType(_TodaysDate, ITodaysDate)
+            Return _TodaysDate
         End Get
         Set(ByVal value As ITodaysDate)
             _TodaysDate = value
