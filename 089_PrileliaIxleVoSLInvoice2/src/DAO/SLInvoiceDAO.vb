@@ -397,7 +397,7 @@ Public Class SLInvoiceDAO
 
         Dim slInvoice = CType(transItem, SLInvoiceDTO)
         Dim transDated As Object = DBNull.Value
-        With CType(slInvoice, SLInvoiceDTO)
+        With slInvoice
             paramsBat("@page_no").Value = FormatPageNo(pageNo)
             ' total_amount is the currency goods total plus VAT, so 100 + 20 gives 120. total_vat
             ' is always written as 0.
