@@ -37,7 +37,7 @@ Public Class WarningMessageDTO
     Public Overloads Sub CopyFrom(ByVal source As WarningMessageDTO)
         MyBase.CopyFrom(source)
 
-        With DirectCast(source, WarningMessageDTO)
+        With source
             Me.IgnoreById = .IgnoreById
             Me.AllowGlobalIgnore = .AllowGlobalIgnore
             Me.AcceptsGlobalIgnore = .AcceptsGlobalIgnore
@@ -59,7 +59,7 @@ Public Class WarningMessageDTO
             End If
 
 
-            Me.AllowApplyToAll = DirectCast(source, WarningMessageDTO).AllowApplyToAll
+            Me.AllowApplyToAll = source.AllowApplyToAll
         End With
 
 
