@@ -23,11 +23,11 @@ Public Class BudgetsDAO
     End Property
 
     Public Function GetBudgetForPostingCodes(code As String, budgets As List(Of String)) As List(Of ActualsBudgetDTO) Implements IBudgetsDAO.GetBudgetForPostingCodes
-        Dim c As DBHelper(Of ActualsBudgetDTO) = GetDBHelper(Of ActualsBudgetDTO)(Function() New ActualBudgetHelper)
+        Dim budgetHelper As DBHelper(Of ActualsBudgetDTO) = GetDBHelper(Of ActualsBudgetDTO)(Function() New ActualBudgetHelper)
         DataAccessed += 1
         Dim safeCode As String = If(code, String.Empty).Replace("'", "''")
         Dim sql As String = $"select * from {MasterTableName} with (NOLOCK) where nominal_code='{safeCode}' and " & $"budget_code in  ({BuildSqlFromList(budgets)}) "
-        Return AdoTemplate.QueryWithRowMapper(Of ActualsBudgetDTO)(System.Data.CommandType.Text, sql, New BudgetCodeMapper(c))
+        Return AdoTemplate.QueryWithRowMapper(Of ActualsBudgetDTO)(System.Data.CommandType.Text, sql, New BudgetCodeMapper(budgetHelper))
     End Function
 
     Public Function GetBudgetCodes() As List(Of String) Implements IBudgetsDAO.GetBudgetCodes
