@@ -138,11 +138,11 @@ Public MustInherit Class QuotationBase(Of T As SalesQuotationServerAPI)
         ' All quote keys go into this one criterion, so a single report run covers every
         ' selected quote.
         criterion.Name = "Key_SOPOrderReturns_SOPOrderReturnID"
-        Dim lq As New List(Of Object)
+        Dim quoteKeys As New List(Of Object)
         For Each q In quotes
-          lq.Add(q.PrimaryKey)
+          quoteKeys.Add(q.PrimaryKey)
         Next
-        criterion.Values = lq.ToArray
+        criterion.Values = quoteKeys.ToArray
         ' useLayout is used as the report file, and output always opens in preview.
         report.FileName = useLayout
         report.OutputMode = Sage.Accounting.Reporting.OutputModeEnum.Preview
