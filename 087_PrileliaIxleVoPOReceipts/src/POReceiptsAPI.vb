@@ -110,13 +110,13 @@ Public Class POReceiptsAPI
 
         ' ValidationMode is set on the shared validator for each call (validate runs on past a failure).
         Me.POReceiptBatchListValidator.ValidationMode = validationMode
-        Dim validbu = True
+        Dim isValid = True
 
-        validbu = Me.POReceiptBatchListValidator.Validate(poReceiptBaseDTO)
+        isValid = Me.POReceiptBatchListValidator.Validate(poReceiptBaseDTO)
 
         Me.MapMessagesInList(poReceiptBaseDTO.ErrorList)
 
-        Return validbu
+        Return isValid
 
     End Function
 
@@ -146,9 +146,9 @@ Public Class POReceiptsAPI
 
             ' Save stops at the first failed level, so no handler writes a receipt that failed.
             POReceiptBatchListValidator.ValidationMode = validationMode
-            Dim validbu = POReceiptBatchListValidator.Validate(poReceiptBaseDTO)
+            Dim isValid = POReceiptBatchListValidator.Validate(poReceiptBaseDTO)
             MapMessagesInList(poReceiptBaseDTO.ErrorList)
-            Return validbu
+            Return isValid
         Finally
             ' The handlers are removed even after an exception, so a later Validate call on the
             ' same validator does not write anything.
