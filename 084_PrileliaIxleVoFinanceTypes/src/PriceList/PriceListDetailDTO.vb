@@ -17,8 +17,7 @@ Public MustInherit Class PriceListDetailDTO
         Get
             If _priceListDTO IsNot Nothing Then Return _priceListDTO
             If Me.ParentList Is Nothing Then Return Nothing
-            Dim parent = CType(Me.ParentList.Parent, PriceListBaseDTO)
-            Return parent
+            Return CType(Me.ParentList.Parent, PriceListBaseDTO)
         End Get
         Set(ByVal value As PriceListBaseDTO)
             _priceListDTO = value
