@@ -173,8 +173,7 @@ Public Class NLJournalsAPI
 	''' </summary>
 	Function GetPostedJournal(ByVal journalNo As String, ByVal isTransactionGroup As Boolean) As NLJournalDTO Implements INLJournalsAPI.GetPostedJournal
 
-		Dim result = Me.NominalJournalDAO.GetPostedJournal(journalNo, isTransactionGroup)
-		Return result
+		Return Me.NominalJournalDAO.GetPostedJournal(journalNo, isTransactionGroup)
 	End Function
 
 	Function GetPostedJournalsNo() As IList(Of NLJournalsPostedDownloadDTO) Implements INLJournalsAPI.GetPostedJournalsNo
