@@ -66,8 +66,7 @@ Namespace Stock
         ''' </summary>
         <Transaction>
         Public Function NextNumberInTransaction() As String Implements IPOReceiptNextBatchNumber.NextNumberInTransaction
-            Dim num As String = GetNextNumber()
-            Return num
+            Return GetNextNumber()
         End Function
 
     End Class
