@@ -34,8 +34,7 @@ Namespace Stock
             If ds.Tables(0).Rows.Count = 0 Then
                 Return Nothing ' No product group found
             Else
-                Dim deliveryTolerance As String = ds.Tables(0).Rows(0).Item(0).ToString.TrimEnd
-                Return deliveryTolerance
+                Return ds.Tables(0).Rows(0).Item(0).ToString.TrimEnd
             End If
         End Function
 
