@@ -114,8 +114,7 @@ Namespace Data
                     Return Nothing
                 Else
                     LastFieldNotNull = True
-                    Dim dt As Date = CType(value, Date)
-                    Return dt
+                    Return CType(value, Date)
                 End If
             Catch ex As Exception
                 Throw New Exception("Error converting GetString field to date:" & name, ex)
