@@ -24,8 +24,7 @@ Namespace MetaData
         Public Overloads Function GetHashCode(obj As DiscontinuedProperty) As Integer Implements IEqualityComparer(Of DiscontinuedProperty).GetHashCode
             Dim xValue As Integer = If(obj.PropertyName Is Nothing, 0, obj.PropertyName.GetHashCode())
             Dim yValue As Integer = If(obj.ReplaceWith Is Nothing, 0, obj.ReplaceWith.GetHashCode())
-            Dim calculateHash As Integer = xValue Xor yValue
-            Return calculateHash
+            Return xValue Xor yValue
         End Function
 
         Private Function AreEquals(value1 As String, value2 As String) As Boolean
