@@ -41,8 +41,7 @@ Public Class STUnitPDAO
         ' A cache hit is answered before this method body runs, so only real database reads are
         ' counted.
         DataAccessed += 1
-        Dim stUnitP As STUnitPDTO = AdoTemplate.QueryForObject(Of STUnitPDTO)(CommandType.Text, strSQL, New STUnitPRowMapper(), dbParameterBuilder.GetParameters())
-        Return stUnitP
+        Return AdoTemplate.QueryForObject(Of STUnitPDTO)(CommandType.Text, strSQL, New STUnitPRowMapper(), dbParameterBuilder.GetParameters())
     End Function
 
     ''' <summary>
