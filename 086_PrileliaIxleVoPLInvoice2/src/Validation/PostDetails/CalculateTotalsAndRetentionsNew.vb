@@ -47,7 +47,7 @@ Namespace Validation.PostDetails
             For Each plDet As Finance.Types.PL.PLInvoiceDetailDTO In plInvoice.DetailList
                 ' Only goods lines ("G") are a retention base. Lines created here are marked "R",
                 ' so they never become a base themselves.
-                If plDet.GoodsVATIndicator = "G" Then        ' 22.11.2018 035461
+                If plDet.GoodsVATIndicator = "G" Then
                     retentionDetailList.AddRange(CalculateAndAddRetentionLine(plDet))
                 End If
             Next
@@ -105,7 +105,7 @@ Namespace Validation.PostDetails
                 Return details
             End If
             With ceraCode
-                ''22.09.2020 036029 Permitir Vínculo na fatura (Padrão Sage) - ini
+                ''22.09.2020 Permitir Vínculo na fatura (Padrão Sage) - ini
                 If Not String.IsNullOrWhiteSpace(.RetentionType1) Then
                     details.Add(CreateRetentionDetail(plDet, .RetentionType1, retentionCode, .Percentage1))
                 End If
@@ -121,7 +121,7 @@ Namespace Validation.PostDetails
                 If Not String.IsNullOrWhiteSpace(ceraCode.RetentionType5) Then
                     details.Add(CreateRetentionDetail(plDet, .RetentionType5, retentionCode, .Percentage5))
                 End If
-                ''22.09.2020 036029 Permitir Vínculo na fatura (Padrão Sage) - fim
+                ''22.09.2020 Permitir Vínculo na fatura (Padrão Sage) - fim
             End With
             Return details
         End Function
