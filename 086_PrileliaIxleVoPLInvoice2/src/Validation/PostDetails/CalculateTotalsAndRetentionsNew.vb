@@ -55,19 +55,19 @@ Namespace Validation.PostDetails
             Dim newRetentionDetailList As New List(Of Finance.Types.PL.PLInvoiceDetailDTO) ' agrupa retenções
             For Each retDet As Finance.Types.PL.PLInvoiceDetailDTO In retentionDetailList
 
-                Dim retenProcurada As Boolean = False
+                Dim retentionFound As Boolean = False
                 For Each newRetDet As Finance.Types.PL.PLInvoiceDetailDTO In newRetentionDetailList
                     ' A line with the same code and type merges into the first one seen. For
                     ' example, -10.00 and -5.50 become one line of -15.50.
                     If newRetDet.RetentionCode = retDet.RetentionCode AndAlso newRetDet.RetentionType = retDet.RetentionType Then
                         newRetDet.LocalValue = APIUtils.NewRound(newRetDet.LocalValue + retDet.LocalValue, SageConfig.LocDp)
                         newRetDet.CurrencyValue = APIUtils.NewRound(newRetDet.CurrencyValue + retDet.CurrencyValue, plInvoice.AccountBaseCurrConv.DecimalPlaces)
-                        retenProcurada = True
+                        retentionFound = True
                         Exit For
                     End If
                 Next
 
-                If Not retenProcurada Then
+                If Not retentionFound Then
                     newRetentionDetailList.Add(retDet)
                 End If
             Next
