@@ -25,9 +25,9 @@ Public Class StockCodeBrowseDAO
             Dim stockCodes As New List(Of StockCodeBrowseDTO)
             ' stockcode is warehouse and product joined in SQL. For example, warehouse "01" and
             ' product "WIDGET" give "01WIDGET".
-            Dim st As String = "select stockcode=warehouse+product,alpha,description,bin_number,analysis_a,analysis_b,analysis_c,unit_code from " & Me.FullTableName("stockm")
+            Dim sql As String = "select stockcode=warehouse+product,alpha,description,bin_number,analysis_a,analysis_b,analysis_c,unit_code from " & Me.FullTableName("stockm")
 
-            Dim ds As DataSet = MyBase.GetData(st)
+            Dim ds As DataSet = MyBase.GetData(sql)
             ' An empty table gives an empty list, never Nothing.
             If (ds.Tables(0).Rows.Count > 0) Then
                 For Each dr As DataRow In ds.Tables(0).Rows
