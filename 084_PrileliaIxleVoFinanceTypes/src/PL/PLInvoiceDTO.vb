@@ -173,10 +173,10 @@ Namespace PL
         Public Overrides Function CreateDetail() As IFinancialTransDetail
             ' Sets the back-reference and appends to DetailList. The caller must not Add the
             ' returned detail again.
-            Dim s As New PLInvoiceDetailDTO
-            s.PLInvoiceDTO = Me
-            DetailList.Add(s)
-            Return s
+            Dim detail As New PLInvoiceDetailDTO
+            detail.PLInvoiceDTO = Me
+            DetailList.Add(detail)
+            Return detail
         End Function
     End Class
 
