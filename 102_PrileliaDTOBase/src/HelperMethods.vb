@@ -10,8 +10,7 @@ Public Class HelperMethods
     Public Shared Function SerializeToByteArrayUsingNewtonSoftWithUTF8(ByVal obj As Object) As Byte()
 
         If obj Is Nothing Then Return Nothing
-        Dim s As String = JsonConvert.SerializeObject(obj)
-        Return Encoding.UTF8.GetBytes(s)
+        Return Encoding.UTF8.GetBytes(JsonConvert.SerializeObject(obj))
 
     End Function
 
