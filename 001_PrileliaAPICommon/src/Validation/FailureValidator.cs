@@ -21,7 +21,6 @@ namespace Prilelia.API.Common.Validation
         {
             ///used to correctly display group base parameters on error messages, otherwise parameter 0 and 1 get placed back to front
             ///which causes erroneous error messages to be displayed on the GUI.  Only 2 want to be available so make the max the default
-            ///see bug 13508
             this.GroupMessageID = groupID;
             this.GroupBaseParameters = groupParameters;
         }
@@ -32,7 +31,7 @@ namespace Prilelia.API.Common.Validation
             // never set here, so the message parameters are exactly erroneousProperties, which
             // must not be null.
             ObjBeingValidated = objectToValidate;
-            ///AddMessage(messageID); bug 14872 changed this from AddMessage(messageID) to AddMessage(messageID, erroneousProperties) 
+            ///AddMessage(messageID); changed this from AddMessage(messageID) to AddMessage(messageID, erroneousProperties) 
             ///so we can get parameters on our messages, otherwise we can't get any parameters at all.  Required for auto-employee fixes
             AddMessage(messageID, erroneousProperties);
         }
