@@ -53,7 +53,7 @@ Partial Public Class UserPrompt
     ''' </summary>
     Private m_bShowAnything As Boolean = True
 
-    'Source bug 5111 to suppress dialog in certain contexts
+    'To suppress dialog in certain contexts
     Public Property ShowAnything() As Boolean
         Get
             Return Me.m_bShowAnything
@@ -247,7 +247,7 @@ Partial Public Class UserPrompt
             bShow = False
             Call ShowYesAllButtons(bShow)
 
-            'Bug 5111 - we need to suppress the cancel button sometimes - like the dialog making
+            'We need to suppress the cancel button sometimes - like the dialog making
             'a recommendation.
             cmdCancel.Visible = CBool(m_bShowCancel And (m_iButtonMode <> 1) And m_bIsModal)
             ' A modeless prompt shows neither OK nor Cancel. It must be closed with
@@ -272,7 +272,7 @@ Partial Public Class UserPrompt
                 cmdYesAll.Text = Me.YesAllCaption
             End If
 
-            'Source bug 5111 - alternate cancel string
+            'Alternate cancel string
             If Me.CancelButtonCaption.Trim = String.Empty Then
                 cmdYesAllCancel.Text = "Cancel"
             Else
