@@ -1,4 +1,4 @@
-Namespace Prilelia.Excelerator 'Bug 3586
+Namespace Prilelia.Excelerator
 
     ''' <summary>
     ''' A context-menu entry made of caption, tag and method name. The parameterless constructor
@@ -47,4 +47,4 @@ Namespace Prilelia.Excelerator 'Bug 3586
 
     End Class
 
-End Namespace 'Bug 3586
+End Namespace
