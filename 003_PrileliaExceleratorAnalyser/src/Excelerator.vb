@@ -119,10 +119,10 @@ Partial Public Class Excelerator
     Public Sub Download()
         ValidateRanges()
 
-        Dim frmdl As New frmDownload
+        Dim downloadForm As New frmDownload
         Dim bcvm As New BudgetDownloadView
 
-        With frmdl
+        With downloadForm
             .ShowDropDowns = True
             .UsingCostCentres = True
             .IsAnalyser = True
@@ -153,7 +153,7 @@ Partial Public Class Excelerator
             End If
 
             Try
-                Call ImportIntoSheet(bcvm, frmdl.UseSpreadsheetPostingCodes, frmdl.ConditionsList)
+                Call ImportIntoSheet(bcvm, downloadForm.UseSpreadsheetPostingCodes, downloadForm.ConditionsList)
             Finally
                 If bcvm.TurnOffCalc Then CurrentApplication.Calculation = beCalc
             End Try
