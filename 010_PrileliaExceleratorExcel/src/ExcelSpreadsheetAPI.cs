@@ -1501,11 +1501,11 @@ namespace Prilelia.Excelerator.Excel
       {
         beforeWorksheet = (from w in ActiveWrkBook.Sheets.OfType<Worksheet>() where (w.Name ?? "") == (afterWorksheet ?? "") select w).FirstOrDefault();
       }
-      foreach (Worksheet wksht in ActiveWrkBook.Worksheets)
+      foreach (Worksheet worksheet in ActiveWrkBook.Worksheets)
       {
-        if (wksht.Name == worksheetName)
+        if (worksheet.Name == worksheetName)
         {
-          newWorksheet = wksht;
+          newWorksheet = worksheet;
           break;
         }
       }
