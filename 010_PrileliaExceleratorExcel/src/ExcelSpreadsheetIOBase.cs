@@ -207,15 +207,15 @@ namespace Prilelia.Excelerator.Excel
             Microsoft.Office.Interop.Excel.Range rng = GetExcelRange(rangeName);
             // The count is cut to short, so ranges longer than 32767 rows wrap to a negative or
             // smaller number and not all rows are scanned.
-            short itemp1 = (short)rng.Rows.Count;
-            for (short k = 1; k <= itemp1; k = (short)(k + 1))
+            short rowCount = (short)rng.Rows.Count;
+            for (short k = 1; k <= rowCount; k = (short)(k + 1))
             {
-                string xyz = Conversions.ToString((rng[k, Type.Missing] as Microsoft.Office.Interop.Excel.Range).Formula);
-                if (!string.IsNullOrEmpty(xyz.Trim()))
+                string formula = Conversions.ToString((rng[k, Type.Missing] as Microsoft.Office.Interop.Excel.Range).Formula);
+                if (!string.IsNullOrEmpty(formula.Trim()))
                 {
                     // Only the first character is checked; any cell whose formula text starts with
                     // "=" marks the whole range as containing a formula.
-                    if (Left(xyz, 1) == "=")
+                    if (Left(formula, 1) == "=")
                         return true;
                 }
             }
@@ -333,12 +333,12 @@ namespace Prilelia.Excelerator.Excel
                         var vr = foundRange as Microsoft.Office.Interop.Excel.Range;
                         if (vr != null)
                         {
-                            Microsoft.Office.Interop.Excel.Range foo = vr;
+                            Microsoft.Office.Interop.Excel.Range overlap = vr;
 
                             // The offset uses the overlap's top row, matching the count of the
                             // overlap's rows.
-                            var firstRowOffset = (foo.Row - rng.Row) + 1;
-                            returnList.Add((firstRowOffset, foo.Rows.Count));
+                            var firstRowOffset = (overlap.Row - rng.Row) + 1;
+                            returnList.Add((firstRowOffset, overlap.Rows.Count));
                         }
                     }
                 }
