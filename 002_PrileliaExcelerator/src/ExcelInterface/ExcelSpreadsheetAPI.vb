@@ -454,7 +454,7 @@ Partial Public Class ExcelSpreadsheetAPI
 
         For Each currrange As Excel.Name In CurrentApplication.Names.Cast(Of Excel.Name)().ToList()
             On Error Resume Next
-            Dim tempBool = currrange.RefersToRange
+            Dim referredRange = currrange.RefersToRange
             Dim rangeNeedsDeletion As Boolean = False
             For Each meXL As ExcelMetaDataField In ExcelMetaData
                 Dim excelSheetName As String = ExcelRangeNames.RangeNameMultiTab(sheetName, meXL.RangeName)
