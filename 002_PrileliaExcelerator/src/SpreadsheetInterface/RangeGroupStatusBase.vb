@@ -83,14 +83,14 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
         ''' </summary>
         Public Function GetMultiLinePresentRange() As PropertyName Implements IRangeGroupStatus.GetMultiLinePresentRange
             With GroupSizes.Where(Function(x) x.Value > 1)
-                Dim test = From sts In Me.StatusList
+                Dim matchingStatuses = From sts In Me.StatusList
                              Where sts.RangeSize = .First.Value
 
                 ' AndAlso matters here. The query reads .First lazily, so Count must run only
                 ' after Any has confirmed a multi-row group; otherwise First throws
                 ' InvalidOperationException.
-                If (.Any AndAlso test.Count > 0) Then
-                    Return test.First.PropertyName
+                If (.Any AndAlso matchingStatuses.Count > 0) Then
+                    Return matchingStatuses.First.PropertyName
                 End If
             End With
             Return Nothing
@@ -190,9 +190,9 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
             ' group checked just before it, single-cell groups left out. Example: sizes 4, -1, 6
             ' give no warning, because -1 suspends the comparison; 4, 1, 4 give none either.
             For index = ExcelMetaData.TransactionGroups.Count - 1 To 0 Step -1
-                Dim x = ExcelMetaData.TransactionGroups.Item(index)
+                Dim transactionGroup = ExcelMetaData.TransactionGroups.Item(index)
 
-                currentSize = CheckTransactionLevelRangeSizes(x.TypeName)
+                currentSize = CheckTransactionLevelRangeSizes(transactionGroup.TypeName)
                 GroupSizes.Add(index, currentSize)
                 If currentSize > 1 And currentSize <> RangeSize And RangeSize <> -1 Then
                     Dim warn As DTO.Base.WarningMessageDTO = New DTO.Base.WarningMessageDTO() With {.MessageId = "RangeStatusDifferentSizesInGroup", .Description = "Ranges must either be a single cell or the same number of cells", .Context = "Different size of ranges"}
