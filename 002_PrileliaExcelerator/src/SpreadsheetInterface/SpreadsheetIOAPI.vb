@@ -276,11 +276,11 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
             If propInf.Count <> 0 Then
                 ' The nested object is read from the DTO's property and recursed into with the
                 ' path parentType.PropertyName. Its two flags are merged into this DTO's.
-                Dim strO As ValueTuple(Of Boolean, Boolean) = GetComplexType(idx, propInf.Single.GetValue(objDTO, Nothing), checkControlChanged, parentType & "." & propInf.Single.Name)
-                If strO.Item2 Then
+                Dim complexTypeResult As ValueTuple(Of Boolean, Boolean) = GetComplexType(idx, propInf.Single.GetValue(objDTO, Nothing), checkControlChanged, parentType & "." & propInf.Single.Name)
+                If complexTypeResult.Item2 Then
                     LoadDTOValue = True
                 End If
-                If strO.Item1 Then
+                If complexTypeResult.Item1 Then
                     ValuesFound = False
                 End If
             End If
