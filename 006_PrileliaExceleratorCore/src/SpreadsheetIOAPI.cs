@@ -897,7 +897,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
         {
             try
             {
-                tempDouble = (double)(double)Conversions.ToDecimal(stringValue);
+                tempDouble = (double)Conversions.ToDecimal(stringValue);
             }
             catch (InvalidCastException)
             {
