@@ -44,8 +44,7 @@ namespace Prilelia.Excelerator.Sage200.Browses.SOP
 
             // The unit list is returned exactly as the stock services give it, with no filtering
             // or sorting.
-            var blah = _stBrowseServices.GetStockItemUnits(stockCode);
-            return blah;
+            return _stBrowseServices.GetStockItemUnits(stockCode);
         }
 
         #endregion
