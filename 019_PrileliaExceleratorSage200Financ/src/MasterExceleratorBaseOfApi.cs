@@ -198,7 +198,7 @@ namespace Prilelia.Excelerator.Sage200.Finance
             // Keyed by sheet row and deduplicated by code text, so only the first row holding a
             // given code is kept. The check is case-sensitive, so "abc" and "ABC" both stay. Later
             // rows that repeat a code are not filled in batch mode.
-            var test = new Dictionary<int, string>();
+            var codesByRow = new Dictionary<int, string>();
             var invalidCodes = new List<LineAndCode>();
 
             for (var i = 1; i <= max; i++)
@@ -207,13 +207,13 @@ namespace Prilelia.Excelerator.Sage200.Finance
                 // Null and whitespace-only cells are skipped and neither looked up nor reported.
                 if (val != null && !string.IsNullOrWhiteSpace(val.ToString()))
                 {
-                    var strobj = val.ToString();
+                    var code = val.ToString();
                     if (!batchIt)
                     {
                         // it's quicker to batch up all the codes and do one database lookup, but if the user enters invalid code
                         // then it blanks out the details of the account after the invalid code, so we go to the database with each loop on this path.
 
-                        var masterDetailsLink = GetDownloadDataForCodes(new MasterDataServiceArgs {GetTheseCodes = new List<object> {strobj}});
+                        var masterDetailsLink = GetDownloadDataForCodes(new MasterDataServiceArgs {GetTheseCodes = new List<object> {code}});
                         // PutItemOnSheet takes the loop counter by ref and may move it, so the
                         // next iteration continues from wherever the item ended.
                         if (masterDetailsLink != null && masterDetailsLink.Count > 0)
@@ -222,12 +222,12 @@ namespace Prilelia.Excelerator.Sage200.Finance
                         }
                         else
                         {
-                            invalidCodes.Add(new LineAndCode(i, strobj));
+                            invalidCodes.Add(new LineAndCode(i, code));
                         }
                     }
 
-                    if (!test.ContainsValue(strobj))
-                        test.Add(i, strobj);
+                    if (!codesByRow.ContainsValue(code))
+                        codesByRow.Add(i, code);
                 }
             }
 
@@ -236,11 +236,11 @@ namespace Prilelia.Excelerator.Sage200.Finance
                 var data =
                     GetDownloadDataForCodes(new MasterDataServiceArgs
                     {
-                        GetTheseCodes = test.Select(f => (object) f.Value).ToList()
+                        GetTheseCodes = codesByRow.Select(f => (object) f.Value).ToList()
                     });
                 if (data != null && data.Count > 0)
                 {
-                    foreach (var keyValuePair in test)
+                    foreach (var keyValuePair in codesByRow)
                     {
                         // The match ignores case, so a sheet entry of "abc" picks up a returned
                         // code of "ABC".
