@@ -136,9 +136,7 @@ namespace Prilelia.Excelerator.Sage200.Finance
 						if (returningValue + outStandingWritten > outStandingLength)
 							throw new Exception($"Number of data excced range size {outStandingLength}");
 
-						var x1 = creditEntry;
-
-						SpreadsheetIOAPI.PutDTOToSheet(x1, ref idx);
+						SpreadsheetIOAPI.PutDTOToSheet(creditEntry, ref idx);
 						outStandingWritten++;
 						idx++;
 					}
@@ -146,9 +144,7 @@ namespace Prilelia.Excelerator.Sage200.Finance
 					{
 						if (returningValue + outStandingWritten > outStandingLength)
 							throw new Exception($"Number of data excced range size {outStandingLength}");
-						var y1 = debitEntry;
-
-						SpreadsheetIOAPI.PutDTOToSheet(y1, ref idx);
+						SpreadsheetIOAPI.PutDTOToSheet(debitEntry, ref idx);
 						outStandingWritten++;
 						idx++;
 					}
