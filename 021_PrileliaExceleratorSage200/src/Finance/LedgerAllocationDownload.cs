@@ -228,8 +228,8 @@ namespace Prilelia.Excelerator.Sage200.Finance
 					{
 						// A copy of index is used so that writing the header does not move the row
 						// the allocation starts on.
-						var x = index;
-						SpreadsheetIOAPI.PutDTOToSheet(thisTrader, ref x);
+						var headerIndex = index;
+						SpreadsheetIOAPI.PutDTOToSheet(thisTrader, ref headerIndex);
 					}
 
 					//checks for download
@@ -385,11 +385,11 @@ namespace Prilelia.Excelerator.Sage200.Finance
                     // written when PopulateUnallocatedItems is set.
                     if (Math.Round(Convert.ToDouble(Math.Abs(item.AllocateAmount)), 2) > 0 || vm.PopulateUnallocatedItems)
                     {
-                        var x = item.BaseDto;
+                        var allocationDetail = item.BaseDto;
                         // The amount is rounded to 2 places with decimal's default
                         // midpoint-to-even rule, so 12.345 becomes 12.34.
-                        x.AllocateAmount = Math.Round((decimal)item.AllocateAmount, 2);
-                        traderDto.AllocationDetails.Add(x);
+                        allocationDetail.AllocateAmount = Math.Round((decimal)item.AllocateAmount, 2);
+                        traderDto.AllocationDetails.Add(allocationDetail);
                     }
                 }
                 // PutDTOToSheet moves index forward past the rows it writes. When anything was
@@ -406,10 +406,10 @@ namespace Prilelia.Excelerator.Sage200.Finance
 
         private void MapSheetDataWithSage(string trader, List<LedgerAllocationDetailViewModel> entries)
         {
-            var x = SpreadsheetIOAPI.LoadSheet<TBase>();
-            if (x != null && x.Children.Count > 0)
+            var sheetData = SpreadsheetIOAPI.LoadSheet<TBase>();
+            if (sheetData != null && sheetData.Children.Count > 0)
             {
-                foreach (TBank bank in x.Children)
+                foreach (TBank bank in sheetData.Children)
                 {
                     foreach (THeader trade in bank.Children)
                     {
