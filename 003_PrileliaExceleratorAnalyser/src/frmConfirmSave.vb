@@ -210,26 +210,26 @@ Friend Class FrmConfirmSave
 				TDBDEffectiveDate.Value = dYearEndDate
 			End If
 
-			' m_flag records that a locking year was applied. The next non-locking year then
+			' m_bLockingYearApplied records that a locking year was applied. The next non-locking year then
 			' restores period, action and effective date from the DTO once.
-			m_flag = True
+			m_bLockingYearApplied = True
 			comboPeriod.Text = ""
 			EnableOtherOptions(False)
 
 		Else
 			If sSelectedItem = "O" Then
-				m_flag = True
+				m_bLockingYearApplied = True
 				comboPeriod.Text = ""
 				cmbAction.Text = m_objNLJrnDTO.ActionIndicator
 
 				EnableOtherOptions(False)
 
 			Else
-				If m_flag Then
+				If m_bLockingYearApplied Then
 					If (Me.IsInputEffectiveDate) Then
 						TDBDEffectiveDate.Value = Me.EffectiveDate(CDate(IIf(m_objNLJrnDTO.Dated.HasValue, m_objNLJrnDTO.Dated.Value, Today.Date)))
 					End If
-					m_flag = False
+					m_bLockingYearApplied = False
 					comboPeriod.Text = m_objNLJrnDTO.TransPeriod
 					cmbAction.Text = m_objNLJrnDTO.ActionIndicator
 				End If
@@ -308,7 +308,7 @@ Friend Class FrmConfirmSave
 		m_bOKSelected = False
 	End Sub
 
-	Private m_flag As Boolean
+	Private m_bLockingYearApplied As Boolean
 
 	Private Sub TDBCYear_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
 		Try
