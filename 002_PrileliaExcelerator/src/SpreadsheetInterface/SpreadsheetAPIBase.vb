@@ -73,14 +73,14 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
 
             Dim names = SpreadsheetIO.DefinedNameList()
             For Each name As String In names
-                Dim temp = name
-                If temp.IndexOf(multiTabPrefix, 0) = 0 Then
-                    temp = temp.Replace(multiTabPrefix, String.Empty)
+                Dim unprefixedName = name
+                If unprefixedName.IndexOf(multiTabPrefix, 0) = 0 Then
+                    unprefixedName = unprefixedName.Replace(multiTabPrefix, String.Empty)
                 End If
 
                 Dim rangeProperty =
                         From item In ExcelMetaData
-                        Where item.ExcelData.PreviousVersionRangeName = temp OrElse item.PreviousFullRangeNameToUse = temp
+                        Where item.ExcelData.PreviousVersionRangeName = unprefixedName OrElse item.PreviousFullRangeNameToUse = unprefixedName
 
                 If rangeProperty.Count > 0 Then
                     rangeProperty(0).RangeName = RangeNames.FullRangeName(rangeProperty(0))
