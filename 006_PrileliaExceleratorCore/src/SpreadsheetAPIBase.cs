@@ -273,7 +273,7 @@ namespace Prilelia.Excelerator.Core
             string rangeHeading;
             // The caller's header-label choice is saved first, because the next checks may clear
             // it. A single-row Detail range that CanBeHeader gets it back later.
-            bool temp = addHeaderLabels;
+            bool addHeaderLabelsCopy = addHeaderLabels;
             // The rules run in order, and later ones override earlier ones. Column headings are
             // only for Detail or HeaderAndDetail ranges. Header labels are only for one-row ranges
             // that are not plain Detail. A one-row HeaderAndDetail range gets labels, not column
@@ -300,7 +300,7 @@ namespace Prilelia.Excelerator.Core
                     if (rowCount == 1)
                     {
                         addColumnHeadings = false;
-                        addHeaderLabels = temp;
+                        addHeaderLabels = addHeaderLabelsCopy;
                     }
                 }
             }
