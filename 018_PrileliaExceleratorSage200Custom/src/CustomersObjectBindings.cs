@@ -58,8 +58,8 @@ namespace Prilelia.Excelerator.Sage200.Customers
             {
                 var browseServiceParams = ctx.Resolve<ISLBrowseServiceParams>();
                 var api = ctx.Resolve<IBusinessAPI>() as IMasterAPI<CustomerDTO>;
-                var exserbase = (CustomerExceleratorService)ctx.Resolve<ExceleratorServicesBase>();           
-                return new CustomersBrowse(browseServiceParams, api, (vm, idx) => exserbase.PutTraderToSheet(vm.FullSelectedData.Cast<CustomerDTO>().ToList(), idx, isDown),
+                var customerService = (CustomerExceleratorService)ctx.Resolve<ExceleratorServicesBase>();           
+                return new CustomersBrowse(browseServiceParams, api, (vm, idx) => customerService.PutTraderToSheet(vm.FullSelectedData.Cast<CustomerDTO>().ToList(), idx, isDown),
                 "CustomerCustomersBrowse") { IsDownload = isDown };
             };
 
