@@ -947,16 +947,16 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
         If String.IsNullOrEmpty(stringValue) Then
             Return False
         End If
-        Dim thaR As Boolean
+        Dim thaReturnValue As Boolean
         Select Case stringValue.ToUpper
             Case "Y", "TRUE", "YES", "1"
-                thaR = True
+                thaReturnValue = True
             Case "N", "FALSE", "NO", "0"
-                thaR = False
+                thaReturnValue = False
             Case Else
                 Throw New System.Exception("Not a valid value : " & stringValue)
         End Select
-        Return thaR
+        Return thaReturnValue
     End Function
 
     Private Function SetStringToLong(ByVal stringValue As String) As Long
