@@ -504,11 +504,11 @@ Friend Class frmDownload
         Try
 
             If ShowDropDowns Then
-                DirectCast(tdbcStartCostCentre, C1.Win.C1List.C1Combo).Text = BudgetDownloadView.StartCostCentre
-                DirectCast(tdbcEndCostCentre, C1.Win.C1List.C1Combo).Text = BudgetDownloadView.EndCostCentre
+                tdbcStartCostCentre.Text = BudgetDownloadView.StartCostCentre
+                tdbcEndCostCentre.Text = BudgetDownloadView.EndCostCentre
             Else
-                DirectCast(txtStartCostCentre, TextBox).Text = BudgetDownloadView.StartCostCentre
-                DirectCast(txtEndCostCentre, TextBox).Text = BudgetDownloadView.EndCostCentre
+                txtStartCostCentre.Text = BudgetDownloadView.StartCostCentre
+                txtEndCostCentre.Text = BudgetDownloadView.EndCostCentre
 
             End If
         Catch ex As Exception
@@ -520,11 +520,11 @@ Friend Class frmDownload
     Private Sub SetEndCC()
 
         If ShowDropDowns Then
-            DirectCast(tdbcEndCostCentre, C1.Win.C1List.C1Combo).Text = BudgetDownloadView.EndCostCentre
-            DirectCast(tdbcEndCostCentre, C1.Win.C1List.C1Combo).Text = BudgetDownloadView.EndCostCentre
+            tdbcEndCostCentre.Text = BudgetDownloadView.EndCostCentre
+            tdbcEndCostCentre.Text = BudgetDownloadView.EndCostCentre
         Else
-            DirectCast(txtEndCostCentre, TextBox).Text = BudgetDownloadView.EndCostCentre
-            DirectCast(txtEndCostCentre, TextBox).Text = BudgetDownloadView.EndCostCentre
+            txtEndCostCentre.Text = BudgetDownloadView.EndCostCentre
+            txtEndCostCentre.Text = BudgetDownloadView.EndCostCentre
 
         End If
 
@@ -534,11 +534,11 @@ Friend Class frmDownload
     Private Sub SetEndAC()
 
         If ShowDropDowns Then
-            DirectCast(tdbcEndAccountCode, C1.Win.C1List.C1Combo).Text = BudgetDownloadView.EndAccountCode
-            DirectCast(tdbcEndAccountCode, C1.Win.C1List.C1Combo).Text = BudgetDownloadView.EndAccountCode
+            tdbcEndAccountCode.Text = BudgetDownloadView.EndAccountCode
+            tdbcEndAccountCode.Text = BudgetDownloadView.EndAccountCode
         Else
-            DirectCast(txtEndAccountCode, TextBox).Text = BudgetDownloadView.EndAccountCode
-            DirectCast(txtEndAccountCode, TextBox).Text = BudgetDownloadView.EndAccountCode
+            txtEndAccountCode.Text = BudgetDownloadView.EndAccountCode
+            txtEndAccountCode.Text = BudgetDownloadView.EndAccountCode
 
         End If
 
@@ -548,11 +548,11 @@ Friend Class frmDownload
     Private Sub SetStartAC()
 
         If ShowDropDowns Then
-            DirectCast(tdbcStartAccountCode, C1.Win.C1List.C1Combo).Text = BudgetDownloadView.StartAccountCode
-            DirectCast(tdbcEndAccountCode, C1.Win.C1List.C1Combo).Text = BudgetDownloadView.EndAccountCode
+            tdbcStartAccountCode.Text = BudgetDownloadView.StartAccountCode
+            tdbcEndAccountCode.Text = BudgetDownloadView.EndAccountCode
         Else
-            DirectCast(txtStartAccountCode, TextBox).Text = BudgetDownloadView.StartAccountCode
-            DirectCast(txtEndAccountCode, TextBox).Text = BudgetDownloadView.EndAccountCode
+            txtStartAccountCode.Text = BudgetDownloadView.StartAccountCode
+            txtEndAccountCode.Text = BudgetDownloadView.EndAccountCode
 
         End If
     End Sub
