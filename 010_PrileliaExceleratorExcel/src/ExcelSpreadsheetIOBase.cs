@@ -330,11 +330,9 @@ namespace Prilelia.Excelerator.Excel
                     var foundRange = CurrentApplication.Intersect(rng, row);
                     if (foundRange != null)
                     {
-                        var vr = foundRange as Microsoft.Office.Interop.Excel.Range;
-                        if (vr != null)
+                        var overlap = foundRange as Microsoft.Office.Interop.Excel.Range;
+                        if (overlap != null)
                         {
-                            Microsoft.Office.Interop.Excel.Range overlap = vr;
-
                             // The offset uses the overlap's top row, matching the count of the
                             // overlap's rows.
                             var firstRowOffset = (overlap.Row - rng.Row) + 1;
