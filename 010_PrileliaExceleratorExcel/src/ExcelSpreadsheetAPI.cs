@@ -727,18 +727,18 @@ namespace Prilelia.Excelerator.Excel
           if (!(rd.RangeColour == -4142d))
           {
             {
-              Border withBlock = rng.Borders[XlBordersIndex.xlInsideHorizontal];
-              withBlock.Weight = XlBorderWeight.xlThin;
-              withBlock.LineStyle = XlLineStyle.xlContinuous;
-              Border withBlock1 = rng.Borders[XlBordersIndex.xlEdgeRight];
-              withBlock1.Weight = XlBorderWeight.xlThin;
-              withBlock1.LineStyle = XlLineStyle.xlContinuous;
-              Border withBlock2 = rng.Borders[XlBordersIndex.xlEdgeLeft];
-              withBlock2.Weight = XlBorderWeight.xlThin;
-              withBlock2.LineStyle = XlLineStyle.xlContinuous;
-              Border withBlock3 = rng.Borders[XlBordersIndex.xlEdgeBottom];
-              withBlock3.Weight = XlBorderWeight.xlThin;
-              withBlock3.LineStyle = XlLineStyle.xlContinuous;
+              Border insideHorizontalBorder = rng.Borders[XlBordersIndex.xlInsideHorizontal];
+              insideHorizontalBorder.Weight = XlBorderWeight.xlThin;
+              insideHorizontalBorder.LineStyle = XlLineStyle.xlContinuous;
+              Border rightBorder = rng.Borders[XlBordersIndex.xlEdgeRight];
+              rightBorder.Weight = XlBorderWeight.xlThin;
+              rightBorder.LineStyle = XlLineStyle.xlContinuous;
+              Border leftBorder = rng.Borders[XlBordersIndex.xlEdgeLeft];
+              leftBorder.Weight = XlBorderWeight.xlThin;
+              leftBorder.LineStyle = XlLineStyle.xlContinuous;
+              Border bottomBorder = rng.Borders[XlBordersIndex.xlEdgeBottom];
+              bottomBorder.Weight = XlBorderWeight.xlThin;
+              bottomBorder.LineStyle = XlLineStyle.xlContinuous;
             }
           }
         }
@@ -990,9 +990,9 @@ namespace Prilelia.Excelerator.Excel
     private void FormatRange(Range rangeArea, ExcelMetaDataField excelMetaDataField, ExtendedRangeAttributesDTO extendedAttributes, ref bool addColumnHeadings, ref bool addHeaderLabels)
     {
       Range rngTemp;
-      Border withBlock;
-      Border withBlock1;
-      Border withBlock2;
+      Border insideHorizontalBorder;
+      Border rightBorder;
+      Border leftBorder;
       string strConditional;
       object rangeAreaConditional;
 
@@ -1031,15 +1031,15 @@ namespace Prilelia.Excelerator.Excel
           {
             try
             {
-              withBlock = rangeArea.Borders[XlBordersIndex.xlInsideHorizontal];
-              withBlock.Weight = XlBorderWeight.xlThin;
-              withBlock.LineStyle = XlLineStyle.xlContinuous;
-              withBlock1 = rangeArea.Borders[XlBordersIndex.xlEdgeRight];
-              withBlock1.Weight = XlBorderWeight.xlThin;
-              withBlock1.LineStyle = XlLineStyle.xlContinuous;
-              withBlock2 = rangeArea.Borders[XlBordersIndex.xlEdgeLeft];
-              withBlock2.Weight = XlBorderWeight.xlThin;
-              withBlock2.LineStyle = XlLineStyle.xlContinuous;
+              insideHorizontalBorder = rangeArea.Borders[XlBordersIndex.xlInsideHorizontal];
+              insideHorizontalBorder.Weight = XlBorderWeight.xlThin;
+              insideHorizontalBorder.LineStyle = XlLineStyle.xlContinuous;
+              rightBorder = rangeArea.Borders[XlBordersIndex.xlEdgeRight];
+              rightBorder.Weight = XlBorderWeight.xlThin;
+              rightBorder.LineStyle = XlLineStyle.xlContinuous;
+              leftBorder = rangeArea.Borders[XlBordersIndex.xlEdgeLeft];
+              leftBorder.Weight = XlBorderWeight.xlThin;
+              leftBorder.LineStyle = XlLineStyle.xlContinuous;
             }
             catch (Exception)
             {
@@ -1082,9 +1082,9 @@ namespace Prilelia.Excelerator.Excel
         if (extendedAttributes.AddLineAtBottomOfRange)
         {
           {
-            Border withBlock3 = rangeArea.Borders[XlBordersIndex.xlEdgeBottom];
-            withBlock3.LineStyle = XlLineStyle.xlContinuous;
-            withBlock3.Weight = XlBorderWeight.xlThin;
+            Border bottomBorder = rangeArea.Borders[XlBordersIndex.xlEdgeBottom];
+            bottomBorder.LineStyle = XlLineStyle.xlContinuous;
+            bottomBorder.Weight = XlBorderWeight.xlThin;
           }
         }
       }
@@ -1168,21 +1168,21 @@ namespace Prilelia.Excelerator.Excel
       try
       {
         {
-          Border withBlock = rngSelected.Borders[XlBordersIndex.xlInsideHorizontal];
-          withBlock.Weight = XlBorderWeight.xlHairline;
-          withBlock.LineStyle = XlLineStyle.xlLineStyleNone;
-          Border withBlock1 = rngSelected.Borders[XlBordersIndex.xlEdgeRight];
-          withBlock1.Weight = XlBorderWeight.xlHairline;
-          withBlock1.LineStyle = XlLineStyle.xlLineStyleNone;
-          Border withBlock2 = rngSelected.Borders[XlBordersIndex.xlEdgeLeft];
-          withBlock2.Weight = XlBorderWeight.xlHairline;
-          withBlock2.LineStyle = XlLineStyle.xlLineStyleNone;
-          Border withBlock3 = rngSelected.Borders[XlBordersIndex.xlEdgeBottom];
-          withBlock3.Weight = XlBorderWeight.xlHairline;
-          withBlock3.LineStyle = XlLineStyle.xlLineStyleNone;
-          Border withBlock4 = rngSelected.Borders[XlBordersIndex.xlEdgeTop];
-          withBlock4.Weight = XlBorderWeight.xlHairline;
-          withBlock4.LineStyle = XlLineStyle.xlLineStyleNone;
+          Border insideHorizontalBorder = rngSelected.Borders[XlBordersIndex.xlInsideHorizontal];
+          insideHorizontalBorder.Weight = XlBorderWeight.xlHairline;
+          insideHorizontalBorder.LineStyle = XlLineStyle.xlLineStyleNone;
+          Border rightBorder = rngSelected.Borders[XlBordersIndex.xlEdgeRight];
+          rightBorder.Weight = XlBorderWeight.xlHairline;
+          rightBorder.LineStyle = XlLineStyle.xlLineStyleNone;
+          Border leftBorder = rngSelected.Borders[XlBordersIndex.xlEdgeLeft];
+          leftBorder.Weight = XlBorderWeight.xlHairline;
+          leftBorder.LineStyle = XlLineStyle.xlLineStyleNone;
+          Border bottomBorder = rngSelected.Borders[XlBordersIndex.xlEdgeBottom];
+          bottomBorder.Weight = XlBorderWeight.xlHairline;
+          bottomBorder.LineStyle = XlLineStyle.xlLineStyleNone;
+          Border topBorder = rngSelected.Borders[XlBordersIndex.xlEdgeTop];
+          topBorder.Weight = XlBorderWeight.xlHairline;
+          topBorder.LineStyle = XlLineStyle.xlLineStyleNone;
           rngSelected.Interior.ColorIndex = Constants.xlNone;
         }
       }
@@ -1234,18 +1234,18 @@ namespace Prilelia.Excelerator.Excel
       if (extendedAttributes.AddHeadingsBorder)
       {
         {
-          Border withBlock = rng.Borders[XlBordersIndex.xlEdgeBottom];
-          withBlock.LineStyle = XlLineStyle.xlDouble;
-          withBlock.Weight = XlBorderWeight.xlThick;
-          Border withBlock1 = rng.Borders[XlBordersIndex.xlEdgeRight];
-          withBlock1.LineStyle = XlLineStyle.xlContinuous;
-          withBlock1.Weight = XlBorderWeight.xlThin;
-          Border withBlock2 = rng.Borders[XlBordersIndex.xlEdgeLeft];
-          withBlock2.LineStyle = XlLineStyle.xlContinuous;
-          withBlock2.Weight = XlBorderWeight.xlThin;
-          Border withBlock3 = rng.Borders[XlBordersIndex.xlEdgeTop];
-          withBlock3.LineStyle = XlLineStyle.xlContinuous;
-          withBlock3.Weight = XlBorderWeight.xlThin;
+          Border bottomBorder = rng.Borders[XlBordersIndex.xlEdgeBottom];
+          bottomBorder.LineStyle = XlLineStyle.xlDouble;
+          bottomBorder.Weight = XlBorderWeight.xlThick;
+          Border rightBorder = rng.Borders[XlBordersIndex.xlEdgeRight];
+          rightBorder.LineStyle = XlLineStyle.xlContinuous;
+          rightBorder.Weight = XlBorderWeight.xlThin;
+          Border leftBorder = rng.Borders[XlBordersIndex.xlEdgeLeft];
+          leftBorder.LineStyle = XlLineStyle.xlContinuous;
+          leftBorder.Weight = XlBorderWeight.xlThin;
+          Border topBorder = rng.Borders[XlBordersIndex.xlEdgeTop];
+          topBorder.LineStyle = XlLineStyle.xlContinuous;
+          topBorder.Weight = XlBorderWeight.xlThin;
         }
       }
       if (extendedAttributes.WrapHeaderText)
