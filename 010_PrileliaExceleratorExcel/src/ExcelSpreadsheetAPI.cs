@@ -663,11 +663,11 @@ namespace Prilelia.Excelerator.Excel
         {
           var xlSheetName = CheckSheetName();
           // Spaces replace the stored "!" and are then trimmed, so "!$A$1" becomes "=Inv!$A$1".
-          string rS = "=" + CurrentWorksheet().Name + "!" + Strings.Trim(rd.ReferTo.Replace("!", " "));
-          string rN = xlSheetName + "__" + rd.Name;
+          string refersTo = "=" + CurrentWorksheet().Name + "!" + Strings.Trim(rd.ReferTo.Replace("!", " "));
+          string rangeName = xlSheetName + "__" + rd.Name;
           try
           {
-            CurrentApplication.ActiveWorkbook.Names.Add(rN, rS);
+            CurrentApplication.ActiveWorkbook.Names.Add(rangeName, refersTo);
           }
           catch (Exception)
           {
@@ -675,13 +675,13 @@ namespace Prilelia.Excelerator.Excel
             {
               // The retry repeats the same Add unchanged. If both attempts fail, the name is left
               // missing and the Range lookup below throws out of the method.
-              CurrentApplication.ActiveWorkbook.Names.Add(rN, rS);
+              CurrentApplication.ActiveWorkbook.Names.Add(rangeName, refersTo);
             }
             catch (Exception)
             {
             }
           }
-          Range rng = CurrentWorksheet().Range[rN];
+          Range rng = CurrentWorksheet().Range[rangeName];
           FormatCondition fc = null;
           try
           {
