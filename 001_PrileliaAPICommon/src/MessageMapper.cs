@@ -54,13 +54,13 @@ namespace Prilelia.API.Common
 
             // A null parameter list formats with no arguments, so a text containing {0} raises
             // FormatException, which is logged.
-            string[] strArray1 = messageDTO.Parameters == null ? new string[0] : messageDTO.Parameters.ToArray();
+            string[] messageParameters = messageDTO.Parameters == null ? new string[0] : messageDTO.Parameters.ToArray();
             try
             {
                 ErrorMessageDTO messageDto = messageDTO;
                 IMessageSource messageSource = this.MessageSource;
                 string messageId = messageDTO.MessageId;
-                object[] args = strArray1;
+                object[] args = messageParameters;
                 messageDto.Description = messageSource[messageId, args];
                 // Set only when lookup and formatting both succeed; on failure Description stays
                 // unchanged and IdMappedOK stays as it was.
