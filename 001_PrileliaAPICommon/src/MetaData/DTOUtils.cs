@@ -504,11 +504,11 @@ namespace Prilelia.API.Common.MetaData
             Type oType = dtoExisting.GetType();
             // dtoExisting must not be null. Its type's properties are read from dtoNew as well, so
             // both objects need the same properties.
-            PropertyInfo[] piArray2 = oType.GetProperties();
+            PropertyInfo[] properties = oType.GetProperties();
             var results = new List<DTOCompareResultItem>();
 
             // iterate through the properties of the Metadata to add them to the MetaDataDefinition object
-            foreach (PropertyInfo propInf in piArray2)
+            foreach (PropertyInfo propInf in properties)
             {
                 object[] attArray = propInf.GetCustomAttributes(typeof(DTOFieldAttribute), false);
 
@@ -543,17 +543,17 @@ namespace Prilelia.API.Common.MetaData
 
                             newObjectStack.Add(propInf.Name);
 
-                            Type valueType3 = propInf.PropertyType;
+                            Type valueType = propInf.PropertyType;
 
                             // determine if the element is an array.
                             if (propInf.PropertyType.IsGenericType)
                             {
-                                valueType3 = propInf.PropertyType.GetGenericArguments()[0];
+                                valueType = propInf.PropertyType.GetGenericArguments()[0];
                             }
 
                             // if the value it's a string, determine if it needs to be copied, when the new value 
                             // is EMPTY UNSPECIFIED, otherwise don't copy into the new object.
-                            if (valueType3.Equals(typeof(string)))
+                            if (valueType.Equals(typeof(string)))
                             {
                                 // when this happen, simply copy the value
                                 if (newPropVal == null)
