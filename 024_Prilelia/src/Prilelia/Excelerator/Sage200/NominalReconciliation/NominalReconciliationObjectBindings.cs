@@ -63,11 +63,11 @@ namespace Prilelia.Excelerator.Sage200.NominalReconciliation
             // constructor arguments.
             builder.Register( ( c, p ) =>
                               {
-                                  IBrowseExceleratorBaseParams params2 = c.Resolve<IBrowseExceleratorBaseParams>();
+                                  IBrowseExceleratorBaseParams baseParams = c.Resolve<IBrowseExceleratorBaseParams>();
 
                                   INominalReconciliationAPI proxy = c.Resolve<INominalReconciliationAPI>();
 
-                                  return new NominalAccountItems( params2, "", proxy, null );
+                                  return new NominalAccountItems( baseParams, "", proxy, null );
                               } );
 
             builder.RegisterType<NominalReconciliationAddBrowseObjects>()
