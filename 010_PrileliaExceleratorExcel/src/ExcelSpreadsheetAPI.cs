@@ -899,24 +899,24 @@ namespace Prilelia.Excelerator.Excel
             }
         }
       }
-      string description2 = excelRangeMetaData.Description;
+      string description = excelRangeMetaData.Description;
       // Only the first matching branch applies, and input-only validation (tooltip-only) is used
       // when no type rule fits. A string Length of 0 means unlimited, so no length rule is added.
       if (extendedAttributes.AddValidation & excelRangeMetaData.PropertyType == PropertyType.String & excelRangeMetaData.Length != 0)
       {
-        AddValidation(rngSelected.Validation, XlDVType.xlValidateTextLength, XlFormatConditionOperator.xlLessEqual, excelRangeMetaData.Length, $"{description2} cannot have more than {excelRangeMetaData.Length}", "Input data error");
+        AddValidation(rngSelected.Validation, XlDVType.xlValidateTextLength, XlFormatConditionOperator.xlLessEqual, excelRangeMetaData.Length, $"{description} cannot have more than {excelRangeMetaData.Length}", "Input data error");
       }
       else if (extendedAttributes.AddValidation & excelRangeMetaData.PropertyType == PropertyType.Double)
       {
-        AddValidation(rngSelected.Validation, XlDVType.xlValidateDecimal, XlFormatConditionOperator.xlGreater, "-9999999999", $"{description2} can only have numbers entered", "Input data error");
+        AddValidation(rngSelected.Validation, XlDVType.xlValidateDecimal, XlFormatConditionOperator.xlGreater, "-9999999999", $"{description} can only have numbers entered", "Input data error");
       }
       else if (extendedAttributes.AddValidation & excelRangeMetaData.PropertyType == PropertyType.Integer)
       {
-        AddValidation(rngSelected.Validation, XlDVType.xlValidateWholeNumber, XlFormatConditionOperator.xlGreater, "-9999999999", $"{description2} can only have integers entered", "Input data error");
+        AddValidation(rngSelected.Validation, XlDVType.xlValidateWholeNumber, XlFormatConditionOperator.xlGreater, "-9999999999", $"{description} can only have integers entered", "Input data error");
       }
       else if (extendedAttributes.AddValidation & excelRangeMetaData.PropertyType == PropertyType.Date)
       {
-        AddValidation(rngSelected.Validation, XlDVType.xlValidateDate, XlFormatConditionOperator.xlGreater, "1900-01-01", $"{description2} can only have dates entered", "Input data error");
+        AddValidation(rngSelected.Validation, XlDVType.xlValidateDate, XlFormatConditionOperator.xlGreater, "1900-01-01", $"{description} can only have dates entered", "Input data error");
       }
       else
       {
