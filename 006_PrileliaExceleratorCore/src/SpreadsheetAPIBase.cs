@@ -126,17 +126,17 @@ namespace Prilelia.Excelerator.Core
                 // A range is renamed when it matches either the previous version range name or the
                 // previous full range name. Nulls on both sides count as empty strings, so they
                 // compare equal.
-                IEnumerable<ExcelMetaDataField> ourfield = from item in ExcelMetadata()
+                IEnumerable<ExcelMetaDataField> matchingFields = from item in ExcelMetadata()
                                                            where (item.ExcelData.PreviousVersionRangeName ?? "") == (rngName ?? "") || (item.PreviousFullRangeNameToUse ?? "") == (rngName ?? "")
                                                            select item;
 
                 // When several fields match, only the first is renamed. The spreadsheet name is
                 // replaced with the field's full property name.
-                if (ourfield.Any())
+                if (matchingFields.Any())
                 {
-                    ourfield.ElementAtOrDefault(0).RangeName = _rangeNames.FullRangeName(ourfield.ElementAtOrDefault(0));
+                    matchingFields.ElementAtOrDefault(0).RangeName = _rangeNames.FullRangeName(matchingFields.ElementAtOrDefault(0));
 
-                    UpdateRangeName(sheetName, rangeName, ourfield.ElementAtOrDefault(0).PropertyName.FullName());
+                    UpdateRangeName(sheetName, rangeName, matchingFields.ElementAtOrDefault(0).PropertyName.FullName());
                 }
             }
             // Listeners are told once, after all renames, rather than once per range.
