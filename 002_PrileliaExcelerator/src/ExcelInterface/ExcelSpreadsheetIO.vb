@@ -179,8 +179,8 @@ Namespace Prilelia.Excelerator.ExcelInterface
             ' CShort throws OverflowException above 32767 rows. The loop checks items 1 to
             ' Rows.Count in Item order, which covers every cell only when the range is one column
             ' wide.
-            Dim maxor = CShort(xlRange.Rows.Count)
-            For cnt As Short = 1 To maxor
+            Dim rowCount = CShort(xlRange.Rows.Count)
+            For cnt As Short = 1 To rowCount
                 Dim cellContent = CStr(xlRange.Item(cnt).Formula())
                 If (cellContent.Trim <> String.Empty) AndAlso (Left(cellContent, 1) = "=") Then
                     Return True
