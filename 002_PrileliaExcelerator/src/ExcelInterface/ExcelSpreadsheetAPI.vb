@@ -435,8 +435,8 @@ Partial Public Class ExcelSpreadsheetAPI
         ' relative to the offset (in dSheetNames)
         For Each exRngStatus In RangeGroupStatus.StatusList
             Dim meXL = ExcelMetaData.Item(exRngStatus.PropertyName.FullName)
-            Dim exCELLrange As Excel.Range = copyNewSheet.Range(dSheetNames(meXL.RangeName))
-            CurrentApplication.Names.Add(RangeNames.FullRangeName(meXL), exCELLrange)
+            Dim cellRange As Excel.Range = copyNewSheet.Range(dSheetNames(meXL.RangeName))
+            CurrentApplication.Names.Add(RangeNames.FullRangeName(meXL), cellRange)
         Next
 
 
