@@ -56,13 +56,13 @@ Public Class ExcelRangeGroupStatus
                     If prefix And RangeNames.UsingSheetRangeNames Then
                         RangeNames.UsingSheetRangeNames = False
                     End If
-                    Dim mightBe As Boolean = False
+                    Dim mightBeHeader As Boolean = False
                     If meta.ExcelData.CanBeHeader Then
                         ' A header-capable range counts as a possible header only when it spans
                         ' exactly one row.
-                        mightBe = SpreadsheetIO.GetRowCount(rangeName) = 1
+                        mightBeHeader = SpreadsheetIO.GetRowCount(rangeName) = 1
                     End If
-                    StatusList.Add(New RangeStatus(meta.ExcelData.PropertyName, 0, mightBe))
+                    StatusList.Add(New RangeStatus(meta.ExcelData.PropertyName, 0, mightBeHeader))
                 Else
                     If ExcelMetaData.DiscontinuedProperties IsNot Nothing Then
                         ' Matches case-insensitively on the unprefixed name, and only the first
