@@ -1684,9 +1684,9 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
     private object IsArrayElem(Type listItemType)
     {
         var result = false;
-        foreach (var getInterface1 in listItemType.GetInterfaces()
-                     .Where(getInterface1 =>
-                         (getInterface1.FullName ?? "") == (typeof(IArrayElement).FullName ?? "")))
+        foreach (var implementedInterface in listItemType.GetInterfaces()
+                     .Where(implementedInterface =>
+                         (implementedInterface.FullName ?? "") == (typeof(IArrayElement).FullName ?? "")))
             result = true;
         return result;
     }
