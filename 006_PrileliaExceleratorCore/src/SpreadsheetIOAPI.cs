@@ -2073,10 +2073,10 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
         {
             List<(int, string)> ret = new();
 
-            foreach (var aa in r)
+            foreach (var rowValue in r)
             {
-                if (aa.Item2 != null && !string.IsNullOrWhiteSpace(Conversions.ToString(aa.Item2)))
-                    ret.Add((aa.Item1, aa.Item2.ToString()));
+                if (rowValue.Item2 != null && !string.IsNullOrWhiteSpace(Conversions.ToString(rowValue.Item2)))
+                    ret.Add((rowValue.Item1, rowValue.Item2.ToString()));
             }
 
             return ret;
