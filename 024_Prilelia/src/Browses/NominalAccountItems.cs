@@ -55,9 +55,9 @@ namespace Browses
 
             // Items are written in selection order, one row each, including blank rows for null
             // entries.
-            foreach (NominalAccountItemsDetailDTO NominalReconciliationDTO in selectedData)
+            foreach (NominalAccountItemsDetailDTO itemDetail in selectedData)
             {
-                PopulateNominalReconciliationDetail(NominalReconciliationDTO, ref lineIndex);
+                PopulateNominalReconciliationDetail(itemDetail, ref lineIndex);
             }
         }
         protected override AdvBrowseForm BrowseFormFactory()
