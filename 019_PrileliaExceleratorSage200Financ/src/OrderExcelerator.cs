@@ -166,12 +166,12 @@ namespace Prilelia.Excelerator.Sage200.Finance
         /// Returns DocumentNo value of first row of range which contains DocumentNo field
         /// </summary>
         /// <returns></returns>
-        protected (string docNo, int docNoRowintDoc) InternalGetDocumentNo()
+        protected (string docNo, int docNoRow) InternalGetDocumentNo()
         {
             // Defaults to row 1 when no range with status is found, so the upward search then
             // checks only the first row.
             int row = 1;
-            int docNoRowintDoc = -1;
+            int docNoRow = -1;
             // Try and find the range of DocumentNo by checking if range with Status=1 exists.
             var status = this.SpreadsheetIOAPI.InAnyRangeWithStatus();
             if (status.Item1 != null && status.Item3.Count > 0)
@@ -195,7 +195,7 @@ namespace Prilelia.Excelerator.Sage200.Finance
                         orderNo = this.SpreadsheetIOAPI.GetValue<string, THeader>(i, x => x.DocumentNo);
                         if (!string.IsNullOrWhiteSpace(orderNo))
                         {
-                            docNoRowintDoc = i;
+                            docNoRow = i;
                             break;
                         }
                     }
@@ -205,7 +205,7 @@ namespace Prilelia.Excelerator.Sage200.Finance
                     // With a single-row DocumentNo range the value is always read from row 1,
                     // whatever row is active.
                     orderNo = this.SpreadsheetIOAPI.GetValue<string, THeader>(1, x => x.DocumentNo);
-                    docNoRowintDoc = 1;
+                    docNoRow = 1;
                 }
             }
 
@@ -213,10 +213,10 @@ namespace Prilelia.Excelerator.Sage200.Finance
             if (string.IsNullOrWhiteSpace(orderNo))
             {
                 this.HandleAlert($"{this.TransactionTypeDesc} number required.", this.DeleteHelpPage);
-                return (null, docNoRowintDoc);
+                return (null, docNoRow);
             }
 
-            return (orderNo, docNoRowintDoc);
+            return (orderNo, docNoRow);
         }
 
         private bool ConfirmLineDeletion(string documentNo, List<TDetail> selectedItems)

@@ -291,7 +291,7 @@ namespace Prilelia.Excelerator.Sage200.Invoicing
             var info = base.InternalGetDocumentNo();
             return
                 GetDocumentTypes(
-                    new List<(int Offset, string Value)>() { (info.docNoRowintDoc, info.docNo) }).First();
+                    new List<(int Offset, string Value)>() { (info.docNoRow, info.docNo) }).First();
         }
 
     }
