@@ -7,7 +7,7 @@ Public Class AccountCodeExcelMetaDataSource
     Inherits AccountCodeCommonExcelMetaDataSource(Of AccountCodeDTO, AccountCodeBaseDTO)
 
     Protected Overrides Sub DefineExcelMetadata(metaData As ExcelBasicMetaData)
-        metaData.HasDownloadOnlyRanges = False ' NLPC-465
+        metaData.HasDownloadOnlyRanges = False
 
         With metaData.MetaDataFields
             ' The code column and its older name are set before the base call, so they come
@@ -17,7 +17,6 @@ Public Class AccountCodeExcelMetaDataSource
 
             MyBase.DefineExcelMetadata(metaData)
 
-            ' NLPC-56
             .Add(Of AccountCodeDTO)(Function(x) x.AllowCreate, HeadDetailInd.Both, "", "Allow Creation?").BrowseObject = YesNoBrowse
             ' Older range names let earlier workbooks keep mapping to these columns.
             .Item(Of AccountCodeDTO)(Function(x) x.AllowCreate).PreviousVersionRangeName = "create_flag"
