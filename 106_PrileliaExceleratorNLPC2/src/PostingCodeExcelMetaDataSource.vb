@@ -13,7 +13,7 @@ Public Class PostingCodeExcelMetaDataSource
     Public Property PostingCodeBrowse() As PostingCodeBrowse
 
     Protected Overrides Sub DefineExcelMetadata(metaData As ExcelBasicMetaData)
-        metaData.HasDownloadOnlyRanges = False ' NLPC-465
+        metaData.HasDownloadOnlyRanges = False
 
         With metaData.MetaDataFields
             .Add(Of PostingCodeDTO)(Function(x) x.Code).BrowseObject = PostingCodeBrowse
@@ -28,7 +28,6 @@ Public Class PostingCodeExcelMetaDataSource
 
             MyBase.DefineExcelMetadata(metaData)
 
-            ' NLPC-658
             .Add(Of PostingCodeDTO)(Function(x) x.DescriptionFormula, HeadDetailInd.Both, "", "Description Formula")
             With .Item(Of PostingCodeDTO)(Function(x) x.DescriptionFormula)
                 .PreviousVersionRangeName = "description_formula"
@@ -38,7 +37,6 @@ Public Class PostingCodeExcelMetaDataSource
             ' with no lookup.
             .Item(Of PostingCodeDTO)(Function(x) x.CurrencyCode).BrowseObject = Nothing
 
-            ' NLPC-950
             .Add(Of PostingCodeDTO)(Function(x) x.ProjectFlag, HeadDetailInd.Both, "", "Project Acc?")
             .Item(Of PostingCodeDTO)(Function(x) x.ProjectFlag).PreviousVersionRangeName = "project_flag"
         End With
