@@ -50,7 +50,7 @@ Public Class StockBinCreation
         f.Close()
 
 
-        'TFS 257958 - Extra bit of validation required for Status combobox - when tabbing in the combobox is left selected on the tabbed to value which isn't we are passing the sku value on the grid to the dialogue.
+        'Extra bit of validation required for Status combobox - when tabbing in the combobox is left selected on the tabbed to value which isn't we are passing the sku value on the grid to the dialogue.
         If Not String.IsNullOrWhiteSpace(comboStatus.Text) Then
             ' For example, "Active" becomes "A". A single letter stays as it is, and a blank entry
             ' leaves Status unchanged.
