@@ -116,7 +116,7 @@ Public Class AccountCodeValidator
                 End If
             End If
             '**************************************************************************************************
-            'Nl-10997   Multi-Level Account
+            'Multi-Level Account
             If structureValue.Segments.Count > 1 AndAlso currentAccountCode.AccountType <> "C" AndAlso existingAccountCode IsNot Nothing Then
                 ' Reached only when an existing record was found, and only for non-"C" types.
                 If currentAccountCode.AccountType <> existingAccountCode.AccountType Then
