@@ -44,7 +44,6 @@ Public Class CreateFullPCFromCCAndAccountValidator
         ' Prior-year conversion happens only when NLUPDMAST is on and either the base or the
         ' reporting movement needs values.
         If Me.SageConfig.GetBool("NLUPDMAST") Then
-            ' DA-4230
             If postingCodeDTO.PreviousYearMovement.AnyRequired OrElse postingCodeDTO.PreviousYearMovementRep.AnyRequired Then
                 ' Built for the code's currency, which the base checks set from the cost centre.
                 currConv = Me.NLCurrencyFactory.Create(Me.SageConfig.GetString("NLBASECURR"),
@@ -54,9 +53,9 @@ Public Class CreateFullPCFromCCAndAccountValidator
                                                        Now,
                                                        Me.SageConfig.GetString("NLPERIOD"))
                 If postingCodeDTO.PreviousYearMovement.AnyRequired Then
-                    ConvertValues(postingCodeDTO.PreviousYearMovementRep, postingCodeDTO.PreviousYearMovement, currConv) ' DA-4230 : Move values from report columns to base or reporting column
+                    ConvertValues(postingCodeDTO.PreviousYearMovementRep, postingCodeDTO.PreviousYearMovement, currConv) ' Move values from report columns to base or reporting column
                 Else
-                    ConvertValues(postingCodeDTO.PreviousYearMovement, postingCodeDTO.PreviousYearMovementRep, currConv) ' DA-4230 : Move values from report columns to base or reporting column
+                    ConvertValues(postingCodeDTO.PreviousYearMovement, postingCodeDTO.PreviousYearMovementRep, currConv) ' Move values from report columns to base or reporting column
                 End If
             End If
 
