@@ -31,7 +31,7 @@ Public Class PRPostTypeValidator
     ''' <summary>
     ''' Ties the warning to the PRPostType property.
     ''' </summary>
-    Private _PropertiesValidated As List(Of String) = New List(Of String) From {"PRPostType"} ' DA-3690 Added reference
+    Private _PropertiesValidated As List(Of String) = New List(Of String) From {"PRPostType"}
 
     Protected Overrides Sub SetMessageParameters(masterTableDTO As PostingCodeDTO)
         Me.MessageParameters = New List(Of String) From {masterTableDTO.PRPostType}
