@@ -16,7 +16,7 @@ Public Interface ISageConfigAndConnection
        Function LocDp() As Integer
        Property SageCompany As String
        Property SageUserName As String
-       ReadOnly Property Sage500Version As Short ' SAGE-1207 Excel on Sage 1000 formulas require version of Sage.
+       ReadOnly Property Sage500Version As Short ' Excel on Sage 1000 formulas require version of Sage.
        ReadOnly Property IsSage1000 As Boolean
    End Interface
 
