@@ -131,10 +131,10 @@ Public Class OrderPaymentAllocationServerAPI
                 successfulPass = False
             End If
         Next
-        Dim e As List(Of Finance.Server.Types.OrderPaymentAllocation.OrderPaymentAllocationDTO) = DirectCast(dto, Prilelia.Sage200.Finance.Server.Types.OrderPaymentAllocation.OrderPaymentAllocationBaseDTO).OrderPaymentAllocationList
+        Dim allocationList As List(Of Finance.Server.Types.OrderPaymentAllocation.OrderPaymentAllocationDTO) = DirectCast(dto, Prilelia.Sage200.Finance.Server.Types.OrderPaymentAllocation.OrderPaymentAllocationBaseDTO).OrderPaymentAllocationList
         ' The second pass validates the ledger allocations the invoice validator built. Its
         ' errors alone also block Save.
-        For Each loopItem In e
+        For Each loopItem In allocationList
             Dim childDto = loopItem
             Select Case childDto.AllocationMethod
                 Case Prilelia.Sage200.Finance.Server.Types.OrderPaymentAllocation.EnumAllocationMethodToUse.AllocateToInvoice
