@@ -140,8 +140,8 @@ Public Class DTOPropertyValidatorBase(Of T As BusinessDTO)
                                                            objectToValidate As IBusinessObjectWithSource,
                                                            childObjectExistCollection As IDictionary(Of String, PropertyInfo)) As Boolean
 
-        Dim mds = From f In def Where f.TransactionLevel = currentLevel AndAlso f.DataLength > 0
-        Dim listOfMetaDataField As IEnumerable(Of MetaDataField) = mds.Select(Function(f) f)
+        Dim fieldsAtLevel = From f In def Where f.TransactionLevel = currentLevel AndAlso f.DataLength > 0
+        Dim listOfMetaDataField As IEnumerable(Of MetaDataField) = fieldsAtLevel.Select(Function(f) f)
 
         ' The first argument receives the messages and the last is where values are read. At
         ' the top level they are the same object.
@@ -257,10 +257,10 @@ Public Class DTOPropertyValidatorBase(Of T As BusinessDTO)
 
         If mdf.DataLength > 0 And mdf.PropertyType = PropertyType.String AndAlso obj IsNot Nothing Then
 
-            Dim sTemp As String
-            sTemp = CStr(obj).TrimEnd
-            If sTemp.Length > mdf.DataLength Then
-                AddMessage(busObj, "InvalidLengthString", sourceID, mdf.Key(), sTemp)
+            Dim trimmedValue As String
+            trimmedValue = CStr(obj).TrimEnd
+            If trimmedValue.Length > mdf.DataLength Then
+                AddMessage(busObj, "InvalidLengthString", sourceID, mdf.Key(), trimmedValue)
                 Return False
             End If
         End If
