@@ -120,14 +120,14 @@ Namespace Data
             ' parameters.
             _paramsForChangedValues = New MasterTablesUpdateResults
 
-            Dim comp As New DTOUpdateComparer
-            comp.DifferentValueAction =
+            Dim comparer As New DTOUpdateComparer
+            comparer.DifferentValueAction =
                 Sub(existingValue As Object, newValue As Object, propAttrInf As PropsAndAttributesDTO, tempStack As List(Of String), diffList As List(Of DTOCompareResultItem))
                     ' isNew is False, so this is the update path and InActive fields are skipped.
                     ' dto is Nothing here.
                     AddToParamsForValues(Nothing, newValue, propAttrInf, tempStack, False)
                 End Sub
-            comp.CompareDTO(businessDTO.Original, businessDTO, New List(Of String))
+            comparer.CompareDTO(businessDTO.Original, businessDTO, New List(Of String))
             Return _paramsForChangedValues
         End Function
 #End Region
@@ -367,12 +367,12 @@ Namespace Data
             ' For Active fields, we should always generate. For InActive fields, generate only for Update (not Insert). 
             If Not binding.Mode.HasFlag(DTOBindingMode.IsMissing) AndAlso
                Not (binding.Mode.HasFlag(DTOBindingMode.InActive) And Not isNew) Then  ' For active fields, generate all, if binding has correct flags
-                Dim stype = propType
+                Dim valueType = propType
                 If binding.ConversionBinder IsNot Nothing Then
                     ' A converter may change the value's type, and the parameter type follows it.
                     ' If the converter returns Nothing, the property type is kept.
                     newValue = binding.ConversionBinder.ConvertTo(newValue)
-                    If newValue IsNot Nothing Then stype = newValue.GetType
+                    If newValue IsNot Nothing Then valueType = newValue.GetType
                 End If
                 ' One entry per table, created when its first field is added. Parameters keep
                 ' traversal order, which becomes the column order.
@@ -382,9 +382,9 @@ Namespace Data
 
 
                 Dim dbParam As New DBParamAndValueDTO(dbFieldname) With {
-                    .DBType = GetDBTypeForPropInfo(stype)
+                    .DBType = GetDBTypeForPropInfo(valueType)
                     }
-                Select Case stype
+                Select Case valueType
                     Case GetType(String)
                         dbParam.Value = Global.Prilelia.DTO.Base.StringExtensions.GetValueOrDefault(CStr(newValue))
                         dbParam.StringLength = strLen
