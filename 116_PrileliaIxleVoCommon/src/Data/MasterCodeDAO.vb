@@ -221,11 +221,11 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
 
             masterTableDTO.FieldsUpdated = 0
 
-            Dim tm As Spring.Transaction.ITransactionStatus = Nothing
+            Dim transactionStatus As Spring.Transaction.ITransactionStatus = Nothing
             ' With DoLowContention, every insert and update below runs in one transaction,
             ' committed after the loop. GetTransaction(Nothing) uses the default definition.
             If masterTableDTO.DoLowContention Then
-                tm = TransactionManager.GetTransaction(Nothing)
+                transactionStatus = TransactionManager.GetTransaction(Nothing)
             End If
 
             Try
@@ -247,8 +247,8 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
                 End If
             Next
             Catch
-                If Not tm Is Nothing Then
-                    TransactionManager.Rollback(tm)
+                If Not transactionStatus Is Nothing Then
+                    TransactionManager.Rollback(transactionStatus)
                 End If
                 Throw
             End Try
@@ -260,8 +260,8 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
                 masterTableDTO.IsSaved = True
             End If
 
-            If Not tm Is Nothing Then
-                TransactionManager.Commit(tm)
+            If Not transactionStatus Is Nothing Then
+                TransactionManager.Commit(transactionStatus)
             End If
 
         End If
