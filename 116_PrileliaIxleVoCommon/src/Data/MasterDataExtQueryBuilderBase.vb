@@ -28,10 +28,10 @@ Public MustInherit Class MasterDataExtQueryBuilderBase
         Dim waitingClause As WhereClause = Nothing
         If Not CodeList Is Nothing Then
             For Each c As String In CodeList
-                Dim WC = New WhereClause(KeyColumnWithTable, Comparison.Equals, c)
+                Dim codeClause = New WhereClause(KeyColumnWithTable, Comparison.Equals, c)
                 If waitingClause Is Nothing Then
-                    Me.AddWhere(WC)
-                    waitingClause = WC
+                    Me.AddWhere(codeClause)
+                    waitingClause = codeClause
                 Else
                     waitingClause.AddClause(LogicOperator.Or, c)
                 End If
@@ -39,12 +39,12 @@ Public MustInherit Class MasterDataExtQueryBuilderBase
         Else
             ' Blank or whitespace bounds are left out, and each bound is inclusive.
             If Not String.IsNullOrWhiteSpace(FromCode) Then
-                Dim fCode = New WhereClause(KeyColumnWithTable, Comparison.GreaterOrEquals, FromCode)
-                Me.AddWhere(fCode)
+                Dim fromClause = New WhereClause(KeyColumnWithTable, Comparison.GreaterOrEquals, FromCode)
+                Me.AddWhere(fromClause)
             End If
             If Not String.IsNullOrWhiteSpace(ToCode) Then
-                Dim tCode = New WhereClause(KeyColumnWithTable, Comparison.LessOrEquals, ToCode)
-                Me.AddWhere(tCode)
+                Dim toClause = New WhereClause(KeyColumnWithTable, Comparison.LessOrEquals, ToCode)
+                Me.AddWhere(toClause)
             End If
 
         End If
