@@ -41,11 +41,11 @@ Public MustInherit Class SageBaseDAO
     ''' gets an empty prefix.
     ''' </summary>
     Public Shared Function GetModulePath(ByVal dbProv As SageConfiguration.SageDBProvider, ByVal sageMod As SageModules) As String
-        Dim cfg As String = String.Empty
+        Dim modulePrefix As String = String.Empty
         If dbProv.Modules.Contains(sageMod) Then
-            cfg = dbProv.Modules.Item(sageMod).ModulePrefix
+            modulePrefix = dbProv.Modules.Item(sageMod).ModulePrefix
         End If
-        Return cfg
+        Return modulePrefix
     End Function
     Protected Function FullTableName(ByVal tableName As String) As String
         Return CType(MyBase.DbProvider, SageConfiguration.SageDBProvider).FullTableName(GetModulePath(), tableName)
