@@ -317,8 +317,8 @@ Public Class EnterpriseExceleratorLoader
 		End If
 	End Sub
 	Private Sub InternalChangePassword()
-		Dim c = New ChangePasswordForm()
-		If c.ShowChangePassword() AndAlso AuthenticationProvider.ChangePassword(c.OldPassword, c.NewPassword) Then
+		Dim passwordForm = New ChangePasswordForm()
+		If passwordForm.ShowChangePassword() AndAlso AuthenticationProvider.ChangePassword(passwordForm.OldPassword, passwordForm.NewPassword) Then
 			CustomMessage.ShowMessage("Password changed successful.", "Password changed...", System.Windows.Forms.MessageBoxIcon.Asterisk,
 				System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxDefaultButton.Button1)
 		End If
@@ -384,8 +384,8 @@ Public Class EnterpriseExceleratorLoader
 			' Only the top-level files of the folder are listed, and only their names are
 			' kept. GetFiles throws if the folder does not exist.
 			For Each filePath In Directory.GetFiles(appOptions.TemplatePath.KeyValue)
-				Dim f = New FileInfo(filePath)
-				applicationDetail.ApplicationTemplate.Templates.Add(New TemplateDTO() With {.FileName = f.Name})
+				Dim templateFile = New FileInfo(filePath)
+				applicationDetail.ApplicationTemplate.Templates.Add(New TemplateDTO() With {.FileName = templateFile.Name})
 			Next
 		Next
 		openTemplateForm.ShowForm(AuthenticationProvider.Applications)
