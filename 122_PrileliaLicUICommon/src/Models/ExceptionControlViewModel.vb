@@ -58,21 +58,21 @@ Namespace Models
             Dim exceptionProperties() As Reflection.PropertyInfo = e.GetType.GetProperties
             Dim currentParent As OurException = parent
             For Each item In exceptionProperties
-                Dim item2 As ExceptionProperty
+                Dim propertyNode As ExceptionProperty
 
                 ' A property whose getter throws makes GetValue throw, which ends the constructor.
                 ' Properties that return Nothing get no node.
                 If item.GetValue(e) Is Nothing = False Then
                     'check whether it's the inner exception, if it is, we need to recurse
                     If item.Name = "InnerException" Then
-                        item2 = New ExceptionProperty
-                        item2.Text = item.Name
+                        propertyNode = New ExceptionProperty
+                        propertyNode.Text = item.Name
                         ' currentParent.InnerException creates its node on first read, so the
                         ' recursion always has a parent.
                         BuildTreeLayer(e.InnerException, currentParent.InnerException)
                     Else
-                        item2 = New ExceptionProperty With {.Text = item.Name}
-                        currentParent.ExceptionProperties.Add(item2)
+                        propertyNode = New ExceptionProperty With {.Text = item.Name}
+                        currentParent.ExceptionProperties.Add(propertyNode)
                     End If
 
 
