@@ -82,23 +82,23 @@ Namespace Models
             Dim exceptionProperties() As Reflection.PropertyInfo = e.GetType.GetProperties
             Dim currentParent As IList(Of IExceptionLine) = parent
             For Each item In exceptionProperties
-                Dim item2 As ExceptionLine = Nothing
+                Dim propertyLine As ExceptionLine = Nothing
 
 
                 Dim ourValue As Object = item.GetValue(e)
                 If ourValue Is Nothing = False Then
                     'check whether it's the inner exception, if it is, we need to recurse
                     If item.Name = "InnerException" Then
-                        item2 = New ExceptionLine(item.Name, "Exception")
-                        BuildTreeLayer(e.InnerException, item2.InnerException)
+                        propertyLine = New ExceptionLine(item.Name, "Exception")
+                        BuildTreeLayer(e.InnerException, propertyLine.InnerException)
                     ElseIf item.Name = "Data" Then
                         Dim ourSb As StringBuilder = New StringBuilder
                         'do data rows thing
                         If e.Data.Count > 0 Then
-                            Dim enume As IDictionaryEnumerator = e.Data.GetEnumerator
+                            Dim dataEnumerator As IDictionaryEnumerator = e.Data.GetEnumerator
 
-                            While enume.MoveNext
-                                Dim entry As DictionaryEntry = enume.Current
+                            While dataEnumerator.MoveNext
+                                Dim entry As DictionaryEntry = dataEnumerator.Current
                                 ' The quoted key is left-aligned to 20 characters. Key "id" with
                                 ' value 5 gives "Key: 'id'", then 22 spaces, then "Value: 5". A
                                 ' Nothing value formats as empty.
@@ -107,13 +107,13 @@ Namespace Models
 
                             End While
                         End If
-                        item2 = New ExceptionLine(item.Name, ourSb.ToString)
+                        propertyLine = New ExceptionLine(item.Name, ourSb.ToString)
                     Else
-                        item2 = New ExceptionLine(item.Name, ourValue.ToString)
-                        exceptionInfoString += item2.Name + vbLf + vbCr + vbLf + vbCr + item2.Description + vbLf + vbCr + vbLf + vbCr
+                        propertyLine = New ExceptionLine(item.Name, ourValue.ToString)
+                        exceptionInfoString += propertyLine.Name + vbLf + vbCr + vbLf + vbCr + propertyLine.Description + vbLf + vbCr + vbLf + vbCr
                     End If
 
-                    currentParent.Add(item2)
+                    currentParent.Add(propertyLine)
                 End If
 
             Next
@@ -193,11 +193,11 @@ Namespace Models
                 ' visibility below are set even when the value did not change.
                 SetPropertyValue("ShowDetailContent", _ShowDetail, value)
                 'control the size of the dialog relative to whether details are shown or not
-                Dim h As Integer = 210
+                Dim baseHeight As Integer = 210
                 If _ShowDetail = True Then
-                    UserControlHeight = h + 320
+                    UserControlHeight = baseHeight + 320
                 Else
-                    UserControlHeight = h
+                    UserControlHeight = baseHeight
                 End If
                 ExceptionControlIsVisible = _ShowDetail
 
