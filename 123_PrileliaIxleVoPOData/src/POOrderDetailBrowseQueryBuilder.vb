@@ -62,7 +62,7 @@ Public Class POOrderDetailBrowseQueryBuilder
     ''' </summary>
     Protected Overrides Sub AddColumns()
 
-        Dim x As String = "t1.order_no , t1.supplier, t2.order_line_no, t2.warehouse, t2.product, t2.description, t2.tran_order_qty, " & _
+        Dim columnListSql As String = "t1.order_no , t1.supplier, t2.order_line_no, t2.warehouse, t2.product, t2.description, t2.tran_order_qty, " & _
                           "outstandingQty=convert(char(10),t2.qty_ordered-t2.qty_received),t2.long_description"
 
         Dim cols = New List(Of String)
