@@ -24,9 +24,9 @@ Public Class NLJournalsExcelMetaDataSource
     Public Property CurrencyTypeBrowse As IxleVo.Finance.Browse.CurrencyType
 
     Protected Overrides Function CreateItemNoRange() As Types.MetaData.ExcelBasicMetaDataField
-        Dim re = MyBase.CreateItemNoRange()
-        re.RangeHeading = "Jrn No."
-        Return re
+        Dim itemNoField = MyBase.CreateItemNoRange()
+        itemNoField.RangeHeading = "Jrn No."
+        Return itemNoField
     End Function
 
     ''' <summary>
@@ -71,8 +71,8 @@ Public Class NLJournalsExcelMetaDataSource
     ''' from MyBase.GetMetaData or from an Add earlier in this method.
     ''' </summary>
     Public Overrides Function GetMetaData() As Types.MetaData.ExcelBasicMetaData
-        Dim re = MyBase.GetMetaData()
-        Dim metaDataList = re.MetaDataFields
+        Dim sheetMetaData = MyBase.GetMetaData()
+        Dim metaDataList = sheetMetaData.MetaDataFields
 
         ' These removals run after the base list is built, because only then are the fields
         ' there to remove.
@@ -131,12 +131,12 @@ Public Class NLJournalsExcelMetaDataSource
         metaDataList.Add(Of NLJournalDetailDTO)(Function(x) x.CreditValue, Types.MetaData.HeadDetailInd.DetailOnly, "DetailGroup")
 
         ' Company comes from the shared base DTO and is given no display group.
-        Dim goodsVATIndicator = metaDataList.Add(Of NLJournalBaseDTO)(Function(x) x.Company, Types.MetaData.HeadDetailInd.HeaderOnly, Nothing, "Sage Company")
-        goodsVATIndicator.BrowseColumn = "sage_company"
+        Dim companyField = metaDataList.Add(Of NLJournalBaseDTO)(Function(x) x.Company, Types.MetaData.HeadDetailInd.HeaderOnly, Nothing, "Sage Company")
+        companyField.BrowseColumn = "sage_company"
         ' AddDownloadOnly is False, so the company column is not treated as download-only.
         ' (002's C# field has no AddDownloadOnly: its fields are never download-only by themselves.)
-        'goodsVATIndicator.AddDownloadOnly = False
-        goodsVATIndicator.PreviousVersionRangeName = "sage_company"
+        'companyField.AddDownloadOnly = False
+        companyField.PreviousVersionRangeName = "sage_company"
 
         metaDataList.Item(Of NLJournalDetailDTO)(Function(x) x.GoodsVATIndicator).Description = "Goods VAT Indicator"
 
@@ -225,9 +225,9 @@ Public Class NLJournalsExcelMetaDataSource
         metaDataList.Item(Of NLJournalDetailDTO)(Function(x) x.GoodsVATIndicator).PreviousVersionRangeName = "goods_vat_ind"
         ' Set on the whole metadata, so every previous range name above is read with this
         ' prefix.
-        re.PreviousRangeNamePrefix = "nl_"
+        sheetMetaData.PreviousRangeNamePrefix = "nl_"
 
-        Return re
+        Return sheetMetaData
 
     End Function
 
