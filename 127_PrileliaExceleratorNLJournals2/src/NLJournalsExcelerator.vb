@@ -226,8 +226,8 @@ Public Class NLJournalsExcelerator
         If form.ShowDialog(vm) = Wpf.Enums.MessageBoxWindowResult.Yes Then
             ' A non-blank transaction group takes precedence over the journal number.
             Dim isTransGroup As Boolean = Not String.IsNullOrWhiteSpace(vm.TransactionGroup)
-            Dim no As String = If(isTransGroup, vm.TransactionGroup, vm.JournalNo)
-            DownloadPostedJournal(no, isTransGroup, vm.ReverseSign)
+            Dim journalOrGroupNo As String = If(isTransGroup, vm.TransactionGroup, vm.JournalNo)
+            DownloadPostedJournal(journalOrGroupNo, isTransGroup, vm.ReverseSign)
         End If
     End Sub
 
@@ -257,9 +257,9 @@ Public Class NLJournalsExcelerator
             ' Debit and credit are swapped rather than negated, so each amount moves to the
             ' opposite side. A line with debit 100 and credit 0 ends with debit 0 and credit 100.
             ' CreditValue is copied as it stands, so an unset credit becomes an unset debit.
-            Dim d As Double = nlJrnlDetail.DebitValue.Value
+            Dim originalDebit As Double = nlJrnlDetail.DebitValue.Value
             nlJrnlDetail.DebitValue = nlJrnlDetail.CreditValue
-            nlJrnlDetail.CreditValue = d
+            nlJrnlDetail.CreditValue = originalDebit
             nlJrnlDetail.LocalValue = -nlJrnlDetail.LocalValue.Value
 
         Next
