@@ -138,10 +138,10 @@ Public Class PostedJournalsDownloadVM
         If ErrorMessage <> String.Empty Then
 
             Dim er As New ValidationResult(False, ErrorMessage)
-            Dim er2() As ValidationResult = {er}
+            Dim errorResults() As ValidationResult = {er}
             ' Both messages are filed under "JournalNo", including the one caused by the
             ' transaction group.
-            Me.AdjustStatusList("JournalNo", er2)
+            Me.AdjustStatusList("JournalNo", errorResults)
         End If
 
 
