@@ -382,13 +382,13 @@ Public MustInherit Class MasterExcelMetaDataSourceBase(Of TC As CompanyBusinessD
     Public Property UseDownloadOnlyRanges As Boolean
 
     Public Function GetMetaData() As ExcelBasicMetaData Implements Types.Interfaces.IExcelMetaDataSource.GetMetaData
-        Dim ds = New ExcelBasicMetaData()
+        Dim sheetMetaData = New ExcelBasicMetaData()
         ' Ignoring blank cells turns off the default blank range.
-        ds.MetaDataFields.DefaultBlankRangeExists = Not IgnoreBlankCells
-        ds.HasDownloadOnlyRanges = UseDownloadOnlyRanges
+        sheetMetaData.MetaDataFields.DefaultBlankRangeExists = Not IgnoreBlankCells
+        sheetMetaData.HasDownloadOnlyRanges = UseDownloadOnlyRanges
 
         ' Add standard header section block
-        With ds.MetaDataFields.Add(Of TC)(Function(x) x.Company, HeadDetailInd.Header, Nothing, "Sage Company")
+        With sheetMetaData.MetaDataFields.Add(Of TC)(Function(x) x.Company, HeadDetailInd.Header, Nothing, "Sage Company")
             ' The browse column and the previous range name are the same, so older sheets map
             ' to this field.
             .BrowseColumn = "sage_company"
@@ -396,9 +396,9 @@ Public MustInherit Class MasterExcelMetaDataSourceBase(Of TC As CompanyBusinessD
         End With
 
         ' Called after the company field, so subclasses cannot come before it.
-        DefineExcelMetadata(ds)
+        DefineExcelMetadata(sheetMetaData)
 
-        Return ds
+        Return sheetMetaData
     End Function
 
 End Class
