@@ -64,14 +64,14 @@ Namespace Prilelia.Excelerator.Sage200.SalesOrder
         ''' while "1.5" or "12a" throws.
         ''' </summary>
         Protected Function GetOpportunityID(idx As Integer) As Integer
-            Dim res As Integer
+            Dim opportunityId As Integer
 
             If (SpreadsheetIOAPI.RangeGroupStatus.PropertyExists("QuotationDTO.OpportunityID")) Then
                 Dim strID As String = CStr(SpreadsheetIOAPI.GetValue(idx, "QuotationDTO.OpportunityID"))
 
                 If Not String.IsNullOrWhiteSpace(strID) Then
-                    If Int32.TryParse(strID, res) Then
-                        Return res
+                    If Int32.TryParse(strID, opportunityId) Then
+                        Return opportunityId
                     End If
                     Throw New Exception("Invalid opportunity id. Enter integer value.")
                 End If
