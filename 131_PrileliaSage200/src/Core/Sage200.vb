@@ -89,15 +89,15 @@ Namespace Core
         ''' </summary>
         Private Function CopyCustomFiledList(parentType As String,
             sageType As String) As CustomFields
-            Dim r = New CustomFields()
+            Dim fieldsCopy = New CustomFields()
             For Each field In Me._customFieldList(sageType)
-                Dim n = New CustomFieldDTO()
-                n.Copy(field)
-                n.DTOType = parentType
-                r.Add(n)
+                Dim fieldCopy = New CustomFieldDTO()
+                fieldCopy.Copy(field)
+                fieldCopy.DTOType = parentType
+                fieldsCopy.Add(fieldCopy)
             Next
 
-            Return r
+            Return fieldsCopy
         End Function
 
         ''' <summary>
