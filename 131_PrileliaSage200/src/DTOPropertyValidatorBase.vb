@@ -142,11 +142,11 @@ Public Class DTOPropertyValidatorBase(Of T As BusinessDTO)
     If pi Is Nothing Then
       Return validLengths
     Else
-      Dim ox As System.Collections.IEnumerable = pi.GetValue(objectToValidate, Nothing)
-      For Each o As IBusinessObjectWithSource In ox
+      Dim children As System.Collections.IEnumerable = pi.GetValue(objectToValidate, Nothing)
+      For Each child As IBusinessObjectWithSource In children
         ' Every child is checked even after a failure, so all messages are collected. The
         ' messages go to busObj; the values are read from the child, whatever its class.
-        validLengths = If(LengthValidationUsingTransactionLevel(def, currentLevel + 1, busObj, o, childObjectExistCollection) = True, validLengths, False)
+        validLengths = If(LengthValidationUsingTransactionLevel(def, currentLevel + 1, busObj, child, childObjectExistCollection) = True, validLengths, False)
       Next
     End If
 
@@ -225,9 +225,9 @@ Public Class DTOPropertyValidatorBase(Of T As BusinessDTO)
       mdf.PropertyType = PropertyType.[String] AndAlso
       obj IsNot Nothing Then
       ' Trailing spaces are ignored. With DataLength 5, "ABC   " passes and "ABCDEF" fails.
-      Dim s As String = CType(obj, String).TrimEnd()
-      If s.Length > mdf.DataLength Then
-        AddMessage(busObj, "InvalidLengthString", sourceID, mdf.Key(), s)
+      Dim trimmedValue As String = CType(obj, String).TrimEnd()
+      If trimmedValue.Length > mdf.DataLength Then
+        AddMessage(busObj, "InvalidLengthString", sourceID, mdf.Key(), trimmedValue)
         Return False
       End If
     End If
