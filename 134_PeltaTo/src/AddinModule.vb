@@ -440,8 +440,8 @@ Public Class AddinModule
             Dim asm = Assembly.Load("System.Diagnostics.DiagnosticSource, Version=4.0.5.0, Culture=neutral, PublicKeyToken=cc7b13ffcd2ddd51")
             If asm IsNot Nothing Then
                 Dim eventSourceLogger = asm.GetType("System.Diagnostics.DiagnosticSourceEventSource").InvokeMember("Logger", BindingFlags.Static Or BindingFlags.Public Or BindingFlags.GetField, Nothing, Nothing, Nothing)
-                Dim ds As IDisposable : ds = TryCast(eventSourceLogger, IDisposable)
-                If ds IsNot Nothing Then ds.Dispose()
+                Dim disposableLogger As IDisposable : disposableLogger = TryCast(eventSourceLogger, IDisposable)
+                If disposableLogger IsNot Nothing Then disposableLogger.Dispose()
             End If
 
             Dim module_ = CreateProductContainerObject()
