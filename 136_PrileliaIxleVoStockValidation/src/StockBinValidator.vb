@@ -164,22 +164,22 @@ Public Class StockBinValidator
 
         ' Mid is 1-based, so i indexes the bin and the format at the same position.
         For i = 1 To Len(binNo)
-            Dim chr As String
-            Dim val As String
-            chr = Mid(binNo, i, 1)
-            val = Mid(validNo, i, 1)
+            Dim binChar As String
+            Dim formatChar As String
+            binChar = Mid(binNo, i, 1)
+            formatChar = Mid(validNo, i, 1)
             shouldBeNumeric = False
-            If val = "#" Then
+            If formatChar = "#" Then
                 shouldBeNumeric = True
-            ElseIf val = "@" Then
-                If IsNumeric(chr) Then
+            ElseIf formatChar = "@" Then
+                If IsNumeric(binChar) Then
                     AddMessage("StockBinValidatorException.BinFormatInvalid", validNo)
                     Return False
                 End If
             End If
 
             If shouldBeNumeric Then
-                If IsNumeric(chr) = False Then
+                If IsNumeric(binChar) = False Then
                     AddMessage("StockBinValidatorException.BinFormatInvalid", validNo)
                     Return False
                 End If
