@@ -108,7 +108,7 @@ Partial Public Class MasterConnectionExt
     ''' keeps the panel open.
     ''' </summary>
     Protected Overrides Sub DoExit()
-        Dim ret As Boolean = True
+        Dim canExit As Boolean = True
         If _dataChanged Then
             Dim answer As DialogResult = MessageBox.Show(Me, "Save changes?", "Save data", MessageBoxButtons.YesNoCancel)
             If answer = DialogResult.Yes Then
@@ -116,11 +116,11 @@ Partial Public Class MasterConnectionExt
                 _dataChanged = False
             End If
             If answer = DialogResult.Cancel Then
-                ret = False
+                canExit = False
             End If
         End If
 
-        If ret = True Then
+        If canExit = True Then
             MyBase.DoExit()
         End If
     End Sub
