@@ -70,8 +70,8 @@ Public Class SageConnectionExt
 
             BindToSageConnection(_sageConnConfig)
         Catch ex As Exception
-            Dim ed As New Excelerator.Forms.ErrorMessageDisplay()
-            ed.Display(ex)
+            Dim errorDisplay As New Excelerator.Forms.ErrorMessageDisplay()
+            errorDisplay.Display(ex)
         End Try
     End Sub
 
@@ -105,8 +105,8 @@ Public Class SageConnectionExt
             MsgBox("Connection test successful!.", MsgBoxStyle.Information, "Success...")
             result = True
         Catch ex As Exception
-            Dim ed As New Excelerator.Forms.ErrorMessageDisplay()
-            ed.Display(ex)
+            Dim errorDisplay As New Excelerator.Forms.ErrorMessageDisplay()
+            errorDisplay.Display(ex)
             result = False
         End Try
 
