@@ -131,7 +131,7 @@ Public Class OrderPaymentAllocationServerAPI
                 successfulPass = False
             End If
         Next
-        Dim allocationList As List(Of Finance.Server.Types.OrderPaymentAllocation.OrderPaymentAllocationDTO) = DirectCast(dto, Prilelia.Sage200.Finance.Server.Types.OrderPaymentAllocation.OrderPaymentAllocationBaseDTO).OrderPaymentAllocationList
+        Dim allocationList As List(Of Finance.Server.Types.OrderPaymentAllocation.OrderPaymentAllocationDTO) = dto.OrderPaymentAllocationList
         ' The second pass validates the ledger allocations the invoice validator built. Its
         ' errors alone also block Save.
         For Each loopItem In allocationList
