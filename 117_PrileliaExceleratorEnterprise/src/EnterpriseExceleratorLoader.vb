@@ -400,11 +400,10 @@ Public Class EnterpriseExceleratorLoader
 		Get
 			' Users cannot toggle modules themselves. Visibility follows login state through
 			' SetApplicationUIVisibility.
-			Dim m = New ModuleVisibilityToggler(ModuleDefinitionList) With
+			Return New ModuleVisibilityToggler(ModuleDefinitionList) With
 			{
 				.CanToggle = False
 			}
-			Return m
 		End Get
 	End Property
 
