@@ -87,8 +87,7 @@ Namespace Core
                 Dim settings = ReadSetting()
                 ' Linked only when both URL and user name are non-blank; the password is not
                 ' checked.
-                Dim x = (Not String.IsNullOrWhiteSpace(settings.URL)) AndAlso (Not String.IsNullOrWhiteSpace(settings.UserName))
-                Return x
+                Return (Not String.IsNullOrWhiteSpace(settings.URL)) AndAlso (Not String.IsNullOrWhiteSpace(settings.UserName))
             End Get
         End Property
 
