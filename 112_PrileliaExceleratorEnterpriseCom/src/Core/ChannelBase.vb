@@ -29,10 +29,10 @@ Namespace Core
 			Dim binding As New BasicHttpBinding
 			' These limits are raised to Int32.MaxValue so large responses are not rejected by
 			' WCF's much smaller defaults. MaxDepth stays at 32.
-			binding.MaxBufferPoolSize = 2147483647
-			binding.MaxBufferSize = 2147483647
-			binding.MaxReceivedMessageSize = 2147483647
-			binding.ReaderQuotas = New XmlDictionaryReaderQuotas() With {.MaxDepth = 32, .MaxStringContentLength = 2147483647, .MaxArrayLength = 2147483647, .MaxBytesPerRead = 2147483647, .MaxNameTableCharCount = 2147483647}
+			binding.MaxBufferPoolSize = Integer.MaxValue
+			binding.MaxBufferSize = Integer.MaxValue
+			binding.MaxReceivedMessageSize = Integer.MaxValue
+			binding.ReaderQuotas = New XmlDictionaryReaderQuotas() With {.MaxDepth = 32, .MaxStringContentLength = Integer.MaxValue, .MaxArrayLength = Integer.MaxValue, .MaxBytesPerRead = Integer.MaxValue, .MaxNameTableCharCount = Integer.MaxValue}
 
 			Dim interval As TimeSpan
 
