@@ -62,8 +62,8 @@ Public MustInherit Class ExceleratorFactory : Inherits ExceleratorFactoryBase
         'load all ignorable events raisers, so that any events they raise can be ignored.
         Dim ignorables = DirectCast(ApplicationContext.GetObjectsOfType(GetType(IIgnorableEventRaiser)), IDictionary)
         For Each ie In ignorables
-            Dim ok As DictionaryEntry = CType(ie, DictionaryEntry)
-            Dim objInstance As Object = ok.Value
+            Dim entry As DictionaryEntry = CType(ie, DictionaryEntry)
+            Dim objInstance As Object = entry.Value
             CType(ApplicationContext, IEventRegistry).PublishEvents(objInstance)
         Next
         CType(ApplicationContext, IEventRegistry).Subscribe(excelerator, GetType(IIgnorableEventRaiser))
