@@ -46,10 +46,10 @@ Public Class POOStockDAO
                 " from " & FullTableName("stockm") & _
                 " where warehouse = '" & warehouse.TrimEnd.Replace("'", "''") & "' and product = '" & product.TrimEnd.Replace("'", "''") & "'"
 
-        Dim dt As DataSet = MyBase.GetData(strSQL)
+        Dim ds As DataSet = MyBase.GetData(strSQL)
         ' Only the first matching row is used.
-        If dt.Tables(0).Rows.Count > 0 Then
-            poostock = BuildDTO(dt.Tables(0).Rows(0))
+        If ds.Tables(0).Rows.Count > 0 Then
+            poostock = BuildDTO(ds.Tables(0).Rows(0))
         End If
 
         Return poostock
