@@ -89,14 +89,14 @@ Public Class PostedJournalsDownloadVM
     Private _listTransactionsCommand As IPrileliaCommand
     Private _listTransByGroupCommand As ICommand
 
-    Private _reverseSign1 As Boolean
+    Private _reverseSign As Boolean
 
     Public Property ReverseSign As Boolean
         Get
-            Return _reverseSign1
+            Return _reverseSign
         End Get
         Set(value As Boolean)
-            SetPropertyValue(value, _reverseSign1, NameOf(ReverseSign))
+            SetPropertyValue(value, _reverseSign, NameOf(ReverseSign))
         End Set
     End Property
 
