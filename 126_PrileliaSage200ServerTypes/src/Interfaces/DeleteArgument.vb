@@ -9,17 +9,17 @@ Public MustInherit Class DeleteArgument
     ''' </summary>
     Sub New(moduleType As ModuleTypeEnum, ByVal sageObject As Object)
         MyBase.New(moduleType)
-        pSageObject = sageObject
+        _sageObject = sageObject
     End Sub
 
-    Private pSageObject As Object
+    Private _sageObject As Object
 
     ''' <summary>
     ''' Specifies the Sage business Object
     ''' </summary>
     ReadOnly Property SageObject As Object
         Get
-            Return pSageObject
+            Return _sageObject
         End Get
 
     End Property
