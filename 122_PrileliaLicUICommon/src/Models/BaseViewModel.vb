@@ -10,7 +10,7 @@ Namespace Models
 
         Private m_IsLoading As Boolean
         Private m_IsDirty As Boolean
-        Private privateThrowOnInvalidPropertyName As Boolean
+        Private m_ThrowOnInvalidPropertyName As Boolean
 
         Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 
@@ -36,10 +36,10 @@ Namespace Models
 
         Protected Overridable Property ThrowOnInvalidPropertyName As Boolean
             Get
-                Return privateThrowOnInvalidPropertyName
+                Return m_ThrowOnInvalidPropertyName
             End Get
             Set(value As Boolean)
-                privateThrowOnInvalidPropertyName = value
+                m_ThrowOnInvalidPropertyName = value
             End Set
         End Property
 
