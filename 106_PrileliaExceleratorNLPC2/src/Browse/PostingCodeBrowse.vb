@@ -51,10 +51,10 @@ Namespace Browse
             Dim offset = 0
             ' Rows follow the user's selection order, not the order GetData returns. Single throws
             ' if a code is missing from the result or comes back twice.
-            For Each MyCode As PostingCodeDTO In postingCodeCodeList.Select(Function(s) postingCodeList.Where(Function(x) x.Code = s).Single())
+            For Each postingCode As PostingCodeDTO In postingCodeCodeList.Select(Function(s) postingCodeList.Where(Function(x) x.Code = s).Single())
                 ' Each record gets its own row counting down from Index, so the third selection
                 ' lands on Index + 2.
-                SpreadsheetIOAPI.PutDTOListToSheet({MyCode}.ToList(), Index + offset)
+                SpreadsheetIOAPI.PutDTOListToSheet({postingCode}.ToList(), Index + offset)
                 offset += 1
             Next
 
