@@ -32,8 +32,8 @@ Public MustInherit Class MetaDataSourceBase(Of T As IEditableBusinessObject)
         'Ad hoc changes to DTO metadata for specific Sage versions
         If sageVersion >= 8 Then '500 2018
             'Change any address fields to up to 64 chars
-            For Each metadata1 In dtoMetadata.Where(Function(metadata) metadata.Name.StartsWith("Address"))
-                metadata1.DataLength = 64
+            For Each addressField In dtoMetadata.Where(Function(metadata) metadata.Name.StartsWith("Address"))
+                addressField.DataLength = 64
             Next
         End If
         dtoMetadata.DebugMe()
