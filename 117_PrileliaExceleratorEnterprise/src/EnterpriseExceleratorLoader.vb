@@ -215,7 +215,7 @@ Public Class EnterpriseExceleratorLoader
 			' ExtendedOptionsConfigurationProvider.
 			moduleDef.IsAuthenticated = False
 			'First clear the user from the authentication dao, then set to true when we get new user details..
-			For Each application In AuthenticationProvider.Applications.Where(Function(application1) moduleDef.ApplicationName = application1.Name)
+			For Each application In AuthenticationProvider.Applications.Where(Function(candidate) moduleDef.ApplicationName = candidate.Name)
 				Dim application2 = application
 				Dim applicationModuleDef = moduleDef
 				' The handler is attached before CreateObjectLogException so that the factory
@@ -247,8 +247,8 @@ Public Class EnterpriseExceleratorLoader
 					' descriptions on every login. It does not carry over values from a
 					' previous session.
 					application.ApplicationOptions = New ApplicationOptions()
-					For Each option1 In CObj(applicationModuleDef.ExObject).GetOptions()
-						application.ApplicationOptions.Add(New ApplicationOption() With {.Key = option1.Key, .Description = option1.Description})
+					For Each moduleOption In CObj(applicationModuleDef.ExObject).GetOptions()
+						application.ApplicationOptions.Add(New ApplicationOption() With {.Key = moduleOption.Key, .Description = moduleOption.Description})
 					Next
 				End If
 				applicationModuleDef = Nothing
@@ -260,10 +260,10 @@ Public Class EnterpriseExceleratorLoader
 		Dim applications = AuthenticationProvider.GetOptionSettings(AuthenticationProvider.Applications)
 		For Each application In applications
 			'First check we have options for this application!
-			Dim app1 = application
-			If app1.ApplicationOptions IsNot Nothing Then
-				For Each detail In AuthenticationProvider.Applications.Where(Function(detail1) detail1.Name = app1.Name)
-					detail.ApplicationOptions = app1.ApplicationOptions
+			Dim serverApplication = application
+			If serverApplication.ApplicationOptions IsNot Nothing Then
+				For Each detail In AuthenticationProvider.Applications.Where(Function(candidate) candidate.Name = serverApplication.Name)
+					detail.ApplicationOptions = serverApplication.ApplicationOptions
 				Next
 			End If
 		Next
@@ -373,7 +373,7 @@ Public Class EnterpriseExceleratorLoader
 
 		Dim openTemplateForm = New OpenTemplateForm()
 		For Each applicationDetail In AuthenticationProvider.Applications.Where(
-			Function(applicationDetail1) Not applicationDetail1.ApplicationTemplate.UseServerTemplate)
+			Function(candidate) Not candidate.ApplicationTemplate.UseServerTemplate)
 			Dim appOptions = OptionConfigurationUtility.GetApplicationOptions(applicationDetail.Name)
 			' With a blank template path, the application keeps whatever template list it
 			' already had.
