@@ -206,10 +206,10 @@ Friend Class SopInvoiceGenerator
     Private Function CreateCriterion() As Criteria
         ' PopulateLayoutAndReport sets values on Item(1), so these two entries must stay in this
         ' order.
-        Dim criteria1 As New Criteria
-        criteria1.Add.Name = "UseAlternativeLayout"
-        criteria1.Add.Name = "Key_SOPInvoiceCredits_SOPInvoiceCreditID"
-        Return criteria1
+        Dim reportCriteria As New Criteria
+        reportCriteria.Add.Name = "UseAlternativeLayout"
+        reportCriteria.Add.Name = "Key_SOPInvoiceCredits_SOPInvoiceCreditID"
+        Return reportCriteria
     End Function
 
     ''' <summary>
