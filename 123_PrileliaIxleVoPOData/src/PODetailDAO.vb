@@ -599,7 +599,7 @@ Public Class PODetailDAO
     ''' stock quantity.
     ''' </summary>
     Public Sub UpdateForReceipt(ByVal poDetailDTO As PODetailDTO) Implements IPODetailDAO.UpdateForReceipt
-        Dim sql2 As String
+        Dim sql As String
 
         Dim myParamBuilder As Spring.Data.Common.IDbParametersBuilder = CreateDbParametersBuilder()
         With myParamBuilder
@@ -620,7 +620,7 @@ Public Class PODetailDAO
             ' Each .Value on these nullable quantities and costs throws InvalidOperationException
             ' when empty, so every one must be set before a receipt update. Quotes in Status are
             ' doubled so that a quote cannot end the literal early.
-            sql2 = " update " & FullTableName("podetm") &
+            sql = " update " & FullTableName("podetm") &
                    " set tran_recd_qty=" & Convert.ToString(.QtyReceived.Transaction.Value, CultureInfo.InvariantCulture) &
                    " ,tran_order_qty=" & Convert.ToString(.QtyOrdered.Transaction.Value, CultureInfo.InvariantCulture) &
                    " ,qty_received=" & Convert.ToString(.QtyReceived.Stock.Value, CultureInfo.InvariantCulture) &
@@ -638,13 +638,13 @@ Public Class PODetailDAO
         ' The RowStamp parameter is only created under the same version test, so the two must
         ' change together.
         If SageConfig.Sage500Version >= 6 Then
-            sql2 = sql2 & "and rowstamp = @RowStamp"
+            sql = sql & "and rowstamp = @RowStamp"
         End If
 
         ' Zero rows affected means either the line no longer exists or, with the rowstamp check,
         ' its rowstamp no longer matches the one passed in. Both cases raise the concurrency
         ' exception instead of silently doing nothing.
-        If AdoTemplate.ExecuteNonQuery(CommandType.Text, sql2, myParamBuilder.GetParameters) = 0 Then
+        If AdoTemplate.ExecuteNonQuery(CommandType.Text, sql, myParamBuilder.GetParameters) = 0 Then
             Throw New POReceiptPOUpdateConcurrencyException(poDetailDTO.POOrderDTO.OrderNumber, poDetailDTO.OrderLineNo)
         End If
 
@@ -658,9 +658,9 @@ Public Class PODetailDAO
             .Create.Name("LineNo").Type(DbType.String).Value(String.Format("{0, 4}", lineNo))
         End With
 
-        Dim sql2 As String = "select rowstamp from " & FullTableName("podetm") & " where order_no= @OrderNo and order_line_no = @LineNo "
+        Dim sql As String = "select rowstamp from " & FullTableName("podetm") & " where order_no= @OrderNo and order_line_no = @LineNo "
 
-        Return AdoTemplate.ExecuteScalar(CommandType.Text, sql2, myParamBuilder.GetParameters)
+        Return AdoTemplate.ExecuteScalar(CommandType.Text, sql, myParamBuilder.GetParameters)
 
     End Function
 
