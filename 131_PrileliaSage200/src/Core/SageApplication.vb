@@ -131,8 +131,8 @@ Namespace Core
 
                 ' Names are compared exactly and case-sensitively. The first match returns, so
                 ' later companies with the same name are never tried.
-                For Each company In Me.Application.Companies.Select(Function(company1) CType(company1, Sage.Accounting.Company)) _
-                    .Where(Function(company1) company1.Name = companyName)
+                For Each company In Me.Application.Companies.Select(Function(listedCompany) CType(listedCompany, Sage.Accounting.Company)) _
+                    .Where(Function(listedCompany) listedCompany.Name = companyName)
                     company.Password = password
                     Me.Application.ActiveCompany = company
 
