@@ -37,14 +37,14 @@ Namespace Core
 		''' unchecked.
 		''' </summary>
 		Public Function GetCurrentCompanyName() As String Implements ICompanyNameProvider.GetCurrentCompanyName
-			Dim _CompanyName As String = String.Empty
-			' The entered name must be written back into _CompanyName by this call; if nothing is
+			Dim companyName As String = String.Empty
+			' The entered name must be written back into companyName by this call; if nothing is
 			' written, the header value is always used.
-			ExceleratorBase.GetEnteredCompany(_CompanyName)
-			If (String.IsNullOrWhiteSpace(_CompanyName)) Then
-				_CompanyName = MessageHeaderProvider.GetHeader.CurrentCompany
+			ExceleratorBase.GetEnteredCompany(companyName)
+			If (String.IsNullOrWhiteSpace(companyName)) Then
+				companyName = MessageHeaderProvider.GetHeader.CurrentCompany
 			End If
-			Return _CompanyName
+			Return companyName
 		End Function
 	End Class
 End Namespace
