@@ -279,8 +279,8 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
         If Not changedFields.ContainsKey(tableName) OrElse Not SaveThisTable(tableName, masterTableDTO) Then
             FieldsUpdated = False
         Else
-            Dim Key = changedFields(tableName).UpdateParams
-            If Key.Count > 0 Then
+            Dim updateParams = changedFields(tableName).UpdateParams
+            If updateParams.Count > 0 Then
                 Dim helper = Me.GetDBHelper()
                 helper.GenerateInsertSQL(tableName, changedFields)
                 Dim params As Spring.Data.Common.IDbParameters = helper.InsertDBParameters(tableName)
@@ -308,8 +308,8 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
         If Not changedFields.ContainsKey(tableName) OrElse Not SaveThisTable(tableName, masterTableDTO) Then
             numUpdated = 0
         Else
-            Dim Key As DBKeysParamsAndValues = changedFields(tableName)
-            If Key.UpdateParams.Count > 0 Then
+            Dim tableParams As DBKeysParamsAndValues = changedFields(tableName)
+            If tableParams.UpdateParams.Count > 0 Then
                 Dim helper = Me.GetDBHelper()
                 helper.GenerateUpdateSQL(tableName, masterTableDTO, changedFields)
                 Dim params As Spring.Data.Common.IDbParameters = helper.GetUpdateDBParameterBuilder.GetParameters()
@@ -325,7 +325,7 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
                 If recUpdated = 0 Then
                     Throw New UpdateException(tableName, helper.GetUpdateSQL, params)
                 Else
-                    numUpdated = Key.UpdateParams.Count
+                    numUpdated = tableParams.UpdateParams.Count
                 End If
 
             Else
