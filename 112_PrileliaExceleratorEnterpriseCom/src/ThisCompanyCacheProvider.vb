@@ -46,8 +46,7 @@ Public Class ThisCompanyCacheProvider
 	End Sub
 
 	Public Function Fetch(Of T)(key As String, retrieveData As [Func](Of T)) As T Implements ICacheProvider.Fetch
-		Dim result As T = _companyCacheProvider(CompanyNameProvider.GetCurrentCompanyName).Fetch(Of T)(key, retrieveData)
-		Return result
+		Return _companyCacheProvider(CompanyNameProvider.GetCurrentCompanyName).Fetch(Of T)(key, retrieveData)
 	End Function
 
 	Public Sub New()
