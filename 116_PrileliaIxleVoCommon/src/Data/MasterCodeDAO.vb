@@ -141,8 +141,7 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
         AddRestrictions(qb)
         Dim sql As String = qb.BuildQuery(True)
         AddRestrictions(sql)
-        Dim results = MyBase.AdoTemplate.QueryWithRowMapper(Of TDTO)(CommandType.Text, sql, CreateMapper()).ToList()
-        Return results
+        Return MyBase.AdoTemplate.QueryWithRowMapper(Of TDTO)(CommandType.Text, sql, CreateMapper()).ToList()
     End Function
 
     ''' <summary>
@@ -194,8 +193,7 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
     End Function
 
     Protected Overridable Function GetChanges(masterTableDTO As TDTO) As MasterTablesUpdateResults
-        Dim changes = GetDBHelper().CreateChangedFieldsList(masterTableDTO)
-        Return changes
+        Return GetDBHelper().CreateChangedFieldsList(masterTableDTO)
     End Function
 
 
