@@ -55,8 +55,7 @@ Public Class POServiceDAO
         ' the query selects them.
         Dim row As New POServiceRowMapper
         row.ProjectConfig = ProjectConfig
-        Dim serviceDTO = MyBase.AdoTemplate.QueryForObject(Of POServiceDTO)(CommandType.Text, strSQL, row, dbParamsBuilder.GetParameters())
-        Return serviceDTO
+        Return MyBase.AdoTemplate.QueryForObject(Of POServiceDTO)(CommandType.Text, strSQL, row, dbParamsBuilder.GetParameters())
     End Function
 
 
