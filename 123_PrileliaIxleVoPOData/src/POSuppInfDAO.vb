@@ -97,9 +97,8 @@ Public Class POSuppInfDAO
             Return Nothing
         End If
 
-        Dim dtoList As POSuppInfDTO = BuildDTO(ds.Tables(0).Rows(0))
+        Return BuildDTO(ds.Tables(0).Rows(0))
 
-        Return dtoList
     End Function
     ''' <summary>
     ''' Supplier and Cost are left at their defaults. Null reorder_days or unit_qty_cost makes
