@@ -204,8 +204,7 @@ Public Class EnterpriseExceleratorLoader
 	End Sub
 
 	Private Sub MapApplicationWithExceleratorModuleDef()
-		For Each m In ModuleDefinitionList.Select(Function(item) CType(item, ExtendedExceleratorModuleDef)).
-			Select(Function(item2) DirectCast(item2, ExtendedExceleratorModuleDef))
+		For Each m In ModuleDefinitionList.Select(Function(item) CType(item, ExtendedExceleratorModuleDef))
 			Dim moduleDef = m
 			If (moduleDef Is Nothing) Then
 				Throw New Exception("Expected ExtendedExceleratorModuleDef error")
