@@ -74,7 +74,7 @@ Namespace Configuration
                     ' Only the first option with a matching key counts. A blank value leaves the
                     ' key unchanged and later duplicates are not tried. A non-blank value sets the
                     ' key's scope to Application and copies its value and description.
-                    For Each extOption In Me.ApplicationDetails.ApplicationOptions.Where(Function(value1) keyCopy = value1.Key)
+                    For Each extOption In Me.ApplicationDetails.ApplicationOptions.Where(Function(candidate) keyCopy = candidate.Key)
                         If String.IsNullOrWhiteSpace(extOption.Value) Then
                             Exit For
                         End If
