@@ -15,8 +15,7 @@ Namespace Download
 		Protected Overrides Sub ConfigureBrowse()
 			Dim browseColumns As New List(Of ColumnDetails)
 			With New ColumnFactory(Of CostOfSaleCodesDownloadDTO)
-				Dim column1 = .Create("CostOfSaleCodes", Function(x) x.CostOfSaleCodes)
-				browseColumns.Add(column1)
+				browseColumns.Add(.Create("CostOfSaleCodes", Function(x) x.CostOfSaleCodes))
 				browseColumns.Add(.Create("Description", Function(x) x.Description))
 			End With
 			IsMultiSelectionAllowed = True
