@@ -233,11 +233,11 @@ Namespace Core
             ' carry only strings.
             BusinessServerAPI.Result = obj
             Dim progressMonitor As IProgressManager = CType(portalObject.CallMethodAsync(BusinessServerAPI, methodName, parameters), IProgressManager)
-            Dim backgroundWorker1 = New BackgroundWorker() With {.WorkerSupportsCancellation = True}
+            Dim progressWorker = New BackgroundWorker() With {.WorkerSupportsCancellation = True}
             Dim autoEvent As New System.Threading.AutoResetEvent(False)
 
             Dim workerException As Exception = Nothing
-            AddHandler backgroundWorker1.DoWork, Sub(sender, e)
+            AddHandler progressWorker.DoWork, Sub(sender, e)
                                                      Dim result = ""
                                                      Dim data As ProgressData
                                                      Try
@@ -278,10 +278,10 @@ Namespace Core
                                                      End Try
 
                                                  End Sub
-            AddHandler backgroundWorker1.RunWorkerCompleted, Sub(sender, e)
+            AddHandler progressWorker.RunWorkerCompleted, Sub(sender, e)
                                                                  progressMonitor.Close()
                                                              End Sub
-            backgroundWorker1.RunWorkerAsync()
+            progressWorker.RunWorkerAsync()
             ' Blocks the calling thread until the worker signals through autoEvent, so RunAsync is
             ' synchronous to its caller.
             autoEvent.WaitOne()
