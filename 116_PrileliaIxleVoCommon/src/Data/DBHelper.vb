@@ -459,24 +459,24 @@ Namespace Data
             ' the column list is never rebuilt.
             If Not InsertDBParameters.ContainsKey(tableName) Then
                 Dim dbpBuilder As New Spring.Data.Common.DbParametersBuilder(SageDBProvider)
-                Dim qrys As DBKeysParamsAndValues = paramsForChanges.Item(tableName)
+                Dim tableParams As DBKeysParamsAndValues = paramsForChanges.Item(tableName)
                 ' The table and field names are joined into the text, and only values go as
                 ' parameters. An empty parameter list gives "insert into T () values ()".
                 sqlVarStr.Append("insert into " & tableName & " (")
                 qryFields.Append(" values (")
-                For i As Integer = 0 To qrys.UpdateParams.Count - 1
+                For i As Integer = 0 To tableParams.UpdateParams.Count - 1
 
-                    Dim qry = qrys.UpdateParams(i)
-                    sqlVarStr.Append(qry.FieldName)
-                    qryFields.Append("@" & qry.FieldName)
+                    Dim fieldParam = tableParams.UpdateParams(i)
+                    sqlVarStr.Append(fieldParam.FieldName)
+                    qryFields.Append("@" & fieldParam.FieldName)
 
-                    If i < (qrys.UpdateParams.Count - 1) Then
+                    If i < (tableParams.UpdateParams.Count - 1) Then
                         sqlVarStr.Append(",")
                         qryFields.Append(",")
                     End If
-                    Dim param = dbpBuilder.Create.Name(qry.FieldName).Type(qry.DBType).Value(qry.Value)
-                    If qry.DBType = System.Data.DbType.String AndAlso qry.StringLength > 0 Then
-                        param.Size(qry.StringLength)
+                    Dim param = dbpBuilder.Create.Name(fieldParam.FieldName).Type(fieldParam.DBType).Value(fieldParam.Value)
+                    If fieldParam.DBType = System.Data.DbType.String AndAlso fieldParam.StringLength > 0 Then
+                        param.Size(fieldParam.StringLength)
                     End If
                 Next
 
@@ -521,25 +521,25 @@ Namespace Data
         ''' <param name="paramsForChanges"></param>
         Public Overridable Sub GenerateUpdateSQL(tableName As String, masterTableDTO As TDTO, paramsForChanges As MasterTablesUpdateResults)
             Dim sqlVarStr As New Text.StringBuilder
-            Dim qrys As DBKeysParamsAndValues = paramsForChanges.Item(tableName)
+            Dim tableParams As DBKeysParamsAndValues = paramsForChanges.Item(tableName)
             ' Recreated on every call, so GetUpdateSQL and GetUpdateDBParameterBuilder return only
             ' the last table's statement.
             Me._UpdateDBParameterBuilder = New Spring.Data.Common.DbParametersBuilder(Me.SageDBProvider)
             sqlVarStr.Append("Update " + tableName + " ")
-            For i As Integer = 0 To qrys.UpdateParams.Count - 1
-                Dim qry = qrys.UpdateParams.Item(i)
+            For i As Integer = 0 To tableParams.UpdateParams.Count - 1
+                Dim fieldParam = tableParams.UpdateParams.Item(i)
                 If i = 0 Then
                     sqlVarStr.Append(" set ")
                 End If
                 ' For example, fields A and B give "Update T  set  A = @A, B = @B". With no
                 ' fields, no set clause is written.
-                sqlVarStr.Append(String.Format(" {0} = @{0}", qry.FieldName))
-                If i < (qrys.UpdateParams.Count - 1) Then 'Do not append a comma after the last item.
+                sqlVarStr.Append(String.Format(" {0} = @{0}", fieldParam.FieldName))
+                If i < (tableParams.UpdateParams.Count - 1) Then 'Do not append a comma after the last item.
                     sqlVarStr.Append(",")
                 End If
-                Dim param = Me._UpdateDBParameterBuilder.Create.Name(qry.FieldName).Type(qry.DBType).Value(qry.Value)
-                If qry.DBType = System.Data.DbType.String Then
-                    param.Size(qry.StringLength)
+                Dim param = Me._UpdateDBParameterBuilder.Create.Name(fieldParam.FieldName).Type(fieldParam.DBType).Value(fieldParam.Value)
+                If fieldParam.DBType = System.Data.DbType.String Then
+                    param.Size(fieldParam.StringLength)
                 End If
             Next
             Me._UpdateSQL = sqlVarStr.ToString
