@@ -23,18 +23,18 @@ Public Class HelpProvider : Implements IHelpProvider
             Return
         End If
 
-        Dim hFilenm = helpFile
+        Dim helpPath = helpFile
         ' A path not found as given is tried again relative to this assembly's folder. If the
         ' path is rooted, Path.Combine returns it unchanged.
-        If Not File.Exists(hFilenm) Then
-            hFilenm = Path.Combine(Path.GetDirectoryName(Me.GetType.Assembly.Location), hFilenm)
-            If Not File.Exists(hFilenm) Then
+        If Not File.Exists(helpPath) Then
+            helpPath = Path.Combine(Path.GetDirectoryName(Me.GetType.Assembly.Location), helpPath)
+            If Not File.Exists(helpPath) Then
                 CustomMessage.ShowMessage("Help is not available.", "Help", MessageBoxIcon.Information, MessageBoxButtons.OK, MessageBoxDefaultButton.Button1)
                 Return
             End If
         End If
 
-        System.Windows.Forms.Help.ShowHelp(control, hFilenm, navigationKey)
+        System.Windows.Forms.Help.ShowHelp(control, helpPath, navigationKey)
 
     End Sub
 
