@@ -83,7 +83,7 @@ Public Class BuildNLMastDescription
         Dim strDescription As String
         Dim strCost As String
         Dim strAccount As String
-        Dim i As Integer
+        Dim openBrace As Integer
         Dim strCode As String
         Dim bTrim As Boolean
         Dim strNewDescription As String
@@ -111,17 +111,17 @@ Public Class BuildNLMastDescription
             ' Each pass replaces the first field and every identical copy of it. The loop ends
             ' once no "{" is left.
             Do
-                i = strDescription.IndexOf("{")
-                Dim j As Integer = strDescription.IndexOf("}")
-                If (i = -1) Then Exit Do
+                openBrace = strDescription.IndexOf("{")
+                Dim closeBrace As Integer = strDescription.IndexOf("}")
+                If (openBrace = -1) Then Exit Do
                 bTrim = False
                 bNoLength = False
-                If (j = 0) Then
+                If (closeBrace = 0) Then
                     Throw New Exception("Formula error found in BuildNLMastDescription ")
                 End If
 
                 ' The field runs from the first "{" to the first "}", braces included.
-                Dim strField As String = strDescription.Substring(i, j - i + 1)
+                Dim strField As String = strDescription.Substring(openBrace, closeBrace - openBrace + 1)
                 Dim strLength As String
                 strCode = strField.Substring(1, 1)
                 ' If descr needs tailing blanks removed flag needs to be set
