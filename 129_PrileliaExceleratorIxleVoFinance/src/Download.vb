@@ -17,13 +17,13 @@ Public Class Download
         'just the batch number.
 
         'Hence we do not bind to the list of objects but rather the actual batch number list.
-        Dim BatchNumber As New List(Of String)
+        Dim batchNumbers As New List(Of String)
 
         For Each thisFinancialBatchDTO In FinanceBatchList
-            BatchNumber.Add(thisFinancialBatchDTO.BatchNo)
+            batchNumbers.Add(thisFinancialBatchDTO.BatchNo)
         Next
 
-        cmbBatchList.DataSource = BatchNumber
+        cmbBatchList.DataSource = batchNumbers
     End Sub
 
 #End Region
