@@ -897,7 +897,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
         {
             try
             {
-                tempDouble = (double)(double)Conversions.ToDecimal(stringValue);
+                tempDouble = (double)Conversions.ToDecimal(stringValue);
             }
             catch (InvalidCastException)
             {
@@ -1684,9 +1684,9 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
     private object IsArrayElem(Type listItemType)
     {
         var result = false;
-        foreach (var getInterface1 in listItemType.GetInterfaces()
-                     .Where(getInterface1 =>
-                         (getInterface1.FullName ?? "") == (typeof(IArrayElement).FullName ?? "")))
+        foreach (var implementedInterface in listItemType.GetInterfaces()
+                     .Where(implementedInterface =>
+                         (implementedInterface.FullName ?? "") == (typeof(IArrayElement).FullName ?? "")))
             result = true;
         return result;
     }
@@ -2073,10 +2073,10 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
         {
             List<(int, string)> ret = new();
 
-            foreach (var aa in r)
+            foreach (var rowValue in r)
             {
-                if (aa.Item2 != null && !string.IsNullOrWhiteSpace(Conversions.ToString(aa.Item2)))
-                    ret.Add((aa.Item1, aa.Item2.ToString()));
+                if (rowValue.Item2 != null && !string.IsNullOrWhiteSpace(Conversions.ToString(rowValue.Item2)))
+                    ret.Add((rowValue.Item1, rowValue.Item2.ToString()));
             }
 
             return ret;

@@ -663,11 +663,11 @@ namespace Prilelia.Excelerator.Excel
         {
           var xlSheetName = CheckSheetName();
           // Spaces replace the stored "!" and are then trimmed, so "!$A$1" becomes "=Inv!$A$1".
-          string rS = "=" + CurrentWorksheet().Name + "!" + Strings.Trim(rd.ReferTo.Replace("!", " "));
-          string rN = xlSheetName + "__" + rd.Name;
+          string refersTo = "=" + CurrentWorksheet().Name + "!" + Strings.Trim(rd.ReferTo.Replace("!", " "));
+          string rangeName = xlSheetName + "__" + rd.Name;
           try
           {
-            CurrentApplication.ActiveWorkbook.Names.Add(rN, rS);
+            CurrentApplication.ActiveWorkbook.Names.Add(rangeName, refersTo);
           }
           catch (Exception)
           {
@@ -675,13 +675,13 @@ namespace Prilelia.Excelerator.Excel
             {
               // The retry repeats the same Add unchanged. If both attempts fail, the name is left
               // missing and the Range lookup below throws out of the method.
-              CurrentApplication.ActiveWorkbook.Names.Add(rN, rS);
+              CurrentApplication.ActiveWorkbook.Names.Add(rangeName, refersTo);
             }
             catch (Exception)
             {
             }
           }
-          Range rng = CurrentWorksheet().Range[rN];
+          Range rng = CurrentWorksheet().Range[rangeName];
           FormatCondition fc = null;
           try
           {
@@ -727,18 +727,18 @@ namespace Prilelia.Excelerator.Excel
           if (!(rd.RangeColour == -4142d))
           {
             {
-              Border withBlock = rng.Borders[XlBordersIndex.xlInsideHorizontal];
-              withBlock.Weight = XlBorderWeight.xlThin;
-              withBlock.LineStyle = XlLineStyle.xlContinuous;
-              Border withBlock1 = rng.Borders[XlBordersIndex.xlEdgeRight];
-              withBlock1.Weight = XlBorderWeight.xlThin;
-              withBlock1.LineStyle = XlLineStyle.xlContinuous;
-              Border withBlock2 = rng.Borders[XlBordersIndex.xlEdgeLeft];
-              withBlock2.Weight = XlBorderWeight.xlThin;
-              withBlock2.LineStyle = XlLineStyle.xlContinuous;
-              Border withBlock3 = rng.Borders[XlBordersIndex.xlEdgeBottom];
-              withBlock3.Weight = XlBorderWeight.xlThin;
-              withBlock3.LineStyle = XlLineStyle.xlContinuous;
+              Border insideHorizontalBorder = rng.Borders[XlBordersIndex.xlInsideHorizontal];
+              insideHorizontalBorder.Weight = XlBorderWeight.xlThin;
+              insideHorizontalBorder.LineStyle = XlLineStyle.xlContinuous;
+              Border rightBorder = rng.Borders[XlBordersIndex.xlEdgeRight];
+              rightBorder.Weight = XlBorderWeight.xlThin;
+              rightBorder.LineStyle = XlLineStyle.xlContinuous;
+              Border leftBorder = rng.Borders[XlBordersIndex.xlEdgeLeft];
+              leftBorder.Weight = XlBorderWeight.xlThin;
+              leftBorder.LineStyle = XlLineStyle.xlContinuous;
+              Border bottomBorder = rng.Borders[XlBordersIndex.xlEdgeBottom];
+              bottomBorder.Weight = XlBorderWeight.xlThin;
+              bottomBorder.LineStyle = XlLineStyle.xlContinuous;
             }
           }
         }
@@ -899,24 +899,24 @@ namespace Prilelia.Excelerator.Excel
             }
         }
       }
-      string description2 = excelRangeMetaData.Description;
+      string description = excelRangeMetaData.Description;
       // Only the first matching branch applies, and input-only validation (tooltip-only) is used
       // when no type rule fits. A string Length of 0 means unlimited, so no length rule is added.
       if (extendedAttributes.AddValidation & excelRangeMetaData.PropertyType == PropertyType.String & excelRangeMetaData.Length != 0)
       {
-        AddValidation(rngSelected.Validation, XlDVType.xlValidateTextLength, XlFormatConditionOperator.xlLessEqual, excelRangeMetaData.Length, $"{description2} cannot have more than {excelRangeMetaData.Length}", "Input data error");
+        AddValidation(rngSelected.Validation, XlDVType.xlValidateTextLength, XlFormatConditionOperator.xlLessEqual, excelRangeMetaData.Length, $"{description} cannot have more than {excelRangeMetaData.Length}", "Input data error");
       }
       else if (extendedAttributes.AddValidation & excelRangeMetaData.PropertyType == PropertyType.Double)
       {
-        AddValidation(rngSelected.Validation, XlDVType.xlValidateDecimal, XlFormatConditionOperator.xlGreater, "-9999999999", $"{description2} can only have numbers entered", "Input data error");
+        AddValidation(rngSelected.Validation, XlDVType.xlValidateDecimal, XlFormatConditionOperator.xlGreater, "-9999999999", $"{description} can only have numbers entered", "Input data error");
       }
       else if (extendedAttributes.AddValidation & excelRangeMetaData.PropertyType == PropertyType.Integer)
       {
-        AddValidation(rngSelected.Validation, XlDVType.xlValidateWholeNumber, XlFormatConditionOperator.xlGreater, "-9999999999", $"{description2} can only have integers entered", "Input data error");
+        AddValidation(rngSelected.Validation, XlDVType.xlValidateWholeNumber, XlFormatConditionOperator.xlGreater, "-9999999999", $"{description} can only have integers entered", "Input data error");
       }
       else if (extendedAttributes.AddValidation & excelRangeMetaData.PropertyType == PropertyType.Date)
       {
-        AddValidation(rngSelected.Validation, XlDVType.xlValidateDate, XlFormatConditionOperator.xlGreater, "1900-01-01", $"{description2} can only have dates entered", "Input data error");
+        AddValidation(rngSelected.Validation, XlDVType.xlValidateDate, XlFormatConditionOperator.xlGreater, "1900-01-01", $"{description} can only have dates entered", "Input data error");
       }
       else
       {
@@ -990,9 +990,9 @@ namespace Prilelia.Excelerator.Excel
     private void FormatRange(Range rangeArea, ExcelMetaDataField excelMetaDataField, ExtendedRangeAttributesDTO extendedAttributes, ref bool addColumnHeadings, ref bool addHeaderLabels)
     {
       Range rngTemp;
-      Border withBlock;
-      Border withBlock1;
-      Border withBlock2;
+      Border insideHorizontalBorder;
+      Border rightBorder;
+      Border leftBorder;
       string strConditional;
       object rangeAreaConditional;
 
@@ -1031,15 +1031,15 @@ namespace Prilelia.Excelerator.Excel
           {
             try
             {
-              withBlock = rangeArea.Borders[XlBordersIndex.xlInsideHorizontal];
-              withBlock.Weight = XlBorderWeight.xlThin;
-              withBlock.LineStyle = XlLineStyle.xlContinuous;
-              withBlock1 = rangeArea.Borders[XlBordersIndex.xlEdgeRight];
-              withBlock1.Weight = XlBorderWeight.xlThin;
-              withBlock1.LineStyle = XlLineStyle.xlContinuous;
-              withBlock2 = rangeArea.Borders[XlBordersIndex.xlEdgeLeft];
-              withBlock2.Weight = XlBorderWeight.xlThin;
-              withBlock2.LineStyle = XlLineStyle.xlContinuous;
+              insideHorizontalBorder = rangeArea.Borders[XlBordersIndex.xlInsideHorizontal];
+              insideHorizontalBorder.Weight = XlBorderWeight.xlThin;
+              insideHorizontalBorder.LineStyle = XlLineStyle.xlContinuous;
+              rightBorder = rangeArea.Borders[XlBordersIndex.xlEdgeRight];
+              rightBorder.Weight = XlBorderWeight.xlThin;
+              rightBorder.LineStyle = XlLineStyle.xlContinuous;
+              leftBorder = rangeArea.Borders[XlBordersIndex.xlEdgeLeft];
+              leftBorder.Weight = XlBorderWeight.xlThin;
+              leftBorder.LineStyle = XlLineStyle.xlContinuous;
             }
             catch (Exception)
             {
@@ -1082,9 +1082,9 @@ namespace Prilelia.Excelerator.Excel
         if (extendedAttributes.AddLineAtBottomOfRange)
         {
           {
-            Border withBlock3 = rangeArea.Borders[XlBordersIndex.xlEdgeBottom];
-            withBlock3.LineStyle = XlLineStyle.xlContinuous;
-            withBlock3.Weight = XlBorderWeight.xlThin;
+            Border bottomBorder = rangeArea.Borders[XlBordersIndex.xlEdgeBottom];
+            bottomBorder.LineStyle = XlLineStyle.xlContinuous;
+            bottomBorder.Weight = XlBorderWeight.xlThin;
           }
         }
       }
@@ -1168,21 +1168,21 @@ namespace Prilelia.Excelerator.Excel
       try
       {
         {
-          Border withBlock = rngSelected.Borders[XlBordersIndex.xlInsideHorizontal];
-          withBlock.Weight = XlBorderWeight.xlHairline;
-          withBlock.LineStyle = XlLineStyle.xlLineStyleNone;
-          Border withBlock1 = rngSelected.Borders[XlBordersIndex.xlEdgeRight];
-          withBlock1.Weight = XlBorderWeight.xlHairline;
-          withBlock1.LineStyle = XlLineStyle.xlLineStyleNone;
-          Border withBlock2 = rngSelected.Borders[XlBordersIndex.xlEdgeLeft];
-          withBlock2.Weight = XlBorderWeight.xlHairline;
-          withBlock2.LineStyle = XlLineStyle.xlLineStyleNone;
-          Border withBlock3 = rngSelected.Borders[XlBordersIndex.xlEdgeBottom];
-          withBlock3.Weight = XlBorderWeight.xlHairline;
-          withBlock3.LineStyle = XlLineStyle.xlLineStyleNone;
-          Border withBlock4 = rngSelected.Borders[XlBordersIndex.xlEdgeTop];
-          withBlock4.Weight = XlBorderWeight.xlHairline;
-          withBlock4.LineStyle = XlLineStyle.xlLineStyleNone;
+          Border insideHorizontalBorder = rngSelected.Borders[XlBordersIndex.xlInsideHorizontal];
+          insideHorizontalBorder.Weight = XlBorderWeight.xlHairline;
+          insideHorizontalBorder.LineStyle = XlLineStyle.xlLineStyleNone;
+          Border rightBorder = rngSelected.Borders[XlBordersIndex.xlEdgeRight];
+          rightBorder.Weight = XlBorderWeight.xlHairline;
+          rightBorder.LineStyle = XlLineStyle.xlLineStyleNone;
+          Border leftBorder = rngSelected.Borders[XlBordersIndex.xlEdgeLeft];
+          leftBorder.Weight = XlBorderWeight.xlHairline;
+          leftBorder.LineStyle = XlLineStyle.xlLineStyleNone;
+          Border bottomBorder = rngSelected.Borders[XlBordersIndex.xlEdgeBottom];
+          bottomBorder.Weight = XlBorderWeight.xlHairline;
+          bottomBorder.LineStyle = XlLineStyle.xlLineStyleNone;
+          Border topBorder = rngSelected.Borders[XlBordersIndex.xlEdgeTop];
+          topBorder.Weight = XlBorderWeight.xlHairline;
+          topBorder.LineStyle = XlLineStyle.xlLineStyleNone;
           rngSelected.Interior.ColorIndex = Constants.xlNone;
         }
       }
@@ -1234,18 +1234,18 @@ namespace Prilelia.Excelerator.Excel
       if (extendedAttributes.AddHeadingsBorder)
       {
         {
-          Border withBlock = rng.Borders[XlBordersIndex.xlEdgeBottom];
-          withBlock.LineStyle = XlLineStyle.xlDouble;
-          withBlock.Weight = XlBorderWeight.xlThick;
-          Border withBlock1 = rng.Borders[XlBordersIndex.xlEdgeRight];
-          withBlock1.LineStyle = XlLineStyle.xlContinuous;
-          withBlock1.Weight = XlBorderWeight.xlThin;
-          Border withBlock2 = rng.Borders[XlBordersIndex.xlEdgeLeft];
-          withBlock2.LineStyle = XlLineStyle.xlContinuous;
-          withBlock2.Weight = XlBorderWeight.xlThin;
-          Border withBlock3 = rng.Borders[XlBordersIndex.xlEdgeTop];
-          withBlock3.LineStyle = XlLineStyle.xlContinuous;
-          withBlock3.Weight = XlBorderWeight.xlThin;
+          Border bottomBorder = rng.Borders[XlBordersIndex.xlEdgeBottom];
+          bottomBorder.LineStyle = XlLineStyle.xlDouble;
+          bottomBorder.Weight = XlBorderWeight.xlThick;
+          Border rightBorder = rng.Borders[XlBordersIndex.xlEdgeRight];
+          rightBorder.LineStyle = XlLineStyle.xlContinuous;
+          rightBorder.Weight = XlBorderWeight.xlThin;
+          Border leftBorder = rng.Borders[XlBordersIndex.xlEdgeLeft];
+          leftBorder.LineStyle = XlLineStyle.xlContinuous;
+          leftBorder.Weight = XlBorderWeight.xlThin;
+          Border topBorder = rng.Borders[XlBordersIndex.xlEdgeTop];
+          topBorder.LineStyle = XlLineStyle.xlContinuous;
+          topBorder.Weight = XlBorderWeight.xlThin;
         }
       }
       if (extendedAttributes.WrapHeaderText)
@@ -1501,11 +1501,11 @@ namespace Prilelia.Excelerator.Excel
       {
         beforeWorksheet = (from w in ActiveWrkBook.Sheets.OfType<Worksheet>() where (w.Name ?? "") == (afterWorksheet ?? "") select w).FirstOrDefault();
       }
-      foreach (Worksheet wksht in ActiveWrkBook.Worksheets)
+      foreach (Worksheet worksheet in ActiveWrkBook.Worksheets)
       {
-        if (wksht.Name == worksheetName)
+        if (worksheet.Name == worksheetName)
         {
-          newWorksheet = wksht;
+          newWorksheet = worksheet;
           break;
         }
       }

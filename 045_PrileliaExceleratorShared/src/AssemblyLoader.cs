@@ -83,19 +83,19 @@ namespace Prilelia.Excelerator.Shared
   Type factoryType = null;
             try
             {
-                var a = Assembly.LoadFrom(assemblyPath);
+                var loadedAssembly = Assembly.LoadFrom(assemblyPath);
 
 
                 // An explicit type name is looked up directly; otherwise the first type named
                 // ExceleratorFactory is used, in any namespace.
                 if (!string.IsNullOrWhiteSpace(assemblyType))
                 {
-                    factoryType = a.GetType(assemblyType);
+                    factoryType = loadedAssembly.GetType(assemblyType);
                 }
                 else
                 {
                     //Find Excelerator class
-                    foreach (Type t in a.GetTypes())
+                    foreach (Type t in loadedAssembly.GetTypes())
                     {
                         if (t.Name == "ExceleratorFactory")
                         {
@@ -122,14 +122,14 @@ namespace Prilelia.Excelerator.Shared
             try
             {
                 //get Activator object
-                IExceleratorFactory o = (IExceleratorFactory)Activator.CreateInstance(factoryType);
+                IExceleratorFactory factory = (IExceleratorFactory)Activator.CreateInstance(factoryType);
 
                 // Subscribers see the factory before it builds the object, so they can prepare it
                 // first.
-                BeforeCreateFactory?.Invoke(o);
+                BeforeCreateFactory?.Invoke(factory);
 
                 //Create the ExceleratorObject object
-                xbase = o.CreateExcelerator(_excelAutofacScope);
+                xbase = factory.CreateExcelerator(_excelAutofacScope);
                 if (xbase == null)
                 {
                     throw new ExceleratorException("Excelerator object not created");

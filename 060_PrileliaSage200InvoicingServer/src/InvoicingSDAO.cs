@@ -48,13 +48,13 @@ namespace Prilelia.Sage200.Invoicing.Server
         /// </summary>
         private void AddFilters(Filters filters)
         {
-            var filter1 = new Filter("SOPInvoiceCreditTypeID", SOPInvoiceCreditTypeEnum.EnumSOPInvoiceCreditTypeInvoice);
-            var filter2 = new Filter("SOPInvoiceCreditTypeID", SOPInvoiceCreditTypeEnum.EnumSOPInvoiceCreditTypeCreditNote);
-            var filters2 = new Filters();
-            filters2.Add(filter1);
-            filters2.Add(filter2);
-            filters2.LogicalOperator = LogicalOperator.Or;
-            filters.Add(filters2);
+            var invoiceFilter = new Filter("SOPInvoiceCreditTypeID", SOPInvoiceCreditTypeEnum.EnumSOPInvoiceCreditTypeInvoice);
+            var creditNoteFilter = new Filter("SOPInvoiceCreditTypeID", SOPInvoiceCreditTypeEnum.EnumSOPInvoiceCreditTypeCreditNote);
+            var invoiceOrCreditNoteFilters = new Filters();
+            invoiceOrCreditNoteFilters.Add(invoiceFilter);
+            invoiceOrCreditNoteFilters.Add(creditNoteFilter);
+            invoiceOrCreditNoteFilters.LogicalOperator = LogicalOperator.Or;
+            filters.Add(invoiceOrCreditNoteFilters);
         }
 
         private InvoiceDTO GetInvoiceDetails(string documentNo, string documentType, BrowseGetDataArgs dataArgs)

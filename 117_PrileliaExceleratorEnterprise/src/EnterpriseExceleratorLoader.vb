@@ -204,8 +204,7 @@ Public Class EnterpriseExceleratorLoader
 	End Sub
 
 	Private Sub MapApplicationWithExceleratorModuleDef()
-		For Each m In ModuleDefinitionList.Select(Function(item) CType(item, ExtendedExceleratorModuleDef)).
-			Select(Function(item2) DirectCast(item2, ExtendedExceleratorModuleDef))
+		For Each m In ModuleDefinitionList.Select(Function(item) CType(item, ExtendedExceleratorModuleDef))
 			Dim moduleDef = m
 			If (moduleDef Is Nothing) Then
 				Throw New Exception("Expected ExtendedExceleratorModuleDef error")
@@ -215,7 +214,7 @@ Public Class EnterpriseExceleratorLoader
 			' ExtendedOptionsConfigurationProvider.
 			moduleDef.IsAuthenticated = False
 			'First clear the user from the authentication dao, then set to true when we get new user details..
-			For Each application In AuthenticationProvider.Applications.Where(Function(application1) moduleDef.ApplicationName = application1.Name)
+			For Each application In AuthenticationProvider.Applications.Where(Function(candidate) moduleDef.ApplicationName = candidate.Name)
 				Dim application2 = application
 				Dim applicationModuleDef = moduleDef
 				' The handler is attached before CreateObjectLogException so that the factory
@@ -247,8 +246,8 @@ Public Class EnterpriseExceleratorLoader
 					' descriptions on every login. It does not carry over values from a
 					' previous session.
 					application.ApplicationOptions = New ApplicationOptions()
-					For Each option1 In CObj(applicationModuleDef.ExObject).GetOptions()
-						application.ApplicationOptions.Add(New ApplicationOption() With {.Key = option1.Key, .Description = option1.Description})
+					For Each moduleOption In CObj(applicationModuleDef.ExObject).GetOptions()
+						application.ApplicationOptions.Add(New ApplicationOption() With {.Key = moduleOption.Key, .Description = moduleOption.Description})
 					Next
 				End If
 				applicationModuleDef = Nothing
@@ -260,10 +259,10 @@ Public Class EnterpriseExceleratorLoader
 		Dim applications = AuthenticationProvider.GetOptionSettings(AuthenticationProvider.Applications)
 		For Each application In applications
 			'First check we have options for this application!
-			Dim app1 = application
-			If app1.ApplicationOptions IsNot Nothing Then
-				For Each detail In AuthenticationProvider.Applications.Where(Function(detail1) detail1.Name = app1.Name)
-					detail.ApplicationOptions = app1.ApplicationOptions
+			Dim serverApplication = application
+			If serverApplication.ApplicationOptions IsNot Nothing Then
+				For Each detail In AuthenticationProvider.Applications.Where(Function(candidate) candidate.Name = serverApplication.Name)
+					detail.ApplicationOptions = serverApplication.ApplicationOptions
 				Next
 			End If
 		Next
@@ -317,8 +316,8 @@ Public Class EnterpriseExceleratorLoader
 		End If
 	End Sub
 	Private Sub InternalChangePassword()
-		Dim c = New ChangePasswordForm()
-		If c.ShowChangePassword() AndAlso AuthenticationProvider.ChangePassword(c.OldPassword, c.NewPassword) Then
+		Dim passwordForm = New ChangePasswordForm()
+		If passwordForm.ShowChangePassword() AndAlso AuthenticationProvider.ChangePassword(passwordForm.OldPassword, passwordForm.NewPassword) Then
 			CustomMessage.ShowMessage("Password changed successful.", "Password changed...", System.Windows.Forms.MessageBoxIcon.Asterisk,
 				System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxDefaultButton.Button1)
 		End If
@@ -373,7 +372,7 @@ Public Class EnterpriseExceleratorLoader
 
 		Dim openTemplateForm = New OpenTemplateForm()
 		For Each applicationDetail In AuthenticationProvider.Applications.Where(
-			Function(applicationDetail1) Not applicationDetail1.ApplicationTemplate.UseServerTemplate)
+			Function(candidate) Not candidate.ApplicationTemplate.UseServerTemplate)
 			Dim appOptions = OptionConfigurationUtility.GetApplicationOptions(applicationDetail.Name)
 			' With a blank template path, the application keeps whatever template list it
 			' already had.
@@ -384,8 +383,8 @@ Public Class EnterpriseExceleratorLoader
 			' Only the top-level files of the folder are listed, and only their names are
 			' kept. GetFiles throws if the folder does not exist.
 			For Each filePath In Directory.GetFiles(appOptions.TemplatePath.KeyValue)
-				Dim f = New FileInfo(filePath)
-				applicationDetail.ApplicationTemplate.Templates.Add(New TemplateDTO() With {.FileName = f.Name})
+				Dim templateFile = New FileInfo(filePath)
+				applicationDetail.ApplicationTemplate.Templates.Add(New TemplateDTO() With {.FileName = templateFile.Name})
 			Next
 		Next
 		openTemplateForm.ShowForm(AuthenticationProvider.Applications)
@@ -400,11 +399,10 @@ Public Class EnterpriseExceleratorLoader
 		Get
 			' Users cannot toggle modules themselves. Visibility follows login state through
 			' SetApplicationUIVisibility.
-			Dim m = New ModuleVisibilityToggler(ModuleDefinitionList) With
+			Return New ModuleVisibilityToggler(ModuleDefinitionList) With
 			{
 				.CanToggle = False
 			}
-			Return m
 		End Get
 	End Property
 

@@ -89,14 +89,14 @@ Public Class PostedJournalsDownloadVM
     Private _listTransactionsCommand As IPrileliaCommand
     Private _listTransByGroupCommand As ICommand
 
-    Private _reverseSign1 As Boolean
+    Private _reverseSign As Boolean
 
     Public Property ReverseSign As Boolean
         Get
-            Return _reverseSign1
+            Return _reverseSign
         End Get
         Set(value As Boolean)
-            SetPropertyValue(value, _reverseSign1, NameOf(ReverseSign))
+            SetPropertyValue(value, _reverseSign, NameOf(ReverseSign))
         End Set
     End Property
 
@@ -138,10 +138,10 @@ Public Class PostedJournalsDownloadVM
         If ErrorMessage <> String.Empty Then
 
             Dim er As New ValidationResult(False, ErrorMessage)
-            Dim er2() As ValidationResult = {er}
+            Dim errorResults() As ValidationResult = {er}
             ' Both messages are filed under "JournalNo", including the one caused by the
             ' transaction group.
-            Me.AdjustStatusList("JournalNo", er2)
+            Me.AdjustStatusList("JournalNo", errorResults)
         End If
 
 

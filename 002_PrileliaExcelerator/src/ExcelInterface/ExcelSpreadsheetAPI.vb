@@ -435,8 +435,8 @@ Partial Public Class ExcelSpreadsheetAPI
         ' relative to the offset (in dSheetNames)
         For Each exRngStatus In RangeGroupStatus.StatusList
             Dim meXL = ExcelMetaData.Item(exRngStatus.PropertyName.FullName)
-            Dim exCELLrange As Excel.Range = copyNewSheet.Range(dSheetNames(meXL.RangeName))
-            CurrentApplication.Names.Add(RangeNames.FullRangeName(meXL), exCELLrange)
+            Dim cellRange As Excel.Range = copyNewSheet.Range(dSheetNames(meXL.RangeName))
+            CurrentApplication.Names.Add(RangeNames.FullRangeName(meXL), cellRange)
         Next
 
 
@@ -454,7 +454,7 @@ Partial Public Class ExcelSpreadsheetAPI
 
         For Each currrange As Excel.Name In CurrentApplication.Names.Cast(Of Excel.Name)().ToList()
             On Error Resume Next
-            Dim tempBool = currrange.RefersToRange
+            Dim referredRange = currrange.RefersToRange
             Dim rangeNeedsDeletion As Boolean = False
             For Each meXL As ExcelMetaDataField In ExcelMetaData
                 Dim excelSheetName As String = ExcelRangeNames.RangeNameMultiTab(sheetName, meXL.RangeName)

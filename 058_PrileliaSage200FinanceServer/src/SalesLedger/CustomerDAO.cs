@@ -164,11 +164,10 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
         public List<CustomerBrowseDTO> GetCustomers(bool activeStatus)
         {
             
-            var rubbish = GetViews(activeStatus).Cast<CustomerView>().Select(view =>
+            return GetViews(activeStatus).Cast<CustomerView>().Select(view =>
                 {
                     return CreateCustomerFromSageCustomer(view);
                 }).ToList();
-            return rubbish;
         }
 
         /// <summary>
@@ -338,33 +337,33 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
             {
                 // The default contact comes from a separate view filtered to this customer's
                 // account and its default role, which costs one query per customer row.
-                var defaultv = new PersistentSLCustomerContactDefaultsVws();
-                defaultv.Query.Filters.Add(new Sage.ObjectStore.Filter("SLCustomerAccount", Sage.Common.Data.FilterOperator.Equal, customer.SLCustomerAccount));
-                defaultv.Query.Filters.Add(new Sage.ObjectStore.Filter("IsDefaultRole", Sage.Common.Data.FilterOperator.Equal, 1));
+                var defaultContacts = new PersistentSLCustomerContactDefaultsVws();
+                defaultContacts.Query.Filters.Add(new Sage.ObjectStore.Filter("SLCustomerAccount", Sage.Common.Data.FilterOperator.Equal, customer.SLCustomerAccount));
+                defaultContacts.Query.Filters.Add(new Sage.ObjectStore.Filter("IsDefaultRole", Sage.Common.Data.FilterOperator.Equal, 1));
                 // The first matching default-role row is used; when no such row exists the
                 // contact columns are left null.
-                var PersistentSLCustomerContactDefaultsVw = defaultv.First;
-                if (offsets.ContactTelephone >= 0) responseObj[offsets.ContactTelephone] = PersistentSLCustomerContactDefaultsVw?.DefaultTelephone;
-                if (offsets.ContactEmailAddress >= 0) responseObj[offsets.ContactEmailAddress] = PersistentSLCustomerContactDefaultsVw?.DefaultEmail;
-                if (offsets.ContactName >= 0) responseObj[offsets.ContactName] = PersistentSLCustomerContactDefaultsVw?.Contact;
+                var defaultContact = defaultContacts.First;
+                if (offsets.ContactTelephone >= 0) responseObj[offsets.ContactTelephone] = defaultContact?.DefaultTelephone;
+                if (offsets.ContactEmailAddress >= 0) responseObj[offsets.ContactEmailAddress] = defaultContact?.DefaultEmail;
+                if (offsets.ContactName >= 0) responseObj[offsets.ContactName] = defaultContact?.Contact;
 
 
 
                 // Name parts are held on the contact record rather than the defaults view, so that
                 // record is fetched only when a name part is requested, and disposed straight
                 // after.
-                if (PersistentSLCustomerContactDefaultsVw != null && (offsets.ContactFirstName >= 0 || offsets.ContactMiddleName >= 0 || offsets.ContactLastName >= 0))
+                if (defaultContact != null && (offsets.ContactFirstName >= 0 || offsets.ContactMiddleName >= 0 || offsets.ContactLastName >= 0))
                 {
-                    var con = CustomerContactFactory.Factory.Fetch(PersistentSLCustomerContactDefaultsVw.SLCustomerContact);
-                    if (offsets.ContactFirstName >= 0) responseObj[offsets.ContactFirstName] = con.FirstName;
-                    if (offsets.ContactMiddleName >= 0) responseObj[offsets.ContactMiddleName] = con.MiddleName;
-                    if (offsets.ContactLastName >= 0) responseObj[offsets.ContactLastName] = con.LastName;
-                    con.Dispose();
+                    var contact = CustomerContactFactory.Factory.Fetch(defaultContact.SLCustomerContact);
+                    if (offsets.ContactFirstName >= 0) responseObj[offsets.ContactFirstName] = contact.FirstName;
+                    if (offsets.ContactMiddleName >= 0) responseObj[offsets.ContactMiddleName] = contact.MiddleName;
+                    if (offsets.ContactLastName >= 0) responseObj[offsets.ContactLastName] = contact.LastName;
+                    contact.Dispose();
                 }
 
 
-                PersistentSLCustomerContactDefaultsVw?.Dispose();
-                defaultv.Dispose();
+                defaultContact?.Dispose();
+                defaultContacts.Dispose();
 
             }
             //Contact1.FirstName
@@ -447,8 +446,8 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
             {
                 return _baseCurrencySymbol;
             }
-            var currencies = FinancialCurrencyFactory.Factory.GetBaseCurrency();
-            _baseCurrencySymbol = currencies.Symbol;
+            var baseCurrency = FinancialCurrencyFactory.Factory.GetBaseCurrency();
+            _baseCurrencySymbol = baseCurrency.Symbol;
             return _baseCurrencySymbol;
 
         }
@@ -458,7 +457,7 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
             // An exchange rate of 1 is used for customers that trade in the base currency.
             const int exchangeRate = 1;
 
-            var cbD = new CustomerBrowseDTO()
+            var dto = new CustomerBrowseDTO()
             {
                 AccountName = sageCustomer.CustomerAccountName,
                 AccountReference = sageCustomer.CustomerAccountNumber,
@@ -487,42 +486,42 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
                 currencyConverter.Reset();
                 currencyConverter.UserExchangeRateType = sageCustomer.Customer.TradingAccount.ExchangeRateType;
                 currencyConverter.CurrencyFrom = financialCurrency;
-                cbD.ExchangeRate = decimal.Round(currencyConverter.CalculateCurrencyRates().ExchangeRate, 6);
+                dto.ExchangeRate = decimal.Round(currencyConverter.CalculateCurrencyRates().ExchangeRate, 6);
             }
             else
             {
-                cbD.ExchangeRate = exchangeRate;
+                dto.ExchangeRate = exchangeRate;
             }
-            cbD.DefaultNominalCodeDTO.AccountReference = sageCustomer.DefaultNominalAccountNumber;
-            cbD.DefaultNominalCodeDTO.CostCentre = sageCustomer.DefaultNominalCostCentre;
-            cbD.DefaultNominalCodeDTO.Department = sageCustomer.DefaultNominalDepartment;
+            dto.DefaultNominalCodeDTO.AccountReference = sageCustomer.DefaultNominalAccountNumber;
+            dto.DefaultNominalCodeDTO.CostCentre = sageCustomer.DefaultNominalCostCentre;
+            dto.DefaultNominalCodeDTO.Department = sageCustomer.DefaultNominalDepartment;
             // Available credit is the limit minus the balance and can go below zero; for example,
             // a limit of 5000 and a balance of 6200 give -1200.
-            cbD.AvailableCredit = sageCustomer.CreditLimit - sageCustomer.AccountBalance;
-            cbD.Telephone = sageCustomer.ContactTelephone;
-            cbD.Postcode = sageCustomer.PostCode;
-            cbD.AnalysisCode1 = sageCustomer.AnalysisCode1;
-            cbD.AnalysisCode2 = sageCustomer.AnalysisCode2;
-            cbD.AnalysisCode3 = sageCustomer.AnalysisCode3;
-            cbD.AnalysisCode4 = sageCustomer.AnalysisCode4;
-            cbD.AnalysisCode5 = sageCustomer.AnalysisCode5;
-            cbD.AnalysisCode6 = sageCustomer.AnalysisCode6;
-            cbD.AnalysisCode7 = sageCustomer.AnalysisCode7;
-            cbD.AnalysisCode8 = sageCustomer.AnalysisCode8;
-            cbD.AnalysisCode9 = sageCustomer.AnalysisCode9;
-            cbD.AnalysisCode10 = sageCustomer.AnalysisCode10;
-            cbD.AnalysisCode11 = sageCustomer.AnalysisCode11;
-            cbD.AnalysisCode12 = sageCustomer.AnalysisCode12;
-            cbD.AnalysisCode13 = sageCustomer.AnalysisCode13;
-            cbD.AnalysisCode14 = sageCustomer.AnalysisCode14;
-            cbD.AnalysisCode15 = sageCustomer.AnalysisCode15;
-            cbD.AnalysisCode16 = sageCustomer.AnalysisCode16;
-            cbD.AnalysisCode17 = sageCustomer.AnalysisCode17;
-            cbD.AnalysisCode18 = sageCustomer.AnalysisCode18;
-            cbD.AnalysisCode19 = sageCustomer.AnalysisCode19;
-            cbD.AnalysisCode20 = sageCustomer.AnalysisCode20;
+            dto.AvailableCredit = sageCustomer.CreditLimit - sageCustomer.AccountBalance;
+            dto.Telephone = sageCustomer.ContactTelephone;
+            dto.Postcode = sageCustomer.PostCode;
+            dto.AnalysisCode1 = sageCustomer.AnalysisCode1;
+            dto.AnalysisCode2 = sageCustomer.AnalysisCode2;
+            dto.AnalysisCode3 = sageCustomer.AnalysisCode3;
+            dto.AnalysisCode4 = sageCustomer.AnalysisCode4;
+            dto.AnalysisCode5 = sageCustomer.AnalysisCode5;
+            dto.AnalysisCode6 = sageCustomer.AnalysisCode6;
+            dto.AnalysisCode7 = sageCustomer.AnalysisCode7;
+            dto.AnalysisCode8 = sageCustomer.AnalysisCode8;
+            dto.AnalysisCode9 = sageCustomer.AnalysisCode9;
+            dto.AnalysisCode10 = sageCustomer.AnalysisCode10;
+            dto.AnalysisCode11 = sageCustomer.AnalysisCode11;
+            dto.AnalysisCode12 = sageCustomer.AnalysisCode12;
+            dto.AnalysisCode13 = sageCustomer.AnalysisCode13;
+            dto.AnalysisCode14 = sageCustomer.AnalysisCode14;
+            dto.AnalysisCode15 = sageCustomer.AnalysisCode15;
+            dto.AnalysisCode16 = sageCustomer.AnalysisCode16;
+            dto.AnalysisCode17 = sageCustomer.AnalysisCode17;
+            dto.AnalysisCode18 = sageCustomer.AnalysisCode18;
+            dto.AnalysisCode19 = sageCustomer.AnalysisCode19;
+            dto.AnalysisCode20 = sageCustomer.AnalysisCode20;
 
-            return cbD;
+            return dto;
         }
 
         public CustomerDiscountGrp GetCustomerPromotions(string reference)
@@ -738,15 +737,15 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
 
         protected override void PopulateAttachment(Sage.Accounting.TradeLedger.Trader trader, TraderDTO dto)
         {
-            var customerobj = (Customer)trader;
+            var customer = (Customer)trader;
             int copiedAttach = 1;
 
             // At most the first ten attachments are copied, into Attachment1 to Attachment10 in
             // collection order; further attachments are ignored.
-            for (int index = customerobj.Attachments.Count > 10 ? 10 : customerobj.Attachments.Count; copiedAttach <= index; copiedAttach++)
+            for (int index = customer.Attachments.Count > 10 ? 10 : customer.Attachments.Count; copiedAttach <= index; copiedAttach++)
             {
                 // Grab friendly name
-                var friendlyName = customerobj.Attachments[copiedAttach - 1].Fields["FriendlyName"].GetString();
+                var friendlyName = customer.Attachments[copiedAttach - 1].Fields["FriendlyName"].GetString();
 
                 switch (copiedAttach)
                 {
@@ -789,24 +788,24 @@ namespace Prilelia.Sage200.Finance.Server.SalesLedger
         protected override void PopulateExtra(Sage.Accounting.TradeLedger.Trader trader, TraderDTO dto)
         {
             var customer = (Customer)trader;
-            var dtoX = (CustomerDTO)dto;
-            dtoX.UsetaxcodeasSOPdefault = customer.UseTaxCodeAsDefault;
-            dtoX.DUNSCode = customer.DUNSCode;
-            dtoX.FinanceCharges = customer.FinanceCharge.FinanceChargePercent;
+            var customerDTO = (CustomerDTO)dto;
+            customerDTO.UsetaxcodeasSOPdefault = customer.UseTaxCodeAsDefault;
+            customerDTO.DUNSCode = customer.DUNSCode;
+            customerDTO.FinanceCharges = customer.FinanceCharge.FinanceChargePercent;
             // The stored layout enum name has its StatementLayout text removed, so the value
             // returned here is the short name that FindStatementLayout accepts.
-            dtoX.StatementProduction = Enum.GetName(typeof(StatementLayoutTypeEnum), customer.CustomerStatementSettings.StatementLayoutType).Replace("StatementLayout", string.Empty);
-            dtoX.UseConsolidatingBilling = customer.CustomerDocumentTerms.UseConsolidatedBilling;
-            dtoX.InvoiceDiscount = customer.InvoiceDiscountPercent;
-            dtoX.LineDiscount = customer.LineDiscountPercent;
-            dtoX.HeadOfficeStatus = Enum.GetName(typeof(EnumHeadOfficeStatus), customer.OfficeType);
+            customerDTO.StatementProduction = Enum.GetName(typeof(StatementLayoutTypeEnum), customer.CustomerStatementSettings.StatementLayoutType).Replace("StatementLayout", string.Empty);
+            customerDTO.UseConsolidatingBilling = customer.CustomerDocumentTerms.UseConsolidatedBilling;
+            customerDTO.InvoiceDiscount = customer.InvoiceDiscountPercent;
+            customerDTO.LineDiscount = customer.LineDiscountPercent;
+            customerDTO.HeadOfficeStatus = Enum.GetName(typeof(EnumHeadOfficeStatus), customer.OfficeType);
             // Only satellite accounts get a head office reference; other office types leave that
             // field unset.
             if (customer.OfficeType == EnumHeadOfficeStatus.Satellite)
-                dtoX.AssociatedHeadOffice = customer.CustomerStatementSettings.HeadOfficeTrader.Reference;
-            dtoX.SalesInvoiceLayout = GetLayoutName(DocumentTypeEnum.SalesInvoice, customer.CustomerDocumentTerms.InvoiceDocument);
-            dtoX.SalesCreditNoteLayout = GetLayoutName(DocumentTypeEnum.SalesCreditNote, customer.CustomerDocumentTerms.CreditNoteDocument);
-            PopulatePriceing(customer, dtoX);
+                customerDTO.AssociatedHeadOffice = customer.CustomerStatementSettings.HeadOfficeTrader.Reference;
+            customerDTO.SalesInvoiceLayout = GetLayoutName(DocumentTypeEnum.SalesInvoice, customer.CustomerDocumentTerms.InvoiceDocument);
+            customerDTO.SalesCreditNoteLayout = GetLayoutName(DocumentTypeEnum.SalesCreditNote, customer.CustomerDocumentTerms.CreditNoteDocument);
+            PopulatePriceing(customer, customerDTO);
         }
 
         protected override void PopulateMemo(Sage.Accounting.TradeLedger.Trader trader, TraderDTO dto)

@@ -185,10 +185,10 @@ namespace Prilelia.Sage200.Finance.Server.Stock
                 var sview = new Sage.MMS.View.Data.Stock.StockItemsView();
                 viewFields = sview.Fields.Where(f => fieldsToRead.Contains(f.Name)).ToList();
                 var mappingDictionary = new Dictionary<Field, Func<Field, StockItemsView, Object>>();
-                foreach (var toadd in viewFields)
+                foreach (var viewField in viewFields)
                 {
-                    mappingDictionary.Add(toadd, Prilelia.Sage200.Server.Utility.ExtensionMethods.GetValueFromField);
-                    stockView.Query.Columns.Add(new Column(toadd));
+                    mappingDictionary.Add(viewField, Prilelia.Sage200.Server.Utility.ExtensionMethods.GetValueFromField);
+                    stockView.Query.Columns.Add(new Column(viewField));
                 }
             }
 
@@ -236,8 +236,8 @@ namespace Prilelia.Sage200.Finance.Server.Stock
             {
                 if (filteredCodes != null && filteredCodes.Count > 0)
                 {
-                    var f = InFilter.CreateNew("Code", InOperator.In, filteredCodes.ToArray());
-                    stockView.Query.Filters.Add(f);
+                    var inFilter = InFilter.CreateNew("Code", InOperator.In, filteredCodes.ToArray());
+                    stockView.Query.Filters.Add(inFilter);
                 }
                 else
                 {
@@ -446,10 +446,10 @@ namespace Prilelia.Sage200.Finance.Server.Stock
                 line[(usesSUref)] = stkView.StockItem.UsesSupplementaryUnit;
             }
 
-            var visref = fieldsToReturn.FindIndex(x => (x ?? "") == (Prilelia.Sage200.Finance.Server.Types.BrowseSchema.StockItemSchema.SupplementaryUnitConversionRatio ?? ""));
-            if (visref >= 0)
+            var suConversionRatioRef = fieldsToReturn.FindIndex(x => (x ?? "") == (Prilelia.Sage200.Finance.Server.Types.BrowseSchema.StockItemSchema.SupplementaryUnitConversionRatio ?? ""));
+            if (suConversionRatioRef >= 0)
             {
-                line[(visref)] = stkView.StockItem.SupplementaryUnitConversionRatio;
+                line[(suConversionRatioRef)] = stkView.StockItem.SupplementaryUnitConversionRatio;
             }
 
             var descref = fieldsToReturn.FindIndex(x => (x ?? "") == (Prilelia.Sage200.Finance.Server.Types.BrowseSchema.StockItemSchema.Description ?? ""));
@@ -574,8 +574,7 @@ namespace Prilelia.Sage200.Finance.Server.Stock
 
                 case "AutoGenerateSerialOption":
                     {
-                        var val = Utility.GetEnumText(GetAutoGenOptionEnumArg, fld.Value.ToString());
-                        return val;
+                        return Utility.GetEnumText(GetAutoGenOptionEnumArg, fld.Value.ToString());
                     }
 
                 case "StockItemStatusName":
@@ -595,8 +594,7 @@ namespace Prilelia.Sage200.Finance.Server.Stock
                         // A null shelf-life unit is treated as 0 before the lookup, whereas the
                         // other cases call ToString on the value directly.
                         var str = fld.Value != null ? fld.Value.ToString() : "0";
-                        var val = Utility.GetEnumText(GetShelfLifeEnumArg, str);
-                        return val;
+                        return Utility.GetEnumText(GetShelfLifeEnumArg, str);
                     }
 
                 case "LabelPrintingType":
@@ -939,7 +937,7 @@ namespace Prilelia.Sage200.Finance.Server.Stock
             foreach (Sage.Accounting.Stock.Views.WarehouseStockItemView view in warehouseViews)
             {
                 var stk = view.StockItem;
-                var th = new StockBrowseDTO
+                var browseItem = new StockBrowseDTO
                 {
                     Code = stk.Code,
                     Name = stk.Name,
@@ -950,7 +948,7 @@ namespace Prilelia.Sage200.Finance.Server.Stock
                     Fulfilment = stk.SOPOrderFulfilmentMethod.ToString(),
                     Status = stk.StockItemStatus.ToString()
                 };
-                toReturn.Add(th);
+                toReturn.Add(browseItem);
             }
 
             return toReturn;
@@ -977,7 +975,7 @@ namespace Prilelia.Sage200.Finance.Server.Stock
             foreach (Sage.Accounting.Stock.Views.WarehouseStockItemView view in warehouseViews)
             {
                 var stk = view.StockItem;
-                var th = new StockBrowseDTO
+                var browseItem = new StockBrowseDTO
                 {
                     Code = stk.Code,
                     Name = stk.Name,
@@ -988,7 +986,7 @@ namespace Prilelia.Sage200.Finance.Server.Stock
                     Fulfilment = stk.SOPOrderFulfilmentMethod.ToString(),
                     Status = stk.StockItemStatus.ToString()
                 };
-                toReturn.Add(th);
+                toReturn.Add(browseItem);
             }
 
             return toReturn;

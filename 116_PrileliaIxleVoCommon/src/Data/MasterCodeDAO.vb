@@ -141,8 +141,7 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
         AddRestrictions(qb)
         Dim sql As String = qb.BuildQuery(True)
         AddRestrictions(sql)
-        Dim results = MyBase.AdoTemplate.QueryWithRowMapper(Of TDTO)(CommandType.Text, sql, CreateMapper()).ToList()
-        Return results
+        Return MyBase.AdoTemplate.QueryWithRowMapper(Of TDTO)(CommandType.Text, sql, CreateMapper()).ToList()
     End Function
 
     ''' <summary>
@@ -194,8 +193,7 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
     End Function
 
     Protected Overridable Function GetChanges(masterTableDTO As TDTO) As MasterTablesUpdateResults
-        Dim changes = GetDBHelper().CreateChangedFieldsList(masterTableDTO)
-        Return changes
+        Return GetDBHelper().CreateChangedFieldsList(masterTableDTO)
     End Function
 
 
@@ -221,11 +219,11 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
 
             masterTableDTO.FieldsUpdated = 0
 
-            Dim tm As Spring.Transaction.ITransactionStatus = Nothing
+            Dim transactionStatus As Spring.Transaction.ITransactionStatus = Nothing
             ' With DoLowContention, every insert and update below runs in one transaction,
             ' committed after the loop. GetTransaction(Nothing) uses the default definition.
             If masterTableDTO.DoLowContention Then
-                tm = TransactionManager.GetTransaction(Nothing)
+                transactionStatus = TransactionManager.GetTransaction(Nothing)
             End If
 
             Try
@@ -247,8 +245,8 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
                 End If
             Next
             Catch
-                If Not tm Is Nothing Then
-                    TransactionManager.Rollback(tm)
+                If Not transactionStatus Is Nothing Then
+                    TransactionManager.Rollback(transactionStatus)
                 End If
                 Throw
             End Try
@@ -260,8 +258,8 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
                 masterTableDTO.IsSaved = True
             End If
 
-            If Not tm Is Nothing Then
-                TransactionManager.Commit(tm)
+            If Not transactionStatus Is Nothing Then
+                TransactionManager.Commit(transactionStatus)
             End If
 
         End If
@@ -279,8 +277,8 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
         If Not changedFields.ContainsKey(tableName) OrElse Not SaveThisTable(tableName, masterTableDTO) Then
             FieldsUpdated = False
         Else
-            Dim Key = changedFields(tableName).UpdateParams
-            If Key.Count > 0 Then
+            Dim updateParams = changedFields(tableName).UpdateParams
+            If updateParams.Count > 0 Then
                 Dim helper = Me.GetDBHelper()
                 helper.GenerateInsertSQL(tableName, changedFields)
                 Dim params As Spring.Data.Common.IDbParameters = helper.InsertDBParameters(tableName)
@@ -308,8 +306,8 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
         If Not changedFields.ContainsKey(tableName) OrElse Not SaveThisTable(tableName, masterTableDTO) Then
             numUpdated = 0
         Else
-            Dim Key As DBKeysParamsAndValues = changedFields(tableName)
-            If Key.UpdateParams.Count > 0 Then
+            Dim tableParams As DBKeysParamsAndValues = changedFields(tableName)
+            If tableParams.UpdateParams.Count > 0 Then
                 Dim helper = Me.GetDBHelper()
                 helper.GenerateUpdateSQL(tableName, masterTableDTO, changedFields)
                 Dim params As Spring.Data.Common.IDbParameters = helper.GetUpdateDBParameterBuilder.GetParameters()
@@ -325,7 +323,7 @@ Public MustInherit Class MasterCodeDAO(Of TDTO As {MasterRecordDTO, New}, TBrows
                 If recUpdated = 0 Then
                     Throw New UpdateException(tableName, helper.GetUpdateSQL, params)
                 Else
-                    numUpdated = Key.UpdateParams.Count
+                    numUpdated = tableParams.UpdateParams.Count
                 End If
 
             Else

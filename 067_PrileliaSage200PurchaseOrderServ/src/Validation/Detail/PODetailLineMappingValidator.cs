@@ -1,21 +1,24 @@
-using Prilelia.API.Common.Validation;
-using Prilelia.Sage200.Finance.Server.Validation.POP.Detail;
-using Prilelia.Sage200.Finance.Server.Types.Stock;
+using Prilelia.Sage200.Finance.Server.POP;
 using Prilelia.Sage200.Finance.Server.Stock;
+using Prilelia.Sage200.Finance.Server.Types.PurchaseOrder.Detail;
+using Prilelia.Sage200.Finance.Server.Validation.POP.Detail;
+using Prilelia.Sage200.Server.Types;
 
 namespace Prilelia.Sage200.PurchaseOrder.Server.Validation.Detail
 {
-    /// <summary>
-    /// Validates requested delivery dates and quantities not less than quantity
-    /// </summary>
-    internal class PODetailLineMappingValidator : PODetailLineMappingValidatorBase<StockDTO>
+    public class PODetailLineMappingValidator : DetailLineMappingValidator
     {
-        /// <summary>
-        /// All checks live in the base class. This subclass only fixes the stock type to StockDTO,
-        /// so the container can build it and hand it out as DetailLineMappingValidator.
-        /// </summary>
-        public PODetailLineMappingValidator(IStockSDAO stockSDAO) : base(stockSDAO)
+        public PODetailLineMappingValidator(IValidatorServiceAggregate validatorServiceAggregate, IPurchaseOrderSDAO purchaseOrderSDAO, IStockSDAO stockSDAO) : base(validatorServiceAggregate, purchaseOrderSDAO, stockSDAO)
         {
+        }
+
+        /// <summary>
+        /// Supplies the plain order detail DTO so the inherited mapping builds purchase-order
+        /// lines. The return validator overrides this with POReturnDetailDTO.
+        /// </summary>
+        protected override PurchaseOrderDetailDTO GetDetailDto()
+        {
+            return new PurchaseOrderDetailDTO();
         }
     }
 }

@@ -1,30 +1,43 @@
-using Prilelia.DTO.Base;
-using Prilelia.API.Common.Validation;
-using Prilelia.Sage200.Finance.Server.Types.PurchaseOrder.Header;
-using Prilelia.Sage200.Finance.Server.Validation.POP.Order;
-
 namespace Prilelia.Sage200.PurchaseOrder.Server.Validation.Order
 {
+    using System;
+    using Prilelia.DTO.Base;
+    using Prilelia.Sage200.Finance.Server.POP;
+    using Prilelia.Sage200.Finance.Server.PurchaseLedger;
+    using Prilelia.Sage200.Finance.Server.Stock;
+    using Prilelia.Sage200.Finance.Server.Types.PurchaseOrder.Header;
+    using Prilelia.Sage200.Finance.Server.Validation.POP.Order;
+    using Prilelia.Sage200.Server.Types;
+    using Sage.Accounting.POP;
+
     /// <summary>
-    /// Concrete purchase order validator
+    /// Validator for purchase orders that can match existing orders through an external id field.
     /// </summary>
-    internal class PurchaseOrderValidator : PurchaseOrderValidatorBase<PurchaseOrderDTO>
+    public class PurchaseOrderValidator : PurchaseOrderValidatorBase<PurchaseOrderDTO>
     {
-        public PurchaseOrderValidator(Prilelia.Sage200.Finance.Server.ITaxCodesAndTypesSDAO taxCodesDAO, Prilelia.Sage200.Finance.Server.IDepartmentSDAO departmentSDAO, Prilelia.Sage200.Finance.Server.Stock.IStockSDAO stockSDAO, UpdateCycle updateCycle) 
-            : base(taxCodesDAO, departmentSDAO, stockSDAO, updateCycle)
+        private PurchaseOrderByExternalId _purchaseOrderByExternalId;
+
+        public PurchaseOrderValidator(IValidatorServiceAggregate validatorServiceAggregate, IPurchaseOrderSDAO purchaseOrderSDAO, ISupplierDAO supplierDAO, IWarehouseSDAO warehouseSDAO, PurchaseOrderByExternalId purchaseOrderByExternalId) : base(validatorServiceAggregate, purchaseOrderSDAO, supplierDAO, warehouseSDAO, purchaseOrderByExternalId)
         {
-            // Adds the purchase-order check that the requested delivery date is not blank to the
-            // order group, next to the validators the base class already sets up.
-            AddValidatorTo(OrderValidatorsGroup, new PurchaseOrderRequestedDateNotBlankValidator(ValidatorType.GeneralValidator));
+            if (purchaseOrderByExternalId == null)
+                throw new ArgumentNullException("purchaseOrderByExternalId");
+            this._purchaseOrderByExternalId = purchaseOrderByExternalId;
         }
 
-        /// <summary>
-        /// Always false for purchase orders. The base class decides what this flag switches on or
-        /// off.
-        /// </summary>
-        protected override bool RequestedDateNotBlank()
+        protected override Finance.Server.ExternalIdResult<POPOrderReturn> FindByExternalId(BusinessDTO dto)
         {
-            return false;
+            // Set on every lookup so a match found by external id is always validated.
+            this._purchaseOrderByExternalId.ValidationRequired = true;
+            return this._purchaseOrderByExternalId.GetExistingItem(dto);
+        }
+
+        protected override bool OverwriteAllowed(PurchaseOrderDTOBase dto)
+        {
+            // With no external id field there is no external match to protect, so overwriting is
+            // always allowed; otherwise the caller's CanOverWrite flag decides.
+            if (string.IsNullOrWhiteSpace(dto.ExternalIDFieldName))
+                return true;
+            return dto.CanOverWrite;
         }
     }
 }

@@ -47,7 +47,7 @@ Namespace Validation.PostDetails
             For Each plDet As Finance.Types.PL.PLInvoiceDetailDTO In plInvoice.DetailList
                 ' Only goods lines ("G") are a retention base. Lines created here are marked "R",
                 ' so they never become a base themselves.
-                If plDet.GoodsVATIndicator = "G" Then        ' 22.11.2018 035461
+                If plDet.GoodsVATIndicator = "G" Then
                     retentionDetailList.AddRange(CalculateAndAddRetentionLine(plDet))
                 End If
             Next
@@ -55,19 +55,19 @@ Namespace Validation.PostDetails
             Dim newRetentionDetailList As New List(Of Finance.Types.PL.PLInvoiceDetailDTO) ' agrupa retenções
             For Each retDet As Finance.Types.PL.PLInvoiceDetailDTO In retentionDetailList
 
-                Dim retenProcurada As Boolean = False
+                Dim retentionFound As Boolean = False
                 For Each newRetDet As Finance.Types.PL.PLInvoiceDetailDTO In newRetentionDetailList
                     ' A line with the same code and type merges into the first one seen. For
                     ' example, -10.00 and -5.50 become one line of -15.50.
                     If newRetDet.RetentionCode = retDet.RetentionCode AndAlso newRetDet.RetentionType = retDet.RetentionType Then
                         newRetDet.LocalValue = APIUtils.NewRound(newRetDet.LocalValue + retDet.LocalValue, SageConfig.LocDp)
                         newRetDet.CurrencyValue = APIUtils.NewRound(newRetDet.CurrencyValue + retDet.CurrencyValue, plInvoice.AccountBaseCurrConv.DecimalPlaces)
-                        retenProcurada = True
+                        retentionFound = True
                         Exit For
                     End If
                 Next
 
-                If Not retenProcurada Then
+                If Not retentionFound Then
                     newRetentionDetailList.Add(retDet)
                 End If
             Next
@@ -105,7 +105,7 @@ Namespace Validation.PostDetails
                 Return details
             End If
             With ceraCode
-                ''22.09.2020 036029 Permitir Vínculo na fatura (Padrão Sage) - ini
+                ''22.09.2020 Permitir Vínculo na fatura (Padrão Sage) - ini
                 If Not String.IsNullOrWhiteSpace(.RetentionType1) Then
                     details.Add(CreateRetentionDetail(plDet, .RetentionType1, retentionCode, .Percentage1))
                 End If
@@ -121,7 +121,7 @@ Namespace Validation.PostDetails
                 If Not String.IsNullOrWhiteSpace(ceraCode.RetentionType5) Then
                     details.Add(CreateRetentionDetail(plDet, .RetentionType5, retentionCode, .Percentage5))
                 End If
-                ''22.09.2020 036029 Permitir Vínculo na fatura (Padrão Sage) - fim
+                ''22.09.2020 Permitir Vínculo na fatura (Padrão Sage) - fim
             End With
             Return details
         End Function

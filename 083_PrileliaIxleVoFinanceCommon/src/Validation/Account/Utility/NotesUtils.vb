@@ -16,24 +16,24 @@ Namespace Validation.Account.Utility
                 ' InStr is 1-based and returns 0 when there is no space.
                 If InStr(notes, " ") > 0 Then
                     ' Notes contains spaces
-                    Dim temp As String = notes.Replace(vbCrLf, " ")
+                    Dim flatNotes As String = notes.Replace(vbCrLf, " ")
                     ' Split note into array of words
-                    arrayNotes = temp.Split(" "c)
+                    arrayNotes = flatNotes.Split(" "c)
                 Else
                     ' Notes contains no spaces, split prior to max length
-                    Dim temp As New List(Of String)
+                    Dim chunks As New List(Of String)
                     ' Without spaces, the text is cut into fixed chunks. For example, 150
                     ' characters at maxLength 70 give chunks of 70, 70 and 10.
                     For i As Integer = 0 To notes.Length - 1 Step maxLength
                         ' The last chunk runs to the end of the text, because Substring(i,
                         ' maxLength) would throw past it.
                         If Len(notes.Substring(i)) < maxLength Then
-                            temp.Add(notes.Substring(i))
+                            chunks.Add(notes.Substring(i))
                         Else
-                            temp.Add(notes.Substring(i, maxLength))
+                            chunks.Add(notes.Substring(i, maxLength))
                         End If
                     Next
-                    arrayNotes = temp.ToArray
+                    arrayNotes = chunks.ToArray
                 End If
                 Dim lastWordPos As Integer = arrayNotes.Length - 1
                 For i As Integer = 0 To arrayNotes.Length - 1
