@@ -197,10 +197,10 @@ namespace Prilelia.Sage200.Invoicing.Server
             items.Query.Sorts.Add(new Sort("DocumentNo", false));
             switch (orderStatusFetchEnum)
             {
-                case OrderStatusFetchEnum.Completed:
+                case OrderStatusFetchEnum.NotCompleted:
                     items.Query.Filters.Add(new Filter(sageStatus, FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusComplete));
                     break;
-                case OrderStatusFetchEnum.NotCompleted:
+                case OrderStatusFetchEnum.Completed:
                     items.Query.Filters.Add(new Filter(sageStatus, DocumentStatusEnum.EnumDocumentStatusComplete));
                     items.Query.Filters.Add(new Filter(sageStatus, FilterOperator.NotEqual, DocumentStatusEnum.EnumDocumentStatusOnHold));
                     break;
