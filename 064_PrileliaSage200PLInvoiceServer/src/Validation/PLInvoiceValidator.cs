@@ -49,11 +49,10 @@ namespace Prilelia.Sage200.PLInvoice.Server.Validation
 
         protected override bool ValidateExtraDetails(LedgerDTO objectToValidate, TradingNotificationInstrument instrument)
         {
-            // A DTO of another type, or one with no RequireAuthorisation value, skips these
-            // checks. In that case the VAT adjustment flag is not copied either.
+            // A DTO of another type skips these checks. In that case the VAT adjustment flag is
+            // not copied either.
             var plInvoiceDTO = objectToValidate as PLInvoiceDTO;
-            if (plInvoiceDTO == null ||
-                !plInvoiceDTO.RequireAuthorisation.HasValue)
+            if (plInvoiceDTO == null)
             {
                 return true;
             }

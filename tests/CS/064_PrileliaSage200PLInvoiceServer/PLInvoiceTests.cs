@@ -88,6 +88,25 @@ namespace Prilelia.Tests.PLInvoiceServer
             }
         }
 
+        // An invoice cannot be both settled immediately and expect a VAT adjustment document,
+        // also when the sheet leaves the authorisation flag out.
+        [Fact]
+        public void SettledImmediatelyWithAVATAdjustmentDocumentIsRefused()
+        {
+            using (var container = ServerModule.Build(new StandardObjectBindings()))
+            {
+                var api = ServerModule.Api<IPLInvoiceAPI>(container);
+                var invoice = Invoice("SUP001", ServerModule.Unique("PSI").Replace(" ", ""), null, ("5000", "Standard rated", 10m, 2m));
+                invoice.IsSettledImmediately = true;
+                invoice.IsVATAdjustmentDocumentExpected = true;
+
+                var saved = (PLInvoiceBaseDTO)api.Save(Batch(invoice));
+
+                Assert.Equal(new[] { "UseOneOfSettledOrVATAdjustment" }, saved.ErrorList.Select(e => e.MessageId));
+                Assert.Null(invoice.URN);
+            }
+        }
+
         [Fact]
         public void UnlicencedSaveIsRefused()
         {
