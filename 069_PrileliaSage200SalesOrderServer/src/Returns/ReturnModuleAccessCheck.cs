@@ -24,7 +24,7 @@ namespace Prilelia.Sage200.SalesOrder.Server.Returns
         } 
         public override bool CanEnquire()
         {
-            return _authorisationCheck.IsAllowed("Sage.Desktop.Lists.SalesOrderDesktopListForm");
+            return _authorisationCheck.IsAllowed("Sage.MMS.SOP.ViewSalesReturnForm");
 
         }
         /// <summary>
