@@ -206,6 +206,10 @@ namespace Sage.MMS.View.Data.Invoicing
         public virtual string CustomerReference { get; set; }
         public virtual string CustomerName { get; set; }
         public virtual decimal InvoicedGrossValue { get; set; }
+        [Alias("DocumentStatusID")]
+        public virtual Sage.Accounting.OrderProcessing.DocumentStatusEnum DocumentStatus { get; set; }
+        [Alias("SOPInvoiceCreditTypeID")]
+        public virtual Sage.Accounting.SOP.SOPInvoiceCreditTypeEnum InvoiceCreditType { get; set; }
     }
 }
 

@@ -72,6 +72,23 @@ namespace Prilelia.Tests.InvoicingServer
             }
         }
 
+        // The invoice browse with a status option: a posted (complete) invoice is listed among
+        // the completed documents and not among the open ones.
+        [Fact]
+        public void PostedInvoiceIsBrowsedAsCompletedNotAsOpen()
+        {
+            using (var container = Build(new InvoicingStandardObjectBindings()))
+            {
+                var api = Api<IInvoicingAPI>(container);
+                var number = Post(api, Invoice("Invoice", "ABB001", Item<InvoiceItemDTO>("WIDGET", 1, 10m)));
+                List<object> Listed(OrderStatusFetchEnum status) =>
+                    api.GetInvoicesByFields(new OrderDataServiceArgs(new List<string> { "DocumentNo" }) { OrderStatus = status }).Select(r => ((List<object>)r)[0]).ToList();
+
+                Assert.Contains(number, Listed(OrderStatusFetchEnum.Completed));
+                Assert.DoesNotContain(number, Listed(OrderStatusFetchEnum.NotCompleted));
+            }
+        }
+
         // A number with no invoice is passed over and the rest of the batch still prints.
         [Fact]
         public void PrintedInvoiceIsWrittenAsAReportAndShowsPrinted()
