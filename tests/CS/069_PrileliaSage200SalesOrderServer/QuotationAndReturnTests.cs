@@ -132,6 +132,19 @@ namespace Prilelia.Tests.OrderServers
             }
         }
 
+        // A user with the sales return rights, and not the sales order list's, may browse returns.
+        [Fact]
+        public void ReturnsUserMayBrowseReturns()
+        {
+            Environment.SetEnvironmentVariable("SAGE200_USER", "RETURNS");
+            try
+            {
+                using (var container = Build(new ReturnStandardObjectBindings()))
+                    Assert.Empty(Api<ISalesReturnsAPI>(container).GetReturnsByDocumentNumbers(new OrderDataServiceArgs(new List<string>(), false)));
+            }
+            finally { Environment.SetEnvironmentVariable("SAGE200_USER", null); }
+        }
+
         [Theory]
         [InlineData("quotations", "ES200SQTSTPR")]
         [InlineData("returns", "ES200SRTSTPR")]
