@@ -31,6 +31,9 @@ namespace Prilelia.Excelerator.Sage200.Browses.SOP
             SpreadsheetIOAPI.PutValue<TOrder>(useIndex, x => x.AddressLine2, resultSet.AddressLine2);
             SpreadsheetIOAPI.PutValue<TOrder>(useIndex, x => x.AddressLine3, resultSet.AddressLine3);
             SpreadsheetIOAPI.PutValue<TOrder>(useIndex, x => x.AddressLine4, resultSet.AddressLine4);
+            SpreadsheetIOAPI.PutValue<TOrder>(useIndex, x => x.City, resultSet.City);
+            SpreadsheetIOAPI.PutValue<TOrder>(useIndex, x => x.County, resultSet.County);
+            SpreadsheetIOAPI.PutValue<TOrder>(useIndex, x => x.Country, resultSet.Country);
             SpreadsheetIOAPI.PutValue<TOrder>(useIndex, x => x.DeliveryPostcode, resultSet.DeliveryPostcode);
             SpreadsheetIOAPI.PutValue<TOrder>(useIndex, x => x.Telephone, resultSet.Telephone);
             SpreadsheetIOAPI.PutValue<TOrder>(useIndex, x => x.Fax, resultSet.Fax);

@@ -6,16 +6,27 @@ using Autofac;
 using Autofac.Events;
 using Autofac.Extras.AggregateService;
 using Prilelia.Excelerator.Core;
+using Prilelia.Excelerator.Sage200.Browses;
+using Prilelia.Excelerator.Sage200.Browses.SOP;
 using Prilelia.Excelerator.Sage200.CustomerDeliveryAddress;
 using Prilelia.Excelerator.Sage200.Finance;
 using Prilelia.Excelerator.Sage200.Services.CustomerDeliveryAddress;
+using Prilelia.Excelerator.Sage200.Services.SalesOrder;
 using Prilelia.Excelerator.Sage200.Types.Browse;
 using Prilelia.Excelerator.Sage200.Types.Interfaces;
 using Prilelia.Excelerator.Types.Events;
 using Prilelia.Excelerator.Types.Interfaces;
+using Prilelia.Sage200.Finance.Server;
+using Prilelia.Sage200.Finance.Server.NominalLedger;
+using Prilelia.Sage200.Finance.Server.SOP;
+using Prilelia.Sage200.Finance.Server.Stock;
+using Prilelia.Sage200.Finance.Server.Types;
+using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header;
 using Prilelia.Sage200.Finance.Types;
+using Prilelia.Sage200.Types.DAO;
 using Prilelia.Tests.Sage200Traders;
 using Sage.Accounting.SalesLedger;
+using Sage.Accounting.SOP;
 using Xunit;
 using DeliveryAddresses = Prilelia.Excelerator.Sage200.CustomerDeliveryAddress.Excelerator;
 
@@ -178,6 +189,83 @@ namespace Prilelia.Tests.Sage200Clients
                 var report = File.ReadAllText(Directory.GetFiles(Sage.Accounting.Reporting.Report.Folder, "*-Delivery Addresses.report.txt").Max());
                 var key = CustomerFactory.Factory.Fetch(account).PrimaryKey.Value;
                 Assert.Contains("Key_SLCustomerAccounts_SLCustomerAccountID = " + key, report);
+            }
+        }
+
+        // The pick list of delivery addresses is a window, which Mono cannot load: the user takes
+        // its first row, and the browse copies it to the order row as the window's OK has it do.
+        private class OrderRowAddresses : DeliveryAddressesBrowse<SalesOrderDTO>
+        {
+            public OrderRowAddresses(ISOPBrowseServices sopBrowseServices, IBrowseServiceBaseParams browseServiceBaseParams)
+                : base(sopBrowseServices, browseServiceBaseParams)
+            {
+            }
+
+            public void PickFirst()
+            {
+                ItemSource = new Prilelia.Excelerator.Types.Browse.ItemSource<DeliveryAddressDTO>();
+                SetDataSources();
+                InternalCopyResults(new List<DeliveryAddressDTO> { (DeliveryAddressDTO)ItemSource.Items[0] });
+            }
+        }
+
+        // The sales order server's data access and metadata (058), as its bindings (069) register
+        // them, over the server bindings of this part.
+        private class SalesOrderServer : Module
+        {
+            protected override void Load(ContainerBuilder builder)
+            {
+                builder.RegisterModule(new Prilelia.Sage200.CustomerDeliveryAddress.Server.StandardObjectBindings());
+                builder.Register(c => new SalesOrdersDAO(c.Resolve<IDAOServiceAggregate>(), c.Resolve<IStockSDAO>(),
+                    c.Resolve<INominalAccountSDAO>(), c.Resolve<IItemByExternalId<SOPOrder>>())).As<ISOPDAOBase>();
+                builder.RegisterType<SalesOrderMetaDataSource>().As<Prilelia.API.Types.Interfaces.IMetaDataSource>();
+            }
+        }
+
+        // An address saved here, picked on a sales order row from the delivery address browse
+        // (015) that SOPCommonClientObjectBindings joins to the row's address fields, goes to the
+        // row whole: city, county and country too, over what the row held.
+        [Fact]
+        public void AnAddressPickedOnAnOrderRow_IsWrittenWhole()
+        {
+            string account;
+            using (var f = Sheet())
+            {
+                account = NewCustomer();
+                f.AddRange("CustomerDeliveryAddressItemDTO.City", "$F$2:$F$5");
+                f.AddRange("CustomerDeliveryAddressItemDTO.County", "$G$2:$G$5");
+                f.AddRange("CustomerDeliveryAddressItemDTO.Country", "$H$2:$H$5");
+                f.Set("A2", account); f.Set("B2", "Depot"); f.Set("C2", "7 Yard Lane"); f.Set("D2", "T12 Y1"); f.Set("F2", "Cork"); f.Set("G2", "Munster"); f.Set("H2", "IE");
+                f.Module<DeliveryAddresses>().SaveBatch();
+                Assert.Empty(f.User.Failures);
+            }
+
+            // The sales order module's layout (032) on the row.
+            using (var order = new ModuleSheet(builder =>
+            {
+                builder.RegisterModule(new BrowseObjectBindings());
+                builder.RegisterType<CustomerDeliveryAddressOptionsService>().As<IOptionsConfigurationService>().InstancePerLifetimeScope();
+                builder.Register(c =>
+                {
+                    var sageApp = c.Resolve<Prilelia.API.Types.Interfaces.ISageApplication>();
+                    return new SalesOrderExcelMetadataSource(c.Resolve<IOptionsConfigurationService>(), () => sageApp.SageVersion);
+                }).As<IExcelMetaDataSource>();
+                builder.RegisterType<OrderRowAddresses>();
+            }, new SalesOrderServer()))
+            {
+                order.AddRange("SalesOrderDTO.Account", "$A$2:$A$5");
+                order.AddRange("SalesOrderDTO.AddressLine1", "$B$2:$B$5");
+                order.AddRange("SalesOrderDTO.City", "$C$2:$C$5");
+                order.AddRange("SalesOrderDTO.County", "$D$2:$D$5");
+                order.AddRange("SalesOrderDTO.Country", "$E$2:$E$5");
+                order.Set("A2", account); order.Set("B2", "1 Old Road"); order.Set("C2", "Leeds"); order.Set("D2", "Yorkshire"); order.Set("E2", "United Kingdom");
+                var browse = order.Module<OrderRowAddresses>();
+                browse.Index = 1;
+
+                browse.PickFirst();
+
+                Assert.Equal(new object[] { "7 Yard Lane", "Cork", "Munster", "Ireland" },
+                    new[] { order.Get("B2"), order.Get("C2"), order.Get("D2"), order.Get("E2") });
             }
         }
 
