@@ -221,9 +221,9 @@ namespace Prilelia.Excelerator.Sage200.LedgerAllocation.ViewModel
 			}
 
 			// Totals are derived from AllocatedAmount after all rows are summed; for example, cash
-			// 100 with 30 already allocated gives Outstanding 70 and UnAllocatedAmount 40.
+			// 100 with 30 already allocated gives Outstanding 70 and UnAllocatedAmount 70.
 			this.Outstanding = this.AllocateCashAmountThisTime - this.AllocatedAmount;
-			this.UnAllocatedAmount = this.Outstanding - this.AllocatedAmount;
+			this.UnAllocatedAmount = this.Outstanding;
 		}
 
 		public Prilelia.Wpf.Async.IPrileliaCommand AllocationChanged
