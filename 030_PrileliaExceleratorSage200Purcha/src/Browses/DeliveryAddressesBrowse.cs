@@ -31,7 +31,7 @@ IPurchaseOrderAPI _orderAPI;
 #endregion
 
 /// <summary>
-/// Writes nine address and contact fields into row useIndex, which may differ from Index, the row
+/// Writes twelve address and contact fields into row useIndex, which may differ from Index, the row
 /// the account was read from.
 /// </summary>
 protected override void CopyResults(int useIndex, DeliveryAddressDTO resultSet)
@@ -42,6 +42,9 @@ SpreadsheetIOAPI.PutValue<PurchaseOrderDTO>(useIndex, x => x.AddressLine1, resul
 SpreadsheetIOAPI.PutValue<PurchaseOrderDTO>(useIndex, x => x.AddressLine2, resultSet.AddressLine2);
 SpreadsheetIOAPI.PutValue<PurchaseOrderDTO>(useIndex, x => x.AddressLine3, resultSet.AddressLine3);
 SpreadsheetIOAPI.PutValue<PurchaseOrderDTO>(useIndex, x => x.AddressLine4, resultSet.AddressLine4);
+SpreadsheetIOAPI.PutValue<PurchaseOrderDTO>(useIndex, x => x.City, resultSet.City);
+SpreadsheetIOAPI.PutValue<PurchaseOrderDTO>(useIndex, x => x.County, resultSet.County);
+SpreadsheetIOAPI.PutValue<PurchaseOrderDTO>(useIndex, x => x.Country, resultSet.Country);
 SpreadsheetIOAPI.PutValue<PurchaseOrderDTO>(useIndex, x => x.DeliveryPostcode, resultSet.DeliveryPostcode);
 SpreadsheetIOAPI.PutValue<PurchaseOrderDTO>(useIndex, x => x.Telephone, resultSet.Telephone);
 SpreadsheetIOAPI.PutValue<PurchaseOrderDTO>(useIndex, x => x.Fax, resultSet.Fax);
