@@ -186,7 +186,7 @@ namespace Prilelia.Excelerator.Sage200.UI.LedgerAllocation
         /// <summary>
         /// Appends to any existing rows and adds to AllocatedAmount, so calling this twice counts
         /// rows twice. For example, cash 100 and rows 30 and 20 give Outstanding 50 and
-        /// UnAllocatedAmount 0.
+        /// UnAllocatedAmount 50.
         /// </summary>
         public virtual void CopyFromServiceResult(List<AllocationDetailViewModel> res)
         {
@@ -210,7 +210,7 @@ namespace Prilelia.Excelerator.Sage200.UI.LedgerAllocation
             }
 
             Outstanding = AllocateCashAmountThisTime - AllocatedAmount;
-            UnAllocatedAmount = Outstanding - AllocatedAmount;
+            UnAllocatedAmount = Outstanding;
         }
         #endregion
 
