@@ -822,7 +822,7 @@ Partial Public Class Excelerator
     End Function
 
     Private Function AddAdditionSelectionSQL(ByVal ytdPeriod As String, conditions As List(Of Condition)) As String
-        Return String.Join(" and ", conditions.Select(Function(c) $"{MappedColumn(c.Field, ytdPeriod)} {c.ConditionSymbol} {c.Value.ToString}"))
+        Return String.Join(" and ", conditions.Select(Function(c) $"{MappedColumn(c.Field, ytdPeriod)} {c.ConditionSymbol} {c.Value.ToString(Globalization.CultureInfo.InvariantCulture)}"))
     End Function
 
 

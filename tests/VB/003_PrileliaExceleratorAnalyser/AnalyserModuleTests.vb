@@ -115,15 +115,22 @@ Namespace IxleVoAnalyserModule
         End Sub
 
         ''' <summary>The download as Download hands it on when the form's OK is pressed: the year to date
-        ''' to period 02, the codes from 100-4000 to 100-5000 or the sheet's own, and the budget chosen.</summary>
-        Private Sub Download(budget As String, Optional fromSheetCodes As Boolean = False)
+        ''' to period 02, the codes from 100-4000 to 100-5000 or the sheet's own, the budget chosen, and
+        ''' a condition row of the form (the field, the wording and the value) if given.</summary>
+        Private Sub Download(budget As String, Optional fromSheetCodes As Boolean = False, Optional condition As Tuple(Of String, String, Double) = Nothing)
             Dim view As New BudgetDownloadView With {.StartPostCode = "100-4000", .EndPostCode = "100-5000", .YTDPeriod = "2"}
             view.BudgetCode(0) = budget
             Dim analyser = _sheet.AnalyserModule()
             analyser.ValidateRanges()
             Dim import = GetType(Excelerator).GetMethod("ImportIntoSheet", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Dim conditions = CType(Activator.CreateInstance(import.GetParameters()(2).ParameterType), Collections.IList)
+            If condition IsNot Nothing Then
+                ' The form's field list holds each field's range name, from the module's layout.
+                Dim layout = CType(GetType(Excelerator).GetProperty("ExcelMetaData", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(analyser), Prilelia.Excelerator.Types.MetaData.ExcelMetaDataDTO)
+                conditions.Add(Activator.CreateInstance(import.GetParameters()(2).ParameterType.GetGenericArguments()(0), layout(condition.Item1).RangeName, condition.Item3, condition.Item2))
+            End If
             Try
-                import.Invoke(analyser, {view, fromSheetCodes, Activator.CreateInstance(import.GetParameters()(2).ParameterType)})
+                import.Invoke(analyser, {view, fromSheetCodes, conditions})
             Catch e As TargetInvocationException
                 Throw e.InnerException
             End Try
@@ -142,6 +149,20 @@ Namespace IxleVoAnalyserModule
             Download("BUD1")
 
             Assert.Equal({"100-4000", -250.0, -300.0}, {_sheet.Cell("A2"), _sheet.Cell("C2"), _sheet.Cell("E2")})
+        End Sub
+
+        <Fact>
+        Public Sub AConditionWithADecimalValueFiltersTheRangeUnderAnyCulture()
+            ' Where the decimal separator is a comma, as a German user's Windows has it.
+            Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Try
+                Download(Nothing, condition:=Tuple.Create("BudgetActualsDTO.CurrentYearActuals.YearToDateBalance", "is greater than", 249.5))
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
+
+            Assert.Equal({"100-5000", Nothing}, {_sheet.Cell("A2"), _sheet.Cell("A3")})
         End Sub
 
         <Fact>
