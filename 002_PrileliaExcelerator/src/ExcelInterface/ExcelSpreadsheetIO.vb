@@ -221,7 +221,8 @@ Namespace Prilelia.Excelerator.ExcelInterface
             Try
                 Dim xlRange As Excel.Range = GetExcelRange(rangeName)
 
-                ' The lock and formula tests look at the whole named range, not at cell idx alone.
+                ' The lock and formula tests look at the whole named range, not at cell idx alone, so
+                ' a range where only some cells hold formulas (HasFormula DBNull) is left as is.
                 With xlRange
                     If ActiveWrkSheet.ProtectContents Then
                         If IsDBNull(.Locked()) OrElse Convert.ToBoolean(.Locked()) Then
@@ -229,7 +230,7 @@ Namespace Prilelia.Excelerator.ExcelInterface
                         End If
                     End If
 
-                    If Not .HasFormula Then
+                    If Not IsDBNull(.HasFormula) AndAlso Not .HasFormula Then
                         RaiseEvent OnStartingClearRange()
                         xlRange(idx).ClearContents()
                         RaiseEvent OnEndedClearRange()

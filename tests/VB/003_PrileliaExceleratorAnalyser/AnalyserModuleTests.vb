@@ -229,6 +229,22 @@ Namespace IxleVoAnalyserModule
         End Sub
 
         <Fact>
+        Public Sub ClearingACellOfARangeWithSomeFormulasLeavesTheRangeAsAWholeClearDoes()
+            ' The posting sheets' reader and writer, as the module's factory joins it to Excel.
+            Dim io = _sheet.AnalyserModule().CustomSpreadSheetObjProvider.SpreadsheetIO
+            _sheet.Sheet.Range("C2").Value = 5.0
+            _sheet.Sheet.Range("C3").Formula = "=C2*2"
+            _sheet.Sheet.Range("C4").Value = 7.0
+            Try
+                io.ClearRange(_sheet.Sheet.Name & "__BudgetActualsDTO.CurrentYearActuals.Period02", 3)
+
+                Assert.Equal({5.0, "=C2*2", 7.0}, {_sheet.Cell("C2"), _sheet.Sheet.Range("C3").Formula, _sheet.Cell("C4")})
+            Finally
+                _sheet.Sheet.Range("C2:C9").ClearContents()
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub ADrillDownOutsideTheRangesIsRefused()
             Dim excelerator = _sheet.AnalyserModule()
             _sheet.Sheet.Range("H20").Select()
