@@ -2020,7 +2020,7 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
             If excelMeta.ExcelData.HeaderDetailIndicator = HeadDetailInd.Detail AndAlso
                 Not SpreadsheetIO.IsFormula(RangeNames.FullRangeName(excelMeta)) Then
 
-                ClearRange(excelMeta.RangeName)
+                ClearRange(excelMeta.PropertyName.FullName)
             End If
 
         Next
