@@ -175,12 +175,12 @@ Friend Class FrmConfirmSave
 	Private Sub PopulateDTO()
 		Try
 			With m_objNLJrnDTO
-				' A blank journal number clears ItemNo. Other blank fields leave the DTO value
-				' unchanged.
+				' A blank journal number clears ItemNo, and a blank year (this year) clears TransYear.
+				' Other blank fields leave the DTO value unchanged.
 				If Not string.IsNullOrEmpty(TxtJnl.Text.Trim()) Then .ItemNo = TxtJnl.Text Else .ItemNo = Nothing
 				If Not string.IsNullOrEmpty(cmbAction.Text.Trim()) Then .ActionIndicator = cmbAction.Text
 				If Not string.IsNullOrEmpty(TxtDesc.Text) Then .Description = TxtDesc.Text.Trim()
-				If Not string.IsNullOrEmpty(Me.TDBCYear.Text.Trim()) Then .TransYear = Me.TDBCYear.Text
+				If Not string.IsNullOrEmpty(Me.TDBCYear.Text.Trim()) Then .TransYear = Me.TDBCYear.Text Else .TransYear = Nothing
 				If Not string.IsNullOrEmpty(Me.comboPeriod.Text.Trim()) Then .TransPeriod = Me.comboPeriod.Text
 				' When effective-date input is on, Dated takes the effective date and the Date
 				' picker value is discarded.
