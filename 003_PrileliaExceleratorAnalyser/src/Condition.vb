@@ -36,7 +36,7 @@ Friend Class Condition
             ' The phrase is trimmed but matched exactly, case included. Any other text gives
             ' an empty string, so no operator is produced, while "is greater than" gives ">".
             Select Case Trim(Condition)
-                Case "equal"
+                Case "equals"
                     StrReturn = "="
                 Case "does not equal"
                     ' Excel does not equal is "<>".
