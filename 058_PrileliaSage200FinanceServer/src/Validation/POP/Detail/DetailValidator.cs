@@ -131,7 +131,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Detail
 
             if (!string.IsNullOrWhiteSpace(copyFrom.Warehouse))
             {
-                standardLine.WarehouseItem.Warehouse.Name = copyFrom.Warehouse;
+                standardLine.WarehouseItem = (WarehouseItem)copyFrom.WarehouseItem;
             }
 
             if (copyFrom.RequestDeliveryDate.HasValue)
