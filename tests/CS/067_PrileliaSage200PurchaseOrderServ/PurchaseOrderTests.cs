@@ -87,10 +87,12 @@ namespace Prilelia.Tests.PurchaseOrderServer
             using (var container = Build(new PurchaseOrderStandardObjectBindings()))
             {
                 var api = Api<IPurchaseOrderAPI>(container);
-                var priced = (PurchaseOrderBaseDTO)api.CalculatePrices(Batch(new PurchaseOrderBaseDTO(), Order(new PurchaseOrderDTO(), "SUP001", Line("GADGET", 2, 15m))));
+                // A line with no code but a quantity is a free text line, priced as typed.
+                var freeText = new PurchaseOrderDetailDTO { ItemDescription = "Fitting", LineQuantity = 2, UnitPrice = 30m, TaxCode = "Standard rated" };
+                var priced = (PurchaseOrderBaseDTO)api.CalculatePrices(Batch(new PurchaseOrderBaseDTO(), Order(new PurchaseOrderDTO(), "SUP001", Line("GADGET", 2, 15m), freeText)));
                 Assert.True(priced.ErrorList.Count == 0, Errors(priced));
                 var pricedLine = (PurchaseOrderDetailDTO)priced.PurchaseOrderList.Single().Children[0];
-                Assert.Equal(new decimal?[] { 30m, 6m }, new[] { pricedLine.LineNet, pricedLine.LineTaxValue });
+                Assert.Equal(new decimal?[] { 30m, 6m, 60m, 12m }, new[] { pricedLine.LineNet, pricedLine.LineTaxValue, freeText.LineNet, freeText.LineTaxValue });
 
                 var number = Post(api, Line("WIDGET", 1, 5m), Line("BOLT", 100, 0.04m));
                 var delete = new PurchaseOrderDTO { DocumentNo = number };

@@ -471,9 +471,9 @@ namespace Prilelia.Sage200.Finance.Server.Validation.POP.Detail
                     }
                 }
 
-                // Only standard and charge lines take a buying price here, so a free text line
-                // does not get its UnitPrice applied in this method.
-                if (copyFrom.LineType == LineType.Charge || copyFrom.LineType == LineType.Standard)
+                // Standard and free text lines take their buying price here; a charge line comes
+                // with isAdditionalLine set and takes its UnitPrice as its charge value instead.
+                if (copyFrom.LineType == LineType.Charge || copyFrom.LineType == LineType.Standard || copyFrom.LineType == LineType.FreeText)
                 {
                     if (copyFrom.UnitPrice.HasValue)
                     {
