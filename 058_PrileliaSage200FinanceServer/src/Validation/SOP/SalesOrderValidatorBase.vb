@@ -160,6 +160,7 @@ Namespace Prilelia.Sage200.Finance.Server.Validation.SOP
                             AddMessage("Cannot amend Sales order")
                             Return False
                         Else
+                            If Not ModuleAccessCheck.CanAmend() Then Throw New Exception("Cannot amend the sales order. Access denied.")
                             sopOrder = externalIdResult.SageObject
                         End If
                     End If
