@@ -182,7 +182,7 @@ Namespace Prilelia.Sage200.Finance.Server.Validation.Detail
             End If
 
             If Not String.IsNullOrWhiteSpace(copyFrom.Warehouse) Then
-                standardLine.WarehouseItem.Warehouse.Name = copyFrom.Warehouse
+                standardLine.WarehouseItem = DirectCast(copyFrom.WarehouseItem, Sage.Accounting.Stock.WarehouseItem)
             End If
 
             If copyFrom.RequestDeliveryDate.HasValue Then
