@@ -57,7 +57,7 @@ Namespace Prilelia.Sage200.Finance.Server.Validation.SOP
             Catch ex As Sage.Accounting.Exceptions.SageAccountingException
                 ' Sage accounting errors become a validation message with a False result; every
                 ' other exception propagates.
-                AddMessage(ex.Message)
+                AddMessage("Generic", ex.Message)
                 Return False
             Catch
                 Throw

@@ -349,7 +349,7 @@ Namespace Prilelia.Sage200.Finance.Server.Validation.SOP
                 Return True
 
             Catch ex As Sage.Accounting.Exceptions.SageAccountingException
-                AddMessage(ex.Message())
+                AddMessage("Generic", ex.Message())
                 Return False
             Catch ex As Exception
                 Throw
