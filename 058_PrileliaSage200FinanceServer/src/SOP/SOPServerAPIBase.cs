@@ -97,7 +97,8 @@ public abstract class SOPServerAPIBase<TISOPDAO> : OrderServerAPI, ISOPAPIBase w
                   return batchDTO;
                 }
                 child.IsNew = sageObject.IsNew;
-                child.IsSaved = true;
+                // Marked saved only after the commit below, so a batch rolled back leaves none saved.
+                child.IsSaved = false;
                 // An existing order whose only change is hold status is updated directly and skips
                 // the traceability check; new orders and orders with other changes must pass it.
                 if (child.IsStatusChanged && !sageObject.IsNew)

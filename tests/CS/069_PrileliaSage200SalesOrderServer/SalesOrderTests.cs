@@ -224,6 +224,26 @@ namespace Prilelia.Tests.OrderServers
             }
         }
 
+        // An order further down the batch that fails as it is written (here a line sequence past
+        // its order's lines) rolls the whole batch back, so the orders before it are not marked saved.
+        [Fact]
+        public void OrdersOfABatchRolledBackByALaterOrderAreNotMarkedSaved()
+        {
+            using (var container = Build(new SalesOrderStandardObjectBindings()))
+            {
+                var api = Api<ISalesOrderAPI>(container);
+                var first = Order("ABB001", Item<SalesOrderItemDTO>("WIDGET", 1, 10m));
+                var line = Item<SalesOrderItemDTO>("BOLT", 1, 1m);
+                line.LineSequenceNumber = 2;
+                var later = Order("ABB001", line);
+
+                var ex = Record.Exception(() => api.Save(Orders(first, later)));
+
+                Assert.DoesNotContain(new Sage.Accounting.SOP.SOPOrders(), o => o.CustomerDocumentNo == first.AccountDocumentNo);
+                Assert.False(first.IsSaved, ex?.ToString());
+            }
+        }
+
         [Fact]
         public void UnlicensedSaveIsRefused()
         {
