@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
@@ -10,6 +11,7 @@ using Prilelia.Sage200.Finance.Server.Types.SalesOrder.Header;
 using Prilelia.Sage200.Finance.Types.Browse;
 using Prilelia.Sage200.Finance.Types.SalesOrder;
 using Prilelia.Sage200.SalesOrder.Server;
+using Prilelia.Sage200.Server.Types;
 using Sage.Accounting.POP;
 using Sage.Accounting.Reporting;
 using Xunit;
@@ -242,6 +244,36 @@ namespace Prilelia.Tests.OrderServers
                 Assert.DoesNotContain(new Sage.Accounting.SOP.SOPOrders(), o => o.CustomerDocumentNo == first.AccountDocumentNo);
                 Assert.False(first.IsSaved, ex?.ToString());
             }
+        }
+
+        // An order matched by its external id is amended, so a user without the amend right
+        // (RETURNS holds the sales return rights alone) is refused and the order stays as it was.
+        [Fact]
+        public void AnOrderMatchedByExternalIdIsNotAmendedWithoutTheAmendRight()
+        {
+            var sourceId = Unique("EXT");
+            SalesOrderDTO Keyed(double quantity)
+            {
+                var order = Order("ABB001", Item<SalesOrderItemDTO>("WIDGET", quantity, 10m));
+                order.ExternalIDFieldName = "SpareText1";
+                order.SourceId = sourceId;
+                order.CanOverWrite = true;
+                return order;
+            }
+            string number;
+            using (var container = Build(new SalesOrderStandardObjectBindings()))
+                number = Post(Api<ISalesOrderAPI>(container), Keyed(1));
+
+            Environment.SetEnvironmentVariable("SAGE200_USER", "RETURNS");
+            try
+            {
+                using (var container = Build(new SalesOrderStandardObjectBindings()))
+                    Assert.Throws<Sage200AccessException>(() => Api<ISalesOrderAPI>(container).Save(Orders(Keyed(5))));
+            }
+            finally { Environment.SetEnvironmentVariable("SAGE200_USER", null); }
+
+            using (var container = Build(new SalesOrderStandardObjectBindings()))
+                Assert.Equal(1, ReadBack(Api<ISalesOrderAPI>(container), number).SalesOrderItemList.Single().LineQuantity);
         }
 
         [Fact]

@@ -106,6 +106,12 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Order
                             return false;
                         }
 
+                        // An order matched by external id is amended, so it needs amend access too.
+                        if (!ModuleAccessCheck.CanAmend())
+                        {
+                            throw new Sage200AccessException("Cannot amend Sales Order...");
+                        }
+
                         order = sopWithExternalId.SageObject;
                     }
                 }
