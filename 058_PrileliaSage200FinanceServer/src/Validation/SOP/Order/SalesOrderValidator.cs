@@ -80,7 +80,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Order
             {
                 // A Sage error raised while setting any field becomes a validation message instead
                 // of escaping to the caller.
-                AddMessage(exception.Message);
+                AddMessage("Generic", exception.Message);
                 return false;
             }
         }

@@ -299,7 +299,7 @@ namespace Prilelia.Sage200.Finance.Server.Validation.SOP.Order
             {
                 // Sage accounting exceptions raised anywhere above become a validation message
                 // with no field attached, and validation fails.
-                AddMessage(ex.Message, (Expression<Func<T, object>>)null);
+                AddMessage("Generic", ex.Message, (Expression<Func<T, object>>)null);
                 return false;
             }
         }
