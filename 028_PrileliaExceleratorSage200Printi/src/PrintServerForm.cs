@@ -276,9 +276,8 @@ namespace Prilelia.Excelerator.Sage200.Printing
         }
 
         /// <summary>
-        /// Frame format: four bytes of decimal text giving the body length, then the body. A
-        /// 250-byte body arrives as the characters "250" plus one more byte, then the 250 bytes.
-        /// Four digits cap a body at 9999 bytes. Null when the client has gone away.
+        /// Frame format: the body length as a four-byte integer, then the body. Null when the
+        /// client has gone away.
         /// </summary>
         private static async Task<byte[]> ReceiveMessage(Socket client)
         {
@@ -286,8 +285,7 @@ namespace Prilelia.Excelerator.Sage200.Printing
             if (messageBytes == null)
                 return null;
 
-            // The header is read as text, not as a binary integer.
-            var messageLength = Convert.ToInt32(Encoding.UTF8.GetString(messageBytes));
+            var messageLength = BitConverter.ToInt32(messageBytes, 0);
 
             messageBytes = await ReceiveBytes(client, messageLength);
 
@@ -295,16 +293,14 @@ namespace Prilelia.Excelerator.Sage200.Printing
         }
 
         /// <summary>
-        /// Writes the length as decimal text, zero-padded on the right to four bytes, then the
-        /// body. A four-byte reply goes out as '4',0,0,0 followed by the four bytes.
+        /// Writes the length as a four-byte integer, then the body.
         /// </summary>
         private static async Task SendMessage(Socket client, byte[] message)
         {
-            var messageLength = Encoding.UTF8.GetBytes((message.Length.ToString()));
+            var messageLength = BitConverter.GetBytes(message.Length);
 
 
-            // Fixed four-byte header to match ReceiveMessage; CopyTo throws if the length needs
-            // more than four digits.
+            // Fixed four-byte header to match ReceiveMessage.
             byte[] messageBytes = new byte[4];
             messageLength.CopyTo(messageBytes, 0);
 

@@ -98,21 +98,17 @@ namespace Prilelia.Excelerator.Sage200.Services
 
         private static async Task<byte[]> ReceiveMessage(Socket client)
         {
-            // The length prefix is the decimal digits of the length as UTF-8 text in a fixed
-            // 4-byte field, so lengths above 9999 bytes do not fit; shorter lengths arrive
-            // zero-padded, e.g. 512 becomes '5','1','2',0.
+            // The length prefix is the length as a 4-byte integer in the machine's byte order.
             byte[] buffer = await ReceiveBytes(client, 4);
-            int messageLength = Convert.ToInt32(Encoding.UTF8.GetString(buffer));
+            int messageLength = BitConverter.ToInt32(buffer, 0);
             buffer = await ReceiveBytes(client, messageLength);
             return buffer;
         }
 
         private static async Task SendMessage(Socket client, byte[] message)
         {
-            // Mirrors ReceiveMessage: the length goes out as text in exactly 4 bytes, and a
-            // message longer than 9999 bytes makes CopyTo throw because its digits exceed the
-            // field.
-            byte[] messageBytes = Encoding.UTF8.GetBytes(message.Length.ToString());
+            // Mirrors ReceiveMessage: the length goes out as a 4-byte integer.
+            byte[] messageBytes = BitConverter.GetBytes(message.Length);
             byte[] messageLengthIn4Bytes = new byte[4];
             messageBytes.CopyTo(messageLengthIn4Bytes, 0);
             await client.SendAsync(new ArraySegment<byte>(messageLengthIn4Bytes), SocketFlags.None);

@@ -74,12 +74,10 @@ namespace Prilelia.Tests.Sage200Printing
                 client.Connect(IPAddress.Loopback, Port);
                 var stream = client.GetStream();
                 var message = Encoding.UTF8.GetBytes(JsonConvert.SerializeObject(request));
-                var length = new byte[4];
-                Encoding.UTF8.GetBytes(message.Length.ToString()).CopyTo(length, 0);
-                stream.Write(length, 0, 4);
+                stream.Write(BitConverter.GetBytes(message.Length), 0, 4);
                 stream.Write(message, 0, message.Length);
                 if (request.CloseProcess == true) return null;
-                return Encoding.UTF8.GetString(Read(stream, int.Parse(Encoding.UTF8.GetString(Read(stream, 4)).TrimEnd('\0'))));
+                return Encoding.UTF8.GetString(Read(stream, BitConverter.ToInt32(Read(stream, 4), 0)));
             }
         }
 

@@ -69,11 +69,10 @@ namespace Prilelia.Tests.Sage200
         {
             using (var client = await listener.AcceptTcpClientAsync())
             {
+                client.ReceiveTimeout = 10000;
                 var stream = client.GetStream();
-                var request = Encoding.UTF8.GetString(Read(stream, int.Parse(Encoding.UTF8.GetString(Read(stream, 4)).TrimEnd('\0'))));
-                var length = new byte[4];
-                Encoding.UTF8.GetBytes(reply.Length.ToString()).CopyTo(length, 0);
-                stream.Write(length, 0, 4);
+                var request = Encoding.UTF8.GetString(Read(stream, BitConverter.ToInt32(Read(stream, 4), 0)));
+                stream.Write(BitConverter.GetBytes(reply.Length), 0, 4);
                 var message = Encoding.UTF8.GetBytes(reply);
                 stream.Write(message, 0, message.Length);
                 return request;
@@ -83,7 +82,7 @@ namespace Prilelia.Tests.Sage200
         private static byte[] Read(Stream stream, int count)
         {
             var buffer = new byte[count];
-            for (var read = 0; read < count;) read += stream.Read(buffer, read, count - read);
+            for (int read = 0, got = 1; read < count && got > 0; read += got) got = stream.Read(buffer, read, count - read);
             return buffer;
         }
 
@@ -113,6 +112,28 @@ namespace Prilelia.Tests.Sage200
                 Assert.Equal("PrintPLInvoice", (string)request["Operation"]);
                 Assert.Equal(new[] { "INV1", "INV2" }, request["PrintObject"].Select(x => (string)x));
                 Assert.True(((ShowProgressEvent)_events.Published.Last()).HideProgress);
+            }
+            finally
+            {
+                listener.Stop();
+            }
+        }
+
+        [Fact]
+        public async Task PrintReport_OfARequestOverNineThousandNineHundredAndNinetyNineBytes_ReachesTheProgramWhole()
+        {
+            var listener = new TcpListener(Localhost, 0);
+            listener.Start();
+            try
+            {
+                var answered = Answer(listener, "True");
+                var invoices = Enumerable.Range(1, 2000).Select(i => "INV" + i).ToList();
+
+                var printed = Service(((IPEndPoint)listener.LocalEndpoint).Port)
+                    .PrintReport(ModuleTypeEnum.PLInvoice, invoices, "#Invoice");
+
+                Assert.True(printed);
+                Assert.Equal(invoices, JObject.Parse(await answered)["PrintObject"].Select(x => (string)x));
             }
             finally
             {
