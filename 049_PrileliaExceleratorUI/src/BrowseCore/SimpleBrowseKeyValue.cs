@@ -35,7 +35,7 @@ namespace Prilelia.Excelerator.UI.BrowseCore
 
         protected override void CopyResults(int lineIndex, CodeAndNameDTO resultSet)
         {
-            SpreadsheetIOAPI.PutValue(this.Index, this.CurrentRange, resultSet.Code);
+            SpreadsheetIOAPI.PutValue(lineIndex, this.CurrentRange, resultSet.Code);
         }
 
         protected override bool IsMultiSelectionAllowed { get; set; }

@@ -2,8 +2,12 @@ using System.Collections.Generic;
 using System.Linq;
 using Autofac;
 using Autofac.Events;
+using Autofac.Extras.AggregateService;
 using Prilelia.Excelerator.Sage200.Services.Customers;
+using Prilelia.Excelerator.Types.Browse;
 using Prilelia.Excelerator.Types.Events;
+using Prilelia.Excelerator.Types.Interfaces;
+using Prilelia.Excelerator.UI.BrowseCore;
 using Prilelia.Sage200.Finance.Server.Types.SalesLedger;
 using Xunit;
 
@@ -18,6 +22,16 @@ namespace Prilelia.Tests.Sage200
         {
             public int Asked;
             public void Handle(DisplayConfirmationEvent @event) => Asked++;
+        }
+
+        // The Y/N list (049) that the trader browses attach to the On Hold column, in a form that
+        // lets the user pick several rows, as a subclass may; the picked rows are copied as the
+        // list's OK copies them.
+        private class SeveralYesNo : YesNoBrowse
+        {
+            public SeveralYesNo(IBrowseExceleratorBaseParams browseParams) : base(browseParams) => IsMultiSelectionAllowed = true;
+
+            public void Pick(params string[] codes) => InternalCopyResults(GetData().Where(x => codes.Contains(x.Code)).ToList());
         }
 
         private static Sage200Sheet CustomerSheet(CustomerOptions options = null)
@@ -60,6 +74,23 @@ namespace Prilelia.Tests.Sage200
 
                 Assert.Equal(new object[] { "C01", "C02", "C03" }, new[] { f.Get("A2"), f.Get("A3"), f.Get("A4") });
                 Assert.Equal(1, confirmations.Asked);
+            }
+        }
+
+        [Fact]
+        public void YesNoList_WithSeveralRowsPicked_WritesEachToItsOwnRow()
+        {
+            using (var f = CustomerSheet())
+            using (var scope = f.Container.BeginLifetimeScope(b => b.RegisterAggregateService<IBrowseExceleratorBaseParams>()))
+            {
+                f.AddRange("CustomerDTO.OnHold", "$C$2:$C$4");
+                var browseParams = scope.Resolve<IBrowseExceleratorBaseParams>();
+                browseParams.ProductState = null;
+                var list = new SeveralYesNo(browseParams) { CurrentRange = scope.Resolve<IExcelMetaDataCache>().GetData()["CustomerDTO.OnHold"], Index = 1 };
+
+                list.Pick("Y", "N");
+
+                Assert.Equal(new object[] { "Y", "N", null }, new[] { f.Get("C2"), f.Get("C3"), f.Get("C4") });
             }
         }
 
