@@ -38,7 +38,7 @@ Namespace Prilelia.Excelerator.[Shared].BrowseCore
 
         Protected Overrides Sub CopyResults(ByVal lineIndex As Integer, ByVal resultSet As BrowseKeyValueDTO)
             ' The Key is written, not the Description.
-            PutValue(Me.Index, CurrentRange, resultSet.Key)
+            PutValue(lineIndex, CurrentRange, resultSet.Key)
         End Sub
 
         Protected Overrides Property IsMultiSelectionAllowed As Boolean = False
