@@ -297,14 +297,10 @@ namespace Prilelia.Excelerator.Sage200.Printing
         /// </summary>
         private static async Task SendMessage(Socket client, byte[] message)
         {
+            // Fixed four-byte header to match ReceiveMessage.
             var messageLength = BitConverter.GetBytes(message.Length);
 
-
-            // Fixed four-byte header to match ReceiveMessage.
-            byte[] messageBytes = new byte[4];
-            messageLength.CopyTo(messageBytes, 0);
-
-            await client.SendAsync(new ArraySegment<byte>(messageBytes), SocketFlags.None);
+            await client.SendAsync(new ArraySegment<byte>(messageLength), SocketFlags.None);
             await client.SendAsync(new ArraySegment<byte>(message), SocketFlags.None);
         }
 

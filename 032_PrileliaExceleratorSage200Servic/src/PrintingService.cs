@@ -108,9 +108,7 @@ namespace Prilelia.Excelerator.Sage200.Services
         private static async Task SendMessage(Socket client, byte[] message)
         {
             // Mirrors ReceiveMessage: the length goes out as a 4-byte integer.
-            byte[] messageBytes = BitConverter.GetBytes(message.Length);
-            byte[] messageLengthIn4Bytes = new byte[4];
-            messageBytes.CopyTo(messageLengthIn4Bytes, 0);
+            byte[] messageLengthIn4Bytes = BitConverter.GetBytes(message.Length);
             await client.SendAsync(new ArraySegment<byte>(messageLengthIn4Bytes), SocketFlags.None);
             await client.SendAsync(new ArraySegment<byte>(message), SocketFlags.None);
         }
