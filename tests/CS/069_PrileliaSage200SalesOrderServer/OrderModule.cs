@@ -53,6 +53,18 @@ namespace Prilelia.Tests.OrderServers
             return container;
         }
 
+        // The work done in a container built while the given Sage 200 user is the one logged on
+        // (the stand-in's setting SAGE200_USER); the default user is back afterwards.
+        public static void AsUser(string user, Module serverBindings, Action<IContainer> work)
+        {
+            Environment.SetEnvironmentVariable("SAGE200_USER", user);
+            try
+            {
+                using (var container = Build(serverBindings)) work(container);
+            }
+            finally { Environment.SetEnvironmentVariable("SAGE200_USER", null); }
+        }
+
         // The module's API as the client's S200ExceleratorBase receives it: flagged as the
         // Excelerator product, which asks for its STPR product codes.
         public static T Api<T>(IContainer container)

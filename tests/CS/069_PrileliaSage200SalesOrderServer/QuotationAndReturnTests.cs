@@ -136,13 +136,8 @@ namespace Prilelia.Tests.OrderServers
         [Fact]
         public void ReturnsUserMayBrowseReturns()
         {
-            Environment.SetEnvironmentVariable("SAGE200_USER", "RETURNS");
-            try
-            {
-                using (var container = Build(new ReturnStandardObjectBindings()))
-                    Assert.Empty(Api<ISalesReturnsAPI>(container).GetReturnsByDocumentNumbers(new OrderDataServiceArgs(new List<string>(), false)));
-            }
-            finally { Environment.SetEnvironmentVariable("SAGE200_USER", null); }
+            AsUser("RETURNS", new ReturnStandardObjectBindings(), container =>
+                Assert.Empty(Api<ISalesReturnsAPI>(container).GetReturnsByDocumentNumbers(new OrderDataServiceArgs(new List<string>(), false))));
         }
 
         [Theory]

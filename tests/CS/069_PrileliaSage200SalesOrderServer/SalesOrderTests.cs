@@ -1,4 +1,3 @@
-using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
@@ -264,13 +263,8 @@ namespace Prilelia.Tests.OrderServers
             using (var container = Build(new SalesOrderStandardObjectBindings()))
                 number = Post(Api<ISalesOrderAPI>(container), Keyed(1));
 
-            Environment.SetEnvironmentVariable("SAGE200_USER", "RETURNS");
-            try
-            {
-                using (var container = Build(new SalesOrderStandardObjectBindings()))
-                    Assert.Throws<Sage200AccessException>(() => Api<ISalesOrderAPI>(container).Save(Orders(Keyed(5))));
-            }
-            finally { Environment.SetEnvironmentVariable("SAGE200_USER", null); }
+            AsUser("RETURNS", new SalesOrderStandardObjectBindings(), container =>
+                Assert.Throws<Sage200AccessException>(() => Api<ISalesOrderAPI>(container).Save(Orders(Keyed(5)))));
 
             using (var container = Build(new SalesOrderStandardObjectBindings()))
                 Assert.Equal(1, ReadBack(Api<ISalesOrderAPI>(container), number).SalesOrderItemList.Single().LineQuantity);
