@@ -315,7 +315,7 @@ Namespace Prilelia.Sage200.Server
         End Sub
 
         Public Sub RaiseDispose(cleanup As CleanupType, dto As Object) Implements Types.Interfaces.IBusinessServerAPI.RaiseDispose
-            RaiseEvent Download(New DownloadArgument(cleanup, dto))
+            RaiseEvent CleanupObjects(New DisposeArgument(dto, cleanup))
         End Sub
     End Class
 
