@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
@@ -7,6 +8,7 @@ using Prilelia.Sage200.Finance.Types.Browse;
 using Prilelia.Sage200.Finance.Types.PriceBands;
 using Prilelia.Sage200.PriceBands.Server;
 using Prilelia.Tests.StockServer;
+using Sage.Accounting.PriceBook;
 using Sage.Accounting.Reporting;
 using Xunit;
 
@@ -120,6 +122,36 @@ namespace Prilelia.Tests.PriceBandsServer
                 Assert.Contains("PriceBand = 2", report);
                 Assert.Contains("Name=Trade", report);
                 Assert.DoesNotContain("Name=Standard", report);
+            }
+        }
+
+        [Fact]
+        public void ABandWithAStartDateAndNoEndDateIsSavedOpenEnded()
+        {
+            using (var container = StockModule.Build(new StandardPriceBandsObjectBindings()))
+            {
+                var api = StockModule.Api<IPriceBandsAPI>(container);
+                var name = StockModule.Unique("Band ");
+                var batch = ListBatch(name, null, ("WIDGET", 8.5m));
+                // No end date is carried as DateTime.MinValue.
+                batch.PriceBandDetailList[0].StartDate = DateTime.Today.AddDays(2);
+                batch.PriceBandDetailList[0].EndDate = DateTime.MinValue;
+                // The company uses dated (limited) bands.
+                var settings = PriceBookSettingFactory.Factory.Fetch();
+                settings.UseLimitedPriceBands = true;
+                settings.Update();
+                try
+                {
+                    Assert.Empty(api.Save(batch).ErrorList.Concat(batch.PriceBandDetailList[0].ErrorList).Select(e => e.MessageId));
+                }
+                finally
+                {
+                    settings.UseLimitedPriceBands = false;
+                    settings.Update();
+                }
+                var saved = Download(api, name).Single();
+                Assert.Equal(DateTime.Today.AddDays(2), saved.StartDate);
+                Assert.Null(saved.EndDate);
             }
         }
 

@@ -48,7 +48,8 @@ namespace Prilelia.Sage200.PriceBands.Server.Validation.PriceBand
 
                 sagePriceBand.ActiveDateTimeFrom = priceBandDTO.StartDate.Value;
 
-                if (priceBandDTO.EndDate != null)
+                // An end date in year 1 (DateTime.MinValue) stands for no end date, as below.
+                if (priceBandDTO.EndDate != null && priceBandDTO.EndDate.Value.Year != 1)
                 {
                     // An end date equal to the start date passes, since only a strictly earlier
                     // end is an error.
