@@ -56,14 +56,16 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Trader
 
             if (copyFrom.TaxNumber != null)
             {
-                // Any exception from setting the tax registration code is swallowed, so a rejected
-                // value leaves the trader unchanged without a message.
+                // A value that the trader refuses leaves it unchanged, and the exception's text is
+                // reported through the Generic message, failing validation.
                 try
                 {
                     trader.TaxRegistrationCode = copyFrom.TaxNumber;
                 }
-                catch (Exception)
+                catch (Exception ex)
                 {
+                    this.AddMessage("Generic", ex.Message);
+                    isOk = false;
                 }
             }
 
