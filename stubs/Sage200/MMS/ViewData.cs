@@ -203,6 +203,7 @@ namespace Sage.MMS.View.Data.Invoicing
         public virtual DbKey SOPInvoiceCreditID => PrimaryKey.GetDbKey();
         public virtual string DocumentNo { get; set; }
         public virtual DateTime DocumentDate { get; set; }
+        [Alias("CustomerAccountReference")]
         public virtual string CustomerReference { get; set; }
         public virtual string CustomerName { get; set; }
         public virtual decimal InvoicedGrossValue { get; set; }

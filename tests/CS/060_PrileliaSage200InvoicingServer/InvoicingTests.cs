@@ -89,6 +89,25 @@ namespace Prilelia.Tests.InvoicingServer
             }
         }
 
+        // The invoice browse from a sheet whose Account range holds one account lists only that
+        // account's documents.
+        [Fact]
+        public void InvoiceBrowseOfOneAccountListsOnlyItsDocuments()
+        {
+            using (var container = Build(new InvoicingStandardObjectBindings()))
+            {
+                var api = Api<IInvoicingAPI>(container);
+                var ours = Post(api, Invoice("Invoice", "BRO001", Item<InvoiceItemDTO>("WIDGET", 1, 10m)));
+                var theirs = Post(api, Invoice("Invoice", "ABB001", Item<InvoiceItemDTO>("WIDGET", 1, 10m)));
+
+                var listed = api.GetInvoicesByFields(new OrderDataServiceArgs(new List<string> { "DocumentNo" }) { AccountName = "BRO001" })
+                    .Select(r => ((List<object>)r)[0]).ToList();
+
+                Assert.Contains(ours, listed);
+                Assert.DoesNotContain(theirs, listed);
+            }
+        }
+
         // A number with no invoice is passed over and the rest of the batch still prints.
         [Fact]
         public void PrintedInvoiceIsWrittenAsAReportAndShowsPrinted()
