@@ -26,10 +26,14 @@ Public Class CEContDAO
         Dim sql = "select * from " & FullTableName("cecontm") _
         & " where sectn = '" & sectn.TrimEnd.Replace("'", "''") & "' and account_type = '" & accounttype.TrimEnd.Replace("'", "''") & _
         "' and transaction_type = '" & trasactiontype.TrimEnd.Replace("'", "''") & "' and currency = '" & curr.TrimEnd.Replace("'", "''") & "'"
-        ' The four keys must identify exactly one row. When none or several match, QueryForObject
-        ' throws rather than returning Nothing.
-        Return AdoTemplate.QueryForObject(Of ControlAccountDTO) _
-        (CommandType.Text, sql, New CEContDToRowMapper(Of ControlAccountDTO)())
+        ' The four keys identify one row. When none matches, Nothing is returned, so the caller
+        ' can try its fallback keys; several matches still throw.
+        Try
+            Return AdoTemplate.QueryForObject(Of ControlAccountDTO) _
+            (CommandType.Text, sql, New CEContDToRowMapper(Of ControlAccountDTO)())
+        Catch ex As Spring.Dao.EmptyResultDataAccessException
+            Return Nothing
+        End Try
     End Function
 
     Public Function AccountTypeExists(ByVal Section As String, _

@@ -321,6 +321,12 @@ CREATE TABLE cbbankm (account VARCHAR(8) NOT NULL PRIMARY KEY, name VARCHAR(30),
   rec_suspense VARCHAR(16), pay_suspense VARCHAR(16), analysis1 VARCHAR(10), analysis2 VARCHAR(10), analysis3 VARCHAR(10), sort_code VARCHAR(8));
 CREATE TABLE cevatrgm (transaction_no VARCHAR(10), source_type_1 VARCHAR(2), cust_supp_code VARCHAR(8), company VARCHAR(10), year_period_1 VARCHAR(6));
 CREATE TABLE cevatregm (transaction_no VARCHAR(10), source_type_1 VARCHAR(2), cust_supp_code VARCHAR(8), company VARCHAR(10), year_period_1 VARCHAR(6));
+-- Control accounts of the ledgers (sectn R or P) by the keys the SLCONTMETH / PLCONTMETH method picks;
+-- the demo company has no rows.
+CREATE TABLE cecontm (sectn VARCHAR(1) NOT NULL, account_type VARCHAR(3) NOT NULL DEFAULT '', transaction_type VARCHAR(24) NOT NULL DEFAULT '',
+  currency VARCHAR(3) NOT NULL DEFAULT '', control_account VARCHAR(16) NOT NULL DEFAULT '', auth_sett_disc VARCHAR(16) NOT NULL DEFAULT '',
+  unauth_sett_disc VARCHAR(16) NOT NULL DEFAULT '', interest_charge VARCHAR(16) NOT NULL DEFAULT '', exchange_diff VARCHAR(16) NOT NULL DEFAULT '',
+  journal_account VARCHAR(16) NOT NULL DEFAULT '');
 
 -- Cost of sale codes: the nominal accounts of a pair of sales and stock G/L categories; cos_code, the
 -- two together, is their key.

@@ -114,6 +114,20 @@ Namespace IxleVoSLInvoices
         End Sub
 
         <Fact>
+        Public Sub AnInvoiceWhoseControlAccountHasNoRowTakesTheLedgersDefault()
+            ' Control accounts are kept by account type (method 3), and cecontm has no row for any.
+            _company.Execute("insert into sysdirm (system_key, key_value) values ('SLCONTMETH', '3')")
+            Try
+                Dim base = Batch("C001", "INV700", New Date(2026, 3, 12), ("100-4000", 10, "1"))
+                Assert.Empty(_api.Save(base).ErrorList)
+                Assert.Equal("100-1100", base.BatchList(0).SLInvoiceList(0).Control)
+            Finally
+                _company.Execute("delete from sysdirm where system_key = 'SLCONTMETH'")
+                _company.GetObject(Of Prilelia.IxleVo.Common.Types.Interfaces.ISageConfiguration)("SageConfig").ClearCache()
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub UnlicensedSaveIsRefused()
             _company.Licence.Summary.IsLicenced = False
             Dim base = Batch("C001", "INV400", New Date(2026, 3, 12), ("100-4000", 10, "1"))
