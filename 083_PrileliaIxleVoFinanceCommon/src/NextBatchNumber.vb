@@ -126,7 +126,7 @@ Public MustInherit Class NextBatchNumber : Inherits Global.Prilelia.IxleVo.Commo
         End If
 
 
-        Dim item As String = SageConfig.GetString(SystemKey.TrimEnd())
+        Dim item As String = SageConfig.GetString(sysKey.TrimEnd())
         Dim sLastNumber As String
         ' GetNextNumber passes "0000" here to restart the search from the bottom instead of
         ' from the stored last number. A formatted key keeps its stored text and zeroes the digit span.
@@ -153,7 +153,7 @@ Public MustInherit Class NextBatchNumber : Inherits Global.Prilelia.IxleVo.Commo
 
         Loop
         'Update the system register with the latest value applied to the trans file
-        SystemKeyDAO.UpdateKey(SystemKey, sTryNumber.TrimEnd())
+        SystemKeyDAO.UpdateKey(sysKey, sTryNumber.TrimEnd())
 
         ' The system key stores the number without Prefix; ReadAudSQL adds Prefix itself when
         ' probing.

@@ -107,6 +107,24 @@ Namespace IxleVoFinance
             Assert.Equal("SI0044", numbers.GetNextNumber())
         End Sub
 
+        <Fact>
+        Public Sub AnAlphanumericKeyThatHoldsAValueIsNumberedFromAndRemembered()
+            Dim numbers As New SalesBatchNumber() With {
+                .AdoTemplate = _company.GetObject(Of Spring.Data.Generic.AdoTemplate)("SageAdoTemplate"),
+                .SageConfig = _company.GetObject(Of Prilelia.IxleVo.Common.Types.Interfaces.ISageConfiguration)("SageConfig"),
+                .SystemKeyDAO = _company.GetObject(Of Prilelia.IxleVo.Common.Types.Interfaces.ISystemKeyDAO)("SystemKeyDAO"),
+                .AlphaNumSystemKey = "SLLASTINVA"}
+            Dim numeric = numbers.SystemKeyDAO.GetString("SLLASTINV")
+            numbers.SystemKeyDAO.UpdateKey("SLLASTINVA", "0A1Z")
+            Try
+                Assert.Equal("SI0A20", numbers.GetNextNumber())
+                Assert.Equal("0A20", numbers.SystemKeyDAO.GetString("SLLASTINVA"))
+                Assert.Equal(numeric, numbers.SystemKeyDAO.GetString("SLLASTINV"))
+            Finally
+                numbers.SystemKeyDAO.UpdateKey("SLLASTINVA", "")
+            End Try
+        End Sub
+
         ''' <summary>Numbered as the sales invoice batches are (SLLASTINV, SI####, slbataudm).</summary>
         Private Class SalesBatchNumber
             Inherits NextBatchNumber
