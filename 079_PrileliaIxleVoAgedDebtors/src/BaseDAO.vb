@@ -129,7 +129,8 @@ Public MustInherit Class BaseDAO(Of TChild As {New, BaseCreditorsDebtorsDTO}, TL
             End If
           Next
 
-          If periodIndex = 0 Then
+          ' The loop ends at -1 when no period month matched.
+          If periodIndex < 0 Then
             If item.AgedDate <= parameters.RetrospectiveDate.Value Then
               ' Stored as text with two decimals in the current culture, so 1234.5 becomes
               ' "1,234.50".

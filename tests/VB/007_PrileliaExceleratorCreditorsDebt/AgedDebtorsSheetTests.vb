@@ -138,7 +138,7 @@ Namespace IxleVoAgedDebtorsSheet
             Assert.Empty(_sheet.Module.ValidateRanges())
             Assert.Equal(3, _sheet.Module.DownloadReport(Parameters("C001")))
 
-            Assert.Equal({"C001", "INVA", "Current"}, {_sheet.Cell("A4"), CStr(_sheet.Cell("B4")).Trim(), _sheet.Cell("C4")})
+            Assert.Equal({"C001", "INVA", "Period 1"}, {_sheet.Cell("A4"), CStr(_sheet.Cell("B4")).Trim(), _sheet.Cell("C4")})
             Assert.Equal({"INVB", "Period 2", "60"}, {CStr(_sheet.Cell("B5")).Trim(), _sheet.Cell("C5"), CStr(_sheet.Cell("D5"))})
             Assert.Equal({"INVC", "Older", "30"}, {CStr(_sheet.Cell("B6")).Trim(), _sheet.Cell("C6"), CStr(_sheet.Cell("E6"))})
             Assert.Null(_sheet.Cell("A7"))

@@ -29,14 +29,22 @@ Namespace IxleVoAgedDebtors
         Public Sub OutstandingItemsOfTheRangeAreAgedIntoPeriods()
             Dim report = Debtors(Range("C001", New Date(2026, 3, 31), New Date(2026, 2, 28), New Date(2026, 1, 31), New Date(2025, 12, 31)))
             Assert.Equal({"INVA", "INVB", "INVC"}, report.AgedItemList.Select(Function(i) i.ItemNumber.Trim()))
-            Dim current = report.AgedItemList(0), second = report.AgedItemList(1), older = report.AgedItemList(2)
-            Assert.Equal("Current", current.PeriodNumber)
-            Assert.Equal(String.Format("{0:N2}", 100.0), current.CurrentPeriod)
+            Dim first = report.AgedItemList(0), second = report.AgedItemList(1), older = report.AgedItemList(2)
+            Assert.Equal("Period 1", first.PeriodNumber)
+            Assert.Equal(100.0, first.AgedPeriodedAmount1.Value)
+            Assert.Null(first.CurrentPeriod)
             Assert.Equal("Period 2", second.PeriodNumber)
             Assert.Equal(60.0, second.AgedPeriodedAmount2.Value)
             Assert.Equal("Q", second.DisputeCode.Trim())
             Assert.Equal("Older", older.PeriodNumber)
             Assert.Equal(30.0, older.LaterOrOlderAmount.Value)
+        End Sub
+
+        <Fact>
+        Public Sub AnItemOfAMonthWithNoPeriodDateIsCurrent()
+            Dim current = Debtors(Range("C001", New Date(2026, 2, 28), New Date(2026, 1, 31), New Date(2025, 12, 31), New Date(2025, 11, 30))).AgedItemList(0)
+            Assert.Equal("Current", current.PeriodNumber)
+            Assert.Equal(String.Format("{0:N2}", 100.0), current.CurrentPeriod)
         End Sub
 
         <Fact>
