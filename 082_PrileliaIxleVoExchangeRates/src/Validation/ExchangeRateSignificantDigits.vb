@@ -30,11 +30,11 @@ Namespace Validation
         End Function
 
         ''' <summary>
-        ''' Counts the digits of the default string form, dropping leading zeros and the point. For
-        ''' example, 0.0125 gives "0125", which is 4 digits.
+        ''' Counts the digits of the invariant string form, dropping leading zeros and the point.
+        ''' For example, 0.0125 gives "0125", which is 4 digits.
         ''' </summary>
         Private Function IsInSignificantDigits(val As Double, sigDigits As Integer) As Boolean
-            Return val.ToString.TrimStart("0"c).Replace(".", "").Length <= sigDigits
+            Return val.ToString(Globalization.CultureInfo.InvariantCulture).TrimStart("0"c).Replace(".", "").Length <= sigDigits
         End Function
 
     End Class

@@ -59,6 +59,23 @@ Namespace IxleVoExchangeRates
         End Sub
 
         <Fact>
+        Public Sub ARateWithinTheCurrencysSignificantDigitsPassesUnderACommaCulture()
+            Dim keys = _company.GetObject(Of Prilelia.IxleVo.Common.Types.Interfaces.ISystemKeyDAO)("SystemKeyDAO")
+            Dim validator = _company.GetObject(Of Prilelia.IxleVo.ExchangeRates.Validation.ExchangeRatesMasterValidationGroup)("ExchangeRatesMasterValidationGroup").ExchangeRateSignificantDigits
+            Dim euro = Rate("EUR", "04", 1.23456, 7)
+            euro.BaseRecordDTO = New CECurrencyDTO() With {.SignificantDigits = 6}
+            Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+            keys.CreateKey("CODDA0659", "YES", "")
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Try
+                Assert.True(validator.Validate(euro))
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+                keys.UpdateKey("CODDA0659", "NO")
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub UnlicensedSaveIsRefused()
             _company.Licence.Summary.IsLicenced = False
             Assert.ThrowsAny(Of Exception)(Sub() _api.Save(Rates(Rate("USD", "6", 1.3, 1))))
