@@ -19,7 +19,7 @@ Imports Prilelia.API.Framework
 
 Namespace Validation.PostDetails
 	''' <summary>
-	''' Adds retention deduction lines to cash-accounting invoices, only when both the DA0370
+	''' Adds retention deduction lines to goods-with-retention invoices, only when both the DA0370
 	''' project switch and the CODPLRET policy are on.
 	''' </summary>
 	Public Class CalculateTotalsAndRetentions
@@ -35,7 +35,7 @@ Namespace Validation.PostDetails
 
 			If ProjectConfig.DA0370 AndAlso CType(SageConfig, IPolicy).GetBool("CODPLRET", False) Then
 				CalculateTotals(finTransItem)
-				If finTransItem.VATMethod = FinancialTransVATMethodEnum.CashAccounting Then
+				If finTransItem.VATMethod = FinancialTransVATMethodEnum.GoodsRet Then
 					AddRetentionLines(finTransItem)
 				End If
 				' Totals are calculated again after the retention lines are added, so the new
