@@ -110,7 +110,7 @@ Namespace MetaData
                                 DifferentValueFound("Not nothing", Nothing, PAD, objStack, compareResults.Differences)
                             End If
 
-                            If existingValue IsNot Nothing OrElse newValue IsNot Nothing Then
+                            If existingValue IsNot Nothing AndAlso newValue IsNot Nothing Then
                                 InternalCompareDTO(compareResults, existingValue, newValue, objStack)
                             End If
 

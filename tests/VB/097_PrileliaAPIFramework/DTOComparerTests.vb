@@ -12,6 +12,13 @@ Namespace APIFramework
         <DTOField("Price", 0)>
         Public Property Price As Double?
         Public Property Note As String
+        <DTOField("Level", SpecialProperties.Object)>
+        Public Property Level As StockLevelDTO
+    End Class
+
+    Public Class StockLevelDTO
+        <DTOField("Quantity", 0)>
+        Public Property Quantity As Double?
     End Class
 
     Public Class DTOComparerTests
@@ -42,6 +49,14 @@ Namespace APIFramework
             Assert.Empty(results.Differences)
             Assert.Equal("Bolt", changed.Description)
             Assert.Equal(2.0, changed.Price)
+        End Sub
+
+        <Fact>
+        Public Sub AnObjectSetOnOneRecordOnlyIsOneDifference()
+            Dim withoutLevel As New StockItemDTO() With {.Code = "A1"}
+            Dim withLevel As New StockItemDTO() With {.Code = "A1", .Level = New StockLevelDTO() With {.Quantity = 4}}
+            Assert.Equal("Not nothing", Assert.Single(New DTOComparer().CompareDTO(withoutLevel, withLevel).Differences).NewValue)
+            Assert.Equal("Not nothing", Assert.Single(New DTOComparer().CompareDTO(withLevel, withoutLevel).Differences).ExistingValue)
         End Sub
 
     End Class
