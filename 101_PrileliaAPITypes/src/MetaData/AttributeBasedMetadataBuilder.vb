@@ -73,8 +73,10 @@ Public Class AttributeBasedMetadataBuilder
     ' 12Jul2011: Added
     Public Function GetDTOInformation(type As Type, modifyArraySizes As Dictionary(Of String, Integer)) As MetaDataDefinition
         CachedUsed = False
-        ' Shares the same cache and type-name key as the overload above.
-        If _attrCache.ContainsKey(type.FullName) Then
+        ' Shares the same cache and type-name key as the overload above when no array size is
+        ' changed. With changed sizes the definition is built afresh and not cached.
+        Dim useCache As Boolean = modifyArraySizes Is Nothing OrElse modifyArraySizes.Count = 0
+        If useCache AndAlso _attrCache.ContainsKey(type.FullName) Then
             CachedUsed = True
             ' Found in cache, just return the cached list.
             Return _attrCache(type.FullName)
@@ -84,7 +86,7 @@ Public Class AttributeBasedMetadataBuilder
         Dim metaDataList As New MetaDataDefinition
         Me.MetaDataExtractedCount += 1
         Me.ExtractDTOInformation(metaDataList, type, 0, "", modifyArraySizes)
-        _attrCache.Add(type.FullName, metaDataList)
+        If useCache Then _attrCache.Add(type.FullName, metaDataList)
 
         Return metaDataList
     End Function
@@ -118,7 +120,8 @@ Public Class AttributeBasedMetadataBuilder
         Return rootTypeName
     End Function
 
-    Private Sub ExtractPropertiesInformation(metaDataList As MetaDataDefinition, dtoType As Type, transactionLevel As Integer, baseType As String)
+    Private Sub ExtractPropertiesInformation(metaDataList As MetaDataDefinition, dtoType As Type, transactionLevel As Integer, baseType As String,
+                                             Optional modifyArraySizes As Dictionary(Of String, Integer) = Nothing)
         ' Metadata entries follow the order in which the cache returns the properties.
         Dim ctfPropInForList As List(Of PropsAndAttributesDTO) = PropsAndAttributesCache.GetCachedProperties(dtoType)
 
@@ -176,6 +179,10 @@ Public Class AttributeBasedMetadataBuilder
                     metaDataList.ListProperties.Add(ctmd)
                 ElseIf TypeOf dtoAttri Is DTOFieldArrayAttribute Then
                     Dim arrLength As Integer = CType(dtoAttri, DTOFieldArrayAttribute).ArrayLength
+                    ' A changed size is keyed by the base DTO type and the property, e.g. "OrderDTO.Lines".
+                    If modifyArraySizes IsNot Nothing AndAlso modifyArraySizes.ContainsKey(baseDTOType & "." & propInf.Name) Then
+                        arrLength = modifyArraySizes(baseDTOType & "." & propInf.Name)
+                    End If
 
                     ' Array property so need to create the main MetaData entry for the array 
                     ' and then call this process again to get its MetaData entries.
@@ -221,7 +228,7 @@ Public Class AttributeBasedMetadataBuilder
                         metaDataList.ComplexProperties.Add(ctmd)
                         ' Recursively call this function as a omplex DTO and we haven't incremented the transaction
                         ' level so they get serviced in the same transaction.
-                        Me.ExtractPropertiesInformation(metaDataList, propInf.PropertyType, transactionLevel, parentTypeName & "." & propInf.Name)
+                        Me.ExtractPropertiesInformation(metaDataList, propInf.PropertyType, transactionLevel, parentTypeName & "." & propInf.Name, modifyArraySizes)
                     Else
                         ' If SUBLIST property then need to extract the type from the DTO and
                         ' then get information on all its properties as well!
@@ -275,7 +282,7 @@ Public Class AttributeBasedMetadataBuilder
                                       baseType As String, modifyArraySizes As Dictionary(Of String, Integer))
         ' Properties are read first. Groups for child DTOs one level deeper are therefore added
         ' before this type's own group.
-        Me.ExtractPropertiesInformation(metaDataList, dtoType, transactionLevel, baseType)
+        Me.ExtractPropertiesInformation(metaDataList, dtoType, transactionLevel, baseType, modifyArraySizes)
 
         ' Finished collecting all the property information so check if there was a DTO attribute at the class
         ' level so we can capture the DTO description.

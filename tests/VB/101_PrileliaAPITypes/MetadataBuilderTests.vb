@@ -34,6 +34,11 @@ Namespace APITypes
         Public Property Status As DayOfWeek?
     End Class
 
+    Public Class OrderDTO
+        <DTOFieldArray("Lines", 0, 3)>
+        Public Property Lines As List(Of AccountDTO)
+    End Class
+
     Public Class MetadataBuilderTests
 
         Private Shared Function Field(definition As MetaDataDefinition, name As String) As MetaDataField
@@ -76,6 +81,15 @@ Namespace APITypes
             Assert.Null(Field(ledgerAccount, "Balance"))
             Dim status = builder.GetDTOInformation(GetType(StatusAccountDTO))
             Assert.Equal(PropertyType.Enum, Field(status, "Status").PropertyType)
+        End Sub
+
+        <Fact>
+        Public Sub AChangedArraySizeIsUsedAndLeavesTheCachedDefinitionAlone()
+            Dim builder As New AttributeBasedMetadataBuilder()
+            Assert.Equal(3, Field(builder.GetDTOInformation(GetType(OrderDTO)), "Lines").ArrayLength)
+            Dim changed = builder.GetDTOInformation(GetType(OrderDTO), New Dictionary(Of String, Integer) From {{"OrderDTO.Lines", 5}})
+            Assert.Equal(5, Field(changed, "Lines").ArrayLength)
+            Assert.Equal(3, Field(builder.GetDTOInformation(GetType(OrderDTO)), "Lines").ArrayLength)
         End Sub
 
     End Class
