@@ -133,6 +133,7 @@ namespace Prilelia.API.Common.Validation
         {
             var warningDTO = CreateWarningMessageDTO(objectToValidate, id, errorneousValues, warningOptions, defaultOption, acceptGlobalIgnore);
             warningDTO.OptionList = warningOptions;
+            warningDTO.ErrorneousProperty = source == null ? null : DTOUtils.GetFullPropertyName(source);
             return IgnoreWarning(objectToValidate, warningDTO);
         }
 

@@ -21,6 +21,11 @@ namespace Prilelia.Tests.APICommon
             }
         }
 
+        private class NegativePriceWarning : DTOWarningValidator<TestLineDTO>
+        {
+            protected override bool InternalValidate(TestLineDTO line) => line.Price >= 0 || IgnoreWarning(line, "NegativePrice", l => l.Price);
+        }
+
         private class LineGroup : DTOValidatorGroup
         {
             private readonly List<IDTOValidator> _validators;
@@ -61,6 +66,16 @@ namespace Prilelia.Tests.APICommon
             Assert.False(group.Validate(line));
             Assert.False(group.CriticalValidatorFailed);
             Assert.Equal(new[] { "CodeRequired", "CodeRequired" }, batch.ErrorList.ConvertAll(e => e.MessageId));
+        }
+
+        [Fact]
+        public void AWarningGivenASourcePropertyIsLinkedToIt()
+        {
+            var batch = new TestBatchDTO(1);
+            batch.Lines[0].Price = -1;
+
+            Assert.False(new NegativePriceWarning().Validate(batch.Lines[0]));
+            Assert.Equal("TestLineDTO.Price", Assert.Single(batch.ErrorList).ErrorneousProperty);
         }
     }
 }
