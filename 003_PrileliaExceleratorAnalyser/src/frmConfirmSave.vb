@@ -282,11 +282,12 @@ Friend Class FrmConfirmSave
 
     Private Sub CmdOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CmdOk.Click
         blflag = True
-        ' Only blank, "N", "A" or "O" pass, and the match is case-sensitive.
+        ' Only blank, "N", and "A" or "O" where that journal is allowed pass, and the match is
+        ' case-sensitive.
         If Not String.IsNullOrEmpty(TDBCYear.Text.Trim()) And
            TDBCYear.Text <> "N" And
-           TDBCYear.Text <> "A" And
-           TDBCYear.Text <> "O" Then
+           (TDBCYear.Text <> "A" Or Not Me.AdjustmentJournalAllowed) And
+           (TDBCYear.Text <> "O" Or Not Me.OpeningBalanceJournalAllowed) Then
             Global.Prilelia.Wpf.CustomMessage.ShowMessage("Invalid Value", "Validation error", MessageBoxIcon.Warning, MessageBoxButtons.OK, MessageBoxDefaultButton.Button1)
             TDBCYear.Focus()
             Exit Sub

@@ -236,6 +236,27 @@ Namespace IxleVoAnalyserModule
         End Sub
 
         <Fact>
+        Public Sub AnAdjustmentYearTypedWhereAdjustmentJournalsAreNotAllowedIsRefused()
+            ' The demo company's NLADJOPEN is NO, so the year list offers no "A"; the user types it.
+            Dim answer As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler answer.Tick, Sub()
+                                        Dim dialog = System.Windows.Forms.Application.OpenForms.OfType(Of System.Windows.Forms.Form)().FirstOrDefault(Function(f) f.Name = "FrmConfirmSave")
+                                        If dialog Is Nothing Then Return
+                                        answer.Stop()
+                                        dialog.Controls.Find("TDBCYear", True).Single().Text = "A"
+                                        Try
+                                            CType(dialog.Controls.Find("CmdOk", True).Single(), System.Windows.Forms.Button).PerformClick()
+                                        Catch
+                                            ' The refusal's message box is WPF, which does not load here; the user then cancels.
+                                            CType(dialog.Controls.Find("CmdCancel", True).Single(), System.Windows.Forms.Button).PerformClick()
+                                        End Try
+                                    End Sub
+            answer.Start()
+
+            Assert.Null(Behind(_sheet.AnalyserModule(), GetType(Excelerator), "AdjustmentJournal", New PostingTransactionBaseDTO()))
+        End Sub
+
+        <Fact>
         Public Sub ClearingACellOfARangeWithSomeFormulasLeavesTheRangeAsAWholeClearDoes()
             ' The posting sheets' reader and writer, as the module's factory joins it to Excel.
             Dim io = _sheet.AnalyserModule().CustomSpreadSheetObjProvider.SpreadsheetIO
