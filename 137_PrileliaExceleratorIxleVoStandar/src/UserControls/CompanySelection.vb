@@ -158,7 +158,7 @@ Public Class CompanySelection
 
     End Sub
 
-    Private Sub CmbMasterExitClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMasterExit.Click
+    Private Sub CmbMasterExitClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If ExitHandler Is Nothing Then
             Throw New Exception("ExitHandler not set")
         End If

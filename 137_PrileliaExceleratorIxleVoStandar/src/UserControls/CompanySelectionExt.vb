@@ -132,7 +132,7 @@ Public Class CompanySelectionExt
     End Sub
 
     ''' <summary>
-    ''' Does not call the base, so ExitHandler is not invoked from this override.
+    ''' Calls the base, and so ExitHandler, unless the user cancels the save prompt.
     ''' </summary>
     Protected Overrides Sub CmbExitClick(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim process As Boolean = True
@@ -147,6 +147,7 @@ Public Class CompanySelectionExt
                 process = False
             End If
         End If
+        If process Then MyBase.CmbExitClick(sender, e)
     End Sub
 
     ''' <summary>

@@ -67,6 +67,20 @@ Namespace IxleVoStandard
         End Sub
 
         <Fact>
+        Public Sub TheCompanySelectionsCloseButtonRunsTheExitHandlerOnce()
+            For Each selection As UserControls.CompanySelection In {New UserControls.CompanySelection(), New UserControls.CompanySelectionExt()}
+                Dim exits = 0
+                selection.ExitHandler = Sub() exits += 1
+                Using host As New System.Windows.Forms.Form()
+                    host.Controls.Add(selection)
+                    host.Show()
+                    CType(selection.Controls.Find("btnMasterExit", True).Single(), System.Windows.Forms.Button).PerformClick()
+                End Using
+                Assert.Equal(1, exits)
+            Next
+        End Sub
+
+        <Fact>
         Public Sub TheFirstApiCallOpensTheCompanyAndStopsAtTheLicence()
             _db.ConnectionService().SaveConnectionSettings(New DBConnectionParametersArgs(_db.Model("ixlevo", "ixlevo"))).Wait()
             Spring.Objects.Factory.Xml.NamespaceParserRegistry.RegisterParser(GetType(Prilelia.API.Framework.Validation.PrileliaValidationParser))
