@@ -32,7 +32,7 @@ Public Class SalesStockBrowse
         Get
             ' The base mappings are taken first so the four sales fields below are added to them.
             Dim fields = MyBase.RangesAndFieldsToPopulate
-            ' The unit price cell is filled from the stock item's AverageBuyingPrice field.
+            ' The unit price cell is filled from the stock item's sales price.
             Return MergeDictionary(fields,
                                    New Dictionary(Of String, String) From {
                                        {
@@ -49,7 +49,7 @@ Public Class SalesStockBrowse
                                        },
                                        {
                                            Utils.GetFullPropertyName(Of OrderStandardItemDTO)(Function(x) x.UnitPrice),
-                                           "AverageBuyingPrice"
+                                           BrowseSchema.StockItemSchema.SalesPrice
                                        }
                                    })
         End Get
