@@ -22,8 +22,8 @@ namespace Prilelia.Excelerator.Sage200.Suppliers
             // nameof yields only the last identifier, so nameof(SupplierDTO.Person.Surname) is
             // "Surname" and nameof(SupplierDTO.Analysis.Field1) is "Field1", not a dotted path.
             // Several values here are therefore bare member names, and two ranges can map to the
-            // same name: Person and ContactLastName both give "Surname", and RunningBalance and
-            // OurAccountNumberAt both give "OurAccountNumber". Only the account reference and
+            // same name: Person and ContactLastName both give "Surname", and Balance and
+            // RunningBalance both give "AccountBalance". Only the account reference and
             // default nominal code entries build compound names by hand, e.g. "AccountRefCode" and
             // "DefaultNominalCode.Name". Renaming a DTO member changes the value here with it, but
             // renaming a SuppliersRanges member changes the key, so any lookup by the old range
@@ -80,7 +80,7 @@ namespace Prilelia.Excelerator.Sage200.Suppliers
                 { nameof(SuppliersRanges.EECRegNo),                             nameof(SupplierDTO.EECRegNumber) },
                 { nameof(SuppliersRanges.CountryOfOrigin),                      nameof(SupplierDTO.CountryCode) },
                 { nameof(SuppliersRanges.TrendingAccount),                      nameof(SupplierDTO.TradingAccountCode) },
-                { nameof(SuppliersRanges.RunningBalance),                       nameof(SupplierDTO.OurAccountNumber) },
+                { nameof(SuppliersRanges.RunningBalance),                       nameof(SupplierDTO.AccountBalance) },
                 { nameof(SuppliersRanges.DefaultTaxCode),                       nameof(SupplierDTO.DefaultTaxRateCode) },
                 { nameof(SuppliersRanges.PaymentTerms),                         nameof(SupplierDTO.PaymentTermsList) },
                 { nameof(SuppliersRanges.PaymentDayofMonth),                    nameof(SupplierDTO.NaturalLedgers.Invoice.DayOfMonth) },
