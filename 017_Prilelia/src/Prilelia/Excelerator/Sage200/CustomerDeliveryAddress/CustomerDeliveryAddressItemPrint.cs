@@ -30,11 +30,11 @@ namespace Prilelia.Excelerator.Sage200.CustomerDeliveryAddress
         /// <summary>
         /// The path is relative and resolves against the layout folder the base class uses.
         /// </summary>
-        protected override string DefaultLayout => "nominal\\Nominal Ledger Day Book Report.report";
+        protected override string DefaultLayout => "sales\\Sales Ledger Aged Debtors Report (Detailed).report";
 
         protected override bool IsReport => true;
 
-        protected override string BrowseSelectionCaption => "NL Accounts";
+        protected override string BrowseSelectionCaption => "Customer Delivery Addresses";
 
         protected override bool PrintItems(List<string> selectedItems, string useLayoutName)
         {
