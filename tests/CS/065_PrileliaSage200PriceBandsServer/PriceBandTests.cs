@@ -8,7 +8,6 @@ using Prilelia.Sage200.Finance.Types.Browse;
 using Prilelia.Sage200.Finance.Types.PriceBands;
 using Prilelia.Sage200.PriceBands.Server;
 using Prilelia.Tests.StockServer;
-using Sage.Accounting.PriceBook;
 using Sage.Accounting.Reporting;
 using Xunit;
 
@@ -136,19 +135,7 @@ namespace Prilelia.Tests.PriceBandsServer
                 // No end date is carried as DateTime.MinValue.
                 batch.PriceBandDetailList[0].StartDate = DateTime.Today.AddDays(2);
                 batch.PriceBandDetailList[0].EndDate = DateTime.MinValue;
-                // The company uses dated (limited) bands.
-                var settings = PriceBookSettingFactory.Factory.Fetch();
-                settings.UseLimitedPriceBands = true;
-                settings.Update();
-                try
-                {
-                    Assert.Empty(api.Save(batch).ErrorList.Concat(batch.PriceBandDetailList[0].ErrorList).Select(e => e.MessageId));
-                }
-                finally
-                {
-                    settings.UseLimitedPriceBands = false;
-                    settings.Update();
-                }
+                Assert.Empty(api.Save(batch).ErrorList.Concat(batch.PriceBandDetailList[0].ErrorList).Select(e => e.MessageId));
                 var saved = Download(api, name).Single();
                 Assert.Equal(DateTime.Today.AddDays(2), saved.StartDate);
                 Assert.Null(saved.EndDate);
