@@ -180,8 +180,9 @@ Public Class AttributeBasedMetadataBuilder
                 ElseIf TypeOf dtoAttri Is DTOFieldArrayAttribute Then
                     Dim arrLength As Integer = CType(dtoAttri, DTOFieldArrayAttribute).ArrayLength
                     ' A changed size is keyed by the base DTO type and the property, e.g. "OrderDTO.Lines".
-                    If modifyArraySizes IsNot Nothing AndAlso modifyArraySizes.ContainsKey(baseDTOType & "." & propInf.Name) Then
-                        arrLength = modifyArraySizes(baseDTOType & "." & propInf.Name)
+                    Dim overrideLength As Integer
+                    If modifyArraySizes IsNot Nothing AndAlso modifyArraySizes.TryGetValue(baseDTOType & "." & propInf.Name, overrideLength) Then
+                        arrLength = overrideLength
                     End If
 
                     ' Array property so need to create the main MetaData entry for the array 
