@@ -124,5 +124,13 @@ Namespace IxleVoStock
             Assert.Contains("not licenced", ex.Message)
             Assert.NotEqual("Red widget", _company.Scalar("select description from stockm where warehouse = '01' and product = 'WIDGET'"))
         End Sub
+
+        <Fact>
+        Public Sub AWarehousesBinsAreListedWhetherItHoldsTwoOrNone()
+            Dim bins = _company.GetObject(Of Prilelia.IxleVo.Finance.Common.Data.ST.IStockBinDAO)("StockBinDAO")
+            _company.Execute("insert into stkbinm (warehouse, bin_code) values ('02', 'C01'), ('02', 'C02')")
+            Assert.Equal({"C01", "C02"}, bins.GetData("02").Select(Function(b) b.BinNumber).OrderBy(Function(b) b))
+            Assert.Empty(bins.GetData("03"))
+        End Sub
     End Class
 End Namespace

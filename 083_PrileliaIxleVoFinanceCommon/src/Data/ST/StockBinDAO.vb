@@ -54,14 +54,14 @@ Namespace Data.ST
         End Function
 
 
-        Public Function GetData(warehouse As String) As StockBinBrowseDTO Implements IStockBinDAO.GetData
+        Public Function GetData(warehouse As String) As List(Of StockBinBrowseDTO) Implements IStockBinDAO.GetData
 
             ' A blank warehouse returns Nothing without querying.
             If String.IsNullOrWhiteSpace(warehouse) Then Return Nothing
             Dim sql As String
             sql = "select bin_code,alpha_code,bin_priority,bin_status,comments from " & FullTableName(("stkbinm")) & " where warehouse = '" & warehouse.TrimEnd().Replace("'", "''") & "'"
-            ' Spring's QueryForObject expects exactly one result row for this warehouse.
-            Return MyBase.AdoTemplate.QueryForObject(Of StockBinBrowseDTO)(CommandType.Text, sql, New STKbinmDTORowMapper(Of StockBinBrowseDTO)())
+            ' A warehouse may hold any number of bins, so each row is one item of the list.
+            Return MyBase.AdoTemplate.QueryWithRowMapper(Of StockBinBrowseDTO)(CommandType.Text, sql, New STKbinmDTORowMapper(Of StockBinBrowseDTO)())
         End Function
 
         Public Function GetData() As List(Of StockBinBrowseDTO) Implements IStockBinDAO.GetData
