@@ -71,5 +71,14 @@ Namespace IxleVoSupplier
             _company.Licence.Licensed(True)
             Assert.Empty(_api.GetSuppliers(New List(Of String) From {"S005"}))
         End Sub
+
+        <Fact>
+        Public Sub ALongNoteIsSplitIntoLinesWithItsApostrophesAsTyped()
+            Dim text = "The depot closes at noon on Fridays, so deliveries must arrive before eleven o'clock."
+            Dim supplier As New SupplierDTO() With {.AccountCode = "S008", .Name = "India Ltd", .SingleNoteText = text, .SourceId = 1}
+            Assert.Empty(_api.Validate(Batch(supplier)))
+            Assert.Equal(2, supplier.Notes.Count)
+            Assert.Equal(text, String.Join(" ", supplier.Notes.Select(Function(n) n.NoteText)))
+        End Sub
     End Class
 End Namespace

@@ -10,8 +10,7 @@ Namespace Validation.Account.Utility
             Dim lineNumber As Integer = 1
             Dim arrayNotes As String()
             If notes.Length > maxLength Then
-                ' Added handling for apostrophes causing sql errors when updating notes to database 
-                notes = notes.Replace("'", "''")
+                ' Apostrophes stay as typed: the notes DAOs pass the text as a parameter.
                 Dim noteSpace As String = String.Empty
                 ' InStr is 1-based and returns 0 when there is no space.
                 If InStr(notes, " ") > 0 Then
