@@ -402,7 +402,7 @@ Public MustInherit Class FinanceAPI
             Return Nothing
         End If
 
-        batchDTO.CalculateVAT = True
+        batchDTO.CalculateVAT = allocateVAT
 
         ' The batch is always returned, even when it fails validation. Any errors are left in
         ' ValidationErrors for the caller.

@@ -126,5 +126,16 @@ Namespace IxleVoPLInvoices
             Assert.ThrowsAny(Of Exception)(Sub() _api.Save(base))
             Assert.True(String.IsNullOrWhiteSpace(base.BatchList(0).BatchNo))
         End Sub
+
+        <Fact>
+        Public Sub OnlyTheDownloadWithAllocateSharesTheVATOntoTheGoodsLines()
+            Dim base = Batch("S001", "INV610", New Date(2026, 3, 12), ("100-6000", 80.35, "3"))
+            Assert.Empty(_api.Save(base).ErrorList)
+            Dim number = base.BatchList(0).BatchNo
+            Dim asStored = DirectCast(_api.GetDataforDownload(number), PLInvoiceBatchDTO)
+            Assert.Equal(0.0, asStored.PLInvoiceList(0).Details(0).VatAmount.Value) ' the line's stored VAT amount
+            Dim allocated = DirectCast(_api.GetDataforDownloadWithAllocate(number), PLInvoiceBatchDTO)
+            Assert.Equal(4.02, allocated.PLInvoiceList(0).Details(0).VatAmount.Value, 2)
+        End Sub
     End Class
 End Namespace
