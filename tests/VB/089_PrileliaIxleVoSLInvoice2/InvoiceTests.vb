@@ -128,6 +128,22 @@ Namespace IxleVoSLInvoices
         End Sub
 
         <Fact>
+        Public Sub AVATCodeWhoseNominalIsSuspendedIsReportedOnTheInvoice()
+            ' VAT code 4 posts its VAT to 100-5000, which is suspended.
+            _company.Execute("insert into cevatm (vat_code, description, percentage, input_output, control_acct) values ('4', 'Standard, old account', 20, 'O', '100-5000')")
+            Try
+                Dim base = Batch("C001", "INV800", New Date(2026, 3, 12), ("100-4000", 10, "4"))
+                base.BatchList(0).SLInvoiceList(0).DetailList(0).GoodsVATIndicator = Nothing
+                Dim failure = Assert.Single(_api.Save(base).ErrorList)
+                Assert.Equal("PostingCodeSuspended", failure.MessageId)
+                Assert.Equal(1, failure.SourceId)
+                Assert.True(String.IsNullOrWhiteSpace(base.BatchList(0).BatchNo))
+            Finally
+                _company.Execute("delete from cevatm where vat_code = '4'")
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub UnlicensedSaveIsRefused()
             _company.Licence.Summary.IsLicenced = False
             Dim base = Batch("C001", "INV400", New Date(2026, 3, 12), ("100-4000", 10, "1"))

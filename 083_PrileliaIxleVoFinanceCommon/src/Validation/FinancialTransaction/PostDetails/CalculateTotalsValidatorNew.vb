@@ -371,8 +371,13 @@ Public Class CalculateTotalsAndVATNew
                 ' so the shared validator keeps its setting. Any new exit path here must restore
                 ' it too.
                 GLCodeValidator.AllowShortCodes = False
+                ' The code's messages are collected here and put on the item, as this validator's own.
+                _errors = New ValidationErrors()
                 If Not GLCodeValidator.Validate(detail, _errors) Then
                     GLCodeValidator.AllowShortCodes = allowShortCodes
+                    For Each message As ErrorMessage In _errors.GetErrors("errorList")
+                        AddMessage(message.Id, message.Parameters.Select(Function(p) CStr(p)).ToArray())
+                    Next
                     Return False
                 End If
                 GLCodeValidator.AllowShortCodes = allowShortCodes
