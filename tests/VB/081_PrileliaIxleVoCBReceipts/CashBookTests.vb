@@ -59,6 +59,18 @@ Namespace IxleVoCashBook
         End Sub
 
         <Fact>
+        Public Sub AReceiptWhoseTotalHoldsItsVATPasses()
+            ' As a receipt downloads: Total 120 holding Total VAT 20, a goods line of 100 and a VAT line of 20.
+            Dim base = Batch(ModuleLedgerEnum.SL, "B01", "C001", "CHQ110", New Date(2026, 3, 12), 100)
+            Dim receipt = base.BatchList(0).CBItemDTOList(0)
+            receipt.UserItemTotal = 120
+            receipt.UserItemVATTotal = 20
+            Dim vat = DirectCast(receipt.CreateDetail(), CBDetailDTO)
+            vat.NominalCode = "100-2200" : vat.TransactionValue = 20 : vat.VATCode = "1" : vat.GoodsVATIndicator = "V" : vat.SourceId = 3
+            Assert.Empty(_company.GetObject(Of CBReceiptsAPI)("CBReceiptsAPI").Validate(base).Select(Function(e) e.MessageId))
+        End Sub
+
+        <Fact>
         Public Sub PaymentBatchIsSavedAsAPayment()
             Dim api = _company.GetObject(Of CBPaymentsAPI)("CBPaymentsAPI")
             Dim base = Batch(ModuleLedgerEnum.CB, "B01", "S001", "CHQ200", New Date(2026, 3, 12), 75, "C")

@@ -9,10 +9,10 @@ Namespace Validation.FinancialTransaction.PostDetails
             Dim item As FinancialTransItemDTO = transItem
             Dim total As Decimal = 0
             With item
-                ' Missing user goods or VAT counts as zero, so with goods 100 and no VAT entered
-                ' the total compared is 100.
-                total = DirectCast(.UserItemTotal, Double?).GetValueOrDefault(0) + DirectCast(.UserItemVATTotal, Double?).GetValueOrDefault(0)
-                ' Checked only when the batch does not calculate VAT and a user goods total was
+                ' The user's total already holds the VAT, as a downloaded item's does, so goods 100
+                ' and VAT 20 are entered as a total of 120.
+                total = DirectCast(.UserItemTotal, Double?).GetValueOrDefault(0)
+                ' Checked only when the batch does not calculate VAT and a user total was
                 ' entered; otherwise it always passes.
                 If Not .Batch.CalculateVAT AndAlso (.UserItemTotal IsNot Nothing) Then
                     If (total <> .CurrencyGrossItemTotal) Then
