@@ -1095,8 +1095,8 @@ namespace Prilelia.Excelerator.Excel
     }
 
     /// <summary>
-    /// rng stays null when the name cannot be resolved on the active sheet. The formatting steps
-    /// below would then throw on rng. The final name deletion runs even when IsValidRange is false.
+    /// rng is taken from the workbook name, so the formats are removed from its cells on whichever
+    /// sheet they are. The final name deletion runs even when IsValidRange is false.
     /// </summary>
     public override void DeleteRange(string rangeName, ExtendedRangeAttributesDTO extendedAttributes)
     {
@@ -1105,7 +1105,7 @@ namespace Prilelia.Excelerator.Excel
         Range rng = null;
         try
         {
-          rng = ActiveWrkSheet.Range[rangeName];
+          rng = ActiveWrkBook.Names.Item(rangeName, Type.Missing, Type.Missing).RefersToRange;
         }
         catch (Exception)
         {

@@ -1126,14 +1126,15 @@ Partial Public Class ExcelSpreadsheetAPI
 
 
     ''' <summary>
-    ''' Formats are removed only when SpreadsheetIO accepts the name as a range. The workbook name
-    ''' is always deleted, and a failure to delete it is ignored.
+    ''' Formats are removed only when SpreadsheetIO accepts the name as a range, from the cells the
+    ''' workbook name refers to, on whichever sheet they are. The workbook name is always deleted,
+    ''' and a failure to delete it is ignored.
     ''' </summary>
     Public Overrides Sub DeleteRange(rangeName As String, extendedAttributes As ExtendedRangeAttributes)
         If SpreadsheetIO.IsValidRange(rangeName) Then
             Dim rngThisRange As Excel.Range = Nothing
             Try
-                rngThisRange = ActiveWrkSheet.Range(rangeName)
+                rngThisRange = ActiveWrkBook.Names.Item(rangeName).RefersToRange
             Catch ex As Exception
             End Try
             ' We need to handle the first row in a different way
