@@ -506,7 +506,8 @@ Partial Public Class ExcelSpreadsheetAPI
     ''' <summary>
     ''' Only names whose text starts with the active sheet name, in its CheckSheetName form, are
     ''' saved. Names that fail at any step, such as names that do not refer to a range, are skipped
-    ''' by the empty Catch.
+    ''' by the empty Catch. A file that cannot be written raises an ExceleratorException for the
+    ''' caller to show, and the saved message is not shown.
     ''' </summary>
     Public Overrides Sub SaveToRangeDefinition(fileName As String)
         'Save a group of ranges plus sheet name in an XML file
@@ -573,6 +574,7 @@ Partial Public Class ExcelSpreadsheetAPI
             Try
                 ObjectXMLSerializer(Of RangeDefinitionsDetail).Save(rngDefsDetail, fileName)
             Catch lex As Exception
+                Throw New ExceleratorException("Cannot save the range definitions to " & fileName, lex)
             End Try
 
             CustomMessage.ShowMessageWithHelp("Ranges definitions saved",

@@ -1,3 +1,4 @@
+Imports System.IO
 Imports Prilelia.Excelerator.Configuration
 Imports Prilelia.Excelerator.Designer
 Imports Prilelia.Excelerator.ExcelInterface
@@ -30,6 +31,15 @@ Public Class RangeDesignerTests
 
         Assert.Equal("General", _first.Range("A3").NumberFormat)
         Assert.Empty(_excel.ActiveWorkbook.Names)
+    End Sub
+
+    <Fact>
+    Public Sub DefinitionsThatCannotBeWrittenAreReportedNotSaid()
+        Dim file = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "ranges.def")
+
+        Dim e = Assert.Throws(Of Prilelia.Excelerator.Exceptions.ExceleratorException)(Sub() _designer.SaveToRangeDefinition(file))
+
+        Assert.IsType(Of DirectoryNotFoundException)(e.InnerException)
     End Sub
 
 End Class
