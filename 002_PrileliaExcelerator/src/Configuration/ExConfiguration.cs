@@ -171,6 +171,18 @@ namespace Prilelia.Excelerator.Configuration
 		    });
 	    }
 
+	    /// <summary>
+	    /// Writes the module definition load path of the given section, as GetModuleDefinitionLoadPath
+	    /// reads it.
+	    /// </summary>
+	    public void SaveApplicationSettings(ApplicationSection applicationSection)
+	    {
+		    ApplicationConfigurationPersist.SaveSettings(delegate(ApplicationSection appSection)
+		    {
+			    appSection.ModuleDefinitionLoadPath = applicationSection.ModuleDefinitionLoadPath;
+		    });
+	    }
+
 
 	    /// <summary>
 	    /// Returns the section's own element rather than a copy; ValidateLengthOnLoad defaults to

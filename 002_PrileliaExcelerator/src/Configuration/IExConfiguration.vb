@@ -21,7 +21,7 @@ Public Interface IExConfiguration
     Sub SaveDesignerSettings(exRangeAttributes As ExtendedRangeAttributes)
 
     Function GetApplicationSettings() As ApplicationSection
-    Sub SaveApplicationSettings(exRangeAttributes As ExtendedRangeAttributes)
+    Sub SaveApplicationSettings(appSection As ApplicationSection)
 
 #End Region ' Public Methods
 

@@ -54,8 +54,8 @@ Public Class StandardExConfiguration
         Return New ApplicationSection With {.ModuleDefinitionLoadPath = GetModuleDefinitionLoadPath()}
     End Function
 
-    Private Sub SaveApplication(exRangeAttributes As ExtendedRangeAttributes) Implements IExConfiguration.SaveApplicationSettings
-        SaveApplicationSettings(CType(Nothing, Prilelia.Excelerator.Types.Configuration.ExtendedRangeAttributesDTO))
+    Private Sub SaveApplication(appSection As ApplicationSection) Implements IExConfiguration.SaveApplicationSettings
+        SaveApplicationSettings(appSection)
     End Sub
 
     Private Function GetSpreadsheetIO() As Prilelia.Excelerator.Interfaces.ISpreadsheetIOConfiguration Implements ISpreadsheetIOConfigurationProvider.GetSpreadsheetIOSettings
