@@ -117,8 +117,9 @@ Friend Class FrmConfirmSave
 			If (Me.IsInputEffectiveDate) Then
 				TDBDEffectiveDate.Value = Me.EffectiveDate(If(.Dated.HasValue, .Dated.Value, Today.Date))
 				' The initial lock for a preloaded "A" or "O" year happens only when
-				' effective-date input is on.
-				Me.SetYearOverrides(.TransYear)
+				' effective-date input is on, and only where that year type is allowed: one that is
+				' not is cleared below, and leaves period, action and effective date as they are.
+				If Not (.TransYear = "A" And Not Me.AdjustmentJournalAllowed) And Not (.TransYear = "O" And Not Me.OpeningBalanceJournalAllowed) Then Me.SetYearOverrides(.TransYear)
 			End If
 
 			With Me.TDBCYear
