@@ -4,8 +4,8 @@ Imports Prilelia.Wpf
 Imports Prilelia.Wpf.ViewModels
 
 ''' <summary>
-''' Dialog for choosing exchange rates to download. It returns the clear option saved by the
-''' last check that passed.
+''' Dialog for choosing exchange rates to download. It returns the clear option saved when OK
+''' was pressed.
 ''' </summary>
 Public Class DownloadDetailsForm
     Inherits ButtonFormWithValidation(Of DownloadDetails)
@@ -24,6 +24,10 @@ Public Class DownloadDetailsForm
     End Sub
 
     Private Sub InternalProcess(obj As Object)
+        ' Runs only on OK, which is enabled only when every required choice is present. Needs
+        ' _parameters, which ShowForm sets before the dialog opens.
+        _downloadOption = UserControlToShow.SaveSelections(_parameters.ExchangeRateDownloadRanges)
+        _downloadProcess = True
         VMAsType(Of UI.ViewModels.ValidationViewModel)().ButtonClickHandler.Invoke(CType(obj, System.Windows.Controls.Button))
     End Sub
     Private Function CanExecuteOK(obj As Object) As Boolean
@@ -58,15 +62,10 @@ Public Class DownloadDetailsForm
             Return vm.IsValid
         End If
 
-        ' Reached only when every required choice is present. Needs _parameters, which
-        ' ShowForm sets before the dialog opens.
-        _downloadOption = UserControlToShow.SaveSelections(_parameters.ExchangeRateDownloadRanges)
-        _downloadProcess = True
-
         Return vm.IsValid
     End Function
     Public Function ShowForm(parameters As Excelerator.DownloadParameters) As Nullable(Of DownloadClearOption)
-        ' Must be set before ShowDialog, because the OK check reads
+        ' Must be set before ShowDialog, because OK reads
         ' _parameters.ExchangeRateDownloadRanges.
         _parameters = parameters
 
@@ -83,7 +82,7 @@ Public Class DownloadDetailsForm
 
         ShowDialog()
 
-        ' Nothing if no check ever passed before the dialog closed.
+        ' Nothing if OK was not pressed before the dialog closed.
         Return _downloadOption
     End Function
     Public ReadOnly Property DownloadProcess As Boolean
