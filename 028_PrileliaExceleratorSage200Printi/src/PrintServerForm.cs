@@ -96,12 +96,12 @@ namespace Prilelia.Excelerator.Sage200.Printing
 
                 logger.Error($"companyIPAddress set to {localhost}");
 
-                // The lookup only chooses the socket's address family; the endpoint below is
-                // always the IPv4 loopback address.
+                // The server listens on the first address the lookup lists, in its address family,
+                // which is the address the printing service (032) connects to.
                 host = await Dns.GetHostEntryAsync(localhost);
                 handler = new Socket(host.AddressList[0].AddressFamily, SocketType.Stream, ProtocolType.Tcp);
 
-                var endPoint = new IPEndPoint(IPAddress.Parse("127.0.0.1"), port);
+                var endPoint = new IPEndPoint(host.AddressList[0], port);
 
                 if (handler != null)
                 {
