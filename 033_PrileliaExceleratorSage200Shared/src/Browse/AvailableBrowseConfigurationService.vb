@@ -31,7 +31,7 @@ Namespace Prilelia.Excelerator.Sage200.Shared.Browse
 		Private ReadOnly _BrowseFieldBackupService As IConfigurationBackupService(Of BrowseFieldsSettingsSection)
 
 		''' <summary>
-		''' SaveConfig relies on the backup service, which is created for file-based services.
+		''' SaveConfig backs up through the backup service, which is created for file-based services only.
 		''' </summary>
 		Public Sub New(sectionName As String)
 			Me.New(New AvailableBrowseConfigService(sectionName))
@@ -58,7 +58,8 @@ Namespace Prilelia.Excelerator.Sage200.Shared.Browse
 
 		Private Sub BackupConfig()
 
-			' The service must be an AvailableBrowseConfigService, or this cast throws.
+			' Only a file-based service has a backup service; any other service is saved without a backup.
+			If _BrowseFieldBackupService Is Nothing Then Return
 			Dim sectionName As String = DirectCast(_AvailableBrowseConfigService, AvailableBrowseConfigService).SectionName
 
 			' A backup is written only while the backup has no fields, so the first section read
