@@ -130,9 +130,9 @@ namespace Prilelia.Excelerator.Sage200.Printing
                                 break;
                             }
 
-                            // The payload is decoded as ASCII, so the sender must keep the JSON to
-                            // 7-bit characters.
-                            var message = Encoding.ASCII.GetString(messageBytes);
+                            // The payload is decoded as UTF-8, the encoding the printing service
+                            // (032) sends it in.
+                            var message = Encoding.UTF8.GetString(messageBytes);
                             var printingProcessParameter = Newtonsoft.Json.JsonConvert.DeserializeObject<PrintingProcessParameter>(message);
 
                             // A close request gets no reply. Both sockets are released and the

@@ -152,6 +152,14 @@ namespace Prilelia.Tests.Sage200Printing
             Assert.DoesNotContain("Reference=ABB001", report);
         }
 
+        // The printing service sends the request as UTF-8.
+        [Fact]
+        public void ALayoutNamedBeyondAsciiIsPrintedUnderItsOwnName()
+        {
+            Assert.Equal("True", Print(ModuleTypeEnum.Customers, "Kunden\u00fcbersicht.report", "BRO001"));
+            Assert.Contains("Report: Kunden\u00fcbersicht.report", _program.Report());
+        }
+
         [Fact]
         public void ADocumentThatDoesNotExistComesBackAsTheErrorText()
         {
