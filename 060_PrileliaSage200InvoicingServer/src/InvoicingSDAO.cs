@@ -61,7 +61,8 @@ namespace Prilelia.Sage200.Invoicing.Server
         {
             // Document type must be "Invoice" or "CreditNote"; any other value is not mapped here.
             var sopInvoiceCredit = GetInvoice(documentNo, documentType);
-            var args = (OrderDataServiceArgs)dataArgs;
+            // Browse args of another type are read as none, so the lines are added.
+            var args = dataArgs as OrderDataServiceArgs;
             if (sopInvoiceCredit == null)
             {
                 throw new Exception("Invalid document number " + documentNo);

@@ -55,6 +55,21 @@ namespace Prilelia.Tests.InvoicingServer
             }
         }
 
+        // Browse args of the plain type are read as no order args: the document comes with its lines.
+        [Fact]
+        public void InvoicesFetchedWithPlainBrowseArgsComeWithTheirLines()
+        {
+            using (var container = Build(new InvoicingStandardObjectBindings()))
+            {
+                var api = Api<IInvoicingAPI>(container);
+                var number = Post(api, Invoice("Invoice", "ABB001", Item<InvoiceItemDTO>("WIDGET", 1, 10m)));
+
+                var read = (InvoiceDTO)api.GetInvoices(new BrowseGetDataArgs(new List<object> { new InvoiceFetchDTO(number, "Invoice") }, null)).Single();
+
+                Assert.Equal("WIDGET", read.InvoiceItemList.Single().Code);
+            }
+        }
+
         // An invoice and a credit note of one batch move the balance by their difference.
         [Fact]
         public void InvoiceAndCreditNoteOfOneBatchMoveTheBalanceByTheirDifference()
