@@ -142,6 +142,35 @@ namespace Prilelia.Tests.PriceBandsServer
             }
         }
 
+        // A band may start today, and is saved again with its start date once that date has gone by.
+        [Fact]
+        public void ABandStartingTodayIsSavedAndLaterSavedAgainWithItsStartDate()
+        {
+            using (var container = StockModule.Build(new StandardPriceBandsObjectBindings()))
+            {
+                var api = StockModule.Api<IPriceBandsAPI>(container);
+                var name = StockModule.Unique("Band ");
+                string[] Errors(PriceBandsBaseDTO batch) => batch.ErrorList.Concat(batch.PriceBandDetailList[0].ErrorList).Select(e => e.MessageId).ToArray();
+                var first = ListBatch(name, null, ("WIDGET", 8.5m));
+                first.PriceBandDetailList[0].StartDate = DateTime.Today;
+                api.Save(first);
+                Assert.Empty(Errors(first));
+                var band = new Sage.Accounting.PriceBook.PriceBands().Cast<Sage.Accounting.PriceBook.PriceBand>().Single(b => b.Name == name);
+                band.ActiveDateTimeFrom = DateTime.Today.AddMonths(-1);
+                band.Update();
+
+                // Re-sent as downloaded, with the existing list updated.
+                var again = ListBatch(name, null, ("WIDGET", 7.5m));
+                again.PriceBandDetailList[0].StartDate = Download(api, name).Single().StartDate;
+                api.Save(again);
+                var warning = again.PriceBandDetailList[0].ErrorList.OfType<Prilelia.DTO.Base.WarningMessageDTO>().Single();
+                warning.SelectedOption = warning.OptionList.Single(o => o.Id == "Update");
+                again.PriceBandDetailList[0].IgnoreWarnings.Add(warning);
+                api.Save(again);
+                Assert.Equal(7.5m, Download(api, name).Single().PriceBandDetailList.Single(d => d.StockItemCode == "WIDGET").Price);
+            }
+        }
+
         [Fact]
         public void UnlicensedSaveIsRefused()
         {

@@ -37,9 +37,9 @@ namespace Prilelia.Sage200.PriceBands.Server.Validation.PriceBand
                     return false;
                 }
 
-                // The start date is compared with local time, so a start earlier than the current
-                // moment, even today, is rejected.
-                if (priceBandDTO.StartDate.Value < DateTime.Now)
+                // The start date is compared with today's date, so a band may start today. A band
+                // re-sent with its stored start date passes once that date has gone by.
+                if (priceBandDTO.StartDate.Value < DateTime.Today && priceBandDTO.StartDate.Value != sagePriceBand.ActiveDateTimeFrom)
                 {
                     this.AddMessage("PriceBandValidator.InvalidStartDate", new[] { priceBandDTO.Name,
                         priceBandDTO.StartDate.ToString() });
