@@ -286,8 +286,8 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Trader
             {
                 try
                 {
-                    // The lookup is passed the untrimmed values. Exceptions from the lookup are
-                    // swallowed, so only a null result is reported as invalid.
+                    // The lookup is passed the untrimmed values. A null result is reported as
+                    // invalid, and a lookup or assignment that throws through the Generic message.
                     var nominalCode = _nominalAccountSDAO.GetNominalSpecification(defaultNominalCode.AccountReference, defaultNominalCode.CostCentre, defaultNominalCode.Department);
 
                     if (nominalCode == null)
@@ -298,8 +298,10 @@ namespace Prilelia.Sage200.Finance.Server.Validation.Trader
 
                     trader.DefaultNominalCode = nominalCode;
                 }
-                catch (Exception)
+                catch (Exception ex)
                 {
+                    this.AddMessage("Generic", ex.Message);
+                    return false;
                 }
             }
             return true;
