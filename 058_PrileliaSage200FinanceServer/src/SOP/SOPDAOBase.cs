@@ -1274,9 +1274,9 @@ namespace Prilelia.Sage200.Finance.Server.SOP
             var orderLinesToDelete = new List<SOPOrderReturnLine>();
             var invoiceCreditLines = new List<global::Sage.Accounting.PersistentSOPInvoiceCreditLine>();
             var sb = new System.Text.StringBuilder();
-            // This cast succeeds only for invoices. FindSalesInvoice returns a credit-note type
-            // for credit notes, so the cast throws an InvalidCastException for them.
-            SOPInvoiceOrder invoice = (SOPInvoiceOrder)sopOrder;
+            // FindSalesInvoice returns a credit-note type for credit notes, not an invoice order:
+            // invoice is then null and no invoice-credit lines are collected.
+            SOPInvoiceOrder invoice = sopOrder as SOPInvoiceOrder;
             // Each line to delete is taken at the same 1-based position both in Lines and in
             // SOPInvoiceCreditLines. The code assumes the two collections share the same order.
             foreach (int lineNumber in lineNumbersToDelete)
@@ -1297,7 +1297,8 @@ namespace Prilelia.Sage200.Finance.Server.SOP
 
                 orderLinesToDelete.Add(line);
 
-                invoiceCreditLines.Add(invoice.SOPInvoiceCreditLines[lineNumber - 1]);
+                if (invoice != null)
+                    invoiceCreditLines.Add(invoice.SOPInvoiceCreditLines[lineNumber - 1]);
             }
 
             if (!string.IsNullOrWhiteSpace(sb.ToString()))
