@@ -752,16 +752,22 @@ namespace Prilelia.API.Common.MetaData
                 return;
             }
             PropertyInfo propInfo = propAttrInf.PropInfo;
-            // Both properties must hold an ICollection. A null on either side throws at the Count
-            // check.
+            // Both properties must hold an ICollection. A null one counts as no items, as in
+            // CompareArray.
             ICollection existingValue = (ICollection)propInfo.GetValue(dtoExisting, null);
             ICollection newValue = (ICollection)propInfo.GetValue(dtoNew, null);
+            var existingCount = existingValue?.Count ?? 0;
+            var newCount = newValue?.Count ?? 0;
             // When the counts differ, a single CountMismatch is reported and no items are
             // compared. The name is added to a copy of the list passed in.
-            if (existingValue.Count != newValue.Count)
+            if (existingCount != newCount)
             {
                 var countObjStack = CreateTempStack(objectStack, propInfo.Name);
-                DifferenceFound(DTODifferenceType.CountMismatch, existingValue.Count, newValue.Count, propAttrInf, countObjStack, results.Differences);
+                DifferenceFound(DTODifferenceType.CountMismatch, existingCount, newCount, propAttrInf, countObjStack, results.Differences);
+                return;
+            }
+            if (existingCount == 0)
+            {
                 return;
             }
 

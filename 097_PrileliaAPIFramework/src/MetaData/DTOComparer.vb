@@ -275,11 +275,14 @@ Namespace MetaData
                 existingList = CType(propInf.GetValue(dtoExisting, Nothing), ICollection)
 
                 newList = CType(propInf.GetValue(dtoNew, Nothing), ICollection)
+                ' An empty (Nothing) list counts as no elements, as in CompareArray.
+                Dim existingCount As Integer = If(existingList Is Nothing, 0, existingList.Count)
+                Dim newCount As Integer = If(newList Is Nothing, 0, newList.Count)
                 ' A count mismatch is recorded once, and the elements are then not compared.
-                If existingList.Count <> newList.Count Then
+                If existingCount <> newCount Then
                     objectStack.Add(propInf.Name)
-                    DifferenceFound(DTODifferenceType.DifferentCount, existingList.Count, newList.Count, propAttrInf, objectStack, results.Differences)
-                Else
+                    DifferenceFound(DTODifferenceType.DifferentCount, existingCount, newCount, propAttrInf, objectStack, results.Differences)
+                ElseIf existingCount > 0 Then
                     Dim i As Integer = 0
                     For Each dto As Object In existingList
                         If i < newList.Count Then

@@ -1,9 +1,17 @@
 using Prilelia.API.Common.MetaData;
+using System.Collections.Generic;
 using Prilelia.API.Types;
+using Prilelia.DTO.Base.Attributes;
 using Xunit;
 
 namespace Prilelia.Tests.APICommon
 {
+    public class TestBinsDTO
+    {
+        [DTOField("Bins", SpecialProperties.IsCollection)]
+        public List<TestLineDTO> Bins { get; set; }
+    }
+
     public class DTOComparerTests
     {
         [Fact]
@@ -32,6 +40,15 @@ namespace Prilelia.Tests.APICommon
             var comparer = new DTOComparer<TestLineDTO> { IgnoreProperties = new System.Collections.Generic.List<string> { "Code" } };
             var difference = Assert.Single(comparer.CompareDTO(existing, changed).Differences);
             Assert.Equal("Price", difference.PropAttrInf.PropInfo.Name);
+        }
+
+        [Fact]
+        public void AListLeftEmptyOnOneRecordIsACountDifference()
+        {
+            var withBins = new TestBinsDTO { Bins = new List<TestLineDTO> { new TestLineDTO() } };
+            var difference = Assert.Single(new DTOComparer<TestBinsDTO>().CompareDTO(new TestBinsDTO(), withBins).Differences);
+            Assert.Equal(new object[] { 0, 1 }, new[] { difference.ExistingValue, difference.NewValue });
+            Assert.Empty(new DTOComparer<TestBinsDTO>().CompareDTO(new TestBinsDTO(), new TestBinsDTO()).Differences);
         }
     }
 }

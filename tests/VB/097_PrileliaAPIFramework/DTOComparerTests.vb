@@ -21,6 +21,11 @@ Namespace APIFramework
         Public Property Quantity As Double?
     End Class
 
+    Public Class StockBinsDTO
+        <DTOField("Bins", SpecialProperties.List)>
+        Public Property Bins As List(Of StockLevelDTO)
+    End Class
+
     Public Class DTOComparerTests
 
         <Fact>
@@ -57,6 +62,15 @@ Namespace APIFramework
             Dim withLevel As New StockItemDTO() With {.Code = "A1", .Level = New StockLevelDTO() With {.Quantity = 4}}
             Assert.Equal("Not nothing", Assert.Single(New DTOComparer().CompareDTO(withoutLevel, withLevel).Differences).NewValue)
             Assert.Equal("Not nothing", Assert.Single(New DTOComparer().CompareDTO(withLevel, withoutLevel).Differences).ExistingValue)
+        End Sub
+
+        <Fact>
+        Public Sub AListLeftEmptyOnOneRecordIsACountDifference()
+            Dim withoutBins As New StockBinsDTO()
+            Dim withBins As New StockBinsDTO() With {.Bins = New List(Of StockLevelDTO) From {New StockLevelDTO()}}
+            Dim difference = Assert.Single(New DTOComparer().CompareDTO(withoutBins, withBins).Differences)
+            Assert.Equal(New Object() {0, 1}, {difference.ExistingValue, difference.NewValue})
+            Assert.Empty(New DTOComparer().CompareDTO(withoutBins, New StockBinsDTO()).Differences)
         End Sub
 
     End Class
