@@ -628,7 +628,9 @@ namespace Prilelia.API.Common.MetaData
                             newObjectStack.Add(propInf.Name);
                             newObjectStack.Add("Line:" + (loopExisting + 1));
 
-                            foreach (var existingDto in existingArray)
+                            // Only the positions that both lists hold are compared; a shorter
+                            // new list is recorded by the count above.
+                            foreach (var existingDto in existingArray.Cast<object>().Take(newArray.Count))
                             {
                                 // call recursively
                                 results.AddRange(CompareMergeDTO(existingDto, newArray.OfType<object>().ElementAtOrDefault(loopExisting), newObjectStack, ignoreProperties));

@@ -531,7 +531,7 @@ Namespace MetaData
                         Dim collNew As ICollection = CType(propInf.GetValue(dtoNew, Nothing), ICollection)
 
                         ' A size mismatch is recorded, but the items are still compared by
-                        ' position, driven by the existing list.
+                        ' position, for the positions that both lists hold.
                         If collExisting.Count <> collNew.Count Then
                             currentStack.Add(propInf.Name)
                             currentStack.Add("Count")
@@ -542,7 +542,7 @@ Namespace MetaData
                         currentStack.Add(propInf.Name)
                         currentStack.Add("Line:" & (posCtr + 1).ToString)
 
-                        For Each objExisting In collExisting
+                        For Each objExisting In collExisting.Cast(Of Object)().Take(collNew.Count)
                             ' Find corresponding object where key values are the same then merge else add
                             Dim dto As Object = objExisting
                             compResults.AddRange(DTOUtils.CompareMergeDTO(dto, collNew.Cast(Of Object)()(posCtr), currentStack, ignoreProperties))

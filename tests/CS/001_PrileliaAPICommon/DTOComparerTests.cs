@@ -50,5 +50,15 @@ namespace Prilelia.Tests.APICommon
             Assert.Equal(new object[] { 0, 1 }, new[] { difference.ExistingValue, difference.NewValue });
             Assert.Empty(new DTOComparer<TestBinsDTO>().CompareDTO(new TestBinsDTO(), new TestBinsDTO()).Differences);
         }
+
+        [Fact]
+        public void MergingIntoAShorterListRecordsTheCountAndMergesTheLinesBothHold()
+        {
+            var existing = new TestBinsDTO { Bins = new List<TestLineDTO> { new TestLineDTO { Code = "A1" }, new TestLineDTO { Code = "B2" } } };
+            var changed = new TestBinsDTO { Bins = new List<TestLineDTO> { new TestLineDTO() } };
+            var difference = Assert.Single(DTOUtils.CompareMergeDTO(existing, changed));
+            Assert.Equal(new object[] { 2, 1 }, new[] { difference.ExistingValue, difference.NewValue });
+            Assert.Equal("A1", changed.Bins[0].Code);
+        }
     }
 }

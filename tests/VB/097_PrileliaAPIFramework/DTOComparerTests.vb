@@ -73,5 +73,14 @@ Namespace APIFramework
             Assert.Empty(New DTOComparer().CompareDTO(withoutBins, New StockBinsDTO()).Differences)
         End Sub
 
+        <Fact>
+        Public Sub MergingIntoAShorterListRecordsTheCountAndMergesTheLinesBothHold()
+            Dim existing As New StockBinsDTO() With {.Bins = New List(Of StockLevelDTO) From {New StockLevelDTO() With {.Quantity = 4}, New StockLevelDTO() With {.Quantity = 5}}}
+            Dim changed As New StockBinsDTO() With {.Bins = New List(Of StockLevelDTO) From {New StockLevelDTO()}}
+            Dim difference = Assert.Single(DTOUtils.CompareMergeDTO(existing, changed))
+            Assert.Equal(New Object() {2, 1}, {difference.ExistingValue, difference.NewValue})
+            Assert.Equal(4.0, changed.Bins(0).Quantity)
+        End Sub
+
     End Class
 End Namespace
