@@ -91,7 +91,7 @@ Namespace Data.ST
                 bldr.Create().Name("product").Type(DbType.String).Value(product.TrimEnd)
             End If
                 ' Returns a new list built from the mapped rows.
-                Dim rtn As IList(Of STPRExDTO) = AdoTemplate.QueryWithRowMapper(Of STPRExDTO)(CommandType.Text, sql, New STPRExDTORowMapper(Of STPRExDTO), bldr.GetParameters())
+                Dim rtn As IList(Of STPRExDTO) = AdoTemplate.QueryWithRowMapper(Of STPRExDTO)(CommandType.Text, sql, New STPRExDTORowMapper(Of STPRExDTO)(SageConfig.Sage500Version), bldr.GetParameters())
                 Return rtn.ToList()
         End Function
 
@@ -101,10 +101,24 @@ Namespace Data.ST
             Implements Spring.Data.Generic.IRowMapper(Of STPRExDTO)
 
             ''' <summary>
+            ''' The version is passed in so that the mapper reads the layout that the query was
+            ''' built for.
+            ''' </summary>
+            Private _sageVersion As Integer
+            Public Sub New(sageVersion As Integer)
+                _sageVersion = sageVersion
+            End Sub
+
+            ''' <summary>
             ''' Reads columns by position from select *, so this depends on the table's column
             ''' order. GetString does not accept a database NULL.
             ''' </summary>
             Public Function MapRow(reader As IDataReader, rowNum As Integer) As STPRExDTO Implements Spring.Data.Generic.IRowMapper(Of STPRExDTO).MapRow
+                If _sageVersion < 6 Then
+                    ' Before version 6 the row holds whproduct (the warehouse padded to two
+                    ' characters, then the product) and the expense code.
+                    Return New STPRExDTO With {.Warehouse = Mid(reader.GetString(0), 1, 2).TrimEnd, .Product = Mid(reader.GetString(0), 3).TrimEnd, .ExpenseCode = reader.GetString(1)}
+                End If
                 Return New STPRExDTO With
                        {
                         .Warehouse = reader.GetString(0),
