@@ -66,8 +66,8 @@ Public Class DTOPropertyValidatorBase(Of T As BusinessDTO)
 
     ''' <summary>
     ''' Fields whose KeyRoot equals baseTypeName are checked on busObj. Any other KeyRoot names
-    ''' a nested property, which is checked by a recursive call. The first failure stops
-    ''' everything.
+    ''' a nested property, which is checked by a recursive call when it holds a T, and through
+    ''' ValidateObjectLength otherwise. The first failing field or nested group stops everything.
     ''' </summary>
     Protected Function CheckObject(busObj As T, _
                                metaDataList As IEnumerable(Of MetaData.MetaDataField), _
@@ -93,8 +93,10 @@ Public Class DTOPropertyValidatorBase(Of T As BusinessDTO)
                     ' returns Nothing and GetValue throws.
                     Dim objectValue As Object = busObj.GetType.GetProperty(propertyName).GetValue(busObj, Nothing)
 
-                    ' The nested value must convert to T, or CType throws.
-                    If Not CheckObject(CType(objectValue, T), listOfMetaDataWithThisKeyRoot, currentMetaData.KeyRoot) Then
+                    ' A nested value of another class than T has its fields checked where the
+                    ' KeyRoot leads from busObj, with the messages on busObj, and every failure
+                    ' of that group is reported before the stop.
+                    If Not If(TypeOf objectValue Is T, CheckObject(CType(objectValue, T), listOfMetaDataWithThisKeyRoot, currentMetaData.KeyRoot), ValidateObjectLength(busObj, listOfMetaDataWithThisKeyRoot, busObj)) Then
                         Return False
                     End If
                 End If

@@ -68,8 +68,9 @@ Public Class DTOPropertyValidatorBase(Of T As BusinessDTO)
 
   ''' <summary>
   ''' Fields whose KeyRoot equals baseTypeName are checked on busObj itself. Any other root is
-  ''' handled by recursing into the property it names, passing only that root's fields. Stops at the
-  ''' first failure.
+  ''' handled by recursing into the property it names, passing only that root's fields, when it
+  ''' holds a T, and through ValidateObjectLength otherwise. Stops at the first failing field or
+  ''' nested root.
   ''' </summary>
   Protected Function CheckObject(busObj As T, metaDataList As IEnumerable(Of MetaDataField), baseTypeName As String)
 
@@ -93,7 +94,9 @@ Public Class DTOPropertyValidatorBase(Of T As BusinessDTO)
 
           Dim mdfNestedList = metaDataList.Where(Function(f) f.KeyRoot = currentRoot OrElse f.KeyRoot.StartsWith(currentRoot & ".", StringComparison.Ordinal))
           Dim obj = busObj.GetType().GetProperty(propName).GetValue(busObj, Nothing)
-          If Not CheckObject(obj, mdfNestedList, currentRoot) Then Return False
+          ' A nested value of another class than T has its fields checked where their KeyRoots
+          ' lead from busObj, with the messages on busObj.
+          If Not If(TypeOf obj Is T, CheckObject(obj, mdfNestedList, currentRoot), ValidateObjectLength(busObj, mdfNestedList, busObj)) Then Return False
 
         Else
           Continue For
