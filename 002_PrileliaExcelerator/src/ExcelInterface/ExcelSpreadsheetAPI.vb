@@ -506,7 +506,8 @@ Partial Public Class ExcelSpreadsheetAPI
     ''' <summary>
     ''' Only names whose text starts with the active sheet name, in its CheckSheetName form, are
     ''' saved. Names that fail at any step, such as names that do not refer to a range, are skipped
-    ''' by the empty Catch.
+    ''' by the empty Catch. A file that cannot be written raises an ExceleratorException for the
+    ''' caller to show, and the saved message is not shown.
     ''' </summary>
     Public Overrides Sub SaveToRangeDefinition(fileName As String)
         'Save a group of ranges plus sheet name in an XML file
@@ -573,6 +574,7 @@ Partial Public Class ExcelSpreadsheetAPI
             Try
                 ObjectXMLSerializer(Of RangeDefinitionsDetail).Save(rngDefsDetail, fileName)
             Catch lex As Exception
+                Throw New ExceleratorException("Cannot save the range definitions to " & fileName, lex)
             End Try
 
             CustomMessage.ShowMessageWithHelp("Ranges definitions saved",
@@ -1126,14 +1128,15 @@ Partial Public Class ExcelSpreadsheetAPI
 
 
     ''' <summary>
-    ''' Formats are removed only when SpreadsheetIO accepts the name as a range. The workbook name
-    ''' is always deleted, and a failure to delete it is ignored.
+    ''' Formats are removed only when SpreadsheetIO accepts the name as a range, from the cells the
+    ''' workbook name refers to, on whichever sheet they are. The workbook name is always deleted,
+    ''' and a failure to delete it is ignored.
     ''' </summary>
     Public Overrides Sub DeleteRange(rangeName As String, extendedAttributes As ExtendedRangeAttributes)
         If SpreadsheetIO.IsValidRange(rangeName) Then
             Dim rngThisRange As Excel.Range = Nothing
             Try
-                rngThisRange = ActiveWrkSheet.Range(rangeName)
+                rngThisRange = ActiveWrkBook.Names.Item(rangeName).RefersToRange
             Catch ex As Exception
             End Try
             ' We need to handle the first row in a different way
