@@ -403,8 +403,9 @@ namespace Prilelia.Excelerator.Sage200.Printing
             }
             catch (Exception exception)
             {
-                // Errors here are only logged; the calling print method goes on and prints anyway.
+                // Errors are logged and rethrown, so the job prints nothing and its reply is the error.
                 logger.Error(exception.Message, exception);
+                throw;
             }
         }
 

@@ -166,6 +166,21 @@ namespace Prilelia.Tests.Sage200Printing
             Assert.Equal("Invalid item NOSUCH", Print(ModuleTypeEnum.Customers, "Customer Details.report", "NOSUCH"));
         }
 
+        // The printing service throws a reply that is not True or False as the error.
+        [Fact]
+        public void APrintForACompanyNoSageCompanyIsNamedComesBackAsTheErrorAndPrintsNothing()
+        {
+            var reply = _program.Send(new PrintingProcessParameter
+            {
+                Company = "Nobody Ltd",
+                ModuleType = ModuleTypeEnum.Customers,
+                PrintObject = new CommonPrintObject { DocumentNos = new List<string> { "BRO001" }, Layout = "Customer Details.report" }
+            });
+
+            Assert.Equal("No Sage company found with the company name 'Nobody Ltd'", reply);
+            Assert.False(Directory.Exists(_program.Reports) && Directory.GetFiles(_program.Reports).Length > 0);
+        }
+
         [Fact]
         public void AKindOfDocumentTheProgramDoesNotPrintIsAnsweredFalse()
         {
