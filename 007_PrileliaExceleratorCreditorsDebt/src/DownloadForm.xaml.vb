@@ -108,16 +108,19 @@ Public Class DownloadForm
 
     ' should only update the date if is selected
     With params
-      ' The end account is read only when a start account is selected. With no start account, both
-      ' codes become empty strings, even if an end account is selected.
+      ' An account not picked from its grid is the one its text box shows: the saved one, or empty
+      ' when none is saved. A picked row also sets its text box, so with no start row picked both
+      ' codes come from the text boxes.
       If control.grdStartAccounts.SelectedItem IsNot Nothing Then
         .StartAccount = CType(control.grdStartAccounts.SelectedItem, Account.AccountDownloadDTO).AccountCode
         If control.grdEndAccounts.SelectedItem IsNot Nothing Then
           .EndAccount = CType(control.grdEndAccounts.SelectedItem, Account.AccountDownloadDTO).AccountCode
+        Else
+          .EndAccount = control.txtEndAccount.Text
         End If
       Else
-        .StartAccount = ""
-        .EndAccount = ""
+        .StartAccount = control.txtStartAccount.Text
+        .EndAccount = control.txtEndAccount.Text
       End If
 
       ' A period left unselected keeps whatever PeriodDates already holds for that slot.
