@@ -486,16 +486,18 @@ Public Class PODetailDAO
                 strSql = strSql + listStr.ToString
             End If
         End With
+        If bLock AndAlso IsOracle Then strSql &= " for update of A.order_no"
         Return AdoTemplate.QueryWithRowMapper(Of PODetailDTO)(CommandType.Text, strSql, New PODetailRowMapper(SageConfig.Sage500Version), myParamBuilder.GetParameters())
     End Function
 
     ''' <summary>
     ''' HOLDLOCK keeps shared locks until the enclosing transaction ends, and ROWLOCK asks for
-    ''' row-level locks. Without a transaction, the locks last only for the statement.
+    ''' row-level locks. Without a transaction, the locks last only for the statement. Oracle takes
+    ''' no table hints, so there GetOrderLines locks the rows with "for update" instead.
     ''' </summary>
     Private Function LockSQL(ByRef bLock As Boolean) As String
 
-        Return IIf(bLock, " with (HOLDLOCK, ROWLOCK) ", "")
+        Return IIf(bLock AndAlso Not IsOracle, " with (HOLDLOCK, ROWLOCK) ", "")
     End Function
 
     Private Sub AddNLDistributions(ByRef orderNumber As String, ByRef oPODetailDTO As PODetailDTO)
