@@ -205,10 +205,9 @@ namespace Prilelia.Excelerator.Excel
         public bool IsFormula(string rangeName)
         {
             Microsoft.Office.Interop.Excel.Range rng = GetExcelRange(rangeName);
-            // The count is cut to short, so ranges longer than 32767 rows wrap to a negative or
-            // smaller number and not all rows are scanned.
-            short rowCount = (short)rng.Rows.Count;
-            for (short k = 1; k <= rowCount; k = (short)(k + 1))
+            // Items run across each row, then down, so items 1 to Cells.Count cover every cell.
+            int cellCount = rng.Cells.Count;
+            for (int k = 1; k <= cellCount; k++)
             {
                 string formula = Conversions.ToString((rng[k, Type.Missing] as Microsoft.Office.Interop.Excel.Range).Formula);
                 if (!string.IsNullOrEmpty(formula.Trim()))

@@ -176,11 +176,9 @@ Namespace Prilelia.Excelerator.ExcelInterface
 
         Public Function IsFormula(ByVal rangeName As String) As Boolean Implements ISpreadsheetIO.IsFormula
             Dim xlRange As Excel.Range = GetExcelRange(rangeName)
-            ' CShort throws OverflowException above 32767 rows. The loop checks items 1 to
-            ' Rows.Count in Item order, which covers every cell only when the range is one column
-            ' wide.
-            Dim rowCount = CShort(xlRange.Rows.Count)
-            For cnt As Short = 1 To rowCount
+            ' Items run across each row, then down, so items 1 to Cells.Count cover every cell.
+            Dim cellCount = xlRange.Cells.Count
+            For cnt As Integer = 1 To cellCount
                 Dim cellContent = CStr(xlRange.Item(cnt).Formula())
                 If (cellContent.Trim <> String.Empty) AndAlso (Left(cellContent, 1) = "=") Then
                     Return True
