@@ -1871,7 +1871,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
         var result = false;
         // A header key range (a single cell) cannot mark rows, unless there are exactly two group
         // levels. In that case the header cell itself is read.
-        if (!_keyStatus.UsedAsHeader || RangeGroupStatus().GroupSizes.Count == 2)
+        if (_keyStatus != null && (!_keyStatus.UsedAsHeader || RangeGroupStatus().GroupSizes.Count == 2))
         {
             if (IgnoreZeroValues & _keyRangeMeta.PropertyType == PropertyType.Double)
             {
@@ -1953,15 +1953,20 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
             if (string.IsNullOrWhiteSpace(ExcelMetadata().KeyRange) &&
                 ExcelMetadata().ExtraKeyRanges.Count == 0) throw new KeyRangeNotSetExException();
 
-            if (!RangeGroupStatus().StatusList.Contains(ExcelMetadata().KeyRange))
+            // Without a main key range, _keyStatus stays null and the extra key ranges alone
+            // find the rows.
+            if (!string.IsNullOrWhiteSpace(ExcelMetadata().KeyRange))
             {
-                var excelMeta = ExcelMetadata()[ExcelMetadata().KeyRange];
-                throw new KeyRangeMissingExException(excelMeta.RangeName + "(" +
-                                                     excelMeta.ExcelData.Description + ")");
-            }
+                if (!RangeGroupStatus().StatusList.Contains(ExcelMetadata().KeyRange))
+                {
+                    var excelMeta = ExcelMetadata()[ExcelMetadata().KeyRange];
+                    throw new KeyRangeMissingExException(excelMeta.RangeName + "(" +
+                                                         excelMeta.ExcelData.Description + ")");
+                }
 
-            _keyStatus = RangeGroupStatus().StatusList[ExcelMetadata().KeyRange];
-            _keyRangeMeta = ExcelMetadata()[ExcelMetadata().KeyRange];
+                _keyStatus = RangeGroupStatus().StatusList[ExcelMetadata().KeyRange];
+                _keyRangeMeta = ExcelMetadata()[ExcelMetadata().KeyRange];
+            }
 
             // foundKeyRange starts true when the main key range is on the sheet, even if it is a
             // header. It only becomes false when _keyStatus is null.

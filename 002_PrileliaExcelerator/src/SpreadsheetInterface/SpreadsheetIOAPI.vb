@@ -2100,7 +2100,7 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
         Dim CriteriaExists As Boolean = False
 
 
-        If Not _keyStatus.UsedAsHeader OrElse RangeGroupStatus.GroupSizes.Count = 2 Then
+        If _keyStatus IsNot Nothing AndAlso (Not _keyStatus.UsedAsHeader OrElse RangeGroupStatus.GroupSizes.Count = 2) Then
             ' With IgnoreZeroValues on a Decimal key, zero means no key. A blank also counts as no
             ' key, because GetValue(Of Double) returns 0 for it.
             If IgnoreZeroValues And _keyRangeMeta.PropertyType = PropertyType.Double Then
@@ -2185,17 +2185,20 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
                 If _ExcelMetaData.ExtraKeyRanges.Count = 0 Then
                     Throw New KeyRangeNotSetExException()
                 End If
+                ' Without a main key range, _keyStatus stays Nothing and the extra key ranges
+                ' alone find the rows.
+            Else
+                '' Check that keys exist 
+                If Not RangeGroupStatus.StatusList.Contains(_ExcelMetaData.KeyRange) Then
+                    Dim keyRange As ExcelMetaDataField = _ExcelMetaData.Item(_ExcelMetaData.KeyRange)
+                    Throw New KeyRangeMissingExException(String.Format("{0}({1})",
+                                                                        keyRange.RangeName, keyRange.ExcelData.Description))
+                End If
+                ' set keystatus to the status found (i.e. the first one)
+                _keyStatus = RangeGroupStatus.StatusList(_ExcelMetaData.KeyRange)
+                _keyRangeMeta = _ExcelMetaData.Item(_ExcelMetaData.KeyRange)
+                firstKeyFound = (_keyStatus IsNot Nothing)
             End If
-            '' Check that keys exist 
-            If Not RangeGroupStatus.StatusList.Contains(_ExcelMetaData.KeyRange) Then
-                Dim keyRange As ExcelMetaDataField = _ExcelMetaData.Item(_ExcelMetaData.KeyRange)
-                Throw New KeyRangeMissingExException(String.Format("{0}({1})",
-                                                                    keyRange.RangeName, keyRange.ExcelData.Description))
-            End If
-            ' set keystatus to the status found (i.e. the first one)
-            _keyStatus = RangeGroupStatus.StatusList(_ExcelMetaData.KeyRange)
-            _keyRangeMeta = _ExcelMetaData.Item(_ExcelMetaData.KeyRange)
-            firstKeyFound = (_keyStatus IsNot Nothing)
 
             ' End of default source of key ranges
 
