@@ -258,7 +258,8 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
                     newList = true;
 
                 // A blank cell takes the previous row's raw string. The property is then set from
-                // that string through the binder, not from a converted value.
+                // that string through the binder (a custom value keeps the string), not from a
+                // converted value.
                 if (string.IsNullOrWhiteSpace(lastValue) & excelMeta.ExcelData.CarryForwardBlanks)
                 {
                     value = previous;
@@ -274,9 +275,17 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
 
         if (populated)
         {
-            var binder = new ExcelBinder { CurrentRange = excelMeta.RangeName };
+            // A carried-forward field with no CLR property goes to CustomValues, as a read one does.
+            if (pi == null)
+            {
+                ((BusinessDTO)objDTO).CustomValues[thisPropertyName] = value;
+            }
+            else
+            {
+                var binder = new ExcelBinder { CurrentRange = excelMeta.RangeName };
 
-            pi.SetValue(objDTO, value, BindingFlags.SetProperty, binder, null, null);
+                pi.SetValue(objDTO, value, BindingFlags.SetProperty, binder, null, null);
+            }
         }
 
         // For a start-of-list range, a blank never overwrites the stored value, so the list key

@@ -403,10 +403,15 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
         End If
 
         If WriteValueToDTO Then
-            Dim binder As ExcelBinder = New ExcelBinder()
-            ' A fresh binder carries the range name into PropertyInfo.SetValue.
-            binder.CurrentRange = excelMeta.RangeName
-            propertyInfo.SetValue(objDTO, valueNewer, Reflection.BindingFlags.SetProperty, binder, Nothing, Nothing)
+            If propertyInfo Is Nothing Then
+                ' A carried-forward field with no CLR property goes to CustomValues, as a read one does.
+                CType(objDTO, BusinessDTO).CustomValues(thisPropertyName) = valueNewer
+            Else
+                Dim binder As ExcelBinder = New ExcelBinder()
+                ' A fresh binder carries the range name into PropertyInfo.SetValue.
+                binder.CurrentRange = excelMeta.RangeName
+                propertyInfo.SetValue(objDTO, valueNewer, Reflection.BindingFlags.SetProperty, binder, Nothing, Nothing)
+            End If
         End If
         'Set last values against the header line
         If CBool(excelMeta.ExcelData.SpecialProperties And ExcelSpecialProperties.IsControlRange) Then

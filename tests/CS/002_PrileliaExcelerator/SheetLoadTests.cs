@@ -85,5 +85,14 @@ namespace Prilelia.Tests.Excelerator
             Assert.Equal(new[] { "ORD1", "ORD2" }, batch.Orders.Select(o => o.Reference));
             Assert.Equal(new[] { "ITEM1", "ITEM2" }, batch.Orders[0].Lines.Select(l => l.ItemCode));
         }
+
+        [Fact]
+        public void ACustomFieldLeftBlankCarriesTheEarlierRowsValueForward()
+        {
+            var batch = Load(new Layout { KeyRange = "OrderLineDTO.ItemCode", CarryForwardBlanks = true },
+                new[] { "ORD1", "WEB", "ITEM1" }, new[] { "ORD2", null, "ITEM2" });
+
+            Assert.Equal(new object[] { "WEB", "WEB" }, batch.Orders.Select(o => o.CustomValues["Channel"]));
+        }
     }
 }
