@@ -888,7 +888,7 @@ Partial Public Class Excelerator
                 If sSQL <> Nothing Then
                     sSQL += " + "
                 End If
-                sSQL += "prev_year_moveme" & Format(iPeriod, "00")
+                sSQL += "base_amount" & Format(iPeriod, "00")
             Next
         ElseIf propName = MetaData.Utils.GetFullPropertyName(Of BudgetActualsDTO)(Function(x) x.CurrentYearActuals.CurrentPeriodBalance) Then
             sSQL = "period_actual" & sYTDPeriod
