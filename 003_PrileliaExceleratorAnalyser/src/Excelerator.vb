@@ -891,11 +891,11 @@ Partial Public Class Excelerator
                 sSQL += "base_amount" & Format(iPeriod, "00")
             Next
         ElseIf propName = MetaData.Utils.GetFullPropertyName(Of BudgetActualsDTO)(Function(x) x.CurrentYearActuals.CurrentPeriodBalance) Then
-            sSQL = "period_actual" & sYTDPeriod
+            sSQL = "period_actual" & Format(CType(sYTDPeriod, Integer), "00")
         ElseIf propName = MetaData.Utils.GetFullPropertyName(Of BudgetActualsDTO)(Function(x) x.PreviousYearActuals.CurrentPeriodBalance) Then
-            sSQL = "prev_year_moveme" & sYTDPeriod
+            sSQL = "prev_year_moveme" & Format(CType(sYTDPeriod, Integer), "00")
         ElseIf propName = MetaData.Utils.GetFullPropertyName(Of BudgetActualsDTO)(Function(x) x.PreviousYearMovement.PeriodIndex) Then
-            sSQL = "prev_year_moveme" & sYTDPeriod
+            sSQL = "prev_year_moveme" & Format(CType(sYTDPeriod, Integer), "00")
         Else
             sSQL = (From exmeta As Types.MetaData.ExcelMetaDataField In ExcelMetaData Where exmeta.RangeName = sRangeName).First.ExcelData.PreviousVersionRangeName
         End If

@@ -173,6 +173,14 @@ Namespace IxleVoAnalyserModule
         End Sub
 
         <Fact>
+        Public Sub AConditionOnTheCurrentPeriodBalanceFiltersOnThatPeriodsColumn()
+            ' The form's period list gives the period as a plain number, "2".
+            Download(Nothing, condition:=Tuple.Create("BudgetActualsDTO.CurrentYearActuals.CurrentPeriodBalance", "equals", 250.0))
+
+            Assert.Equal({"100-5000", Nothing}, {_sheet.Cell("A2"), _sheet.Cell("A3")})
+        End Sub
+
+        <Fact>
         Public Sub TheSheetsCodesAreDownloadedWithTheChosenBudget()
             For row = 2 To 9
                 _sheet.Sheet.Range("A" & row).Value = If(row = 2, "100-5000", Nothing)
