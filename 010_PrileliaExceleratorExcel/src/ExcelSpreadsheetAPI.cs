@@ -578,8 +578,8 @@ namespace Prilelia.Excelerator.Excel
 
     /// <summary>
     /// With tracked ranges present, the caller is asked first. Declining returns (false, "").
-    /// "Replace all" clears the formatting and names for the current sheet and returns success
-    /// without reading the file. Otherwise the file is loaded on top of the existing ranges.
+    /// "Replace all" clears the formatting and names for the current sheet, then loads the file.
+    /// Otherwise the file is loaded on top of the existing ranges.
     /// </summary>
     public override (bool success, string msg) LoadRangeDefinition(string fileName, ExtendedRangeAttributesDTO extendedAttributes, Func<(bool isCancel, bool doDeleteIfRangeExists)> confirmIfRangeExists)
     {
@@ -625,7 +625,7 @@ namespace Prilelia.Excelerator.Excel
           {
             return (false, string.Empty);
           }
-          return (true, string.Empty);
+          return ReadFromDefFile(ref fileName, extendedAttributes);
         }
         else
         {

@@ -1,4 +1,5 @@
 using System.IO;
+using System.Linq;
 using Autofac;
 using Prilelia.Excelerator.Excel;
 using Prilelia.Excelerator.Types.Configuration;
@@ -38,6 +39,33 @@ namespace Prilelia.Tests.ExceleratorExcel
                     var names = f.Application.ActiveWorkbook.Names;
                     Assert.Equal("=Orders!$A$2:$A$5", names.Item("Orders__OrderDTO.Reference").RefersTo);
                     Assert.Equal("=Orders!$C$2:$C$5", names.Item("Orders__OrderLineDTO.ItemCode").RefersTo);
+                }
+            }
+            finally
+            {
+                File.Delete(file);
+            }
+        }
+
+        [Fact]
+        public void ReplacingAllRangesClearsTheSheetsRangesAndLoadsTheFile()
+        {
+            var file = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".def");
+            try
+            {
+                using (var f = new SheetFixture())
+                {
+                    f.AddRange("OrderDTO.Reference", "$A$2:$A$5");
+                    Assert.True(Designer(f).SaveToRangeDefinition(file));
+                    f.Application.ActiveWorkbook.Names.Item(f.Sheet.Name + "__OrderDTO.Reference").Delete();
+                    f.AddRange("OrderDTO.Customer", "$B$2:$B$5");
+
+                    var result = Designer(f).LoadRangeDefinition(file, new ExtendedRangeAttributesDTO(), () => (true, true));
+
+                    Assert.True(result.success, result.msg);
+                    var names = f.Application.ActiveWorkbook.Names;
+                    Assert.Equal("=" + f.Sheet.Name + "!$A$2:$A$5", names.Item(f.Sheet.Name + "__OrderDTO.Reference").RefersTo);
+                    Assert.DoesNotContain(names.Cast<Excel.Name>(), x => x.Name == f.Sheet.Name + "__OrderDTO.Customer");
                 }
             }
             finally
