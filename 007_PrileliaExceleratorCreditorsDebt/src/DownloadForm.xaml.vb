@@ -105,6 +105,9 @@ Public Class DownloadForm
     Else
       params.UseInvoiceDate = False
     End If
+    ' Ascending period dates (creditors, or debtors with the reverse box) are aged by the DAO's
+    ' ReverseOrderDate branch, descending ones by the other, as CanExecuteOK checks the order.
+    params.ReverseOrderDate = Not ((control.ModuleType = ModuleType.DR) Xor control.chkReverseNormalDateOrder.IsChecked.Value)
 
     ' should only update the date if is selected
     With params
