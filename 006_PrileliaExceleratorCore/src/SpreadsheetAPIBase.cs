@@ -131,10 +131,10 @@ namespace Prilelia.Excelerator.Core
                                                            select item;
 
                 // When several fields match, only the first is renamed. The spreadsheet name is
-                // replaced with the field's full property name.
+                // replaced with the field's full property name, which becomes its range name.
                 if (matchingFields.Any())
                 {
-                    matchingFields.ElementAtOrDefault(0).RangeName = _rangeNames.FullRangeName(matchingFields.ElementAtOrDefault(0));
+                    matchingFields.ElementAtOrDefault(0).RangeName = matchingFields.ElementAtOrDefault(0).PropertyName.FullName();
 
                     UpdateRangeName(sheetName, rangeName, matchingFields.ElementAtOrDefault(0).PropertyName.FullName());
                 }

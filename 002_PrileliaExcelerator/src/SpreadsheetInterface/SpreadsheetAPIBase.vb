@@ -83,7 +83,7 @@ Namespace Prilelia.Excelerator.SpreadsheetInterface
                         Where item.ExcelData.PreviousVersionRangeName = unprefixedName OrElse item.PreviousFullRangeNameToUse = unprefixedName
 
                 If rangeProperty.Count > 0 Then
-                    rangeProperty(0).RangeName = RangeNames.FullRangeName(rangeProperty(0))
+                    rangeProperty(0).RangeName = rangeProperty(0).PropertyName.FullName()
                     UpdateRangeName(multiTabPrefix, name, rangeProperty(0).PropertyName.FullName())
                 End If
             Next
