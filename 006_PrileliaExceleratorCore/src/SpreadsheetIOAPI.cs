@@ -258,7 +258,8 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
                     newList = true;
 
                 // A blank cell takes the previous row's raw string. The property is then set from
-                // that string through the binder, not from a converted value.
+                // that string through the binder (a custom value keeps the string), not from a
+                // converted value.
                 if (string.IsNullOrWhiteSpace(lastValue) & excelMeta.ExcelData.CarryForwardBlanks)
                 {
                     value = previous;
@@ -274,9 +275,17 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
 
         if (populated)
         {
-            var binder = new ExcelBinder { CurrentRange = excelMeta.RangeName };
+            // A carried-forward field with no CLR property goes to CustomValues, as a read one does.
+            if (pi == null)
+            {
+                ((BusinessDTO)objDTO).CustomValues[thisPropertyName] = value;
+            }
+            else
+            {
+                var binder = new ExcelBinder { CurrentRange = excelMeta.RangeName };
 
-            pi.SetValue(objDTO, value, BindingFlags.SetProperty, binder, null, null);
+                pi.SetValue(objDTO, value, BindingFlags.SetProperty, binder, null, null);
+            }
         }
 
         // For a start-of-list range, a blank never overwrites the stored value, so the list key
@@ -1871,7 +1880,7 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
         var result = false;
         // A header key range (a single cell) cannot mark rows, unless there are exactly two group
         // levels. In that case the header cell itself is read.
-        if (!_keyStatus.UsedAsHeader || RangeGroupStatus().GroupSizes.Count == 2)
+        if (_keyStatus != null && (!_keyStatus.UsedAsHeader || RangeGroupStatus().GroupSizes.Count == 2))
         {
             if (IgnoreZeroValues & _keyRangeMeta.PropertyType == PropertyType.Double)
             {
@@ -1953,15 +1962,20 @@ public class SpreadsheetIOAPI : Types.Interfaces.ISpreadsheetIOAPI
             if (string.IsNullOrWhiteSpace(ExcelMetadata().KeyRange) &&
                 ExcelMetadata().ExtraKeyRanges.Count == 0) throw new KeyRangeNotSetExException();
 
-            if (!RangeGroupStatus().StatusList.Contains(ExcelMetadata().KeyRange))
+            // Without a main key range, _keyStatus stays null and the extra key ranges alone
+            // find the rows.
+            if (!string.IsNullOrWhiteSpace(ExcelMetadata().KeyRange))
             {
-                var excelMeta = ExcelMetadata()[ExcelMetadata().KeyRange];
-                throw new KeyRangeMissingExException(excelMeta.RangeName + "(" +
-                                                     excelMeta.ExcelData.Description + ")");
-            }
+                if (!RangeGroupStatus().StatusList.Contains(ExcelMetadata().KeyRange))
+                {
+                    var excelMeta = ExcelMetadata()[ExcelMetadata().KeyRange];
+                    throw new KeyRangeMissingExException(excelMeta.RangeName + "(" +
+                                                         excelMeta.ExcelData.Description + ")");
+                }
 
-            _keyStatus = RangeGroupStatus().StatusList[ExcelMetadata().KeyRange];
-            _keyRangeMeta = ExcelMetadata()[ExcelMetadata().KeyRange];
+                _keyStatus = RangeGroupStatus().StatusList[ExcelMetadata().KeyRange];
+                _keyRangeMeta = ExcelMetadata()[ExcelMetadata().KeyRange];
+            }
 
             // foundKeyRange starts true when the main key range is on the sheet, even if it is a
             // header. It only becomes false when _keyStatus is null.
